@@ -1,0 +1,598 @@
+Imports System.Data.SqlClient
+Imports System.Drawing
+Imports System.Drawing.Printing
+Imports System.Windows.Forms
+Imports System.Windows.Navigation
+Imports SharedFunctions
+
+
+Partial Public Class acc_sales_journal_page
+
+    Private locationURI As String
+    Private lf As Integer
+    Private dtAccountPeriods As DataTable
+    Private m_UserS As String
+    Private lp As Integer
+    Private pc As Integer
+    Dim fromDate As Date
+    Dim tillDate As Date
+
+
+    Private usePeriodDate As Boolean
+    Public WriteOnly Property UserS() As String
+        Set(ByVal Value As String)
+            m_UserS = Value
+        End Set
+    End Property
+    Private Sub Page_Loaded(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim errmsg As String
+        Try
+            statBarSettings()
+            setdgvJournal_Style()
+            loadLedgerPeriods()
+            ' Set only after loadLedgerPeriods so the combo's initial selection is ignored;
+            ' loadJournalDetails then loads once.
+            lf = 1
+            loadJournalDetails()
+        Catch ex As System.Exception
+            errmsg = Title & " , Error  - unable to load "
+            ErrorMsgWrite.WriteMsg(errmsg, ex.Message, True)
+        End Try
+    End Sub
+
+    Private Sub statBarSettings()
+        Dim errmsg As String
+        Try
+
+
+        Catch ex As System.Exception
+            errmsg = Title & "  Error - unable to apply settngs  "
+            ErrorMsgWrite.WriteMsg(errmsg, ex.Message, True)
+        End Try
+    End Sub
+
+    Private Sub mnuConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        Dim admDlg As New frmAdmin
+        If admDlg.ShowDialog() = DialogResult.OK Then
+        End If
+
+    End Sub
+    Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Try
+            ' Returns to the previous page when there is one; otherwise goes to the home page.
+            If Me.NavigationService.CanGoBack Then
+                Me.NavigationService.GoBack()
+            Else
+                Dim nav As NavigationService = NavigationService.GetNavigationService(Me)
+                nav.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
+            End If
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        System.Windows.Application.Current.Shutdown()
+    End Sub
+
+    Private Sub mnuAdminHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        getHelpFile()
+
+    End Sub
+    Private Sub mnuAdminAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim dlg As New frmAbout
+        dlg.Show()
+    End Sub
+    Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        getHelpFile()
+    End Sub
+    Private Sub getHelpFile()
+        Dim errmsg As String
+        Try
+            Dim Nav As NavigationService = NavigationService.GetNavigationService(Me)
+            ' The manual URL from settings must be absolute.
+            Nav.Navigate(New Uri(My.Settings.manualURL), UriKind.Absolute, True)
+        Catch ex As System.Exception
+            errmsg = Title & " , Error  - unable to load help file url "
+            ErrorMsgWrite.WriteMsg(errmsg, ex.Message, True)
+        End Try
+    End Sub
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim errmsg As String
+        Try
+            ' Same navigation as mnuClose, but errors are reported.
+            If Me.NavigationService.CanGoBack Then
+                Me.NavigationService.GoBack()
+            Else
+                Dim nav As NavigationService = NavigationService.GetNavigationService(Me)
+                nav.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
+            End If
+        Catch ex As System.Exception
+            errmsg = Title & " , Error  - unable to close "
+            ErrorMsgWrite.WriteMsg(errmsg, ex.Message, True)
+        End Try
+    End Sub
+
+    Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        ' Printing goes ahead only when at least one printer is installed.
+        If System.Drawing.Printing.PrinterSettings.InstalledPrinters.Count <= 0 Then
+            MsgBox("No installed printers found", MsgBoxStyle.OkOnly, Title)
+            Exit Sub
+        Else
+            stdprint()
+        End If
+    End Sub
+    Private Sub stdprint()
+        setdgvJournal_Print()
+    End Sub
+
+    Private Sub setdgvJournal_Print()
+        Dim pd As New System.Drawing.Printing.PrintDocument
+        ' Landscape gives the ten columns more width.
+        pd.DefaultPageSettings.Landscape = True
+        pd.DocumentName = Title
+        AddHandler pd.PrintPage, AddressOf dgvJournal_Print
+        Dim printDialog As New PrintDialog()
+        printDialog.Document = pd
+        Dim result As DialogResult = printDialog.ShowDialog()
+        If result = Windows.Forms.DialogResult.OK Then
+            lp = 0
+            pc = 0
+            pd.Print()
+        End If
+
+    End Sub
+    ''' <summary>
+    ''' Runs once per printed page. lp (next grid row) and pc (page count) persist between calls, so
+    ''' setdgvJournal_Print must reset both before Print or a second print starts mid-list.
+    ''' </summary>
+    Private Sub dgvJournal_Print(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        Dim printFont As Font
+        Dim c As Integer
+        Dim colwidth As Integer
+        Dim fHeader As Font
+        Dim h, x, y As Single
+        Dim i As Integer
+        Dim rows As Integer
+        Dim lineHeight As Single
+        Dim lineHeightHead As Single
+        Dim drawFormat As StringFormat
+        Dim fLine As Font
+        Dim sOutputText As String
+        Dim newX As Single
+        Dim p1, p2, p3, p4 As Point
+        Dim TextRect As RectangleF
+        Dim Pen As Pen
+        Dim Brush As Brush
+        Dim Padding As Single
+        Dim TextFont As Font
+        Dim TextHeight As Single
+        Dim maxColumns = 0
+        Dim errmsg As String
+
+
+        Try
+            fHeader = New Font("Times New Roman", 14, FontStyle.Bold)
+            fLine = New Font("Arial", 10)
+            printFont = New Font("Arial", 7)
+            x = e.MarginBounds.Left
+            y = e.MarginBounds.Top
+            lineHeight = printFont.GetHeight(e.Graphics)
+            lineHeightHead = fLine.GetHeight(e.Graphics)
+            e.Graphics.DrawString(My.Settings.AccountName, fHeader, Brushes.Black, x, y)
+            y += (lineHeightHead)
+            y += (lineHeightHead)
+            e.Graphics.DrawString(Title, fLine, Brushes.Black, x, y)
+            y += (lineHeightHead)
+            y += (lineHeightHead)
+            e.Graphics.DrawString("filter: " & Me.txtCaptionText.Text, printFont, Brushes.Black, x, y)
+            y += (lineHeightHead)
+            p1 = New Point(e.MarginBounds.Left, y)
+            p2 = New Point(e.MarginBounds.Right, y)
+            e.Graphics.DrawLine(Pens.Black, p1, p2)
+            y += lineHeight
+            For c = 0 To dgvJournal.Columns.Count - 1
+                If dgvJournal.Columns(c).Visible = True Then
+                    maxColumns += 1
+                End If
+            Next
+            colwidth = e.MarginBounds.Right - e.MarginBounds.Left
+            ' With the columns from setdgvJournal_Style, ten are visible, so each gets a tenth of
+            ' the margin width; e.g. a 1000-unit width gives 100 per column.
+            colwidth = colwidth / maxColumns
+            drawFormat = New StringFormat()
+            drawFormat.Trimming = StringTrimming.EllipsisCharacter  '  EllipsisCharacter = 2
+            For c = 0 To dgvJournal.Columns.Count - 1
+                If dgvJournal.Columns(c).Visible = True Then
+                    TextRect = New RectangleF(x, y, colwidth, lineHeight)
+                    e.Graphics.DrawString(dgvJournal.Columns(c).HeaderText.ToString, printFont, Brushes.Black, TextRect, drawFormat)
+                    x += colwidth
+                End If
+            Next
+            y += lineHeightHead
+            x = e.MarginBounds.Left
+            ' Each data row advances y by two line heights, so the rows that fit are the free
+            ' height less 25 for the footer, divided by 2 × lineHeight; e.g. 500 free units with
+            ' lineHeight 10 gives 25 rows.
+            rows = (e.MarginBounds.Bottom - 25 - y) / (lineHeight + lineHeight)
+            i = 0
+            Do While i < rows
+                ' Stops when every grid row has been printed, even if the page has room left.
+                If lp = dgvJournal.Rows.Count Then Exit Do
+                For c = 0 To dgvJournal.Columns.Count - 1
+                    If dgvJournal.Columns(c).Visible = True Then
+                        TextRect = New RectangleF(x, y, colwidth, lineHeight)
+                        If c < dgvJournal.Columns.Count - 1 Then
+                            drawFormat.Trimming = StringTrimming.EllipsisCharacter  '  EllipsisCharacter = 2
+                        Else
+                            drawFormat.Trimming = StringTrimming.None
+                        End If
+                        ' Date cells are parsed back from their formatted text so the printout
+                        ' always shows the short date form, whatever the cell format.
+                        If dgvJournal.Rows(lp).Cells(c).ValueType.ToString = "System.DateTime" Then
+                            e.Graphics.DrawString(DateTime.Parse(dgvJournal.Rows(lp).Cells(c).FormattedValue.ToString).ToShortDateString, printFont, Brushes.Black, TextRect, drawFormat)
+                        Else
+                            e.Graphics.DrawString(dgvJournal.Rows(lp).Cells(c).FormattedValue.ToString, printFont, Brushes.Black, TextRect, drawFormat)
+                        End If
+                        x += TextRect.Width   'BoundsWidth
+                    End If
+                Next
+                y += lineHeight
+                y += lineHeight
+                x = e.MarginBounds.Left
+                i += 1
+                lp += 1
+            Loop
+            ' Setting HasMorePages makes PrintDocument raise PrintPage again; the next page
+            ' resumes at row lp and redraws the whole header first.
+            If lp < dgvJournal.Rows.Count Then 'have moved e.graphics to new page, need to print remaind
+                e.HasMorePages = True
+            Else
+                e.HasMorePages = False
+            End If
+            ' The rule sits 15 units above the bottom margin, and the page number and print stamp
+            ' are drawn at the margin line itself.
+            p3 = New Point(e.MarginBounds.Left, e.MarginBounds.Bottom - 15)
+            p4 = New Point(e.MarginBounds.Right, e.MarginBounds.Bottom - 15)
+            e.Graphics.DrawLine(Pens.Black, p3, p4)
+            pc = pc + 1
+            e.Graphics.DrawString("Page: " & pc.ToString, printFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
+            e.Graphics.DrawString("Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, printFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+
+        Catch ex As System.Exception
+            errmsg = Title & " , Error  - unable to print transactions  "
+            ErrorMsgWrite.WriteMsg(errmsg, ex.Message, True)
+        End Try
+
+    End Sub
+
+    Private Sub btnExcelDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        stdexcel()
+    End Sub
+    Private Sub stdexcel()
+        Dim ep As New pmsPrintFunctions.ExcelPrintData
+        ' CopyToExcel receives the bound data source, not the grid cells.
+        ep.CopyToExcel(dgvJournal.DataSource, "")
+
+    End Sub
+    Private Sub loadLedgerPeriods()
+        Dim i As Integer
+        Dim row As DataRow
+        Dim errmsg As String
+        Try
+            dtAccountPeriods.Clear()
+            ' The inserted "This Day" row goes into this copy, not into the table returned by
+            ' GLperiods.
+            dtAccountPeriods = glPeriods.GLperiods(CDate(My.Settings.AccYrStart)).Copy
+            row = dtAccountPeriods.NewRow
+            row("PeriodEnd") = "This Day"
+            row("PeriodStart") = Now
+            ' The extra row sits at index 0, so the first combo entry, selected by default, is
+            ' "This Day" with PeriodStart set to the current time.
+            dtAccountPeriods.Rows.InsertAt(row, 0)
+            dtAccountPeriods.AcceptChanges()
+            Me.cmbSelectedPeriod.Items.Clear()
+            For i = 0 To dtAccountPeriods.Rows.Count - 1
+                Me.cmbSelectedPeriod.Items.Add(dtAccountPeriods.Rows(i)("PeriodEnd"))
+            Next
+            If cmbSelectedPeriod.Items.Count > 0 Then
+                Me.cmbSelectedPeriod.SelectedIndex = 0
+            End If
+        Catch ex As Exception
+            errmsg = Title & ", Error - unable to load periods.  "
+            ErrorMsgWrite.WriteMsg(errmsg, ex.Message, True)
+        End Try
+    End Sub
+    Private Sub setdgvJournal_Style()
+        With dgvJournal
+            .EditMode = DataGridViewEditMode.EditOnEnter
+            .SelectionMode = DataGridViewSelectionMode.FullRowSelect
+            .AllowUserToAddRows = False
+            .ScrollBars = ScrollBars.Both
+            .AllowUserToDeleteRows = False
+            .RowsDefaultCellStyle.BackColor = Color.White
+            .AlternatingRowsDefaultCellStyle.BackColor = Color.AliceBlue
+            .AlternatingRowsDefaultCellStyle.ForeColor = Color.Black
+            .BackgroundColor = SystemColors.Window
+            .BorderStyle = BorderStyle.None
+            .ForeColor = Color.Black
+            .DefaultCellStyle.SelectionForeColor = Color.Black
+            .DefaultCellStyle.SelectionBackColor = Color.LightBlue
+            ' Only the columns added below appear. Each DataPropertyName must match a column of
+            ' the bound data, and each Name is used for cell lookups elsewhere on this page.
+            .AutoGenerateColumns = False
+            .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+            .ReadOnly = True
+
+            .RowHeadersDefaultCellStyle.ForeColor = Color.Black
+            .RowHeadersDefaultCellStyle.BackColor = Color.Silver
+            .RowHeadersDefaultCellStyle.SelectionBackColor = Color.LightBlue
+            .ColumnHeadersDefaultCellStyle.ForeColor = Color.Black
+            .ColumnHeadersDefaultCellStyle.BackColor = Color.Silver
+            ' Columns are appended, not replaced, so this method must run only once per grid.
+            Dim TCol5 As New DataGridViewTextBoxColumn
+            TCol5.DataPropertyName = "Date"
+            TCol5.Name = "Date"
+            TCol5.HeaderText = "Date"
+            TCol5.DefaultCellStyle.Format = "d"
+            ' FillWeight values are relative shares of the width in Fill mode, not pixels.
+            TCol5.FillWeight = 75
+            .Columns.Add(TCol5)
+            Dim TCol6 As New DataGridViewTextBoxColumn
+            TCol6.DataPropertyName = "AccountID"
+            TCol6.Name = "AccountID"
+            ' Hidden but still read by name when opening invoice details.
+            TCol6.Visible = False
+            .Columns.Add(TCol6)
+            Dim TCol7 As New DataGridViewTextBoxColumn
+            TCol7.DataPropertyName = "AccountName"
+            TCol7.Name = "AccountName"
+            TCol7.HeaderText = "Account"
+            TCol7.FillWeight = 125
+            .Columns.Add(TCol7)
+            Dim TColx As New DataGridViewTextBoxColumn
+            TColx.DataPropertyName = "InvoiceNo"
+            TColx.Name = "InvoiceNo"
+            TColx.HeaderText = "InvoiceNo"
+            TColx.FillWeight = 80
+            .Columns.Add(TColx)
+            Dim TColy As New DataGridViewTextBoxColumn
+            TColy.DataPropertyName = "JournalNo"
+            TColy.Name = "JournalNo"
+            TColy.HeaderText = "Journal"
+            TColy.FillWeight = 55
+            .Columns.Add(TColy)
+            Dim Tcol As New DataGridViewTextBoxColumn
+            Tcol.DataPropertyName = "Net"
+            Tcol.Name = "Net"
+            Tcol.HeaderText = "Net"
+            Tcol.FillWeight = 75
+            .Columns.Add(Tcol)
+            Dim TCol1 As New DataGridViewTextBoxColumn
+            TCol1.DataPropertyName = "Tax"
+            TCol1.Name = "Tax"
+            TCol1.HeaderText = "Tax"
+            TCol1.FillWeight = 75
+            .Columns.Add(TCol1)
+            Dim TCol2 As New DataGridViewTextBoxColumn
+            TCol2.DataPropertyName = "Shipping"
+            TCol2.Name = "Shipping"
+            TCol2.HeaderText = "Shipping"
+            TCol2.FillWeight = 70
+            .Columns.Add(TCol2)
+            Dim TCol8 As New DataGridViewTextBoxColumn
+            TCol8.DataPropertyName = "Gross"
+            TCol8.Name = "Gross"
+            TCol8.HeaderText = "Gross"
+            TCol8.FillWeight = 80
+            .Columns.Add(TCol8)
+            Dim TCol3 As New DataGridViewTextBoxColumn
+            TCol3.DataPropertyName = "Remaining"
+            TCol3.Name = "Remaining"
+            TCol3.HeaderText = "Remaining"
+            TCol3.FillWeight = 75
+            .Columns.Add(TCol3)
+            Dim TColz As New DataGridViewCheckBoxColumn
+            TColz.DataPropertyName = "Posted"
+            TColz.Name = "Posted"
+            TColz.HeaderText = "Posted"
+            TColz.FillWeight = 50
+            .Columns.Add(TColz)
+            Dim TCol4 As New DataGridViewTextBoxColumn
+            TCol4.DataPropertyName = "ConversionRate"
+            TCol4.Name = "ConversionRate"
+            TCol4.HeaderText = "Rate"
+            ' Hidden; it scales the amounts passed to the invoice details dialog.
+            TCol4.Visible = False
+            .Columns.Add(TCol4)
+
+        End With
+    End Sub
+    Private Sub cmbSelectedPeriod_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        ' lf stays 0 until Page_Loaded has filled the period list, so the SelectionChanged raised
+        ' by setting SelectedIndex there does not trigger an early load.
+        If lf = 0 Then Exit Sub
+        ' A period choice overrides any custom date range until Select Dates is used again.
+        usePeriodDate = True
+        loadJournalDetails()
+        e.Handled = True
+    End Sub
+    Private Sub btnSelectNewDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim dlg As New frmbcjrFromToDLG
+        ' The dialog opens on the range currently in use.
+        dlg.DateTimePicker1.Value = fromDate
+        dlg.DateTimePicker2.Value = tillDate
+        dlg.ShowDialog()
+        If dlg.DialogResult = DialogResult.OK Then
+            ' An OK result can still carry the dialog's cancel flag; in that case the range and
+            ' grid are left unchanged.
+            If dlg.cancel = True Then Exit Sub
+            ' Cleared before loading so loadJournalDetails uses fromDate and tillDate rather than
+            ' the selected period.
+            usePeriodDate = False
+            fromDate = dlg.fromDate
+            tillDate = dlg.tillDate
+            loadJournalDetails()
+
+        End If
+    End Sub
+    Private Function setTotals() As String
+        Dim sNet As Decimal
+        Dim sTax As Decimal
+        Dim sShipping As Decimal
+
+        ' Cell values are Objects, so each addition is late-bound.
+        For i = 0 To dgvJournal.Rows.Count - 1
+            sNet = dgvJournal.Rows(i).Cells("Net").Value + sNet
+            sTax = dgvJournal.Rows(i).Cells("Tax").Value + sTax
+            sShipping = dgvJournal.Rows(i).Cells("Shipping").Value + sShipping
+        Next
+        ' The invoice total is Net + Tax + Shipping and the Gross column is not used; e.g. 100 +
+        ' 20 + 5 shows 125.00. Each value is formatted with N2 after the currency symbol.
+        Return "Total Invoices: " & My.Settings.CurrencySymbol & " " & (sNet + sTax + sShipping).ToString("N2") & "  Subtotals:   Net: " & My.Settings.CurrencySymbol & " " & sNet.ToString("N2") & "   Shipping: " & My.Settings.CurrencySymbol & " " & sShipping.ToString("N2") & "   Tax: " & My.Settings.CurrencySymbol & " " & sTax.ToString("N2")
+
+    End Function
+
+    Private Sub btnGetRowJournal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If WholeNumber.valid(txtCurrentRowJournal.Text) = False Then Exit Sub
+        Dim i As Integer
+        ' The entered number is 1-based; numbers above the row count are ignored.
+        i = txtCurrentRowJournal.Text
+        If i <= dgvJournal.Rows.Count Then
+            dgvJournal.FirstDisplayedScrollingRowIndex = i - 1
+            dgvJournal.CurrentCell = dgvJournal.Rows(i - 1).Cells(0)
+            journalCaptionText()
+        End If
+
+    End Sub
+    Private Sub dgvJournal_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvJournal.Click
+        journalCaptionText()
+    End Sub
+    Private Sub btnPreviousJournal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If dgvJournal.SelectedRows.Count > 0 Then
+            ' The bound check uses the selected row but the move uses CurrentCell; FullRowSelect
+            ' keeps these on the same row.
+            If dgvJournal.SelectedRows(0).Index > 0 Then
+                dgvJournal.CurrentCell = dgvJournal.Rows(dgvJournal.CurrentCell.RowIndex - 1).Cells(0)
+                journalCaptionText()
+            End If
+        End If
+    End Sub
+    Private Sub btnNextJournal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If dgvJournal.SelectedRows.Count > 0 Then
+            If dgvJournal.SelectedRows(0).Index < dgvJournal.Rows.Count - 1 Then
+                dgvJournal.CurrentCell = dgvJournal.Rows(dgvJournal.CurrentCell.RowIndex + 1).Cells(0)
+                journalCaptionText()
+            End If
+        End If
+    End Sub
+    Private Sub journalCaptionText()
+        Dim CurR As Integer
+        CurR = -1
+        If dgvJournal.SelectedRows.Count > 0 Then
+            CurR = dgvJournal.SelectedRows(0).Index
+        End If
+        ' With no selection CurR stays -1, so the label reads "Row 0 of N".
+        lblRowJournal.Text = "Row " & (CurR + 1).ToString & " of " & dgvJournal.Rows.Count.ToString
+        txtCurrentRowJournal.Text = (CurR + 1).ToString
+    End Sub
+    ''' <summary>
+    ''' Double-click does the same as the Invoice Details button.
+    ''' </summary>
+    Private Sub dgTransactions_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvJournal.DoubleClick
+        Dim Ledger As String
+        Dim InvoiceNo As String
+        Dim AccountID As Integer
+        Dim AccountName As String
+        If dgvJournal.SelectedRows.Count = 0 Then Exit Sub
+        AccountName = CType(dgvJournal.SelectedRows(0).Cells("AccountName").Value, String)
+        InvoiceNo = CType(dgvJournal.SelectedRows(0).Cells("InvoiceNo").Value, String)
+        AccountID = dgvJournal.SelectedRows(0).Cells("AccountID").Value
+        Ledger = "SL"
+        loadInvoiceDetails(InvoiceNo, AccountID, Ledger, AccountName)
+    End Sub
+    Private Sub btnInvoiceDetails_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        Dim Ledger As String
+        Dim InvoiceNo As String
+        Dim AccountID As Integer
+        Dim AccountName As String
+        If dgvJournal.SelectedRows.Count = 0 Then Exit Sub
+        AccountName = CType(dgvJournal.SelectedRows(0).Cells("AccountName").Value, String)
+        InvoiceNo = CType(dgvJournal.SelectedRows(0).Cells("InvoiceNo").Value, String)
+        AccountID = dgvJournal.SelectedRows(0).Cells("AccountID").Value
+        Ledger = "SL"
+        loadInvoiceDetails(InvoiceNo, AccountID, Ledger, AccountName)
+    End Sub
+
+    ''' <summary>
+    ''' Reads SelectedRows(0), so callers must make sure a row is selected first; both callers
+    ''' check.
+    ''' </summary>
+    Private Sub loadInvoiceDetails(ByVal InvoiceNo As String, ByVal AccountID As Integer, ByVal Ledger As String, ByVal AccountName As String)
+        Dim errmsg As String
+        Cursor.Current = Cursors.WaitCursor
+        Dim dlg As New frmInvoiceLinesDLG
+        Dim viewOnly As Boolean
+        dlg.InvoiceNo = InvoiceNo
+        dlg.AccountID = AccountID
+        dlg.UserID = My.Settings.UserID
+        dlg.UserS = m_UserS
+
+        ' Amounts are scaled by the row's conversion rate and rounded to 4 places with
+        ' Decimal.Round's default to-even rule; e.g. Net 100 at rate 1.2345 gives 123.4500.
+        dlg.shipping = Decimal.Round(CDec(dgvJournal.SelectedRows(0).Cells("Shipping").Value * dgvJournal.SelectedRows(0).Cells("ConversionRate").Value), 4)
+        dlg.tax = Decimal.Round(CDec(dgvJournal.SelectedRows(0).Cells("Tax").Value * dgvJournal.SelectedRows(0).Cells("ConversionRate").Value), 4)
+        dlg.Remaining = Decimal.Round(CDec(dgvJournal.SelectedRows(0).Cells("Remaining").Value * dgvJournal.SelectedRows(0).Cells("ConversionRate").Value), 4)
+        dlg.netValue = Decimal.Round(CDec(dgvJournal.SelectedRows(0).Cells("Net").Value * dgvJournal.SelectedRows(0).Cells("ConversionRate").Value), 4)
+
+        dlg.Ledger = Ledger
+        dlg.InvoiceDate = dgvJournal.SelectedRows(0).Cells("Date").Value
+        dlg.Text = "Account:  " & AccountName & "      Invoice No " & InvoiceNo
+        dlg.AccountName = AccountName
+        dlg.ShowDialog()
+        If dlg.DialogResult = DialogResult.OK Then
+
+        End If
+
+    End Sub
+
+    Private Sub btnTransferToGeneralLedger_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim i As Integer
+        Dim canPost As Boolean = False
+        ' Posting is offered only if at least one listed row has Posted set to False.
+        For i = 0 To dgvJournal.Rows.Count - 1
+            If dgvJournal.Rows(i).Cells("Posted").Value = False Then
+                canPost = True
+            End If
+        Next
+        If canPost = False Then
+            MessageBox.Show("No transactions to be posted in this period", Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+        Dim dlg As New frmSIJglPostDLG
+        dlg.Text = "Post to General Ledger"
+        dlg.UserID = My.Settings.UserID
+        dlg.Ledger = "sj"
+        dlg.UserS = m_UserS
+        ' The dialog receives the full bound table, posted and unposted rows alike.
+        dlg.dtTransactions = dgvJournal.DataSource
+        ' ShowDialog's result is tested as a Boolean, so the dialog's cancel flag, not an OK
+        ' result, decides whether the grid reloads.
+        If dlg.ShowDialog() Then
+            If dlg.cancel = True Then Exit Sub
+            loadJournalDetails()
+        End If
+    End Sub
+
+
+    Private Sub BackKey_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.KeyEventArgs)
+    End Sub
+
+    Private Sub Page_UnLoaded(ByVal sender As Object, ByVal e As EventArgs)
+        saveIndexes()
+    End Sub
+    Private Sub saveIndexes()
+
+    End Sub
+End Class

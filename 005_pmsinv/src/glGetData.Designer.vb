@@ -1,0 +1,4 @@
+Partial Public Class glGetData
+    Inherits System.ComponentModel.Component
+
+End Class
