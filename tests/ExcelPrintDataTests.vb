@@ -1,0 +1,29 @@
+Imports pmsPrintFunctions
+
+Public Class ExcelPrintDataTests
+
+    <Fact>
+    Public Sub CopyToExcelWritesTheVisibleColumnsUnderTitleAndHeadings()
+        Dim dt As New DataTable
+        dt.Columns.Add("ItemNumber")
+        dt.Columns.Add("Cost").ColumnMapping = MappingType.Hidden
+        dt.Columns.Add("Qty", GetType(Integer))
+        dt.Rows.Add("A100", "9.50", 4)
+        dt.Rows.Add(DBNull.Value, "1.00", 7)
+
+        Call New ExcelPrintData().CopyToExcel(dt, "Stock List")
+
+        Dim excelApp As Excel.Application = Excel.Application.Started.Last()
+        Dim sheet As Excel.Worksheet = excelApp.Workbooks(1).Worksheets(1)
+        Assert.True(excelApp.Visible)
+        Assert.Equal("Stock List", sheet.Cells(2, 1))
+        Assert.Equal("ItemNumber", sheet.Cells(6, 1))
+        Assert.Equal("Qty", sheet.Cells(6, 2))
+        Assert.Null(sheet.Cells(6, 3))
+        Assert.Equal("A100", sheet.Cells(7, 1))
+        Assert.Equal(4, sheet.Cells(7, 2))
+        Assert.Equal("", sheet.Cells(8, 1))
+        Assert.Equal(7, sheet.Cells(8, 2))
+    End Sub
+
+End Class
