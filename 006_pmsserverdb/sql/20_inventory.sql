@@ -931,3 +931,185 @@ LEFT JOIN plant_description pd ON sf.StoreID = pd.PlantID
 WHERE (isnull(@TypeID, 0) <= 0 OR i.ItemTypeID = @TypeID) AND (@All = 1 OR sf.LocStock <> 0)
 ORDER BY sf.Location, sf.ItemNumber
 GO
+
+-- ---------------------------------------------------------------------------------- stock transactions
+
+-- Credits (LogType 'Credit') or debits ('Debit') Qty of the item at Location and logs it. A credit
+-- with SetOpeningValue 1 brings OpeningValue into the item's average value (weighted by the stock
+-- already held). A debit may not take a location below nothing; a credit to a location the item
+-- has not got yet opens it (in the plant and of the type of the item's other locations by that
+-- name, else plant 0, type 1).
+CREATE PROCEDURE inv_dc
+    @ItemNumber varchar(50),
+    @LogType varchar(50),
+    @Qty int,
+    @Location varchar(50),
+    @TransactionTypeID int,
+    @UserID int,
+    @Reference varchar(50),
+    @SetOpeningValue int = 0,
+    @OpeningValue decimal(19,4) = 0
+AS
+SET NOCOUNT ON
+DECLARE @Held int, @StoreID int, @LocationTypeID int, @Stock int, @AvgVal decimal(19,4)
+IF @LogType NOT IN ('Credit', 'Debit')
+BEGIN
+    RAISERROR('inv_dc: LogType %s is neither Credit nor Debit', 16, 1, @LogType)
+    RETURN 1
+END
+SELECT @Held = LocStock, @StoreID = StoreID, @LocationTypeID = LocationTypeID
+FROM inv_sf WITH (UPDLOCK) WHERE ItemNumber = @ItemNumber AND Location = @Location
+IF @LogType = 'Debit' AND isnull(@Held, 0) < @Qty
+BEGIN
+    RAISERROR('inv_dc: %s at %s holds less than the %d to debit', 16, 1, @ItemNumber, @Location, @Qty)
+    RETURN 1
+END
+IF @LogType = 'Credit' AND @SetOpeningValue = 1
+BEGIN
+    SELECT @Stock = isnull(sum(LocStock), 0) FROM inv_sf WHERE ItemNumber = @ItemNumber
+    SELECT @AvgVal = AvgVal FROM inv_in WHERE ItemNumber = @ItemNumber
+    IF @Stock + @Qty > 0
+        UPDATE inv_in SET AvgVal = (isnull(@AvgVal, 0) * @Stock + @OpeningValue * @Qty) / (@Stock + @Qty)
+        WHERE ItemNumber = @ItemNumber
+END
+IF @Held IS NULL
+BEGIN
+    SELECT TOP 1 @StoreID = StoreID, @LocationTypeID = LocationTypeID FROM inv_sf WHERE Location = @Location
+    INSERT inv_sf(ItemNumber, StoreID, Location, LocationTypeID, LocStock)
+    VALUES (@ItemNumber, isnull(@StoreID, 0), @Location, isnull(@LocationTypeID, 1), @Qty)
+END
+ELSE
+    UPDATE inv_sf SET LocStock = LocStock + CASE @LogType WHEN 'Credit' THEN @Qty ELSE -@Qty END,
+           LastUpdated = getdate()
+    WHERE ItemNumber = @ItemNumber AND Location = @Location
+INSERT inv_sa_sf_mov(ItemNumber, LogType, Qty, StoreID, StoreLocation, LocationTypeID, TransactionTypeID, Reference,
+                     UnitValue, UserID)
+SELECT @ItemNumber, @LogType, @Qty, isnull(@StoreID, 0), @Location, isnull(@LocationTypeID, 1), @TransactionTypeID,
+       isnull(@Reference, ''), CASE WHEN @LogType = 'Credit' AND @SetOpeningValue = 1 THEN @OpeningValue ELSE i.AvgVal END,
+       @UserID
+FROM (SELECT 1 AS One) x LEFT JOIN inv_in i ON i.ItemNumber = @ItemNumber
+GO
+
+-- Moves Qty of the item from FromLocation to ToLocation: a debit there and a credit here, both
+-- logged. A ToLocation the item has not got yet is opened with location type InvBufferTo, in the
+-- plant of FromLocation; InvBufferFrom is the type FromLocation must have.
+CREATE PROCEDURE inv_dc_transfer
+    @ItemNumber varchar(50),
+    @Qty int,
+    @FromLocation varchar(50),
+    @ToLocation varchar(50),
+    @TransactionTypeID int,
+    @UserID int,
+    @Reference varchar(50),
+    @InvBufferFrom int,
+    @InvBufferTo int
+AS
+SET NOCOUNT ON
+DECLARE @Held int, @StoreID int, @FromType int, @ToStoreID int, @ToType int, @AvgVal decimal(19,4)
+SELECT @Held = LocStock, @StoreID = StoreID, @FromType = LocationTypeID
+FROM inv_sf WITH (UPDLOCK) WHERE ItemNumber = @ItemNumber AND Location = @FromLocation
+IF isnull(@Held, 0) < @Qty OR (@InvBufferFrom > 0 AND @FromType <> @InvBufferFrom)
+BEGIN
+    RAISERROR('inv_dc_transfer: %s at %s cannot give %d', 16, 1, @ItemNumber, @FromLocation, @Qty)
+    RETURN
+END
+SELECT @AvgVal = AvgVal FROM inv_in WHERE ItemNumber = @ItemNumber
+UPDATE inv_sf SET LocStock = LocStock - @Qty, LastUpdated = getdate()
+WHERE ItemNumber = @ItemNumber AND Location = @FromLocation
+SELECT @ToStoreID = StoreID, @ToType = LocationTypeID FROM inv_sf WHERE ItemNumber = @ItemNumber AND Location = @ToLocation
+IF @ToStoreID IS NULL
+BEGIN
+    SELECT TOP 1 @ToStoreID = StoreID FROM inv_sf WHERE Location = @ToLocation
+    SET @ToStoreID = isnull(@ToStoreID, @StoreID)
+    SET @ToType = CASE WHEN @InvBufferTo > 0 THEN @InvBufferTo ELSE @FromType END
+    INSERT inv_sf(ItemNumber, StoreID, Location, LocationTypeID, LocStock)
+    VALUES (@ItemNumber, @ToStoreID, @ToLocation, @ToType, @Qty)
+END
+ELSE
+    UPDATE inv_sf SET LocStock = LocStock + @Qty, LastUpdated = getdate()
+    WHERE ItemNumber = @ItemNumber AND Location = @ToLocation
+INSERT inv_sa_sf_mov(ItemNumber, LogType, Qty, StoreID, StoreLocation, LocationTypeID, TransactionTypeID, Reference,
+                     UnitValue, UserID)
+VALUES (@ItemNumber, 'Debit', @Qty, @StoreID, @FromLocation, @FromType, @TransactionTypeID, isnull(@Reference, ''),
+        @AvgVal, @UserID)
+INSERT inv_sa_sf_mov(ItemNumber, LogType, Qty, StoreID, StoreLocation, LocationTypeID, TransactionTypeID, Reference,
+                     UnitValue, UserID)
+VALUES (@ItemNumber, 'Credit', @Qty, @ToStoreID, @ToLocation, @ToType, @TransactionTypeID, isnull(@Reference, ''),
+        @AvgVal, @UserID)
+GO
+
+-- Stock sent to (LogType 'Debit') or taken back from ('Credit') the branch BranchID at Location:
+-- the location's stock and log change as in inv_dc, and the branch transfer log gets the line
+-- (Qty negative when the stock comes back).
+CREATE PROCEDURE inv_dept_transfer
+    @ItemNumber varchar(50),
+    @LogType varchar(50),
+    @Qty int,
+    @Location varchar(50),
+    @UnitValue decimal(19,4),
+    @LotReference varchar(50),
+    @TransactionTypeID int,
+    @Reference varchar(50),
+    @BranchID int,
+    @UserID int
+AS
+SET NOCOUNT ON
+DECLARE @StoreID int, @rc int
+EXEC @rc = inv_dc @ItemNumber = @ItemNumber, @LogType = @LogType, @Qty = @Qty, @Location = @Location,
+     @TransactionTypeID = @TransactionTypeID, @UserID = @UserID, @Reference = @Reference
+IF @rc <> 0 RETURN 1
+SELECT @StoreID = StoreID FROM inv_sf WHERE ItemNumber = @ItemNumber AND Location = @Location
+INSERT inv_sf_br_mov(BranchID, ItemNumber, PlantID, Location, Qty, UnitValue, Reference, UserID)
+VALUES (@BranchID, @ItemNumber, isnull(@StoreID, 0), @Location, CASE @LogType WHEN 'Credit' THEN -@Qty ELSE @Qty END,
+        isnull(@UnitValue, 0), isnull(nullif(@LotReference, ''), isnull(@Reference, '')), @UserID)
+GO
+
+-- Stock take: sets the item's stock at Location to Qty and logs the difference as a credit or debit.
+CREATE PROCEDURE inv_stock_overwrite
+    @ItemNumber varchar(50),
+    @Qty int,
+    @Location varchar(50),
+    @TransactionTypeID int,
+    @UserID int
+AS
+SET NOCOUNT ON
+DECLARE @Held int, @Diff int, @LogType varchar(10)
+SELECT @Held = LocStock FROM inv_sf WITH (UPDLOCK) WHERE ItemNumber = @ItemNumber AND Location = @Location
+SET @Diff = @Qty - isnull(@Held, 0)
+IF @Diff = 0 RETURN
+SET @LogType = CASE WHEN @Diff > 0 THEN 'Credit' ELSE 'Debit' END
+SET @Diff = abs(@Diff)
+EXEC inv_dc @ItemNumber = @ItemNumber, @LogType = @LogType, @Qty = @Diff, @Location = @Location,
+     @TransactionTypeID = @TransactionTypeID, @UserID = @UserID, @Reference = 'Stock take'
+GO
+
+-- Allocates Qtya of the item's free stock at StoreLocation to the job (JobNo, for ParentItem):
+-- the stock stays at the location but moves from inv_sf into inv_sa until inv_sa_issue issues it or
+-- inv_del_sa releases it. The transaction type and BuildBuy of the caller are not part of an
+-- allocation.
+CREATE PROCEDURE inv_sa_insert
+    @JobNo varchar(50),
+    @ItemNumber varchar(50),
+    @Qtya int,
+    @StoreID int,
+    @StoreLocation varchar(50),
+    @ParentItem varchar(50),
+    @TransactionTypeID int,
+    @UserID int,
+    @BuildBuy int
+AS
+SET NOCOUNT ON
+DECLARE @Held int, @LocationTypeID int, @Store int
+SELECT @Held = LocStock, @LocationTypeID = LocationTypeID, @Store = StoreID
+FROM inv_sf WITH (UPDLOCK) WHERE ItemNumber = @ItemNumber AND Location = @StoreLocation
+IF isnull(@Held, 0) < @Qtya
+BEGIN
+    RAISERROR('inv_sa_insert: %s at %s holds less than the %d to allocate', 16, 1, @ItemNumber, @StoreLocation, @Qtya)
+    RETURN
+END
+UPDATE inv_sf SET LocStock = LocStock - @Qtya, LastUpdated = getdate()
+WHERE ItemNumber = @ItemNumber AND Location = @StoreLocation
+INSERT inv_sa(JobNo, ItemNumber, ParentItem, StoreID, StoreLocation, LocationTypeID, Qtya, UserID)
+VALUES (@JobNo, @ItemNumber, isnull(@ParentItem, ''), CASE WHEN @StoreID > 0 THEN @StoreID ELSE @Store END,
+        @StoreLocation, @LocationTypeID, @Qtya, @UserID)
+GO
