@@ -664,21 +664,53 @@ GO
 -- orders, shipping, purchasing, production
 -- ===========================================================================================
 
--- Statuses of order lines and contracts (pro_cur.StatusID, cu_con/su_con.StatusID). The contract
--- dialogs store 22 for Active and 23 for InActive.
+-- Statuses of order lines, quotations and contracts (pro_cur.StatusID, oe_lns.WorkOrderStatusID,
+-- oe_quo.StatusID, cu_con/su_con.StatusID). The planning and purchasing pages pick 1 New,
+-- 2 Released, 3 Waiting, 6 Ack, 18 OnHold and 29 Subcon (getStatusID); quotations are 1 New,
+-- 3 Waiting, 16 Template, 25 Converted, 18 OnHold; stock orders are saved as 12 Loaded; a line
+-- reserved against a stock order is 27; consignment issues are written shipped (5); prepaid
+-- payments are 20; the contract dialogs store 22 Active and 23 InActive.
 CREATE TABLE pro_st (
     StatusID int NOT NULL CONSTRAINT PK_pro_st PRIMARY KEY,
     Status varchar(50) NOT NULL
 )
 GO
 
+INSERT pro_st(StatusID, Status) VALUES (1, 'New')
+INSERT pro_st(StatusID, Status) VALUES (2, 'Released')
+INSERT pro_st(StatusID, Status) VALUES (3, 'Waiting')
+INSERT pro_st(StatusID, Status) VALUES (4, 'Process Started')
+INSERT pro_st(StatusID, Status) VALUES (5, 'Shipped')
+INSERT pro_st(StatusID, Status) VALUES (6, 'Ack')
+INSERT pro_st(StatusID, Status) VALUES (12, 'Loaded')
+INSERT pro_st(StatusID, Status) VALUES (16, 'Template')
+INSERT pro_st(StatusID, Status) VALUES (18, 'OnHold')
+INSERT pro_st(StatusID, Status) VALUES (20, 'Paid')
 INSERT pro_st(StatusID, Status) VALUES (22, 'Active')
 INSERT pro_st(StatusID, Status) VALUES (23, 'InActive')
+INSERT pro_st(StatusID, Status) VALUES (25, 'Converted')
+INSERT pro_st(StatusID, Status) VALUES (27, 'Reserved')
+INSERT pro_st(StatusID, Status) VALUES (29, 'Subcon')
+GO
+
+-- Sales order line types (oe_lns.ItemOrderTypeID); the order entry page offers them by name.
+CREATE TABLE oe_ty (
+    OrderTypeID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oe_ty PRIMARY KEY,
+    OrderType varchar(50) NOT NULL,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oe_ty_DateRaised DEFAULT getdate()
+)
+GO
+
+INSERT oe_ty(OrderType) VALUES ('Standard')
 GO
 
 -- Current works and purchase order lines (the back order book). ItemOrderSourceID 1 is a stock
--- order, 2 a sales order; BuildBuy as inv_in; Source the supplier AccountID of a purchase;
--- StockOrderX 1 once the line is taken out of the open book.
+-- order, 2 a sales order; BuildBuy as inv_in; Source the supplier AccountID of a purchase ('0'
+-- while none is chosen); QtyReceived what has been received or completed so far; StockOrderX 1
+-- once the line is reserved against a stock order. SaleItem 1 marks a sales order line's own job
+-- (JobNo is then its oe_lns.WorkOrderID); WorkOrderID and ParentItem tie a sub-assembly job to
+-- the order and assembly it was raised for. AckDate is text: a date, 'Wait Supplier' or
+-- 'Reserved: <stock order>'.
 CREATE TABLE pro_cur (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_pro_cur PRIMARY KEY,
     JobNo varchar(50) NOT NULL,
@@ -696,14 +728,24 @@ CREATE TABLE pro_cur (
     SaleItem int NOT NULL CONSTRAINT DF_pro_cur_SaleItem DEFAULT 0,
     StockOrderX int NOT NULL CONSTRAINT DF_pro_cur_StockOrderX DEFAULT 0,
     OrderLoaded int NOT NULL CONSTRAINT DF_pro_cur_OrderLoaded DEFAULT 0,
+    WorkOrderID varchar(50) NOT NULL CONSTRAINT DF_pro_cur_WorkOrderID DEFAULT '',
+    ParentItem varchar(50) NOT NULL CONSTRAINT DF_pro_cur_ParentItem DEFAULT '',
     UserID int NOT NULL CONSTRAINT DF_pro_cur_UserID DEFAULT 0,
     DateRaised datetime NOT NULL CONSTRAINT DF_pro_cur_DateRaised DEFAULT getdate(),
     DateReq datetime NULL,
-    AckDate datetime NULL
+    AckDate varchar(50) NULL
 )
 GO
 
--- Completed works and purchase order lines. BuildBuyStock as inv_in.BuildBuy.
+CREATE INDEX IX_pro_cur_JobNo ON pro_cur(JobNo)
+GO
+
+-- Completed works and purchase order lines: one row per completion or goods receipt (so a
+-- line received in parts has several). BuildBuyStock as inv_in.BuildBuy; OrderQty the quantity
+-- ordered, OrderQtyReceived the quantity made or received this time; UnitPrice the purchase price
+-- in the supplier's currency (received lines) or the unit cost (made lines). Received lines keep
+-- the supplier's advice note and, once the purchase invoice is entered, its number
+-- (PurchaseInvoiceNo, '' until then).
 CREATE TABLE ar_lns (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_ar_lns PRIMARY KEY,
     JobNo varchar(50) NOT NULL,
@@ -712,26 +754,60 @@ CREATE TABLE ar_lns (
     OrderQtyReceived int NOT NULL CONSTRAINT DF_ar_lns_OrderQtyReceived DEFAULT 0,
     BuildBuyStock int NOT NULL CONSTRAINT DF_ar_lns_BuildBuyStock DEFAULT 0,
     StockOrderX int NOT NULL CONSTRAINT DF_ar_lns_StockOrderX DEFAULT 0,
+    ItemOrderSourceID int NOT NULL CONSTRAINT DF_ar_lns_ItemOrderSourceID DEFAULT 1,
     UnitPrice decimal(19,4) NOT NULL CONSTRAINT DF_ar_lns_UnitPrice DEFAULT 0,
     Source varchar(50) NOT NULL CONSTRAINT DF_ar_lns_Source DEFAULT '0',
+    WorkOrderID varchar(50) NOT NULL CONSTRAINT DF_ar_lns_WorkOrderID DEFAULT '',
+    PurchaseReference varchar(50) NOT NULL CONSTRAINT DF_ar_lns_PurchaseReference DEFAULT '',
+    PurchaseContractNo varchar(50) NOT NULL CONSTRAINT DF_ar_lns_PurchaseContractNo DEFAULT '',
+    ShipMethodID int NOT NULL CONSTRAINT DF_ar_lns_ShipMethodID DEFAULT 0,
+    AdviceNoteNo varchar(50) NOT NULL CONSTRAINT DF_ar_lns_AdviceNoteNo DEFAULT '',
+    DropShipRef varchar(50) NOT NULL CONSTRAINT DF_ar_lns_DropShipRef DEFAULT '',
+    PurchaseInvoiceNo varchar(50) NOT NULL CONSTRAINT DF_ar_lns_PurchaseInvoiceNo DEFAULT '',
+    StoreID int NOT NULL CONSTRAINT DF_ar_lns_StoreID DEFAULT 0,
+    StoreLocation varchar(50) NOT NULL CONSTRAINT DF_ar_lns_StoreLocation DEFAULT '',
+    LotReference varchar(50) NOT NULL CONSTRAINT DF_ar_lns_LotReference DEFAULT '',
+    UserID int NOT NULL CONSTRAINT DF_ar_lns_UserID DEFAULT 0,
     DateRaised datetime NOT NULL CONSTRAINT DF_ar_lns_DateRaised DEFAULT getdate(),
     DateReq datetime NULL,
     DateCompleted datetime NULL
 )
 GO
 
--- Work centres (operations) of a plant; WorkCentresDB's oblelio_* procedures keep them.
-CREATE TABLE oblelio_op (
-    OpID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oblelio_op PRIMARY KEY,
-    OpNo varchar(50) NOT NULL,
-    OpName varchar(50) NOT NULL CONSTRAINT DF_oblelio_op_OpName DEFAULT '',
-    PlantID int NOT NULL CONSTRAINT DF_oblelio_op_PlantID DEFAULT 0,
-    OperationTypeID int NOT NULL CONSTRAINT DF_oblelio_op_OperationTypeID DEFAULT 0,
-    DateRaised datetime NOT NULL CONSTRAINT DF_oblelio_op_DateRaised DEFAULT getdate()
+CREATE INDEX IX_ar_lns_Source ON ar_lns(Source, AdviceNoteNo)
+GO
+
+-- Rejects logged when a works order is completed (inv_rj_log_insert); TypeID is an inv_rj_ty.
+CREATE TABLE inv_rj_log (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_inv_rj_log PRIMARY KEY,
+    JobNo varchar(50) NOT NULL,
+    ItemNumber varchar(50) NOT NULL,
+    TypeID int NOT NULL,
+    Qty int NOT NULL,
+    DateRaised datetime NOT NULL CONSTRAINT DF_inv_rj_log_DateRaised DEFAULT getdate()
 )
 GO
 
--- Sales order lines: open (oe_lns) and shipped or closed (ar_oe_lns, same columns).
+-- Job costs booked to a completed works order: Qty made times Units of job cost type CodeID
+-- (inv_dc_type) at UnitCost, taken from the item's fixed build costs (inv_bf).
+CREATE TABLE ar_lns_dc (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_ar_lns_dc PRIMARY KEY,
+    JobNo varchar(50) NOT NULL,
+    ItemNumber varchar(50) NOT NULL,
+    CodeID int NOT NULL,
+    Qty int NOT NULL,
+    Unit decimal(19,4) NOT NULL CONSTRAINT DF_ar_lns_dc_Unit DEFAULT 0,
+    UnitCost decimal(19,4) NOT NULL CONSTRAINT DF_ar_lns_dc_UnitCost DEFAULT 0,
+    PlantID int NOT NULL CONSTRAINT DF_ar_lns_dc_PlantID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_ar_lns_dc_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Sales order lines: open (oe_lns) and shipped or closed (ar_oe_lns, same columns). UnitPrice is
+-- in the company's currency (the customer's price divided by ConversionRate); CostBuild or
+-- CostBuy the item's average value when the line was taken. Shipped lines carry InvoiceNo
+-- 'Not_Invoiced' until the sales invoice is saved; ShipmentCharges (in the customer's currency)
+-- sit on the first line of each shipment. WorkOrderAckDate is text like pro_cur.AckDate.
 CREATE TABLE oe_lns (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oe_lns PRIMARY KEY,
     WorkOrderID varchar(50) NOT NULL,
@@ -759,10 +835,13 @@ CREATE TABLE oe_lns (
     WorkOrderStatusID int NOT NULL CONSTRAINT DF_oe_lns_WorkOrderStatusID DEFAULT 0,
     UserID int NOT NULL CONSTRAINT DF_oe_lns_UserID DEFAULT 0,
     WorkOrderRaised datetime NOT NULL CONSTRAINT DF_oe_lns_WorkOrderRaised DEFAULT getdate(),
-    WorkOrderAckDate datetime NULL,
+    WorkOrderAckDate varchar(50) NULL,
     DateReq datetime NULL,
     DateShipped datetime NULL
 )
+GO
+
+CREATE INDEX IX_oe_lns_WorkOrderID ON oe_lns(WorkOrderID)
 GO
 
 CREATE TABLE ar_oe_lns (
@@ -792,9 +871,173 @@ CREATE TABLE ar_oe_lns (
     WorkOrderStatusID int NOT NULL CONSTRAINT DF_ar_oe_lns_WorkOrderStatusID DEFAULT 0,
     UserID int NOT NULL CONSTRAINT DF_ar_oe_lns_UserID DEFAULT 0,
     WorkOrderRaised datetime NOT NULL CONSTRAINT DF_ar_oe_lns_WorkOrderRaised DEFAULT getdate(),
-    WorkOrderAckDate datetime NULL,
+    WorkOrderAckDate varchar(50) NULL,
     DateReq datetime NULL,
     DateShipped datetime NULL
+)
+GO
+
+CREATE INDEX IX_ar_oe_lns_ShippingRefNo ON ar_oe_lns(ShippingRefNo)
+GO
+
+-- Quotation numbers: oe_get_quo_ids takes the next one for either kind of quotation.
+CREATE TABLE oe_quo_ids (
+    QuotationID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oe_quo_ids PRIMARY KEY,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oe_quo_ids_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Quotations to customers (items SourceID 1). TotalValue is in the customer's currency.
+CREATE TABLE oe_quo (
+    QuotationID int NOT NULL CONSTRAINT PK_oe_quo PRIMARY KEY,
+    AccountID int NOT NULL,
+    QuotationName varchar(50) NOT NULL CONSTRAINT DF_oe_quo_QuotationName DEFAULT '',
+    StatusID int NOT NULL CONSTRAINT DF_oe_quo_StatusID DEFAULT 1,
+    TotalValue decimal(19,4) NOT NULL CONSTRAINT DF_oe_quo_TotalValue DEFAULT 0,
+    ShipMethodID int NOT NULL CONSTRAINT DF_oe_quo_ShipMethodID DEFAULT 0,
+    AddressID int NOT NULL CONSTRAINT DF_oe_quo_AddressID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oe_quo_DateRaised DEFAULT getdate(),
+    LastUpdated datetime NOT NULL CONSTRAINT DF_oe_quo_LastUpdated DEFAULT getdate()
+)
+GO
+
+-- Quotations to people who are not customers yet (items SourceID 2), in the company's currency.
+CREATE TABLE oe_quo_nc (
+    QuotationID int NOT NULL CONSTRAINT PK_oe_quo_nc PRIMARY KEY,
+    CustomerName varchar(50) NOT NULL,
+    Discount decimal(19,4) NOT NULL CONSTRAINT DF_oe_quo_nc_Discount DEFAULT 0,
+    TotalValue decimal(19,4) NOT NULL CONSTRAINT DF_oe_quo_nc_TotalValue DEFAULT 0,
+    ShipMethodID int NOT NULL CONSTRAINT DF_oe_quo_nc_ShipMethodID DEFAULT 0,
+    eMail varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_eMail DEFAULT '',
+    TelNo varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_TelNo DEFAULT '',
+    Contact varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_Contact DEFAULT '',
+    AddLine1 varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_AddLine1 DEFAULT '',
+    AddLine2 varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_AddLine2 DEFAULT '',
+    AddLine3 varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_AddLine3 DEFAULT '',
+    AddPostCode varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_AddPostCode DEFAULT '',
+    AddCountry varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_AddCountry DEFAULT '',
+    StatusID int NOT NULL CONSTRAINT DF_oe_quo_nc_StatusID DEFAULT 1,
+    LastContacted datetime NOT NULL CONSTRAINT DF_oe_quo_nc_LastContacted DEFAULT getdate(),
+    DateRaised datetime NOT NULL CONSTRAINT DF_oe_quo_nc_DateRaised DEFAULT getdate()
+)
+GO
+
+-- The items of both kinds of quotation: SourceID 1 a customer's, 2 a non-customer's.
+CREATE TABLE oe_quo_lns (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oe_quo_lns PRIMARY KEY,
+    QuotationID int NOT NULL,
+    SourceID int NOT NULL,
+    ItemNumber varchar(50) NOT NULL,
+    OrderQty int NOT NULL,
+    UnitPrice decimal(19,4) NOT NULL CONSTRAINT DF_oe_quo_lns_UnitPrice DEFAULT 0,
+    ItemDiscount decimal(19,4) NOT NULL CONSTRAINT DF_oe_quo_lns_ItemDiscount DEFAULT 0,
+    OrderTypeID int NOT NULL CONSTRAINT DF_oe_quo_lns_OrderTypeID DEFAULT 0
+)
+GO
+
+CREATE INDEX IX_oe_quo_lns_Quotation ON oe_quo_lns(QuotationID, SourceID)
+GO
+
+-- Payments taken with a prepaid (point of sale) order, in the customer's currency.
+CREATE TABLE oe_pos_trn (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oe_pos_trn PRIMARY KEY,
+    SalesRef varchar(50) NOT NULL,
+    AccountID int NOT NULL,
+    PayMethod varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_PayMethod DEFAULT '',
+    CCType varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_CCType DEFAULT '',
+    CCNO varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_CCNO DEFAULT '',
+    CName varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_CName DEFAULT '',
+    ValidFrom varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_ValidFrom DEFAULT '',
+    ValidTo varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_ValidTo DEFAULT '',
+    AuthNo varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_AuthNo DEFAULT '',
+    CHQNo varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_CHQNo DEFAULT '',
+    TotalValue decimal(19,4) NOT NULL CONSTRAINT DF_oe_pos_trn_TotalValue DEFAULT 0,
+    Paid decimal(19,4) NOT NULL CONSTRAINT DF_oe_pos_trn_Paid DEFAULT 0,
+    CurrencyID int NOT NULL CONSTRAINT DF_oe_pos_trn_CurrencyID DEFAULT 0,
+    StatusID int NOT NULL CONSTRAINT DF_oe_pos_trn_StatusID DEFAULT 20,
+    UserID int NOT NULL CONSTRAINT DF_oe_pos_trn_UserID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oe_pos_trn_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Work station (equipment) types; plant_equip_ref.EquipTypeID is one of these. Kept from the
+-- attributes page (admin_attribute_oblelio_*, list 'oblelio_ws_type').
+CREATE TABLE oblelio_ws_type (
+    WorkStationTypeID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oblelio_ws_type PRIMARY KEY,
+    WorkStationType varchar(50) NOT NULL,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oblelio_ws_type_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Work centres (operations) of a plant with their standard costs and scheduling settings;
+-- WorkCentresDB's oblelio_* procedures keep them.
+CREATE TABLE oblelio_op (
+    OpID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oblelio_op PRIMARY KEY,
+    OpNo varchar(50) NOT NULL,
+    OpName varchar(50) NOT NULL CONSTRAINT DF_oblelio_op_OpName DEFAULT '',
+    PlantID int NOT NULL CONSTRAINT DF_oblelio_op_PlantID DEFAULT 0,
+    OperationTypeID int NOT NULL CONSTRAINT DF_oblelio_op_OperationTypeID DEFAULT 0,
+    OperationDesc varchar(1000) NOT NULL CONSTRAINT DF_oblelio_op_OperationDesc DEFAULT '',
+    CycleTimeStd int NOT NULL CONSTRAINT DF_oblelio_op_CycleTimeStd DEFAULT 0,
+    OpLabourRate decimal(19,4) NOT NULL CONSTRAINT DF_oblelio_op_OpLabourRate DEFAULT 0,
+    OpLabourRateLastUpdated datetime NOT NULL CONSTRAINT DF_oblelio_op_OpLabourRateLastUpdated DEFAULT getdate(),
+    OpExpensesRate decimal(19,4) NOT NULL CONSTRAINT DF_oblelio_op_OpExpensesRate DEFAULT 0,
+    OpExpensesRateLastUpdated datetime NOT NULL CONSTRAINT DF_oblelio_op_OpExpensesRateLastUpdated DEFAULT getdate(),
+    UnitSetUpCostStd decimal(19,4) NOT NULL CONSTRAINT DF_oblelio_op_UnitSetUpCostStd DEFAULT 0,
+    ForwardReleasePeriod int NOT NULL CONSTRAINT DF_oblelio_op_ForwardReleasePeriod DEFAULT 0,
+    InfiniteCapacity bit NOT NULL CONSTRAINT DF_oblelio_op_InfiniteCapacity DEFAULT 0,
+    ContFeedBatchSched int NOT NULL CONSTRAINT DF_oblelio_op_ContFeedBatchSched DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oblelio_op_DateRaised DEFAULT getdate()
+)
+GO
+
+-- The work stations (plant_equip_ref.EquipID) assigned to a work centre.
+CREATE TABLE oblelio_op_ws (
+    OpID int NOT NULL,
+    WorkStationID int NOT NULL,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oblelio_op_ws_DateRaised DEFAULT getdate(),
+    CONSTRAINT PK_oblelio_op_ws PRIMARY KEY (OpID, WorkStationID)
+)
+GO
+
+-- Images and their captions of a work centre, by category.
+CREATE TABLE oblelio_op_image (
+    OpID int NOT NULL,
+    CategoryID int NOT NULL,
+    ImageID varchar(50) NOT NULL,
+    OpImage varbinary(max) NULL,
+    CaptionText varchar(2500) NOT NULL CONSTRAINT DF_oblelio_op_image_CaptionText DEFAULT '',
+    DateRaised datetime NOT NULL CONSTRAINT DF_oblelio_op_image_DateRaised DEFAULT getdate(),
+    CONSTRAINT PK_oblelio_op_image PRIMARY KEY (OpID, CategoryID, ImageID)
+)
+GO
+
+-- Overtime planned on a work centre's shift: minutes on day DayID of year YearID.
+CREATE TABLE oblelio_overtime (
+    OpID int NOT NULL,
+    PlantID int NOT NULL,
+    ShiftName varchar(50) NOT NULL,
+    YearID int NOT NULL,
+    DayID int NOT NULL,
+    OverTime int NOT NULL CONSTRAINT DF_oblelio_overtime_OverTime DEFAULT 0,
+    OverTimeRatio decimal(19,4) NOT NULL CONSTRAINT DF_oblelio_overtime_OverTimeRatio DEFAULT 1,
+    UserID int NOT NULL CONSTRAINT DF_oblelio_overtime_UserID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oblelio_overtime_DateRaised DEFAULT getdate(),
+    CONSTRAINT PK_oblelio_overtime PRIMARY KEY (OpID, PlantID, ShiftName, YearID, DayID)
+)
+GO
+
+-- Works order operations run on a work centre and work station: when the job arrived, started
+-- and finished there, for the utilisation and waiting time reports.
+CREATE TABLE oblelio_wip (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oblelio_wip PRIMARY KEY,
+    JobNo varchar(50) NOT NULL,
+    OpID int NOT NULL,
+    WorkStationID int NOT NULL CONSTRAINT DF_oblelio_wip_WorkStationID DEFAULT 0,
+    Qty int NOT NULL CONSTRAINT DF_oblelio_wip_Qty DEFAULT 0,
+    DateArrived datetime NOT NULL CONSTRAINT DF_oblelio_wip_DateArrived DEFAULT getdate(),
+    DateStarted datetime NULL,
+    DateCompleted datetime NULL
 )
 GO
 
