@@ -1045,8 +1045,9 @@ GO
 -- accounts and ledgers
 -- ===========================================================================================
 
--- Customer (sl_trn) and supplier (pl_trn) ledger postings. Balance and BalancePrefix carry the
--- account's running balance after the posting, as in sl_acc/pl_acc.
+-- Customer (sl_trn) and supplier (pl_trn) ledger postings, in the account's currency. Balance and
+-- BalancePrefix ('Dr' or 'Cr') carry the account's running balance after the posting, as
+-- sl_acc/pl_acc Bal and Prefix do.
 CREATE TABLE sl_trn (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_sl_trn PRIMARY KEY,
     AccountID int NOT NULL,
@@ -1058,6 +1059,9 @@ CREATE TABLE sl_trn (
     BalancePrefix varchar(50) NOT NULL CONSTRAINT DF_sl_trn_BalancePrefix DEFAULT '',
     DateRaised datetime NOT NULL CONSTRAINT DF_sl_trn_DateRaised DEFAULT getdate()
 )
+GO
+
+CREATE INDEX IX_sl_trn_Account ON sl_trn(AccountID, TransactionID)
 GO
 
 CREATE TABLE pl_trn (
@@ -1073,7 +1077,12 @@ CREATE TABLE pl_trn (
 )
 GO
 
--- The sales journal: one row per sales invoice.
+CREATE INDEX IX_pl_trn_Account ON pl_trn(AccountID, TransactionID)
+GO
+
+-- The sales journal: one row per sales invoice. Amounts are in the company's currency (the
+-- customer's amounts divided by ConversionRate, the rate the invoice was raised at); Remaining is
+-- what is still to be paid; Posted 1 once the invoice is posted to the general ledger.
 CREATE TABLE sj_jr_trn (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_sj_jr_trn PRIMARY KEY,
     AccountID int NOT NULL,
@@ -1084,12 +1093,14 @@ CREATE TABLE sj_jr_trn (
     TotalTax decimal(19,4) NOT NULL CONSTRAINT DF_sj_jr_trn_TotalTax DEFAULT 0,
     Remaining decimal(19,4) NOT NULL CONSTRAINT DF_sj_jr_trn_Remaining DEFAULT 0,
     CurrencyID int NOT NULL CONSTRAINT DF_sj_jr_trn_CurrencyID DEFAULT 0,
+    ConversionRate decimal(19,6) NOT NULL CONSTRAINT DF_sj_jr_trn_ConversionRate DEFAULT 1,
     TaxCodeID int NOT NULL CONSTRAINT DF_sj_jr_trn_TaxCodeID DEFAULT 0,
+    Posted bit NOT NULL CONSTRAINT DF_sj_jr_trn_Posted DEFAULT 0,
     DateRaised datetime NOT NULL CONSTRAINT DF_sj_jr_trn_DateRaised DEFAULT getdate()
 )
 GO
 
--- The purchase journal: one row per supplier invoice.
+-- The purchase journal: one row per supplier invoice, kept as sj_jr_trn is.
 CREATE TABLE pj_jr_trn (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_pj_jr_trn PRIMARY KEY,
     AccountID int NOT NULL,
@@ -1100,21 +1111,246 @@ CREATE TABLE pj_jr_trn (
     InputTax decimal(19,4) NOT NULL CONSTRAINT DF_pj_jr_trn_InputTax DEFAULT 0,
     Remaining decimal(19,4) NOT NULL CONSTRAINT DF_pj_jr_trn_Remaining DEFAULT 0,
     CurrencyID int NOT NULL CONSTRAINT DF_pj_jr_trn_CurrencyID DEFAULT 0,
+    ConversionRate decimal(19,6) NOT NULL CONSTRAINT DF_pj_jr_trn_ConversionRate DEFAULT 1,
     TaxCodeID int NOT NULL CONSTRAINT DF_pj_jr_trn_TaxCodeID DEFAULT 0,
+    Posted bit NOT NULL CONSTRAINT DF_pj_jr_trn_Posted DEFAULT 0,
     DateRaised datetime NOT NULL CONSTRAINT DF_pj_jr_trn_DateRaised DEFAULT getdate()
 )
 GO
 
 -- The returns journal of both ledgers: DebitCredit 1 a customer return (credit note), 0 a return
--- to a supplier (debit note).
+-- to a supplier (debit note). Amounts in the company's currency, as in sj_jr_trn.
 CREATE TABLE sl_pl_jr_rt (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_sl_pl_jr_rt PRIMARY KEY,
     AccountID int NOT NULL,
     DebitCredit int NOT NULL,
     Reference varchar(100) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_Reference DEFAULT '',
+    JournalNo varchar(50) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_JournalNo DEFAULT '',
     Net decimal(19,4) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_Net DEFAULT 0,
     Shipping decimal(19,4) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_Shipping DEFAULT 0,
     Tax decimal(19,4) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_Tax DEFAULT 0,
+    Notes varchar(250) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_Notes DEFAULT '',
+    CurrencyID int NOT NULL CONSTRAINT DF_sl_pl_jr_rt_CurrencyID DEFAULT 0,
+    ConversionRate decimal(19,6) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_ConversionRate DEFAULT 1,
+    TaxCodeID int NOT NULL CONSTRAINT DF_sl_pl_jr_rt_TaxCodeID DEFAULT 0,
+    TaxRate decimal(19,4) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_TaxRate DEFAULT 0,
+    Posted bit NOT NULL CONSTRAINT DF_sl_pl_jr_rt_Posted DEFAULT 0,
     DateRaised datetime NOT NULL CONSTRAINT DF_sl_pl_jr_rt_DateRaised DEFAULT getdate()
+)
+GO
+
+-- The items of a return (credit or debit note, or goods sent back at receiving):
+-- SupplierCustomer is the kind of return the page records (1 booked with a note, 2 sent back
+-- from receiving).
+CREATE TABLE rj_jr_items (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_rj_jr_items PRIMARY KEY,
+    Reference varchar(50) NOT NULL CONSTRAINT DF_rj_jr_items_Reference DEFAULT '',
+    AccountID int NOT NULL,
+    ItemNumber varchar(50) NOT NULL,
+    Qty int NOT NULL,
+    Notes varchar(250) NOT NULL CONSTRAINT DF_rj_jr_items_Notes DEFAULT '',
+    SupplierCustomer int NOT NULL CONSTRAINT DF_rj_jr_items_SupplierCustomer DEFAULT 0,
+    StoreName varchar(50) NOT NULL CONSTRAINT DF_rj_jr_items_StoreName DEFAULT '',
+    StoreLocation varchar(50) NOT NULL CONSTRAINT DF_rj_jr_items_StoreLocation DEFAULT '',
+    TransactionTypeID int NOT NULL CONSTRAINT DF_rj_jr_items_TransactionTypeID DEFAULT 0,
+    UserID int NOT NULL CONSTRAINT DF_rj_jr_items_UserID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_rj_jr_items_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Extra tax codes charged to a customer (SourceID 3) or supplier (SourceID 2) account.
+CREATE TABLE sl_pl_tx (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_sl_pl_tx PRIMARY KEY,
+    SourceID int NOT NULL,
+    AccountID int NOT NULL,
+    CodeID int NOT NULL
+)
+GO
+
+-- General ledger account types: each covers a range of account numbers. The reports place
+-- them: 1 fixed assets, 2 and 9 (bank accounts, as the bank pages look for) current assets,
+-- 3 current liabilities, 4 long term liabilities and 5 capital on the balance sheet; 6 sales,
+-- 7 direct costs and 8 overheads on the profit and loss account. Further types can be added from
+-- the attributes page (TypeID max+1).
+CREATE TABLE gl_acc_type (
+    TypeID int NOT NULL CONSTRAINT PK_gl_acc_type PRIMARY KEY,
+    TypeDesc varchar(50) NOT NULL,
+    LowerLimit int NOT NULL CONSTRAINT DF_gl_acc_type_LowerLimit DEFAULT 0,
+    UpperLimit int NOT NULL CONSTRAINT DF_gl_acc_type_UpperLimit DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_acc_type_DateRaised DEFAULT getdate()
+)
+GO
+
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (1, 'Fixed Assets', 1000, 1999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (2, 'Current Assets', 2000, 2999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (3, 'Current Liabilities', 3000, 3999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (4, 'Long Term Liabilities', 4000, 4499)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (5, 'Capital and Reserves', 4500, 4999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (6, 'Sales', 5000, 5999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (7, 'Direct Costs', 6000, 6999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (8, 'Overheads', 7000, 8999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (9, 'Bank', 9000, 9999)
+GO
+
+-- The default accounts the pages post to, found by Description (glDefault): each names the
+-- account that carries it (gl_acc.DefaultID).
+CREATE TABLE gl_acc_defaults (
+    DefaultID int NOT NULL CONSTRAINT PK_gl_acc_defaults PRIMARY KEY,
+    Description varchar(50) NOT NULL,
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_acc_defaults_DateRaised DEFAULT getdate()
+)
+GO
+
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (1, 'Sales')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (2, 'Sales-Returns')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (3, 'Sales-Shipping')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (4, 'Counter-Sales')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (5, 'Purchasing-Direct')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (6, 'Purchasing-Returns')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (7, 'Purchasing-Shipping')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (8, 'OutputTax')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (9, 'InputTax')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (10, 'Discount-Allowed')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (11, 'Discount-Received')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (12, 'Debtors')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (13, 'Creditors')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (14, 'BadDebts')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (15, 'Stock')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (16, 'Trading')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (17, 'ProfitLoss')
+GO
+
+-- General ledger accounts; the account number is the user's. DefaultID is the default the
+-- account carries (0 none); GLDefaultsID is the column GLAccDB.removeCurrentGLDefault clears.
+CREATE TABLE gl_acc (
+    AccountID int NOT NULL CONSTRAINT PK_gl_acc PRIMARY KEY,
+    AccountName varchar(50) NOT NULL,
+    AccountTypeID int NOT NULL,
+    DefaultID int NOT NULL CONSTRAINT DF_gl_acc_DefaultID DEFAULT 0,
+    GLDefaultsID int NOT NULL CONSTRAINT DF_gl_acc_GLDefaultsID DEFAULT 0,
+    DateCreated datetime NOT NULL CONSTRAINT DF_gl_acc_DateCreated DEFAULT getdate()
+)
+GO
+
+-- General ledger postings in the company's currency, with the account's running balance after
+-- each (Balance and BalancePrefix 'Dr' or 'Cr'). plClose 'pl' marks the postings that closed the
+-- year's accounts to profit and loss.
+CREATE TABLE gl_acc_trn (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_gl_acc_trn PRIMARY KEY,
+    AccountID int NOT NULL,
+    Amount decimal(19,4) NOT NULL,
+    DebitCredit varchar(50) NOT NULL,
+    JournalNo varchar(50) NOT NULL CONSTRAINT DF_gl_acc_trn_JournalNo DEFAULT '',
+    Reference varchar(100) NOT NULL CONSTRAINT DF_gl_acc_trn_Reference DEFAULT '',
+    Balance decimal(19,4) NOT NULL CONSTRAINT DF_gl_acc_trn_Balance DEFAULT 0,
+    BalancePrefix varchar(50) NOT NULL CONSTRAINT DF_gl_acc_trn_BalancePrefix DEFAULT '',
+    plClose varchar(50) NOT NULL CONSTRAINT DF_gl_acc_trn_plClose DEFAULT '',
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_acc_trn_DateRaised DEFAULT getdate()
+)
+GO
+
+CREATE INDEX IX_gl_acc_trn_Account ON gl_acc_trn(AccountID, TransactionID)
+GO
+
+-- Journal numbers (GLAccDB.getJournalReference takes max+1).
+CREATE TABLE gl_jr (
+    JournalNo int NOT NULL CONSTRAINT PK_gl_jr PRIMARY KEY,
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_jr_DateRaised DEFAULT getdate()
+)
+GO
+
+-- General journal transaction numbers (cjDB.gjrTransactionNo takes max+1): Template 0 a posted
+-- journal, 1 a journal template, 2 a batch (bank payments) template.
+CREATE TABLE gl_gj_trn_ids (
+    TransactionNo int NOT NULL CONSTRAINT PK_gl_gj_trn_ids PRIMARY KEY,
+    Template int NOT NULL CONSTRAINT DF_gl_gj_trn_ids_Template DEFAULT 0,
+    TemplateName varchar(50) NOT NULL CONSTRAINT DF_gl_gj_trn_ids_TemplateName DEFAULT '',
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_gj_trn_ids_DateRaised DEFAULT getdate()
+)
+GO
+
+-- The lines of posted general journals (TransactionID is the gl_gj_trn_ids number).
+CREATE TABLE gl_gj_trn (
+    LineID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_gl_gj_trn PRIMARY KEY,
+    TransactionID int NOT NULL,
+    AccountID int NOT NULL,
+    Ledger varchar(50) NOT NULL CONSTRAINT DF_gl_gj_trn_Ledger DEFAULT '',
+    JournalNo varchar(50) NOT NULL CONSTRAINT DF_gl_gj_trn_JournalNo DEFAULT '',
+    DebitCredit varchar(50) NOT NULL,
+    Dr decimal(19,4) NOT NULL CONSTRAINT DF_gl_gj_trn_Dr DEFAULT 0,
+    Cr decimal(19,4) NOT NULL CONSTRAINT DF_gl_gj_trn_Cr DEFAULT 0,
+    Reference varchar(250) NOT NULL CONSTRAINT DF_gl_gj_trn_Reference DEFAULT '',
+    Description varchar(250) NOT NULL CONSTRAINT DF_gl_gj_trn_Description DEFAULT '',
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_gj_trn_DateRaised DEFAULT getdate()
+)
+GO
+
+-- The lines of saved templates of both kinds (TransactionID is the gl_gj_trn_ids number): a
+-- journal template's lines use Ledger, DebitCredit, Dr, Cr and ConversionRate, a batch template's
+-- Value, TaxCodeID and Method.
+CREATE TABLE gl_gj_template (
+    LineID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_gl_gj_template PRIMARY KEY,
+    TransactionID int NOT NULL,
+    AccountID int NOT NULL,
+    Ledger varchar(50) NOT NULL CONSTRAINT DF_gl_gj_template_Ledger DEFAULT '',
+    DebitCredit varchar(50) NOT NULL CONSTRAINT DF_gl_gj_template_DebitCredit DEFAULT '',
+    Dr decimal(19,4) NOT NULL CONSTRAINT DF_gl_gj_template_Dr DEFAULT 0,
+    Cr decimal(19,4) NOT NULL CONSTRAINT DF_gl_gj_template_Cr DEFAULT 0,
+    ConversionRate decimal(19,6) NOT NULL CONSTRAINT DF_gl_gj_template_ConversionRate DEFAULT 1,
+    Value decimal(19,4) NOT NULL CONSTRAINT DF_gl_gj_template_Value DEFAULT 0,
+    TaxCodeID int NOT NULL CONSTRAINT DF_gl_gj_template_TaxCodeID DEFAULT 0,
+    Method varchar(50) NOT NULL CONSTRAINT DF_gl_gj_template_Method DEFAULT '',
+    Reference varchar(250) NOT NULL CONSTRAINT DF_gl_gj_template_Reference DEFAULT '',
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_gj_template_DateRaised DEFAULT getdate()
+)
+GO
+
+-- The cash book: money received into (Debit) or paid out of (Credit) a bank account (BankID, a
+-- general ledger account), in the company's currency, with the discount given or taken. Ledger is
+-- the ledger of AccountID: 'SL' a customer, 'PL' a supplier, 'GL' a general ledger account.
+-- Posted 1 once posted to the general ledger.
+CREATE TABLE gl_cj (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_gl_cj PRIMARY KEY,
+    BankID int NOT NULL,
+    AccountID int NOT NULL,
+    Ledger varchar(50) NOT NULL,
+    JournalNo varchar(50) NOT NULL CONSTRAINT DF_gl_cj_JournalNo DEFAULT '',
+    Amount decimal(19,4) NOT NULL,
+    Discount decimal(19,4) NOT NULL CONSTRAINT DF_gl_cj_Discount DEFAULT 0,
+    DebitCredit varchar(50) NOT NULL,
+    CurrencyID int NOT NULL CONSTRAINT DF_gl_cj_CurrencyID DEFAULT 0,
+    Reference varchar(50) NOT NULL CONSTRAINT DF_gl_cj_Reference DEFAULT '',
+    Posted bit NOT NULL CONSTRAINT DF_gl_cj_Posted DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_cj_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Tax charged (InputOutPut 1, output tax on sales) or paid (0, input tax on purchases) per tax
+-- code, in the company's currency; Reference is the invoice.
+CREATE TABLE gl_tx_trn (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_gl_tx_trn PRIMARY KEY,
+    TaxCodeID int NOT NULL,
+    Tax decimal(19,4) NOT NULL,
+    Reference varchar(50) NOT NULL CONSTRAINT DF_gl_tx_trn_Reference DEFAULT '',
+    JournalNo varchar(50) NOT NULL CONSTRAINT DF_gl_tx_trn_JournalNo DEFAULT '',
+    InputOutPut int NOT NULL,
+    DebitCredit varchar(50) NOT NULL CONSTRAINT DF_gl_tx_trn_DebitCredit DEFAULT '',
+    CurrencyID int NOT NULL CONSTRAINT DF_gl_tx_trn_CurrencyID DEFAULT 0,
+    AccountID int NOT NULL CONSTRAINT DF_gl_tx_trn_AccountID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_tx_trn_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Invoices written off (Ledger 1 sales, 0 purchases), in the account's currency; TransactionsDB
+-- numbers them max+1.
+CREATE TABLE gl_bd_lg (
+    TransactionID int NOT NULL CONSTRAINT PK_gl_bd_lg PRIMARY KEY,
+    AccountID int NOT NULL,
+    Ledger int NOT NULL,
+    InvoiceNo varchar(50) NOT NULL CONSTRAINT DF_gl_bd_lg_InvoiceNo DEFAULT '',
+    BadDebtValue decimal(19,4) NOT NULL,
+    CurrencyID int NULL,
+    Notes varchar(250) NOT NULL CONSTRAINT DF_gl_bd_lg_Notes DEFAULT '',
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_bd_lg_DateRaised DEFAULT getdate()
 )
 GO

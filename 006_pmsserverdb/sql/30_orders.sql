@@ -706,6 +706,7 @@ BEGIN
     RETURN
 END
 IF isnull(@StoreLocation, '') <> '' AND @QtyReceived > 0
+   AND NOT EXISTS (SELECT 1 FROM inv_in WHERE ItemNumber = @ItemNumber AND NonStock = 1)
 BEGIN
     EXEC inv_dc @ItemNumber, 'Credit', @QtyReceived, @StoreLocation, @TransactionTypeID, @UserID, @Reference, 0, 0
     IF isnull(@LotReference, '') <> ''
@@ -923,6 +924,7 @@ IF @QR > 0
     SELECT @JobNo, @ItemNumber, bf.CodeID, @QR, bf.Units, bf.UnitValue, isnull(@PlantID, 0)
     FROM inv_bf bf WHERE bf.ItemNumber = @ItemNumber
 IF isnull(@StoreLocation, '') <> '' AND @QR > 0
+   AND NOT EXISTS (SELECT 1 FROM inv_in WHERE ItemNumber = @ItemNumber AND NonStock = 1)
 BEGIN
     EXEC inv_dc @ItemNumber, 'Credit', @QR, @StoreLocation, @TransactionTypeID, @UserID, @Reference, 0, 0
     SELECT @StoreID = StoreID FROM inv_sf WHERE ItemNumber = @ItemNumber AND Location = @StoreLocation
