@@ -77,8 +77,8 @@ Partial Public Class inv_consignment_stock_page
 
             ' tables
             Dim ltable As Table = Nothing
-            Dim lrow As Table.Row = Nothing
-            Dim lcell As Table.Cell = Nothing
+            Dim lrow As Siberix.Drawing.Layout.Table.Row = Nothing
+            Dim lcell As Siberix.Drawing.Layout.Table.Cell = Nothing
 
             ' text
             Dim ltext As Text = Nothing
@@ -300,7 +300,7 @@ Partial Public Class inv_consignment_stock_page
                     ltext = lcell.AddText()
                     ltext.Style = style
                     ltext.AddContent("Order Ref")
-                    lcell.VerticalAlignment = VerticalAlignment.Middle
+                    lcell.VerticalAlignment = Siberix.Drawing.Layout.VerticalAlignment.Middle
 
                     lcell = lrow.AddCell()
                     lcell.WidthPercentage = 10
@@ -308,7 +308,7 @@ Partial Public Class inv_consignment_stock_page
                     ltext = lcell.AddText()
                     ltext.Style = style
                     ltext.AddContent("Contract No")
-                    lcell.VerticalAlignment = VerticalAlignment.Middle
+                    lcell.VerticalAlignment = Siberix.Drawing.Layout.VerticalAlignment.Middle
 
                     lcell = lrow.AddCell()
                     lcell.WidthPercentage = 10
@@ -316,7 +316,7 @@ Partial Public Class inv_consignment_stock_page
                     ltext = lcell.AddText()
                     ltext.Style = style
                     ltext.AddContent("ItemNumber")
-                    lcell.VerticalAlignment = VerticalAlignment.Middle
+                    lcell.VerticalAlignment = Siberix.Drawing.Layout.VerticalAlignment.Middle
 
                     lcell = lrow.AddCell()
                     lcell.WidthPercentage = 20
@@ -324,7 +324,7 @@ Partial Public Class inv_consignment_stock_page
                     ltext = lcell.AddText()
                     ltext.Style = style
                     ltext.AddContent("Description")
-                    lcell.VerticalAlignment = VerticalAlignment.Middle
+                    lcell.VerticalAlignment = Siberix.Drawing.Layout.VerticalAlignment.Middle
 
                     lcell = lrow.AddCell()
                     lcell.WidthPercentage = 5
@@ -332,7 +332,7 @@ Partial Public Class inv_consignment_stock_page
                     ltext = lcell.AddText()
                     ltext.Style = style
                     ltext.AddContent("Usage")
-                    lcell.VerticalAlignment = VerticalAlignment.Middle
+                    lcell.VerticalAlignment = Siberix.Drawing.Layout.VerticalAlignment.Middle
 
                     newpage = False
 

@@ -455,10 +455,10 @@ Public Class frmMasOEConfdlg
         Dim fileName As String
 
         Dim obStyle, cSStyle, obStylesmall As Style
-        Dim txtPipe As Text.Text
-        Dim tblPipe As Table.Table
-        Dim rowPipe As Table.Row
-        Dim cellPipe As Table.Cell
+        Dim txtPipe As Siberix.Drawing.Layout.Text.Text
+        Dim tblPipe As Siberix.Drawing.Layout.Table.Table
+        Dim rowPipe As Siberix.Drawing.Layout.Table.Row
+        Dim cellPipe As Siberix.Drawing.Layout.Table.Cell
         Dim blnFirst As Boolean
 
         Dim blnFirstpage As Boolean = True
@@ -507,10 +507,10 @@ Public Class frmMasOEConfdlg
             cSStyle.Font = New System.Drawing.Font("Arial", 7, System.Drawing.FontStyle.Bold)
             cSStyle.Brush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
             ' Add page
-            Dim myTable As Table.Table = Nothing
-            Dim row As Table.Row = Nothing
-            Dim cell As Table.Cell = Nothing
-            Dim myText As Text.Text = Nothing
+            Dim myTable As Siberix.Drawing.Layout.Table.Table = Nothing
+            Dim row As Siberix.Drawing.Layout.Table.Row = Nothing
+            Dim cell As Siberix.Drawing.Layout.Table.Cell = Nothing
+            Dim myText As Siberix.Drawing.Layout.Text.Text = Nothing
 
             Dim page As Page = pdfDocument.Pages.AddPage()
             page.Graphics.Brush = New System.Drawing.SolidBrush(FromArgb(250, 250, 250))
@@ -519,7 +519,7 @@ Public Class frmMasOEConfdlg
             page.Graphics.DrawRoundRect(20, 35, 570, 140, 3, 3, Siberix.Drawing.PaintMode.Frame)
 
 
-            myText = New Text.Text()
+            myText = New Siberix.Drawing.Layout.Text.Text()
             myText.Style = obStyle
             myText.AddContent(My.Settings.AccountName + vbCr)
 
@@ -577,7 +577,7 @@ Public Class frmMasOEConfdlg
 
             page.Graphics.DrawRoundRect(20, 175, 570, 30, 3, 3, Siberix.Drawing.PaintMode.Frame)
 
-            myText = New Text.Text()
+            myText = New Siberix.Drawing.Layout.Text.Text()
             myText.Interval = 2
             myText.Style = obStylesmall
             myText.AddContent("Customer:   " + AccountName, obstyle10bl)
@@ -592,7 +592,7 @@ Public Class frmMasOEConfdlg
 
             page.Graphics.DrawRoundRect(20, 205, 282.5, 100, 3, 3, Siberix.Drawing.PaintMode.Frame)
 
-            myText = New Text.Text()
+            myText = New Siberix.Drawing.Layout.Text.Text()
             myText.Interval = 2
             myText.Style = obStylesmall
             myText.AddContent("Confirmation To: ", obStylesmall)
@@ -631,7 +631,7 @@ Public Class frmMasOEConfdlg
 
             page.Graphics.DrawRoundRect(302.5, 205, 287.5, 100, 3, 3, Siberix.Drawing.PaintMode.Frame)
 
-            myText = New Text.Text()
+            myText = New Siberix.Drawing.Layout.Text.Text()
             myText.Interval = 2
             myText.Style = obStylesmall
             myText.AddContent("Ship To:", obStylesmall)
@@ -694,7 +694,7 @@ Public Class frmMasOEConfdlg
 
                 If blnFirst = True Then
 
-                    tblPipe = New Table.Table()
+                    tblPipe = New Siberix.Drawing.Layout.Table.Table()
                     tblPipe.Borders = New Borders(0.5, Black, System.Drawing.Drawing2D.DashStyle.Solid)
                     tblPipe.CellPaddings = New Paddings(3)
                     tblPipe.CellBorders = New Borders(0.5, Black, System.Drawing.Drawing2D.DashStyle.Solid)

@@ -51,7 +51,7 @@ Partial Public Class inv_consignment_stock_page
         Dim custNm As String
         Dim reportTmSt As String
         Dim accSt As String
-        Dim img As Drawing.Image
+        Dim img As System.Drawing.Image
         Dim myBytes As Byte()
         Dim myStream As MemoryStream
         Dim ctr1 As Integer
@@ -82,20 +82,20 @@ Partial Public Class inv_consignment_stock_page
 
             ' Define standard styles
             hdrStyle = New Style()
-            hdrStyle.Font = New Drawing.Font("Times New Roman", 14.0F, Drawing.FontStyle.Bold)
-            hdrStyle.Brush = New Drawing.SolidBrush(Drawing.Color.Black)
+            hdrStyle.Font = New System.Drawing.Font("Times New Roman", 14.0F, System.Drawing.FontStyle.Bold)
+            hdrStyle.Brush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
 
             Dim s10b As New Style()
-            s10b.Font = New Drawing.Font("Arial", 10.0F, Drawing.FontStyle.Regular)
-            s10b.Brush = New Drawing.SolidBrush(Drawing.Color.DarkBlue)
+            s10b.Font = New System.Drawing.Font("Arial", 10.0F, System.Drawing.FontStyle.Regular)
+            s10b.Brush = New System.Drawing.SolidBrush(System.Drawing.Color.DarkBlue)
 
             Dim s12b As New Style()
-            s12b.Font = New Drawing.Font("Arial", 8.0F)
-            s12b.Brush = New Drawing.SolidBrush(Drawing.Color.Black)
+            s12b.Font = New System.Drawing.Font("Arial", 8.0F)
+            s12b.Brush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
 
             Dim s7b As New Style()
-            s7b.Font = New Drawing.Font("Arial", 7.0F, Drawing.FontStyle.Bold)
-            s7b.Brush = New Drawing.SolidBrush(Drawing.Color.Black)
+            s7b.Font = New System.Drawing.Font("Arial", 7.0F, System.Drawing.FontStyle.Bold)
+            s7b.Brush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
 
             t = Nothing
             row = Nothing
@@ -105,8 +105,8 @@ Partial Public Class inv_consignment_stock_page
             ' Add a page.
             pg = doc.Pages.AddPage()
             ' This brush is the fill for all three rounded boxes drawn with StrokeAndFill.
-            pg.Graphics.Brush = New Drawing.SolidBrush(Drawing.Color.FromArgb(250, 250, 250))
-            pg.Graphics.Pen = New Drawing.Pen(Drawing.Color.Black)
+            pg.Graphics.Brush = New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(250, 250, 250))
+            pg.Graphics.Pen = New System.Drawing.Pen(System.Drawing.Color.Black)
             ' The heading box spans 35 to 175. The customer box (175 to 205) and the address box
             ' (205 to 305) are stacked directly beneath it.
             pg.Graphics.DrawRoundRect(20, 35, 570, 140, 5, 5, PaintMode.StrokeAndFill)
@@ -128,7 +128,7 @@ Partial Public Class inv_consignment_stock_page
                     myBytes = DirectCast(tbl.Rows(0).Item("Logo"), Byte())
                     myStream = New MemoryStream(myBytes)
                     myStream.Position = 0
-                    img = Drawing.Image.FromStream(myStream)
+                    img = System.Drawing.Image.FromStream(myStream)
                     pg.Graphics.DrawImage(img, 75, 400, 40, img.Width, img.Height)
 
                 End If
@@ -255,9 +255,9 @@ Partial Public Class inv_consignment_stock_page
                 If firstLine Then
                     '  draw the table for the first group header and add the header t the first page
                     t = New Table.Table
-                    t.Borders = New Drawing.Layout.Borders(0.5F, Drawing.Color.Black, Drawing.Drawing2D.DashStyle.Solid)
+                    t.Borders = New Drawing.Layout.Borders(0.5F, System.Drawing.Color.Black, System.Drawing.Drawing2D.DashStyle.Solid)
                     t.CellPaddings = New Paddings(5)
-                    t.CellBorders = New Drawing.Layout.Borders(0.5F, Drawing.Color.Black, Drawing.Drawing2D.DashStyle.Solid)
+                    t.CellBorders = New Drawing.Layout.Borders(0.5F, System.Drawing.Color.Black, System.Drawing.Drawing2D.DashStyle.Solid)
                     t.Left = 20
                     ' Only the first table sits below the three boxes on page one: the address box
                     ' ends at 205 + 100 = 305, so it starts at 307.5. Tables on later pages start
@@ -276,7 +276,7 @@ Partial Public Class inv_consignment_stock_page
                     ' Header cells use the same width percentages as the data cells below, so the
                     ' columns line up.
                     cell.WidthPercentage = 10
-                    cell.BackColor = Drawing.Color.FromArgb(250, 250, 250)
+                    cell.BackColor = System.Drawing.Color.FromArgb(250, 250, 250)
                     text = cell.AddText
                     text.Style = s12b
                     text.AddContent("ItemNumber")
@@ -285,7 +285,7 @@ Partial Public Class inv_consignment_stock_page
                     '  Description column
                     cell = row.AddCell
                     cell.WidthPercentage = 10
-                    cell.BackColor = Drawing.Color.FromArgb(250, 250, 250)
+                    cell.BackColor = System.Drawing.Color.FromArgb(250, 250, 250)
                     text = cell.AddText
                     text.Style = s12b
                     text.AddContent("Description")
@@ -294,7 +294,7 @@ Partial Public Class inv_consignment_stock_page
                     '  location column
                     cell = row.AddCell
                     cell.WidthPercentage = 10
-                    cell.BackColor = Drawing.Color.FromArgb(250, 250, 250)
+                    cell.BackColor = System.Drawing.Color.FromArgb(250, 250, 250)
                     text = cell.AddText
                     text.Style = s12b
                     text.AddContent("Location")
@@ -304,7 +304,7 @@ Partial Public Class inv_consignment_stock_page
                     '  Qty column
                     cell = row.AddCell
                     cell.WidthPercentage = 5
-                    cell.BackColor = Drawing.Color.FromArgb(250, 250, 250)
+                    cell.BackColor = System.Drawing.Color.FromArgb(250, 250, 250)
                     text = cell.AddText
                     text.Style = s12b
                     text.AddContent("Qty")
@@ -313,7 +313,7 @@ Partial Public Class inv_consignment_stock_page
                     '  Lot Ref column
                     cell = row.AddCell
                     cell.WidthPercentage = 10
-                    cell.BackColor = Drawing.Color.FromArgb(250, 250, 250)
+                    cell.BackColor = System.Drawing.Color.FromArgb(250, 250, 250)
                     text = cell.AddText
                     text.Style = s12b
                     text.AddContent("Lot Reference")
@@ -328,7 +328,7 @@ Partial Public Class inv_consignment_stock_page
                 '  Item Number
                 cell = row.AddCell
                 cell.WidthPercentage = 10
-                cell.BackColor = Drawing.Color.White
+                cell.BackColor = System.Drawing.Color.White
                 text = cell.AddText
                 text.Style = s12b
                 text.AddContent(dtStatus.Rows(ctr1)("ItemNumber"))
@@ -337,7 +337,7 @@ Partial Public Class inv_consignment_stock_page
                 '  Description
                 cell = row.AddCell
                 cell.WidthPercentage = 10
-                cell.BackColor = Drawing.Color.White
+                cell.BackColor = System.Drawing.Color.White
                 text = cell.AddText
                 text.Style = s12b
                 text.AddContent(dtStatus.Rows(ctr1)("Description"))
@@ -347,7 +347,7 @@ Partial Public Class inv_consignment_stock_page
                 '  Location
                 cell = row.AddCell
                 cell.WidthPercentage = 10
-                cell.BackColor = Drawing.Color.White
+                cell.BackColor = System.Drawing.Color.White
                 text = cell.AddText
                 text.Style = s12b
                 text.AddContent(dtStatus.Rows(ctr1)("Location"))
@@ -356,7 +356,7 @@ Partial Public Class inv_consignment_stock_page
                 '  Qty
                 cell = row.AddCell
                 cell.WidthPercentage = 5
-                cell.BackColor = Drawing.Color.White
+                cell.BackColor = System.Drawing.Color.White
                 text = cell.AddText
                 text.Style = s12b
                 text.AddContent(dtStatus.Rows(ctr1)("Qty").ToString)
@@ -366,7 +366,7 @@ Partial Public Class inv_consignment_stock_page
                 '  Lot References
                 cell = row.AddCell
                 cell.WidthPercentage = 10
-                cell.BackColor = Drawing.Color.White
+                cell.BackColor = System.Drawing.Color.White
                 text = cell.AddText
                 text.Style = s12b
                 text.AddContent(CStr(dtStatus.Rows(ctr1)("LotReference")))
@@ -401,8 +401,8 @@ Partial Public Class inv_consignment_stock_page
             initY = t.Top + t.Height + 5
 
             ' next, setup the header/footer records
-            pg.Graphics.Font = New Drawing.Font("Arial", 7)
-            pg.Graphics.Brush = (New Drawing.SolidBrush(Drawing.Color.Black))
+            pg.Graphics.Font = New System.Drawing.Font("Arial", 7)
+            pg.Graphics.Brush = (New System.Drawing.SolidBrush(System.Drawing.Color.Black))
             cnt = 0
             ' The footer is written only after every page exists, so the "of N" total is the final
             ' page count.
@@ -412,8 +412,8 @@ Partial Public Class inv_consignment_stock_page
                 tblWidth = CInt(pg.Width / 3)
 
 
-                pg.Graphics.Font = New Drawing.Font("Arial", 7)
-                pg.Graphics.Brush = (New Drawing.SolidBrush(Drawing.Color.Black))
+                pg.Graphics.Font = New System.Drawing.Font("Arial", 7)
+                pg.Graphics.Brush = (New System.Drawing.SolidBrush(System.Drawing.Color.Black))
 
                 If My.Settings.RegNo > "" Then
                     ' Footer text sits 20 points above the bottom edge of each page.

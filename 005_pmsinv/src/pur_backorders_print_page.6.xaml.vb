@@ -19,10 +19,10 @@ Partial Public Class pur_backorders_print_page
         Dim arena As Arena
         Dim blnPresent, blnFound, blnContracts, blnPrint As Boolean
         Dim Metric As Single
-        Dim Inv, Pack As Table.Table
-        Dim row As Table.Row
-        Dim cell As Table.Cell
-        Dim txt As Text.Text, tstyle, style2, style3, style4, tstyle4 As Style
+        Dim Inv, Pack As Siberix.Drawing.Layout.Table.Table
+        Dim row As Siberix.Drawing.Layout.Table.Row
+        Dim cell As Siberix.Drawing.Layout.Table.Cell
+        Dim txt As Siberix.Drawing.Layout.Text.Text, tstyle, style2, style3, style4, tstyle4 As Style
         Dim Path, strPDFReference As String
         Dim iDelAddress As Integer
         Dim drTmp, dtTmp, dtCompLogo As DataTable
@@ -127,7 +127,7 @@ Partial Public Class pur_backorders_print_page
             ' span the same 570 points as the table and the boxes below.
             invPage.Graphics.DrawRoundRect(20.0F, 125.0F, 285, 85.0F, 5.0F, 5.0F, Siberix.Drawing.PaintMode.Both)
 
-            txt = New Text.Text
+            txt = New Siberix.Drawing.Layout.Text.Text
             txt.Style = style3
             txt.AddContent(vbCr)
             txt.AddContent("Invoice To:")
@@ -177,7 +177,7 @@ Partial Public Class pur_backorders_print_page
 
             invPage.Graphics.DrawRoundRect(305.0F, 125.0F, 285, 85.0F, 5.0F, 5.0F, Siberix.Drawing.PaintMode.Both)
 
-            txt = New Text.Text
+            txt = New Siberix.Drawing.Layout.Text.Text
             txt.Interval = 2.0F
             txt.Style = style3
             txt.AddContent(vbCr)
@@ -216,7 +216,7 @@ Partial Public Class pur_backorders_print_page
 
             invPage.Graphics.DrawRoundRect(20.0F, 210.0F, 570, 30.0F, 5.0F, 5.0F, Siberix.Drawing.PaintMode.Both)
 
-            txt = New Text.Text
+            txt = New Siberix.Drawing.Layout.Text.Text
             txt.Interval = 2.0F
             txt.AddContent("Supplier:   " + dtIndex.Rows(j).Item("AccountName"), style4)
             txt.AddContent(vbCr)
@@ -231,7 +231,7 @@ Partial Public Class pur_backorders_print_page
 
             invPage.Graphics.DrawRoundRect(20.0F, 240.0F, 570, 95.0F, 5.0F, 5.0F, Siberix.Drawing.PaintMode.Both)
 
-            txt = New Text.Text
+            txt = New Siberix.Drawing.Layout.Text.Text
             txt.Interval = 2.0F
             txt.AddContent("Sales:", style3)
             txt.Style = style3
@@ -295,7 +295,7 @@ Partial Public Class pur_backorders_print_page
 
             For i = 0 To dtPreview.Rows.Count - 1
                 If blnPresent Then
-                    Pack = New Table.Table
+                    Pack = New Siberix.Drawing.Layout.Table.Table
                     Pack.Borders = New Borders(0.5F, Color.Black, Drawing2D.DashStyle.Solid)
                     Pack.CellPaddings = New Paddings(5.0F)
                     Pack.CellBorders = New Borders(0.5F, Color.Black, Drawing2D.DashStyle.Solid)
