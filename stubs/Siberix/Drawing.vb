@@ -115,7 +115,7 @@ Namespace Siberix.Drawing
             If f.Italic Then style = style Or XFontStyleEx.Italic
             If f.Underline Then style = style Or XFontStyleEx.Underline
             If f.Strikeout Then style = style Or XFontStyleEx.Strikeout
-            Return New XFont(f.OriginalFontName, f.SizeInPoints, style, XPdfFontOptions.UnicodeDefault)
+            Return New XFont(f.OriginalFontName, f.SizeInPoints, style)
         End Function
     End Module
 
