@@ -192,10 +192,10 @@ Public Class SrvMgr
         AdminDB.attribUpdate(AttributeTypeID, Attribute, Description, Value, Code, UserID, userS)
         
     End Sub
-    Sub PlantAttributesRemove(ByVal oblelio As plantWRCdata, ByVal UserID As Integer, ByVal userS As String) Implements IadministrationOBLELIO.PlantAttributesRemove
+    Sub PlantAttributesRemove(ByVal oblelio As plantWRCdata, ByVal UserID As Integer, ByVal userS As String) Implements IadminPlant.PlantAttributesRemove
         PlantAdministrationDB.RemoveTypeAttributePlant(oblelio.intEntity, oblelio.strEntity, UserID, userS)
     End Sub
-    Sub PlantAttributesInsert(ByVal oblelio As plantWRCdata, ByVal UserID As Integer, ByVal userS As String) Implements IadministrationOBLELIO.PlantAttributesInsert
+    Sub PlantAttributesInsert(ByVal oblelio As plantWRCdata, ByVal UserID As Integer, ByVal userS As String) Implements IadminPlant.PlantAttributesInsert
         PlantAdministrationDB.insertTypeAttributePlant(oblelio.strEntity, oblelio.TableName, UserID, userS)
         
     End Sub
@@ -228,7 +228,7 @@ Public Class SrvMgr
         Return dt
 
     End Function
-    Sub gjTrnLoad(ByVal transactionID As Integer, ByVal ds As DataSet, ByVal pl As String, ByVal Notes As String, ByVal UserID As Integer, ByVal userS As String) Implements IglCombinedLedgers.gjacctrnLoad
+    Sub gjTrnLoad(ByVal transactionID As Integer, ByVal ds As DataSet, ByVal pl As String, ByVal Notes As String, ByVal UserID As Integer, ByVal userS As String) Implements IcJgJ.gjTrnLoad
 
 
         Dim cjTrans As New TransactionsDB
@@ -240,126 +240,126 @@ Public Class SrvMgr
         cjTrans.insert(pl, UserID, userS, ds.Tables("table1"))
 
     End Sub
-    Function GJTrnID(ByVal Template As Integer, ByVal UserID As Integer, ByVal userS As String) As Integer Implements IglCombinedLedgers.GJTrnID
+    Function GJTrnID(ByVal Template As Integer, ByVal UserID As Integer, ByVal userS As String) As Integer Implements IcJgJ.GJTrnID
         Dim ID As Integer
         ID = cjDB.gjrTransactionNo(Template, UserID, userS)
         Return ID
     End Function
-    Function cjTrnsLoad(ByVal sAd As glExtTransactionsdata, UserID As Integer, userS As String) As DataTable Implements IglCombinedLedgers.cjTrnsLoad
+    Function cjTrnsLoad(ByVal sAd As glExtTransactionsdata, UserID As Integer, userS As String) As DataTable Implements IcJgJ.cjTrnsLoad
         Dim dt As DataTable
         dt = cjDB.loadCJR(sAd.AccountID, sAd.fromDate, sAd.tillDate, UserID, userS)
         Return dt
 
     End Function
-    Function gjTrnsLoad(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IglCombinedLedgers.gjTrnsLoad
+    Function gjTrnsLoad(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IcJgJ.gjTrnsLoad
         Dim dSet As DataSet
         dSet = cjDB.loadGJR(sAd.fromDate, sAd.tillDate, UserID, userS)
         Return dSet
     End Function
-    Function loadCJRrecon(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IglCombinedLedgers.loadCJRrecon
+    Function loadCJRrecon(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IcJgJ.loadCJRrecon
         Dim dSet As DataSet
         dSet = cjDB.loadCJRrecon(sAd.AccountID, sAd.fromDate, sAd.tillDate, UserID, userS)
         Return dSet
     End Function
-    Sub gjTemplateInsert(ByVal dttransaction As DataTable, ByVal tempName As String, ByVal transactionID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IglCombinedLedgers.gjTemplateInsert
+    Sub gjTemplateInsert(ByVal dttransaction As DataTable, ByVal tempName As String, ByVal transactionID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IcJgJ.gjTemplateInsert
         cjDB.gjTemplateInsert(dttransaction, tempName, transactionID, UserID, userS)
 
     End Sub
 
-    Function loadGJTemplate(ByVal TemplateTypeID As Integer, ByVal TransactionID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IglCombinedLedgers.loadGJTemplate
+    Function loadGJTemplate(ByVal TemplateTypeID As Integer, ByVal TransactionID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IcJgJ.loadGJTemplate
         Return cjDB.loadTemplate(TemplateTypeID, TransactionID, UserID, userS)
 
     End Function
-    Sub deleteTemplate(ByVal TemplateType As Integer, ByVal TransactionID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IglCombinedLedgers.deleteTemplate
+    Sub deleteTemplate(ByVal TemplateType As Integer, ByVal TransactionID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IcJgJ.deleteTemplate
 
         cjDB.deleteTemplate(TemplateType, TransactionID, UserID, userS)
     End Sub
-    Sub blTemplateInsert(ByVal dtds As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) Implements IglCombinedLedgers.blTemplateInsert
+    Sub blTemplateInsert(ByVal dtds As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) Implements IcJgJ.blTemplateInsert
         cjDB.blTemplateInsert(dtds.GeneralPurpose, dtds.strEntity, dtds.intEntity, UserID, userS)
 
     End Sub
-    Function loadGJTemplateIndex(ByVal TemplateType As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IglCombinedLedgers.loadGJTemplateIndex
+    Function loadGJTemplateIndex(ByVal TemplateType As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IcJgJ.loadGJTemplateIndex
         Return cjDB.loadGJTemplateIndex(TemplateType, UserID, userS)
 
     End Function
 
-    Function activitySummary(ByVal AccountID As Integer, ByVal ShippingWindow As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IcustReports.activitySummary
+    Function activitySummary(ByVal AccountID As Integer, ByVal ShippingWindow As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IBse.activitySummary
 
         Return cpDB.activitySummary(AccountID, ShippingWindow, UserID, userS)
 
     End Function
-    Function loadDetails(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IcustReports.loadDetails
+    Function loadDetails(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IBse.loadDetails
 
         Return cpDB.details(UserID, userS)
     End Function
-    Sub updateDetails(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) Implements IcustReports.updateDetails
+    Sub updateDetails(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) Implements IBse.updateDetails
         cpDB.update(sAd.AccountID, sAd.strEntity, sAd.strEntity2, sAd.strEntity3, sAd.fromDate, sAd.strEntity4, sAd.intEntity, sAd.strEntity5, sAd.strEntity6, sAd.strEntity7, sAd.strEntity8, UserID, userS)
     End Sub
-    Sub updateCompanyDetailsQuotationText(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) Implements IcustReports.updateCompanyDetailsQuotationText
+    Sub updateCompanyDetailsQuotationText(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) Implements IBse.updateCompanyDetailsQuotationText
         cpDB.quoTextUpdate(sAd.AccountID, sAd.strEntity, sAd.strEntity2, sAd.strEntity4, sAd.strEntity3, sAd.strEntity5, UserID, userS)
 
     End Sub
-    Function newCp(ByVal shStart As Integer, ByVal shPrefix As String, ByVal oeStart As Integer, ByVal oePrefix As String, ByVal AccountName As String, ByVal curSymb As String, ByVal curName As String, ByVal UserID As Integer, ByVal UserS As String) As Integer Implements IcustReports.newCp
+    Function newCp(ByVal shStart As Integer, ByVal shPrefix As String, ByVal oeStart As Integer, ByVal oePrefix As String, ByVal AccountName As String, ByVal curSymb As String, ByVal curName As String, ByVal UserID As Integer, ByVal UserS As String) As Integer Implements IBse.newCp
         Return cpDB.insertFirstTime(shStart, shPrefix, oeStart, oePrefix, AccountName, curSymb, curName, UserID, UserS)
     End Function
-    Sub deleteLogo(ByVal itemImagedata As itemImageData, ByVal UserID As Integer, ByVal userS As String) Implements IcustReports.deleteLogo
+    Sub deleteLogo(ByVal itemImagedata As itemImageData, ByVal UserID As Integer, ByVal userS As String) Implements IBse.deleteLogo
         cpDB.deleteLogo(itemImagedata.intEntity, UserID, userS)
 
     End Sub
-    Sub insertLogo(ByVal itemImagedata As itemImageData, ByVal UserID As Integer, ByVal userS As String) Implements IcustReports.insertLogo
+    Sub insertLogo(ByVal itemImagedata As itemImageData, ByVal UserID As Integer, ByVal userS As String) Implements IBse.insertLogo
         cpDB.insertLogo(itemImagedata.intEntity, itemImagedata.ItemImage, itemImagedata.fileSize, UserID, userS)
     End Sub
-    Function loadLogo(ByVal itemImagedata As itemImageData, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IcustReports.loadLogo
+    Function loadLogo(ByVal itemImagedata As itemImageData, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IBse.loadLogo
         Dim dt As DataTable
         dt = cpDB.Logo(itemImagedata.intEntity, UserID, userS)
         Return dt
 
     End Function
-    Sub deleteTaxCode(ByVal TaxCodeID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IcustReports.deleteTaxCode
+    Sub deleteTaxCode(ByVal TaxCodeID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IBse.deleteTaxCode
         cpDB.deleteTaxCode(TaxCodeID, UserID, userS)
     End Sub
-    Sub updateItemTaxCodeMapping(ByVal ItemNumber As String, ByVal TaxCodeID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IcustReports.updateItemTaxCodeMapping
+    Sub updateItemTaxCodeMapping(ByVal ItemNumber As String, ByVal TaxCodeID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IBse.updateItemTaxCodeMapping
         cpDB.updateTxCdInv(ItemNumber, TaxCodeID, UserID, userS)
     End Sub
-    Sub insertTaxCode(ByVal TaxCode As String, ByVal TaxRate As Decimal, ByVal TaxDescription As String, ByVal TaxType As Integer, ByVal TaxShipping As Integer, ByVal Accum As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IcustReports.insertTaxCode
+    Sub insertTaxCode(ByVal TaxCode As String, ByVal TaxRate As Decimal, ByVal TaxDescription As String, ByVal TaxType As Integer, ByVal TaxShipping As Integer, ByVal Accum As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IBse.insertTaxCode
         cpDB.insertTaxCode(TaxCode, TaxRate, TaxDescription, TaxType, TaxShipping, Accum, UserID, userS)
 
     End Sub
-    Function loadTxCodes(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IcustReports.loadTxCodes
+    Function loadTxCodes(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IBse.loadTxCodes
         Dim dt As DataTable
         dt = cpDB.loadTxCodes(UserID, userS)
         Return dt
     End Function
 
-    Sub updateTaxCode(ByVal TaxCodeID As Integer, ByVal TaxRate As Decimal, ByVal TaxCode As String, ByVal TaxDescription As String, ByVal TaxType As Integer, ByVal TaxShipping As Integer, ByVal Accum As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IcustReports.updateTaxCode
+    Sub updateTaxCode(ByVal TaxCodeID As Integer, ByVal TaxRate As Decimal, ByVal TaxCode As String, ByVal TaxDescription As String, ByVal TaxType As Integer, ByVal TaxShipping As Integer, ByVal Accum As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IBse.updateTaxCode
         cpDB.updateTaxCode(TaxCodeID, TaxCode, TaxRate, TaxDescription, TaxType, TaxShipping, Accum, UserID, userS)
     End Sub
-    Function insertBrName(ByVal AccountName As String, ByVal UserID As Integer, ByVal userS As String) As Integer Implements IcustReports.insertBrName
+    Function insertBrName(ByVal AccountName As String, ByVal UserID As Integer, ByVal userS As String) As Integer Implements IBse.insertBrName
         Return cpDB.insertBrName(AccountName, UserID, userS)
 
     End Function
 
-    Sub updateBR(ByVal accountID As Integer, ByVal AccountName As String, ByVal task As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IcustReports.updateBR
+    Sub updateBR(ByVal accountID As Integer, ByVal AccountName As String, ByVal task As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IBse.updateBR
         cpDB.updateBR(accountID, AccountName, task, UserID, userS)
     End Sub
-    Function loadBranchIndex(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IcustReports.loadBranchIndex
+    Function loadBranchIndex(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IBse.loadBranchIndex
         Return cpDB.loadBranchIndex(UserID, userS)
     End Function
-    Sub updateOEStart(ByVal AccountID As Integer, ByVal StartNo As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IcustReports.updateOEStart
+    Sub updateOEStart(ByVal AccountID As Integer, ByVal StartNo As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IBse.updateOEStart
         cpDB.updateOEStart(AccountID, StartNo, UserID, userS)
     End Sub
-    Sub updateSHStart(ByVal AccountID As Integer, ByVal StartNo As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IcustReports.updateSHStart
+    Sub updateSHStart(ByVal AccountID As Integer, ByVal StartNo As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IBse.updateSHStart
         cpDB.updateSHStart(AccountID, StartNo, UserID, userS)
     End Sub
-    Sub updateExtAccsStart(ByVal AccountID As Integer, ByVal customerStart As Integer, ByVal SupplierStart As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IcustReports.updateExtAccsStart
+    Sub updateExtAccsStart(ByVal AccountID As Integer, ByVal customerStart As Integer, ByVal SupplierStart As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IBse.updateExtAccsStart
         cpDB.updateExtAccsStart(AccountID, customerStart, SupplierStart, UserID, userS)
         
     End Sub
-    Sub documentLogInsert(ByVal docName As String, ByVal filepath As String, ByVal sourceID As String, ByVal UserID As Integer, ByVal MachineName As String, ByVal docType As String) Implements IcustReports.documentLogInsert
+    Sub documentLogInsert(ByVal docName As String, ByVal filepath As String, ByVal sourceID As String, ByVal UserID As Integer, ByVal MachineName As String, ByVal docType As String) Implements IBse.documentLogInsert
         cpDB.documentLogInsert(docName, filepath, sourceID, UserID, MachineName, docType)
         
     End Sub
-    Function loadDocsSent(ByVal gl As glExtTransactionsdata, ByVal UserID As Integer, userS As String) As DataTable Implements IcustReports.loadDocsSent
+    Function loadDocsSent(ByVal gl As glExtTransactionsdata, ByVal UserID As Integer, userS As String) As DataTable Implements IBse.loadDocsSent
         Dim dt As DataTable
         dt = cpDB.loadDocsSent(gl.fromDate, gl.tillDate, gl.intEntity, gl.intEntity2, UserID, userS)
         Return dt
@@ -506,7 +506,7 @@ Public Class SrvMgr
         ds = GLAccDB.loadGLDefaults(UserID, UserS)
         Return ds
     End Function
-    Function loadAccountIndex1(ByVal ShowBal As Integer, ByVal UserID As Integer, ByVal UserS As String) As DataTable Implements IglAccountsform.loadAccountIndex
+    Function loadAccountIndex1(ByVal ShowBal As Integer, ByVal UserID As Integer, ByVal UserS As String) As DataTable Implements IglAccountsform.loadAccountIndex1
         Dim dt As DataTable
         dt = GLAccDB.loadAccountIndex(ShowBal, UserID, UserS)
         Return dt
@@ -524,7 +524,7 @@ Public Class SrvMgr
         dt = GLAccDB.verifyGLDefault(sAd.strEntity, UserID, UserS)
         Return dt
     End Function
-    Sub InvoiceUpdate(ByVal sAd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) Implements IinvReports.InvoiceUpdate
+    Sub InvoiceUpdate(ByVal sAd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) Implements Isj.InvoiceUpdate
 
         Dim mySjtrns As New TransactionsDB
         mySjtrns.setTransaction()
@@ -539,7 +539,7 @@ Public Class SrvMgr
         mySjtrns.insert("", UserID, userS, sAd.GeneralPurposeDS.Tables("Table1"))
 
     End Sub
-    Sub updateGoodsReceiving(ByVal ds As DataSet, ByVal UserID As Integer, ByVal userS As String) Implements IgoodsReceiving.update
+    Sub updateGoodsReceiving(ByVal ds As DataSet, ByVal UserID As Integer, ByVal userS As String) Implements IglJournalTransactions.updateGoodsReceiving
         Dim mySjtrns As New TransactionsDB
         mySjtrns.setTransaction()
         If mySjtrns.updateReceiving(ds.Tables("Table2"), UserID, userS) = False Then
@@ -554,14 +554,14 @@ Public Class SrvMgr
         mySjtrns.insert("", UserID, userS, ds.Tables("Table1"))
 
     End Sub
-    Sub postToJournal(ByVal dt As DataTable, ByVal UserID As Integer, ByVal userS As String) Implements IinvReports.postToJournal
+    Sub postToJournal(ByVal dt As DataTable, ByVal UserID As Integer, ByVal userS As String) Implements IglJournalTransactions.postToJournal
 
         Dim posttrn As New TransactionsDB
         posttrn.setTransaction()
         posttrn.insert("", UserID, userS, dt)
 
     End Sub
-    Sub postToJournalTax(ByVal ds As DataSet, ByVal UserID As Integer, ByVal userS As String) Implements IinvReports.postToJournalTax
+    Sub postToJournalTax(ByVal ds As DataSet, ByVal UserID As Integer, ByVal userS As String) Implements IglJournalTransactions.postToJournalTax
 
         Dim posttrn As New TransactionsDB
         posttrn.setTransaction()
@@ -573,7 +573,7 @@ Public Class SrvMgr
         posttrn.insert("", UserID, userS, ds.Tables("Table1"))
 
     End Sub
-    Sub updateAmtPaid(ByVal sAd As DataSet, ByVal UserID As Integer, ByVal userS As String) Implements IinvReports.updateAmtPaid
+    Sub updateAmtPaid(ByVal sAd As DataSet, ByVal UserID As Integer, ByVal userS As String) Implements IglJournalTransactions.updateAmtPaid
         Dim mySjtrns As New TransactionsDB
         mySjtrns.setTransaction()
         If mySjtrns.UpdateAmtPaid(sAd.Tables("Table2"), UserID, userS) = False Then
@@ -585,7 +585,7 @@ Public Class SrvMgr
 
 
     End Sub
-    Sub updateAsPosted(ByVal ds As DataSet, ByVal JournalName As String, ByVal UserID As Integer, ByVal userS As String) Implements IinvReports.updateAsPosted
+    Sub updateAsPosted(ByVal ds As DataSet, ByVal JournalName As String, ByVal UserID As Integer, ByVal userS As String) Implements IglJournalTransactions.updateAsPosted
         Dim mySjtrns As New TransactionsDB
         mySjtrns.setTransaction()
 
@@ -604,13 +604,13 @@ Public Class SrvMgr
         Return dt
 
     End Function
-    Function getBalanceOnly(ByVal AccountID As Integer, ByVal ledger As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IslBalanceLogload.getBalanceOnly
+    Function getBalanceOnly(ByVal AccountID As Integer, ByVal ledger As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IglCombinedLedgers.getBalanceOnly
         Dim dt As DataTable
         dt = sjDB.getBalanceOnly(AccountID, ledger, UserID, userS)
         Return dt
 
     End Function
-    Function loadAdditionalTaxesBalance(ByVal AccountID As Integer, ByVal LedgerID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IslBalanceLogload.loadAdditionalTaxesBalance
+    Function loadAdditionalTaxesBalance(ByVal AccountID As Integer, ByVal LedgerID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Isl_pl_AdditionalTaxes.loadAdditionalTaxesBalance
         Dim ds As DataSet
 
         ds = sjDB.loadAdditionalTaxesBalance(AccountID, LedgerID, UserID, userS)
@@ -618,13 +618,13 @@ Public Class SrvMgr
 
 
     End Function
-    Sub receiveOrderLines(ByVal it As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) Implements IpurchasingOrders.receiveOrderLines
+    Sub receiveOrderLines(ByVal it As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) Implements IgoodsReceiving.receiveOrderLines
         recDB.insert(it.GeneralPurpose, it.AccountID, it.strEntity, it.intEntity, it.strEntity2, UserID, userS)
     End Sub
     Sub insertNewItems(ByVal dt As DataTable, ByVal UserID As Integer, ByVal userS As String) Implements IinventoryImport.insertNewItems
         InvImportDB.insertNewItemDatatable(dt, UserID, userS)
     End Sub
-    Function searchIndex(ByVal AttributeID As Integer, ByVal ItemString As String, ByVal wht As String, ByVal NextItem As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IitemIndex.searchIndex
+    Function searchIndex(ByVal AttributeID As Integer, ByVal ItemString As String, ByVal wht As String, ByVal NextItem As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IInventoryForm.searchIndex
         Dim dt As DataTable
         dt = InvBaseDB.ItemSearch(AttributeID, ItemString, wht, NextItem, UserID, userS)
         Return dt
@@ -713,12 +713,12 @@ Public Class SrvMgr
         Return dt
 
     End Function
-    Function loadAltSuppliers(ByVal ItemNumber As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IInventoryForm.loadAltSuppliers
+    Function loadAltSuppliers(ByVal ItemNumber As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IpurchasingOrders.loadAltSuppliers
         Dim dt As DataTable
         dt = InvBaseDB.AlternateSupplier(ItemNumber, UserID, userS)
         Return dt
     End Function
-    Sub updateSupp(ByVal TransactionID As Integer, ByVal LeadTime As Integer, ByVal UnitPricePurch As String, ByVal ShipMethodID As Integer, ByVal MinQty As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IInventoryForm.updateSupp
+    Sub updateSupp(ByVal TransactionID As Integer, ByVal LeadTime As Integer, ByVal UnitPricePurch As String, ByVal ShipMethodID As Integer, ByVal MinQty As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IinvStkReOrder.updateSupp
         InvBaseDB.UpdateInvSupplier(TransactionID, LeadTime, UnitPricePurch, ShipMethodID, MinQty, UserID, userS)
         
     End Sub
@@ -765,48 +765,48 @@ Public Class SrvMgr
         Return iLd
 
     End Function
-    Sub SADelete(ByVal JobNo As String, ByVal ItemNumber As String, ByVal StoreLocation As String, ByVal Qtya As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IItemSimilarLinked.SADelete
+    Sub SADelete(ByVal JobNo As String, ByVal ItemNumber As String, ByVal StoreLocation As String, ByVal Qtya As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IInventoryForm.SADelete
         InvBaseDB.SADelete(JobNo, ItemNumber, StoreLocation, Qtya, UserID, userS)
 
     End Sub
-    Sub SAIssue(ByVal JobNo As String, ByVal ItemNumber As String, ByVal StoreLocation As String, ByVal Qtya As Integer, ByVal UserID As Integer, ByVal TransactionTypeID As Integer, ByVal userS As String) Implements IItemSimilarLinked.SAIssue
+    Sub SAIssue(ByVal JobNo As String, ByVal ItemNumber As String, ByVal StoreLocation As String, ByVal Qtya As Integer, ByVal UserID As Integer, ByVal TransactionTypeID As Integer, ByVal userS As String) Implements IInventoryForm.SAIssue
         InvBaseDB.SAIssue(JobNo, ItemNumber, StoreLocation, Qtya, UserID, TransactionTypeID, userS)
         
     End Sub
-    Sub AvgInvPriceUpdate(ByVal itd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) Implements IItemSimilarLinked.AvgInvPriceUpdate
+    Sub AvgInvPriceUpdate(ByVal itd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) Implements IInventoryForm.AvgInvPriceUpdate
         InvBaseDB.AvgInvPriceUpdate(itd.ItemNumber, itd.decDiscount, UserID, userS)
         
     End Sub
 
-    Function Count(ByVal itd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IItemSimilarLinked.Count
+    Function Count(ByVal itd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IInventoryForm.Count
         Dim dt As DataTable
         dt = InvBaseDB.Count(itd.fromDate, itd.tillDate, itd.intEntity, UserID, userS)
         Return dt
         
     End Function
-    Sub StockTrnDatatable(ByVal dt As dtDSParameters, ByVal UserID As Integer, ByVal UserS As String) Implements IinvStkReOrder.StockTrnDatatable
+    Sub StockTrnDatatable(ByVal dt As dtDSParameters, ByVal UserID As Integer, ByVal UserS As String) Implements IInventoryForm.StockTrnDatatable
         InvTrnDB.StockTrnDatatable(dt.GeneralPurpose, dt.strEntity, dt.intEntity, dt.strEntity2, UserID, UserS)
         
     End Sub
-    Sub DeptTransfers(ByVal dt As dtDSParameters, ByVal UserID As Integer, ByVal UserS As String) Implements IinvStkReOrder.DeptTransfers
+    Sub DeptTransfers(ByVal dt As dtDSParameters, ByVal UserID As Integer, ByVal UserS As String) Implements IInventoryForm.DeptTransfers
         InvTrnDB.DeptTransfers(dt.GeneralPurpose, dt.strEntity, dt.intEntity, dt.strEntity2, dt.intEntity2, UserID, UserS)
         
     End Sub
 
-    Function LocationsRptByCategory(ByVal TypeID As Integer, ByVal Val As Integer, ByVal All As Integer, ByVal UserID As Integer, ByVal UserS As String) As DataTable Implements IinvStkReOrder.LocationsRptByCateg
+    Function LocationsRptByCategory(ByVal TypeID As Integer, ByVal Val As Integer, ByVal All As Integer, ByVal UserID As Integer, ByVal UserS As String) As DataTable Implements IInventoryForm.LocationsRptByCategory
         Dim dt As DataTable
         dt = InvBaseDB.LocationsRptByCategory(TypeID, Val, All, UserID, UserS)
         Return dt
     End Function
-    Sub SPInsertBulk(ByVal ds As DataTable, ByVal UserID As Integer, ByVal userS As String) Implements IinvStkReOrder.SPInsertBulk
+    Sub SPInsertBulk(ByVal ds As DataTable, ByVal UserID As Integer, ByVal userS As String) Implements IInventoryForm.SPInsertBulk
         InvBaseDB.SPInsertBulk(ds, UserID, userS)
             
     End Sub
-    Sub overwriteItemStock(ByVal ItemNumber As String, ByVal qty As Integer, ByVal location As String, ByVal TransactionTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IinvStkReOrder.overwriteItemStock
+    Sub overwriteItemStock(ByVal ItemNumber As String, ByVal qty As Integer, ByVal location As String, ByVal TransactionTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IInventoryForm.overwriteItemStock
         InvTrnDB.overwriteItemStock(ItemNumber, qty, location, TransactionTypeID, UserID, userS)
 
     End Sub
-    Function getItemStock(ByVal ItemNumber As String, ByVal LocationTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IinvStkReOrder.getItemStock
+    Function getItemStock(ByVal ItemNumber As String, ByVal LocationTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IInventoryForm.getItemStock
         Dim dSet As DataSet
         dSet = InvBaseDB.getItemStock(ItemNumber, LocationTypeID, UserID, userS)
 
@@ -854,31 +854,31 @@ Public Class SrvMgr
         Return dt
 
     End Function
-    Function purchase(ByVal AccountID As Integer, ByVal LocationTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IitemIndex.purchase
+    Function purchase(ByVal AccountID As Integer, ByVal LocationTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IinvStkReOrder.purchase
         Dim dt As DataTable
         dt = InvSRODB.sroLoad(AccountID, LocationTypeID, UserID, userS)
         Return dt
 
 
     End Function
-    Sub release(ByVal dt As DataTable, ByVal StatusID As Integer, ByVal OrderLoaded As Integer, ByVal AccountID As Integer, ByVal ShipMethodID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IitemIndex.release
+    Sub release(ByVal dt As DataTable, ByVal StatusID As Integer, ByVal OrderLoaded As Integer, ByVal AccountID As Integer, ByVal ShipMethodID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IinvStkReOrder.release
         InvSRODB.sroRel(dt, StatusID, OrderLoaded, AccountID, ShipMethodID, UserID, userS)
 
     End Sub
-    Function build(ByVal LocationTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IitemIndex.build
+    Function build(ByVal LocationTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IinvStkReOrder.build
         Dim dt As DataTable
         dt = InvSRODB.sroLoadBuild(LocationTypeID, UserID, userS)
         Return dt
     End Function
-    Sub insertTrn(ByVal ItemNo As String, ByVal dc As String, ByVal Qty As Integer, ByVal StoreLocation As String, ByVal TransactionTypeID As Integer, ByVal UserS As String, ByVal Reference As String, ByVal SetOpeningValue As Integer, ByVal OpeningValue As String, ByVal UserID As Integer) Implements IitemIndex.insertTrn
+    Sub insertTrn(ByVal ItemNo As String, ByVal dc As String, ByVal Qty As Integer, ByVal StoreLocation As String, ByVal TransactionTypeID As Integer, ByVal UserS As String, ByVal Reference As String, ByVal SetOpeningValue As Integer, ByVal OpeningValue As String, ByVal UserID As Integer) Implements IInventoryForm.insertTrn
         InvTrnDB.Sins(ItemNo, dc, Qty, StoreLocation, TransactionTypeID, UserS, Reference, SetOpeningValue, OpeningValue, UserID)
        
     End Sub
-    Sub SAins(ByVal WorkOrder As String, ByVal ItemNumber As String, ByVal Qty As Integer, ByVal StoreID As Integer, ByVal StoreLocation As String, ByVal ParentItem As String, ByVal TransactionTypeID As Integer, ByVal UserID As Integer, ByVal BuildBuy As Integer, ByVal userS As String) Implements IitemIndex.SAins
+    Sub SAins(ByVal WorkOrder As String, ByVal ItemNumber As String, ByVal Qty As Integer, ByVal StoreID As Integer, ByVal StoreLocation As String, ByVal ParentItem As String, ByVal TransactionTypeID As Integer, ByVal UserID As Integer, ByVal BuildBuy As Integer, ByVal userS As String) Implements IInventoryForm.SAins
         InvTrnDB.SAins(WorkOrder, ItemNumber, Qty, StoreID, StoreLocation, ParentItem, TransactionTypeID, UserID, BuildBuy, userS)
         
     End Sub
-    Sub insertTrTrn(ByVal ItemNo As String, ByVal Qty As Integer, ByVal FromLocation As String, ByVal ToLocation As String, ByVal TransactionTypeID As Integer, ByVal UserS As String, ByVal Reference As String, ByVal InvBufferFrom As Integer, ByVal InvBufferTo As Integer, ByVal UserID As Integer) Implements IitemIndex.insertTrTrn
+    Sub insertTrTrn(ByVal ItemNo As String, ByVal Qty As Integer, ByVal FromLocation As String, ByVal ToLocation As String, ByVal TransactionTypeID As Integer, ByVal UserS As String, ByVal Reference As String, ByVal InvBufferFrom As Integer, ByVal InvBufferTo As Integer, ByVal UserID As Integer) Implements IInventoryForm.insertTrTrn
         InvTrnDB.S_dctr(ItemNo, Qty, FromLocation, ToLocation, TransactionTypeID, UserS, Reference, InvBufferFrom, InvBufferTo, UserID)
         
     End Sub
@@ -955,22 +955,22 @@ Public Class SrvMgr
         Return dt
 
     End Function
-    Function oeAckOrdersload(ByVal AccountID As Integer, ByVal rpttype As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IplanningUpdates.oeAckOrdersload
+    Function oeAckOrdersload(ByVal AccountID As Integer, ByVal rpttype As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IorderEntry.oeAckOrdersload
         Dim dt As DataTable
         dt = oeDB.loadAcknowledgedOrders(AccountID, rpttype, UserID, userS)
         Return dt
 
     End Function
-    Sub oeAckOrdersUpdate(ByVal oblelio As plantWRCdata, ByVal UserID As Integer, ByVal userS As String) Implements IplanningUpdates.oeAckOrdersUpdate
+    Sub oeAckOrdersUpdate(ByVal oblelio As plantWRCdata, ByVal UserID As Integer, ByVal userS As String) Implements IorderEntry.oeAckOrdersUpdate
         oeDB.updateAcknowledgedOrders(oblelio.strEntity, oblelio.Date1, oblelio.intEntity, oblelio.intEntity2, UserID, userS)
 
 
     End Sub
-    Sub oeAckOrderRemove(ByVal WorkOrderID As String, ByVal UserID As Integer, ByVal userS As String) Implements IplanningUpdates.oeAckOrderRemove
+    Sub oeAckOrderRemove(ByVal WorkOrderID As String, ByVal UserID As Integer, ByVal userS As String) Implements IorderEntry.oeAckOrderRemove
         oeDB.deleteAcknowledgedOrder(WorkOrderID, UserID, userS)
 
     End Sub
-    Function oeWorkOrderget(ByVal AccountID As Integer, ByVal UserID As Integer, ByVal userS As String) As String Implements IplanningUpdates.oeWorkOrderget
+    Function oeWorkOrderget(ByVal AccountID As Integer, ByVal UserID As Integer, ByVal userS As String) As String Implements IorderEntry.oeWorkOrderget
         Dim str As String = ""
         str = oeDB.GetWorkOrder(AccountID, UserID, userS)
         Return str
@@ -978,22 +978,22 @@ Public Class SrvMgr
 
     End Function
 
-    Sub oeOrderLinesinsert(ByVal dt As DataTable, ByVal AccountID As Integer, ByVal AddressID As Integer, ByVal ShipMethodID As Integer, ByVal CustomerOrderRef As String, ByVal SalesOrderRef As String, ByVal datereq As Date, ByVal UserID As Integer, ByVal userS As String) Implements IplanningUpdates.oeOrderLinesinsert
+    Sub oeOrderLinesinsert(ByVal dt As DataTable, ByVal AccountID As Integer, ByVal AddressID As Integer, ByVal ShipMethodID As Integer, ByVal CustomerOrderRef As String, ByVal SalesOrderRef As String, ByVal datereq As Date, ByVal UserID As Integer, ByVal userS As String) Implements IorderEntry.oeOrderLinesinsert
         oeDB.InsertWO(dt, AccountID, AddressID, ShipMethodID, CustomerOrderRef, SalesOrderRef, datereq, UserID, userS)
         
     End Sub
-    Sub prePaidInsert(ByVal dt1 As DataTable, ByVal dt2 As DataTable, ByVal AccountID As Integer, ByVal AddressID As Integer, ByVal ShipMethodID As Integer, ByVal CustomerOrderRef As String, ByVal SalesOrderRef As String, ByVal datereq As Date, ByVal UserID As Integer, ByVal userS As String) Implements IplanningUpdates.prePaidInsert
+    Sub prePaidInsert(ByVal dt1 As DataTable, ByVal dt2 As DataTable, ByVal AccountID As Integer, ByVal AddressID As Integer, ByVal ShipMethodID As Integer, ByVal CustomerOrderRef As String, ByVal SalesOrderRef As String, ByVal datereq As Date, ByVal UserID As Integer, ByVal userS As String) Implements IorderEntry.prePaidInsert
         oeDB.prePaidSales(dt1, dt2, AccountID, AddressID, ShipMethodID, CustomerOrderRef, SalesOrderRef, datereq, UserID, userS)
 
     End Sub
-    Function oeQuotationIDget(ByVal UserID As Integer, ByVal userS As String) As Integer Implements IplanningUpdates.oeQuotationIDget
+    Function oeQuotationIDget(ByVal UserID As Integer, ByVal userS As String) As Integer Implements IorderEntry.oeQuotationIDget
         Dim n As Integer
         n = oeDB.createQuoNo(UserID, userS)
         Return n
 
     End Function
 
-    Sub consIssue(ByVal dt As DataTable, ByVal SalesOrderRef As String, ByVal ShippingRefNo As String, ByVal AccountID As Integer, ByVal shipMethodID As Integer, ByVal tranTypeID As Integer, ByVal OrderTypeID As Integer, ByVal AddressID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IplanningUpdates.consIssue
+    Sub consIssue(ByVal dt As DataTable, ByVal SalesOrderRef As String, ByVal ShippingRefNo As String, ByVal AccountID As Integer, ByVal shipMethodID As Integer, ByVal tranTypeID As Integer, ByVal OrderTypeID As Integer, ByVal AddressID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IorderEntry.consIssue
         oeDB.consIssue(dt, SalesOrderRef, ShippingRefNo, AccountID, shipMethodID, tranTypeID, OrderTypeID, AddressID, UserID, userS)
 
     End Sub
@@ -1002,17 +1002,17 @@ Public Class SrvMgr
         dt = oeDB.loadConsHistory(itd.Date1, itd.Date2, itd.AccountID, itd.intEntity, UserID, userS)
         Return dt
     End Function
-    Sub ContactLogUpdate(ByVal TransactionID As Integer, ByVal DelUpdateIns As Integer, ByVal AccountID As Integer, ByVal Description As String, ByVal Contact As String, ByVal UserID As Integer, ByVal userS As String) Implements IcustReports.ContactLogUpdate
+    Sub ContactLogUpdate(ByVal TransactionID As Integer, ByVal DelUpdateIns As Integer, ByVal AccountID As Integer, ByVal Description As String, ByVal Contact As String, ByVal UserID As Integer, ByVal userS As String) Implements IorderEntry.ContactLogUpdate
         oeDB.ContactLogUpdate(TransactionID, DelUpdateIns, AccountID, Description, Contact, UserID, userS)
 
     End Sub
-    Function loadContactLog(ByVal itd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IreportsPlanning.loadContactLog
+    Function loadContactLog(ByVal itd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IorderEntry.loadContactLog
         Dim dt As DataTable
         dt = oeDB.loadContactLog(itd.Date1, itd.Date2, itd.AccountID, UserID, userS)
         Return dt
         
     End Function
-    Function loadSalesTrends(ByVal itd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IreportsPlanning.loadSalesTrends
+    Function loadSalesTrends(ByVal itd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IorderEntry.loadSalesTrends
         Dim dt As DataTable
         dt = oeDB.loadSalesTrends(itd.Date1, itd.Date2, itd.AccountID, itd.intEntity, itd.strEntity, UserID, userS)
         Return dt
@@ -1120,31 +1120,31 @@ Public Class SrvMgr
         Return PlnUpdatesDB.loadJobNoDetails(JobNo, UserID, UserS)
     End Function
 
-    Function loadPlantIndex(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IadminPlant.loadPlantIndex
+    Function loadPlantIndex(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IPlant.loadPlantIndex
         Dim dt As DataTable
         dt = PlantSetUpDB.loadPlantIndex(UserID, userS)
         Return dt
 
 
     End Function
-    Sub Plantdelete(ByVal PlantID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IadminPlant.Plantdelete
+    Sub Plantdelete(ByVal PlantID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IPlant.Plantdelete
         PlantSetUpDB.deletePlant(PlantID, UserID, userS)
 
     End Sub
-    Function newPlantinsert(ByVal PlantName As String, ByVal PlantTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As Integer Implements IadminPlant.newPlantinsert
+    Function newPlantinsert(ByVal PlantName As String, ByVal PlantTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As Integer Implements IPlant.newPlantinsert
         Dim PlantID As Integer
         PlantID = PlantSetUpDB.insertNewPlant(PlantName, PlantTypeID, UserID, userS)
         Return PlantID
     End Function
     Sub PlantDetailsupdate(ByVal PlantID As Integer, ByVal PlantName As String, ByVal ParentPlantID As Integer, ByVal ParentPlantName As String, ByVal PlantTypeID As String, ByVal notes As String, ByVal labourrate As String, ByVal labourratelastupdated As Date, ByVal plantexpensesrate As String,
-    ByVal expensesratelastupdated As Date, ByVal ConsignmentStore As Integer, ByVal ConsignmentCustomer As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IadminPlant.PlantDetailsupdate
+    ByVal expensesratelastupdated As Date, ByVal ConsignmentStore As Integer, ByVal ConsignmentCustomer As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IPlant.PlantDetailsupdate
         PlantSetUpDB.updatePlantDetails(PlantID, PlantName, ParentPlantID, ParentPlantName, PlantTypeID, notes, labourrate, labourratelastupdated, plantexpensesrate, expensesratelastupdated, ConsignmentStore, ConsignmentCustomer, UserID, userS)
 
     End Sub
-    Function loadPlantDetailsload(ByVal PlantID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IadminPlant.loadPlantDetailsload
+    Function loadPlantDetailsload(ByVal PlantID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IPlant.loadPlantDetailsload
         Return PlantSetUpDB.loadPlantDetails(PlantID, UserID, userS)
     End Function
-    Function loadPlantDetailsWorkCentresload(ByVal PlantID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IadminPlant.loadPlantDetailsWorkCentresload
+    Function loadPlantDetailsWorkCentresload(ByVal PlantID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IPlant.loadPlantDetailsWorkCentresload
         Return PlantSetUpDB.loadPlantDetailsWorkCentres(PlantID, UserID, userS)
     End Function
 
@@ -1243,7 +1243,7 @@ Public Class SrvMgr
         Return dSet
 
     End Function
-    Function loadAccountBalanceLogSu(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Ipj.loadAccountBalanceLogSu
+    Function loadAccountBalanceLogSu(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IplBalanceLogload.loadAccountBalanceLogSu
         Dim dSet As DataSet
         dSet = pjDB.loadLedgerLogSu(sAd.AccountID, sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
         Return dSet
@@ -1262,7 +1262,7 @@ Public Class SrvMgr
         dt = poDB.loadOrderLines(AccountID, StatusID, UserID, userS)
         Return dt
     End Function
-    Sub OrderLinedelete(ByVal JobNo As String, ByVal UserID As Integer, ByVal userS As String) Implements IpurchasingOrders.OrderLienDelete
+    Sub OrderLinedelete(ByVal JobNo As String, ByVal UserID As Integer, ByVal userS As String) Implements IpurchasingOrders.OrderLinedelete
         poDB.deleteOrderLine(JobNo, UserID, userS)
     End Sub
     Sub OrderLineUpdate(ByVal dt As DataTable, ByVal ShipMethodID As Integer, ByVal AccountID As Integer, ByVal Reference As String, ByVal StatusID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IpurchasingOrders.OrderLineUpdate
@@ -1298,7 +1298,7 @@ Public Class SrvMgr
         Return dt
 
     End Function
-    Function loadAccountBalanceLogCu(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Isj.loadAccountBalanceLogCu
+    Function loadAccountBalanceLogCu(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IslBalanceLogload.loadAccountBalanceLogCu
         Dim dSet As DataSet
         dSet = sjDB.loadLedgerLogCu(sAd.AccountID, sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
         Return dSet
@@ -1308,19 +1308,19 @@ Public Class SrvMgr
         sjDB.addCodesModify(SourceID, AccountID, CodeID, ID, UserID, userS)
     End Sub
 
-    Function loadShippingRefs(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Ishipping.loadShippingRefs
+    Function loadShippingRefs(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Isj.loadShippingRefs
         Dim dt As DataTable
         dt = sjDB.loadShippingRefs(UserID, userS)
         Return dt
     End Function
-    Function loadShippingRefDetails(ByVal ShippingRefNo As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Ishipping.loadShippingRefDetails
+    Function loadShippingRefDetails(ByVal ShippingRefNo As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Isj.loadShippingRefDetails
         Dim dt As DataTable
 
         dt = sjDB.loadShippingRefDetails(ShippingRefNo, UserID, userS)
         Return dt
 
     End Function
-    Function osInvoicesLoad(ByVal AccountID As Integer, ByVal tilldays As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Ishipping.osInvoicesLoad
+    Function osInvoicesLoad(ByVal AccountID As Integer, ByVal tilldays As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Isj.osInvoicesLoad
         Dim dSet As DataSet
         dSet = sjDB.osInvoicesLoad(AccountID, tilldays, UserID, userS)
         Return dSet
@@ -1477,7 +1477,7 @@ Public Class SrvMgr
         Return dt
 
     End Function
-    Public Function Connect() As DataTable Implements ILogInVerifyUser.Connect
+    Public Function Connect() As DataTable Implements IUserMgt.Connect
 
         Return UserLoginDB.Connect()
         
@@ -1519,7 +1519,7 @@ Public Class SrvMgr
 
     End Function
 
-    Function loadAttributesOBLELIO(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IadministrationOBLELIO.loadAttributes
+    Function loadAttributesOBLELIO(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IadministrationOBLELIO.loadAttributesOBLELIO
         Dim dSet As DataSet
 
         dSet = WorkCentresDB.attributes(UserID, userS)
