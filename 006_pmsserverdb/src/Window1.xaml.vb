@@ -357,13 +357,13 @@ Public Class Window1
         Dim filenamebk As String
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         Try
-            Dim sqlConn As System.Data.SqlClient.SqlConnection
+            Dim sqlConn As Microsoft.Data.SqlClient.SqlConnection
             Dim srvConn As Microsoft.SqlServer.Management.Common.ServerConnection
             Dim srv As Microsoft.SqlServer.Management.Smo.Server
 
             ' This uses the connection string from verifyDBName. If that lookup failed it is still
             ' "Not found", and the connection fails into the catches below.
-            sqlConn = New System.Data.SqlClient.SqlConnection(My.MySettings.Default.currentDBStr.ToString)
+            sqlConn = New Microsoft.Data.SqlClient.SqlConnection(My.MySettings.Default.currentDBStr.ToString)
             srvConn = New Microsoft.SqlServer.Management.Common.ServerConnection(sqlConn)
             srv = New Microsoft.SqlServer.Management.Smo.Server(srvConn)
 
