@@ -45,6 +45,7 @@ Public Class SrvMgr
     Implements IsuppReports
     Implements IUserMgt
     Implements ILogInVerifyUser
+    Implements ILoadPermissions
 
     Sub removeGLAttribute(ByVal AttributeTypeID As Integer, ByVal Attribute As String) Implements IadminAccounts.removeGLAttribute
         AccAdmininstrationDB.removeAttributeTypeGL(AttributeTypeID, Attribute)
@@ -929,7 +930,7 @@ Public Class SrvMgr
         masDB.delete(ForeCastID, UserID, userS)
     End Sub
     Sub updatePln(ByVal dtds As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) Implements ImsReOrderAdmin.updatePln
-
+        masDB.update(dtds.GeneralPurpose, UserID, userS)
     End Sub
     Function itemPln(ByVal YearID As Integer, ByVal ItemNumber As String, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements ImsReOrderAdmin.itemPln
         Dim dSet As DataSet
@@ -1476,6 +1477,9 @@ Public Class SrvMgr
         dt = UserLoginDB.verifyUser(Ln.DomainName, Ln.DomainUserName, Ln.MachineName, Ln.Application, Ln.UserName, Ln.UserS)
         Return dt
 
+    End Function
+    Public Function loadPermissions(ByVal Login As Login) As DataSet Implements ILoadPermissions.loadPermissions
+        Return UserLoginDB.userPermissions(Login.UserID, Login.formID, Login.UserS)
     End Function
     Public Function Connect() As DataTable Implements IUserMgt.Connect
 
