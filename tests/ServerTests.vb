@@ -1,0 +1,30 @@
+' The server, 006_pmsserverdb (pms_server_db): the remoting join and the rules of its own that run
+' without WPF. Connect and the logging DB classes read My.Application (the WPF Application), so the
+' join is followed through PlantEquipmentDB, which throws its ServerException without logging.
+Public Class ServerTests
+    Implements IClassFixture(Of ServerJoin)
+
+    Private ReadOnly join As ServerJoin
+
+    Public Sub New(ByVal join As ServerJoin)
+        Me.join = join
+    End Sub
+
+    <Fact>
+    Public Sub ClientProxyReachesSrvMgrAndGetsTheDBClassServerException()
+        Dim equip As rem_gen.IPlantEquip = join.Proxy(Of rem_gen.IPlantEquip)()
+        Dim ex As rem_gen.ServerException = Assert.Throws(Of rem_gen.ServerException)(Sub() equip.PlantEquipIndexload(0, 1, "user"))
+        Assert.StartsWith("PlantEquipmentDB , Database Error  - unable to load equipment index", ex.Message)
+        Assert.NotNull(ex.InnerException)
+    End Sub
+
+    <Fact>
+    Public Sub BackupFileNamesTakeTheShortMonthName()
+        Dim names As New List(Of String)
+        For m As Integer = 1 To 12
+            names.Add(pms_server_db.glPeriods.returnMonthNameShort(m))
+        Next
+        Assert.Equal("Jan Feb Mar Apr May Jun Jul Aug Sep Oct Nov Dec", String.Join(" ", names))
+        Assert.Equal("", pms_server_db.glPeriods.returnMonthNameShort(13))
+    End Sub
+End Class
