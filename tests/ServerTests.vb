@@ -1,6 +1,5 @@
 ' The server, 006_pmsserverdb (pms_server_db): the remoting join and the rules of its own that run
-' without WPF. Connect and the logging DB classes read My.Application (the WPF Application), so the
-' join is followed through PlantEquipmentDB, which throws its ServerException without logging.
+' without WPF.
 Public Class ServerTests
     Implements IClassFixture(Of ServerJoin)
 
@@ -8,6 +7,15 @@ Public Class ServerTests
 
     Public Sub New(ByVal join As ServerJoin)
         Me.join = join
+    End Sub
+
+    <Fact>
+    Public Sub ConnectAnswersWithTheServersVersionAndDatabase()
+        Dim users As rem_gen.IUserMgt = join.Proxy(Of rem_gen.IUserMgt)()
+        Dim dt As DataTable = users.Connect()
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Equal(GetType(pms_server_db.SrvMgr).Assembly.GetName().Version.ToString, dt.Rows(0)("VersionNo"))
+        Assert.Equal("", dt.Rows(0)("dbName"))
     End Sub
 
     <Fact>

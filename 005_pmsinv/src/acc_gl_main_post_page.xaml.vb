@@ -53,7 +53,7 @@ Partial Public Class acc_gl_main_post_page
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) 
 
         Try
-            My.Application.Shutdown()
+            System.Windows.Application.Current.Shutdown()
 
         Catch ex As Exception
             Dim errTitle2 As String = Me.Title + " , Error  - unable to close "

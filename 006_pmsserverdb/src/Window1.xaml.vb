@@ -78,7 +78,7 @@ Public Class Window1
 
             Dim strStarting As String = Me.Title & " , Error - unable to start,  "
             ErrorMsgWrite.WriteMsg(strStarting, exp.Message, True)
-            My.Application.Shutdown()
+            System.Windows.Application.Current.Shutdown()
 
         Catch ex As Exception
 
@@ -301,7 +301,7 @@ Public Class Window1
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         ' Shutdown ends the whole application, including the remoting host, not just this window.
-        My.Application.Shutdown()
+        System.Windows.Application.Current.Shutdown()
     End Sub
 
     Private Sub mnuAdminHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -447,7 +447,7 @@ Public Class Window1
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        My.Application.Shutdown()
+        System.Windows.Application.Current.Shutdown()
     End Sub
 
 

@@ -450,7 +450,7 @@ Public Class frmBackup
     Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         'terminate application
 
-        My.Application.Shutdown()
+        System.Windows.Application.Current.Shutdown()
 
     End Sub
 

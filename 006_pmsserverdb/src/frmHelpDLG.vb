@@ -204,7 +204,7 @@ Public Class frmHelpDLG
     End Sub
 
     Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
-        My.Application.Shutdown()
+        System.Windows.Application.Current.Shutdown()
     End Sub
 
     Private Sub ToolStripComboBoxAddress_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripComboBoxAddress.SelectedIndexChanged

@@ -26,7 +26,7 @@ Public Class frmUpdateDB
 #End Region
 #Region "Exit"
     Private Sub ExitToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles ExitToolStripMenuItem.Click
-        My.Application.Shutdown()
+        System.Windows.Application.Current.Shutdown()
     End Sub
 #End Region
 #Region "frmLoad"
