@@ -1041,6 +1041,19 @@ CREATE TABLE oblelio_wip (
 )
 GO
 
+-- The production plan (masDB): stock orders planned for items, each to be ready by DateReq.
+CREATE TABLE mas_forecast (
+    ForeCastID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_mas_forecast PRIMARY KEY,
+    StockOrder varchar(50) NOT NULL CONSTRAINT DF_mas_forecast_StockOrder DEFAULT '',
+    ItemNumber varchar(50) NOT NULL,
+    OrderQty int NOT NULL,
+    DateReq datetime NOT NULL,
+    UserID int NOT NULL CONSTRAINT DF_mas_forecast_UserID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_mas_forecast_DateRaised DEFAULT getdate(),
+    LastUpdated datetime NOT NULL CONSTRAINT DF_mas_forecast_LastUpdated DEFAULT getdate()
+)
+GO
+
 -- ===========================================================================================
 -- accounts and ledgers
 -- ===========================================================================================

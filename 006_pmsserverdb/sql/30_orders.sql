@@ -1635,3 +1635,92 @@ WHERE p.BuildBuy = 0 AND p.StockOrderX = 0 AND p.OrderLoaded = @OrderLoaded
   AND (p.DateReq IS NULL OR p.DateReq < dateadd(day, @ForwardWindow + 1, CONVERT(date, getdate())))
 ORDER BY p.DateReq, p.JobNo
 GO
+
+-- ---------------------------------------------------------------------------------- production plan (masDB)
+
+-- The planned stock orders required between the dates, with how much of each the order book
+-- still has open.
+CREATE PROCEDURE mas_forecast_load
+    @fromDate datetime,
+    @tillDate datetime
+AS
+SET NOCOUNT ON
+SELECT f.ForeCastID, f.StockOrder, f.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description, f.OrderQty, f.DateReq,
+       isnull(bb.BuildBuy, '') AS BuildBuy,
+       isnull((SELECT sum(p.OrderQty - p.QtyReceived) FROM pro_cur p WHERE p.JobNo = f.StockOrder), 0) AS OpenQty,
+       isnull(u.UserName, '') AS UserName, f.DateRaised
+FROM mas_forecast f
+LEFT JOIN inv_in i ON f.ItemNumber = i.ItemNumber
+LEFT JOIN inv_bb bb ON i.BuildBuy = bb.BuildBuyID
+LEFT JOIN us_users u ON f.UserID = u.UserID
+WHERE f.DateReq BETWEEN @fromDate AND @tillDate
+ORDER BY f.DateReq, f.ItemNumber
+GO
+
+CREATE PROCEDURE mas_forecast_insert
+    @StockOrder varchar(50),
+    @ItemNumber varchar(50),
+    @OrderQty int,
+    @DateReq datetime,
+    @UserID int
+AS
+SET NOCOUNT ON
+INSERT mas_forecast(StockOrder, ItemNumber, OrderQty, DateReq, UserID)
+VALUES (isnull(@StockOrder, ''), @ItemNumber, @OrderQty, isnull(@DateReq, getdate()), @UserID)
+GO
+
+CREATE PROCEDURE mas_forecast_update
+    @ForeCastID int,
+    @OrderQty int,
+    @DateReq datetime,
+    @UserID int
+AS
+SET NOCOUNT ON
+UPDATE mas_forecast SET OrderQty = @OrderQty, DateReq = isnull(@DateReq, DateReq), UserID = @UserID, LastUpdated = getdate()
+WHERE ForeCastID = @ForeCastID
+GO
+
+CREATE PROCEDURE mas_forecast_delete
+    @ForeCastID int
+AS
+SET NOCOUNT ON
+DELETE mas_forecast WHERE ForeCastID = @ForeCastID
+GO
+
+-- An item's plan for the year by Month (the chart's axis): what was planned, made or received,
+-- and shipped each month. Table 1: its free stock now (first column).
+CREATE PROCEDURE mas_forecast_item_load
+    @YearID int,
+    @ItemNumber varchar(50)
+AS
+SET NOCOUNT ON
+SELECT left(datename(month, datefromparts(@YearID, m.MonthNo, 1)), 3) AS Month,
+       isnull((SELECT sum(f.OrderQty) FROM mas_forecast f WHERE f.ItemNumber = @ItemNumber
+               AND year(f.DateReq) = @YearID AND month(f.DateReq) = m.MonthNo), 0) AS Planned,
+       isnull((SELECT sum(a.OrderQtyReceived) FROM ar_lns a WHERE a.ItemNumber = @ItemNumber
+               AND year(a.DateCompleted) = @YearID AND month(a.DateCompleted) = m.MonthNo), 0) AS Made,
+       isnull((SELECT sum(o.OrderQty) FROM ar_oe_lns o WHERE o.ItemNumber = @ItemNumber
+               AND year(o.DateShipped) = @YearID AND month(o.DateShipped) = m.MonthNo), 0) AS Shipped
+FROM (VALUES (1), (2), (3), (4), (5), (6), (7), (8), (9), (10), (11), (12)) m(MonthNo)
+ORDER BY m.MonthNo
+SELECT isnull(sum(LocStock), 0) AS Available FROM inv_sf WHERE ItemNumber = @ItemNumber AND LocationTypeID = 1
+GO
+
+-- Per stock item: what is held, what of it is allocated to jobs, what the open sales order lines
+-- need, what is on order and what is left free against them.
+CREATE PROCEDURE mas_commitments_stock_load
+AS
+SET NOCOUNT ON
+SELECT d.ItemNumber, d.Description, d.Stock, d.Allocated, d.Committed, d.OnOrder,
+       d.Stock + d.Allocated - d.Committed AS Free
+FROM (SELECT i.ItemNumber, i.ItemDesc AS Description,
+             isnull((SELECT sum(sf.LocStock) FROM inv_sf sf WHERE sf.ItemNumber = i.ItemNumber AND sf.LocationTypeID = 1), 0) AS Stock,
+             isnull((SELECT sum(sa.Qtya) FROM inv_sa sa WHERE sa.ItemNumber = i.ItemNumber), 0) AS Allocated,
+             isnull((SELECT sum(o.OrderQty) FROM oe_lns o WHERE o.ItemNumber = i.ItemNumber), 0) AS Committed,
+             isnull((SELECT sum(p.OrderQty - p.QtyReceived) FROM pro_cur p WHERE p.ItemNumber = i.ItemNumber
+                     AND p.StockOrderX = 0), 0) AS OnOrder
+      FROM inv_in i
+      WHERE i.NonStock = 0) d
+WHERE d.Stock <> 0 OR d.Allocated <> 0 OR d.Committed <> 0 OR d.OnOrder <> 0
+ORDER BY d.ItemNumber
+GO
