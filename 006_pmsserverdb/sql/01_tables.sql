@@ -1041,6 +1041,17 @@ CREATE TABLE oblelio_wip (
 )
 GO
 
+-- Contacts with a customer logged from the order entry page (oeDB numbers them max+1).
+CREATE TABLE cu_crm (
+    TransactionID int NOT NULL CONSTRAINT PK_cu_crm PRIMARY KEY,
+    AccountID int NOT NULL,
+    Description varchar(250) NOT NULL CONSTRAINT DF_cu_crm_Description DEFAULT '',
+    Contact varchar(50) NOT NULL CONSTRAINT DF_cu_crm_Contact DEFAULT '',
+    UserID int NOT NULL CONSTRAINT DF_cu_crm_UserID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_cu_crm_DateRaised DEFAULT getdate()
+)
+GO
+
 -- The production plan (masDB): stock orders planned for items, each to be ready by DateReq.
 CREATE TABLE mas_forecast (
     ForeCastID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_mas_forecast PRIMARY KEY,
