@@ -53,7 +53,7 @@ SELECT 'Contract' AS PriceType, c.ContractNo, c.MinQty, c.UnitPrice, c.LeadTime,
 FROM cu_con c
 WHERE c.AccountID = @AccountID AND c.ItemNumber = @ItemNumber AND c.StatusID = 22
   AND c.EffectiveFrom <= getdate()
-  AND (c.EffectiveTill = '' OR isdate(c.EffectiveTill) = 0 OR CONVERT(datetime, c.EffectiveTill) >= CONVERT(date, getdate()))
+  AND isnull(TRY_CONVERT(datetime, nullif(c.EffectiveTill, '')), '99991231') >= CONVERT(date, getdate())
 UNION ALL
 SELECT isnull(t.PriceType, 'Standard'), '', sp.QtyBreak, CONVERT(decimal(19,4), sp.UnitPrice * @Rate), sp.LeadTime,
        NULL, '', ''
