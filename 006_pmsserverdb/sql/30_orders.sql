@@ -549,7 +549,8 @@ GO
 -- issued (logged as a debit under the shipping reference), the quantity is written to ar_oe_lns
 -- as shipped and not invoiced, and the open line is reduced; a line shipped in full is closed
 -- with its job (what is still allocated to it goes back to stock). The shipment's charges go on
--- its first line. A line that does not exist changes nothing, so the call reports no rows (-1).
+-- its first line. A prepaid line is invoiced already: its receipt (the SalesOrderRef) is its
+-- invoice. A line that does not exist changes nothing, so the call reports no rows (-1).
 CREATE PROCEDURE shipping_update
     @AccountID int,
     @WorkOrderID varchar(50),
@@ -591,7 +592,8 @@ INSERT ar_oe_lns(WorkOrderID, SalesOrderRef, AccountID, AddressID, CustOrderRef,
                  WorkOrderStatusID, UserID, WorkOrderRaised, WorkOrderAckDate, DateReq, DateShipped)
 SELECT WorkOrderID, SalesOrderRef, AccountID, AddressID, CustOrderRef, ContractNo, ItemNumber, ItemTypeID,
        ItemOrderTypeID, @ShipQty, UnitPrice, ItemDiscount, ConversionRate, CostBuild, CostBuy, PP,
-       isnull(nullif(@ShipMethodID, 0), ShipMethodID), @Charges, @ShippingRefNo, isnull(@Lot, ''), 'Not_Invoiced', Notes,
+       isnull(nullif(@ShipMethodID, 0), ShipMethodID), @Charges, @ShippingRefNo, isnull(@Lot, ''),
+       CASE WHEN PP = 1 THEN SalesOrderRef ELSE 'Not_Invoiced' END, Notes,
        5, UserID, WorkOrderRaised, WorkOrderAckDate, DateReq, getdate()
 FROM oe_lns WHERE WorkOrderID = @WorkOrderID AND AccountID = @AccountID
 UPDATE oe_lns SET OrderQty = OrderQty - @ShipQty, ShippingRefNo = @ShippingRefNo, DateShipped = getdate()
