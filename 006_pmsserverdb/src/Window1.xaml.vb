@@ -363,7 +363,7 @@ Public Class Window1
 
             ' This uses the connection string from verifyDBName. If that lookup failed it is still
             ' "Not found", and the connection fails into the catches below.
-            sqlConn = New Microsoft.Data.SqlClient.SqlConnection(My.MySettings.Default.currentDBStr.ToString)
+            sqlConn = New Microsoft.Data.SqlClient.SqlConnection(My.MySettings.Default.currentDBStr.ToString & "TrustServerCertificate=True;")
             srvConn = New Microsoft.SqlServer.Management.Common.ServerConnection(sqlConn)
             srv = New Microsoft.SqlServer.Management.Smo.Server(srvConn)
 

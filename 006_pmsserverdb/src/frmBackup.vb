@@ -115,7 +115,7 @@ Public Class frmBackup
 
         'connects using db app configured connectstring, normally tcp ipaddr
         Try
-            Dim sqlConnection As New Microsoft.Data.SqlClient.SqlConnection(My.Settings.currentDBStr.ToString)
+            Dim sqlConnection As New Microsoft.Data.SqlClient.SqlConnection(My.Settings.currentDBStr.ToString & "TrustServerCertificate=True;")
             Dim sc As New ServerConnection(sqlConnection)
             Dim objServer As Server = New Server(sc)
 
@@ -167,7 +167,7 @@ Public Class frmBackup
                 Dim s As String
                 Dim bk As Backup
                 ' connects using db app configured connectstring, normally tcp ipaddr
-                Dim sqlConnection As New Microsoft.Data.SqlClient.SqlConnection(My.Settings.currentDBStr.ToString)
+                Dim sqlConnection As New Microsoft.Data.SqlClient.SqlConnection(My.Settings.currentDBStr.ToString & "TrustServerCertificate=True;")
                 Dim sc As New ServerConnection(sqlConnection)
                 Dim objServer As Server = New Server(sc)
 
@@ -287,7 +287,7 @@ Public Class frmBackup
 
             Try
                 ' connects using db app configured connectstring, normally tcp ipaddr
-                Dim sqlConnection As New Microsoft.Data.SqlClient.SqlConnection(My.Settings.currentDBStr.ToString)
+                Dim sqlConnection As New Microsoft.Data.SqlClient.SqlConnection(My.Settings.currentDBStr.ToString & "TrustServerCertificate=True;")
                 Dim sc As New ServerConnection(sqlConnection)
 
                 Dim objServer As Server = New Server(sc)

@@ -104,7 +104,7 @@ Public Class frmUpdateDB
         ' attached again below. A failure here is only logged, and the attach and the script still
         ' run.
         Try 'detach current database
-            Dim conn As New Microsoft.Data.SqlClient.SqlConnection(My.Settings.currentDBStr)
+            Dim conn As New Microsoft.Data.SqlClient.SqlConnection(My.Settings.currentDBStr & "TrustServerCertificate=True;")
             Dim serverConnection1 As ServerConnection = New ServerConnection(conn)
             Dim server1 As Server = New Server(serverConnection1)
 
@@ -281,7 +281,7 @@ Public Class frmUpdateDB
                 connectionBuilder.UserInstance = True
                 Dim connectionstr As String = connectionBuilder.ConnectionString
 
-                Dim conn As New Microsoft.Data.SqlClient.SqlConnection(connectionstr)
+                Dim conn As New Microsoft.Data.SqlClient.SqlConnection(connectionstr & ";TrustServerCertificate=True")
                 Dim serverConnection1 As ServerConnection = New ServerConnection(conn)
                 Dim server1 As Server = New Server(serverConnection1)
 
