@@ -1245,13 +1245,12 @@ INSERT gl_acc_defaults(DefaultID, Description) VALUES (17, 'ProfitLoss')
 GO
 
 -- General ledger accounts; the account number is the user's. DefaultID is the default the
--- account carries (0 none); GLDefaultsID is the column GLAccDB.removeCurrentGLDefault clears.
+-- account carries (0 none).
 CREATE TABLE gl_acc (
     AccountID int NOT NULL CONSTRAINT PK_gl_acc PRIMARY KEY,
     AccountName varchar(50) NOT NULL,
     AccountTypeID int NOT NULL,
     DefaultID int NOT NULL CONSTRAINT DF_gl_acc_DefaultID DEFAULT 0,
-    GLDefaultsID int NOT NULL CONSTRAINT DF_gl_acc_GLDefaultsID DEFAULT 0,
     DateCreated datetime NOT NULL CONSTRAINT DF_gl_acc_DateCreated DEFAULT getdate()
 )
 GO
