@@ -1,0 +1,3 @@
+Class HomePage
+
+End Class
