@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Partial Public Class acc_bank_ledger_page
     Private m_UserS As String
 
-    Private locationURI As String
+    Private locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr"
 
     Private lf, lp, pc As Integer
     Private fromDate, tillDate As Date
@@ -556,6 +556,33 @@ Partial Public Class acc_bank_ledger_page
         loadJournalDetails()
         e.Handled = True
     End Sub
+    ''' <summary>
+    ''' Loads the cash book of the bank account for the chosen period, or for the dates picked
+    ''' with Select Dates, and shows the range with the totals received and paid.
+    ''' </summary>
+    Private Sub loadJournalDetails()
+        Try
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            If usePeriodDate = True Or fromDate = Nothing Then
+                ' The chosen period runs from its PeriodStart to the end of that day ("This Day",
+                ' the first entry) or of that month; the date dialog then opens on this range.
+                fromDate = CDate(dtAccountPeriods.Rows(cmbSelectedPeriod.SelectedIndex).Item("PeriodStart")).Date
+                If cmbSelectedPeriod.SelectedIndex = 0 Then tillDate = fromDate.AddDays(1).AddSeconds(-1) Else tillDate = fromDate.AddMonths(1).AddSeconds(-1)
+            End If
+            Dim cj As rem_gen.IcJgJ = DirectCast(Activator.GetObject(GetType(rem_gen.IcJgJ), locationURI), rem_gen.IcJgJ)
+            Dim glCdata As New rem_gen.glExtTransactionsdata
+            glCdata.AccountID = bankAccountID
+            glCdata.fromDate = fromDate
+            glCdata.tillDate = tillDate
+            dgvJournal.DataSource = cj.cjTrnsLoad(glCdata, My.Settings.UserID, m_UserS)
+            txtCaptionText.Text = fromDate.ToShortDateString + " - " + tillDate.ToShortDateString
+            txtInvoiceTotals.Text = "Received: " + My.Settings.CurrencySymbol + " " + received("all").ToString("N2") + "   Paid: " + My.Settings.CurrencySymbol + " " + paid("all").ToString("N2")
+            journalCaptionText()
+        Catch ex As Exception
+            Dim msg As String = Me.Title + ",  Error - unable to load journal "
+            ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
+        End Try
+    End Sub
     Private Sub btnSelectNewDate_Click(sender As Object, e As EventArgs)
         ' use dates in popup 
         Dim dlg As New frmbcjrFromToDLG
@@ -692,8 +719,8 @@ Partial Public Class acc_bank_ledger_page
 
         ' Only normal transactions allowed.
         If dgvJournal.SelectedRows(0).Cells("Ledger").Value = 1 Then
-            Dim oJournalEntryWindow As JournalEntryWindow
-            oJournalEntryWindow = New JournalEntryWindow
+            Dim oJournalEntryWindow As GeneralLedgerWindow
+            oJournalEntryWindow = New GeneralLedgerWindow
             oJournalEntryWindow.UserS = m_UserS
             oJournalEntryWindow.m_AccountID = CInt(dgvJournal.SelectedRows(0).Cells("AccountID").Value)
             oJournalEntryWindow.m_AccountName = CStr(dgvJournal.SelectedRows(0).Cells("Account").Value)

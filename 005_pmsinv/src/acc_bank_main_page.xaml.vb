@@ -8,22 +8,22 @@ Partial Public Class acc_bank_main_page
             m_UserS = Value
         End Set
     End Property
-    Private locationURI As String
-    Private dtIndex As DataTable
+    Private locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr"
+    Private dtIndex As New DataTable
     Private lf As Integer
     Private lp As Integer
     Private pc As Integer
 
     Private dtBank As DataTable
 
-    Private dtGLBankFilter As DataTable
+    Private dtGLBankFilter As New DataTable
     Private dsGLAttributesCache As DataSet
     Private dtGLIndex As DataTable
     Private fromDate As Date
     Private tillDate As Date
     Private usePeriodDate As Boolean
 
-    Private dtAccountPeriods As DataTable
+    Private dtAccountPeriods As New DataTable
     ''' <summary>
     ''' Order matters: tableSchema adds the columns loadIndex fills, and the grid columns are
     ''' defined before loadJournalDetails runs. Periods also load while lf is still 0, so the period
@@ -554,6 +554,36 @@ Partial Public Class acc_bank_main_page
         loadJournalDetails()
         e.Handled = True
     End Sub
+    ''' <summary>
+    ''' Loads the cash book of the selected bank account for the chosen period, or for the dates
+    ''' picked with Select Dates, and shows the range with the totals received and paid.
+    ''' </summary>
+    Private Sub loadJournalDetails()
+        If cmbBankAccount.SelectedIndex < 0 Then
+            Exit Sub
+        End If
+        Try
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            If usePeriodDate = True Or fromDate = Nothing Then
+                ' The chosen period runs from its PeriodStart to the end of that day ("This Day",
+                ' the first entry) or of that month; the date dialog then opens on this range.
+                fromDate = CDate(dtAccountPeriods.Rows(cmbSelectedPeriod.SelectedIndex).Item("PeriodStart")).Date
+                If cmbSelectedPeriod.SelectedIndex = 0 Then tillDate = fromDate.AddDays(1).AddSeconds(-1) Else tillDate = fromDate.AddMonths(1).AddSeconds(-1)
+            End If
+            Dim cj As rem_gen.IcJgJ = CType(Activator.GetObject(GetType(rem_gen.IcJgJ), locationURI), rem_gen.IcJgJ)
+            Dim myData As New rem_gen.glExtTransactionsdata
+            myData.AccountID = dtGLBankFilter.Rows(cmbBankAccount.SelectedIndex)("AccountID")
+            myData.fromDate = fromDate
+            myData.tillDate = tillDate
+            dgvJournal.DataSource = cj.cjTrnsLoad(myData, My.Settings.UserID, m_UserS)
+            txtCaptionText.Text = fromDate.ToShortDateString + " - " + tillDate.ToShortDateString
+            txtInvoiceTotals.Text = "Received: " + My.Settings.CurrencySymbol + " " + received("all").ToString("N2") + "   Paid: " + My.Settings.CurrencySymbol + " " + paid("all").ToString("N2")
+            journalCaptionText()
+        Catch ex As Exception
+            Dim myTitle As String = Title & ",  Error - unable to load journal "
+            ErrorMsgWrite.WriteMsg(myTitle, ex.Message, True)
+        End Try
+    End Sub
     Private Sub btnSelectNewDate_Click(sender As System.Object, e As System.EventArgs)
         Dim dlg As New frmbcjrFromToDLG
         ' The dialog opens on the current custom range. The range is applied only on OK when the
@@ -684,7 +714,7 @@ Partial Public Class acc_bank_main_page
         Select Case dgvJournal.SelectedRows(0).Cells("Ledger").Value
             Case 1
                 'gl ledger account
-                Dim dlg As New acc_ledger
+                Dim dlg As New GeneralLedgerWindow
                 dlg.UserS = m_UserS
                 dlg.m_AccountID = dgvJournal.SelectedRows(0).Cells("AccountID").Value
                 dlg.m_AccountName = dgvJournal.SelectedRows(0).Cells("Account").Value

@@ -24,9 +24,9 @@ Partial Public Class acc_general_ledger_page
     Private dtIndex As DataTable
     Private m_UserS As String
     'vars for enterp. Services
-    Private locationURI As String
+    Private locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr"
     'vars for chart
-    Private dtChartData As DataTable
+    Private dtChartData As New DataTable
     ''' <summary>
     ''' Change-event guard shared by the whole page: while it is 0, loadPage and the account,
     ''' search-list and search-filter selection handlers return at once. It starts at 0, so nothing
@@ -35,12 +35,12 @@ Partial Public Class acc_general_ledger_page
     ''' </summary>
     Private lf As Integer
     'for combo and text
-    Private dsDefaults As DataSet
+    Private dsDefaults As New DataSet
     Private fromDate As Date
     Private tillDate As Date
     Private usePeriodDate As Boolean
-    Private dtAccountPeriods As DataTable
-    Private dsAttributesCache As DataSet
+    Private dtAccountPeriods As New DataTable
+    Private dsAttributesCache As New DataSet
     'vars for printing
     Dim lp As Integer
     Dim pc As Integer
@@ -476,6 +476,36 @@ Partial Public Class acc_general_ledger_page
 
     End Sub
 
+    ''' <summary>
+    ''' Loads the statement of the selected account for the chosen period, or for the dates
+    ''' picked with Select Dates.
+    ''' </summary>
+    Private Sub loadJournalDetails()
+        Dim i As Integer = cmbAccountIDs.SelectedIndex
+        If i < 0 Then
+            Exit Sub
+        End If
+        Try
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            If usePeriodDate = True Or fromDate = Nothing Then
+                ' The chosen period runs from its PeriodStart to the end of that day ("This Day",
+                ' the first entry) or of that month; the date dialog then opens on this range.
+                fromDate = CDate(dtAccountPeriods.Rows(cmbSelectedPeriod.SelectedIndex).Item("PeriodStart")).Date
+                If cmbSelectedPeriod.SelectedIndex = 0 Then tillDate = fromDate.AddDays(1).AddSeconds(-1) Else tillDate = fromDate.AddMonths(1).AddSeconds(-1)
+            End If
+            Dim ot As rem_gen.IglAccountsform
+            ot = DirectCast(System.Activator.GetObject(GetType(rem_gen.IglAccountsform), locationURI), rem_gen.IglAccountsform)
+            Dim dtJour As New rem_gen.glExtTransactionsdata
+            dtJour.AccountID = dtIndex.Rows(i).Item("AccountID")
+            dtJour.fromDate = fromDate
+            dtJour.tillDate = tillDate
+            dgvJournal.DataSource = ot.loadAccountTransactions(dtJour, My.Settings.UserID, m_UserS).Tables(0)
+            txtCaptionText.Text = fromDate.ToShortDateString + " - " + tillDate.ToShortDateString
+        Catch ex As Exception
+            Dim s As String = Title + ",  Error - unable to load account transactions "
+            ErrorMsgWrite.WriteMsg(s, ex.Message, True)
+        End Try
+    End Sub
     Private Sub btnSelectNewDate_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim ds As New frmbcjrFromToDLG
         ds.DateTimePicker1.Value = fromDate

@@ -24,13 +24,13 @@ Partial Public Class GeneralLedgerWindow
             m_UserS = value
         End Set
     End Property
-    Dim locationURI As String
-    Dim dtChartData As DataTable
+    Dim locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr"
+    Dim dtChartData As New DataTable
     Dim lf As Integer
     Dim fromDate As Date
     Dim tillDate As Date
     Dim usePeriodDate As Boolean
-    Dim dtAccountPeriods As DataTable
+    Dim dtAccountPeriods As New DataTable
     Public m_AccountID As Integer
     Public m_AccountName As String
 
@@ -298,6 +298,32 @@ Partial Public Class GeneralLedgerWindow
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Loads the statement of m_AccountID for the chosen period, or for the dates picked with
+    ''' Select Dates.
+    ''' </summary>
+    Private Sub loadJournalDetails()
+        Try
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            If usePeriodDate = True Or fromDate = Nothing Then
+                ' The chosen period runs from its PeriodStart to the end of that day ("This Day",
+                ' the first entry) or of that month; the date dialog then opens on this range.
+                fromDate = CDate(dtAccountPeriods.Rows(cmbSelectedPeriod.SelectedIndex).Item("PeriodStart")).Date
+                If cmbSelectedPeriod.SelectedIndex = 0 Then tillDate = fromDate.AddDays(1).AddSeconds(-1) Else tillDate = fromDate.AddMonths(1).AddSeconds(-1)
+            End If
+            Dim rem_class As rem_gen.IglAccountsform
+            rem_class = CType(Activator.GetObject(GetType(rem_gen.IglAccountsform), locationURI), rem_gen.IglAccountsform)
+            Dim loc_class As New rem_gen.glExtTransactionsdata
+            loc_class.AccountID = m_AccountID
+            loc_class.fromDate = fromDate
+            loc_class.tillDate = tillDate
+            dgvJournal.DataSource = rem_class.loadAccountTransactions(loc_class, My.Settings.UserID, m_UserS).Tables(0)
+            txtCaptionText.Text = fromDate.ToShortDateString + " - " + tillDate.ToShortDateString
+        Catch ex As Exception
+            Dim msg As String = Title + ",  Error - unable to load account transactions "
+            Call ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
+        End Try
+    End Sub
     Private Sub btnSelectNewDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim dlg As New frmbcjrFromToDLG
         ' The dialog opens on the range currently in use.

@@ -10,12 +10,12 @@ Imports SharedFunctions
 
 Partial Public Class acc_generaljournal_page
     ' local class level variables
-    Dim locationURI As String ' variable to store datasource location
+    Dim locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr" ' variable to store datasource location
     Private m_UserS As String 'variable to store user name
     Dim lf, lp, pc As Integer
     Dim fromDate, tillDate As Date
     Dim usePeriodDate As Boolean
-    Dim dtAccountPeriods As DataTable
+    Dim dtAccountPeriods As New DataTable
 
     ' Class variables
 
@@ -463,6 +463,28 @@ Partial Public Class acc_generaljournal_page
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Loads the general journal of the chosen period, or of the dates picked with Select Dates.
+    ''' </summary>
+    Private Sub loadJournalDetails()
+        Try
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            If usePeriodDate = True Or fromDate = Nothing Then
+                ' The chosen period runs from its PeriodStart to the end of that day ("This Day",
+                ' the first entry) or of that month; the date dialog then opens on this range.
+                fromDate = CDate(dtAccountPeriods.Rows(cmbSelectedPeriod.SelectedIndex).Item("PeriodStart")).Date
+                If cmbSelectedPeriod.SelectedIndex = 0 Then tillDate = fromDate.AddDays(1).AddSeconds(-1) Else tillDate = fromDate.AddMonths(1).AddSeconds(-1)
+            End If
+            Dim gj As rem_gen.IcJgJ = CType(Activator.GetObject(GetType(rem_gen.IcJgJ), locationURI), rem_gen.IcJgJ)
+            Dim sAd As New rem_gen.glExtTransactionsdata
+            sAd.fromDate = fromDate
+            sAd.tillDate = tillDate
+            Me.dgvJournal.DataSource = gj.gjTrnsLoad(sAd, My.Settings.UserID, m_UserS).Tables(0)
+            txtCaptionText.Text = fromDate.ToShortDateString & " - " & tillDate.ToShortDateString
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to load journal ", ex.Message, True)
+        End Try
+    End Sub
     Private Sub btnSelectNewDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim frmUseDates As New frmbcjrFromToDLG
         frmUseDates.DateTimePicker1.Value = fromDate ' automatically set the date range to the date last loaded
@@ -498,7 +520,7 @@ Partial Public Class acc_generaljournal_page
         ' account dialog.
         If Me.dgvJournal.SelectedRows(0).Cells("Ledger").Value = 1 Then ' if ledger shows Ledger transaction
             ' open bookkeeping account edit form
-            Dim frmOpenLedger As New acc_ledger_account_view_edit_dlg
+            Dim frmOpenLedger As New GeneralLedgerWindow
 
             ' The user name given through the write-only UserS is passed on to the ledger
             ' dialog.

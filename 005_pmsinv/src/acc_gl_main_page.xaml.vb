@@ -427,7 +427,7 @@ Public Class acc_gl_main_page
             Dim tb As TabItem = CType(TabControl1.SelectedItem, TabItem)
             If tb.Name = "TabPageGeneralLedger" Then
                 ' Create an instance of the form
-                Dim myFrmgl As New acc_gl_account_trans
+                Dim myFrmgl As New GeneralLedgerWindow
                 'Assign the parameters:
                 myFrmgl.UserS = m_UserS
                 ' The grid must have "AccountID" and "Account" columns. Any failure here is

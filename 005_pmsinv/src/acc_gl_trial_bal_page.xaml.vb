@@ -1183,10 +1183,10 @@ Public Class acc_gl_trial_bal_page
         If dtPreview.Rows.Count = 0 Then Exit Sub
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
-            Dim acctShow As acc_gl_account_trans_win
+            Dim acctShow As GeneralLedgerWindow
             Dim mt As TabItem = TabControl1.SelectedItem
             If mt.Name = "TabPageTrialBalance" Then
-                acctShow = New acc_gl_account_trans_win
+                acctShow = New GeneralLedgerWindow
                 acctShow.UserS = m_UserS
                 acctShow.m_AccountID = dgvPreview.SelectedRows(0).Cells("AccountID").Value
                 acctShow.m_AccountName = dgvPreview.SelectedRows(0).Cells("Account").Value
@@ -1195,7 +1195,7 @@ Public Class acc_gl_trial_bal_page
                     Exit Sub
                 End If
             ElseIf mt.Name = "TabPageProfitLoss" Then
-                acctShow = New acc_gl_account_trans_win
+                acctShow = New GeneralLedgerWindow
                 acctShow.UserS = m_UserS
                 acctShow.m_AccountID = dgvPreview.SelectedRows(0).Cells("AccountID").Value
                 acctShow.m_AccountName = dgvPreview.SelectedRows(0).Cells("Account").Value
@@ -1204,7 +1204,7 @@ Public Class acc_gl_trial_bal_page
                     Exit Sub
                 End If
             ElseIf mt.Name = "TabPageBalanceSheet" Then
-                acctShow = New acc_gl_account_trans_win
+                acctShow = New GeneralLedgerWindow
                 acctShow.UserS = m_UserS
                 acctShow.m_AccountID = dgvPreview.SelectedRows(0).Cells("AccountID").Value
                 acctShow.m_AccountName = dgvPreview.SelectedRows(0).Cells("Account").Value

@@ -7,9 +7,9 @@ Imports SharedFunctions
 Partial Public Class acc_purchase_journal_dr_page
     Inherits System.Windows.Controls.Page
 
-    Dim locationURI As String
+    Dim locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr"
     Dim lf As Integer           'loading flag 
-    Dim dtAccountPeriods As DataTable
+    Dim dtAccountPeriods As New DataTable
 
     Private m_UserS As String
 
@@ -431,6 +431,32 @@ Partial Public Class acc_purchase_journal_dr_page
         e.Handled = True
     End Sub
 
+    ''' <summary>
+    ''' Loads the debit notes (purchase returns) of the chosen period, or of the dates picked with
+    ''' Select Dates, and shows the range with the totals.
+    ''' </summary>
+    Private Sub loadJournalDetails()
+        Try
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            If usePeriodDate = True Or fromDate = Nothing Then
+                ' The chosen period runs from its PeriodStart to the end of that day ("This Day",
+                ' the first entry) or of that month; the date dialog then opens on this range.
+                fromDate = CDate(dtAccountPeriods.Rows(cmbSelectedPeriod.SelectedIndex).Item("PeriodStart")).Date
+                If cmbSelectedPeriod.SelectedIndex = 0 Then tillDate = fromDate.AddDays(1).AddSeconds(-1) Else tillDate = fromDate.AddMonths(1).AddSeconds(-1)
+            End If
+            Dim rj As rem_gen.IreturnsJournal = CType(Activator.GetObject(GetType(rem_gen.IreturnsJournal), locationURI), rem_gen.IreturnsJournal)
+            Dim sAd As New rem_gen.glExtTransactionsdata
+            sAd.fromDate = fromDate
+            sAd.tillDate = tillDate
+            sAd.intEntity = 1   'debit notes, as the debit note page saves its returns
+            dgvJournal.DataSource = rj.loadrjJournaldetails(sAd, My.Settings.UserID, m_UserS)
+            txtCaptionText.Text = fromDate.ToShortDateString + " - " + tillDate.ToShortDateString + "    " + setTotals()
+            journalCaptionText()
+        Catch ex As Exception
+            Dim strTitle As String = Me.Title + " , Error  - unable to load journal "
+            ErrorMsgWrite.WriteMsg(strTitle, ex.Message, True)
+        End Try
+    End Sub
     Private Sub btnSelectNewDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim dateFromTill = New frmbcjrFromToDLG
         ' The dialog opens pre-filled with the current range. The range changes only when the

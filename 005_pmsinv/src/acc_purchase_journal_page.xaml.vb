@@ -11,7 +11,7 @@ Imports System.Windows.Forms
 Partial Public Class acc_purchase_journal_page
     Inherits System.Windows.Controls.Page
 
-    Dim locationURI As String
+    Dim locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr"
     Dim lf As Integer
     Private dtAccountPeriods As New DataTable
     Dim m_UserS As String
@@ -448,6 +448,31 @@ Partial Public Class acc_purchase_journal_page
         usePeriodDate = True
         loadJournalDetails()
         e.Handled = True
+    End Sub
+    ''' <summary>
+    ''' Loads the purchase invoices of the chosen period, or of the dates picked with Select
+    ''' Dates, and shows the range with the totals.
+    ''' </summary>
+    Private Sub loadJournalDetails()
+        Try
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            If usePeriodDate = True Or fromDate = Nothing Then
+                ' The chosen period runs from its PeriodStart to the end of that day ("This Day",
+                ' the first entry) or of that month; the date dialog then opens on this range.
+                fromDate = CDate(dtAccountPeriods.Rows(cmbSelectedPeriod.SelectedIndex).Item("PeriodStart")).Date
+                If cmbSelectedPeriod.SelectedIndex = 0 Then tillDate = fromDate.AddDays(1).AddSeconds(-1) Else tillDate = fromDate.AddMonths(1).AddSeconds(-1)
+            End If
+            Dim pj As rem_gen.Ipj = CType(Activator.GetObject(GetType(rem_gen.Ipj), locationURI), rem_gen.Ipj)
+            Dim sAd As New rem_gen.glExtTransactionsdata
+            sAd.fromDate = fromDate
+            sAd.tillDate = tillDate
+            dgvJournal.DataSource = pj.InvoiceTrns(sAd, My.Settings.UserID, m_UserS)
+            txtCaptionText.Text = fromDate.ToShortDateString + " - " + tillDate.ToShortDateString + "    " + setTotals()
+            journalCaptionText()
+        Catch ex As Exception
+            Dim msg As String = Title + " , Error  - unable to load journal "
+            ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
+        End Try
     End Sub
     Private Sub btnSelectNewDate_Click(sender As Object, e As System.EventArgs)
         Dim dlg2 As New frmbcjrFromToDLG

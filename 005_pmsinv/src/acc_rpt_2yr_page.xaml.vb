@@ -415,7 +415,7 @@ Partial Public Class acc_rpt_2yr_page
         If dgv1.SelectedRows.Count = 0 Then Exit Sub
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         Try
-            Dim frms As New AccountTransactionsWindow
+            Dim frms As New GeneralLedgerWindow
             frms.UserS = m_UserS
             ' The server table must hold columns named AccountID and Account, or this throws.
             frms.m_AccountID = dgv1.SelectedRows(0).Cells("AccountID").Value

@@ -8,9 +8,9 @@ Imports SharedFunctions
 
 Partial Public Class acc_sales_journal_page
 
-    Private locationURI As String
+    Private locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr"
     Private lf As Integer
-    Private dtAccountPeriods As DataTable
+    Private dtAccountPeriods As New DataTable
     Private m_UserS As String
     Private lp As Integer
     Private pc As Integer
@@ -417,6 +417,32 @@ Partial Public Class acc_sales_journal_page
         usePeriodDate = True
         loadJournalDetails()
         e.Handled = True
+    End Sub
+    ''' <summary>
+    ''' Loads the sales invoices of the chosen period, or of the dates picked with Select Dates,
+    ''' and shows the range with the totals.
+    ''' </summary>
+    Private Sub loadJournalDetails()
+        Dim errmsg As String
+        Try
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            If usePeriodDate = True Or fromDate = Nothing Then
+                ' The chosen period runs from its PeriodStart to the end of that day ("This Day",
+                ' the first entry) or of that month; the date dialog then opens on this range.
+                fromDate = CDate(dtAccountPeriods.Rows(cmbSelectedPeriod.SelectedIndex).Item("PeriodStart")).Date
+                If cmbSelectedPeriod.SelectedIndex = 0 Then tillDate = fromDate.AddDays(1).AddSeconds(-1) Else tillDate = fromDate.AddMonths(1).AddSeconds(-1)
+            End If
+            Dim sj As rem_gen.Isj = CType(Activator.GetObject(GetType(rem_gen.Isj), locationURI), rem_gen.Isj)
+            Dim sAd As New rem_gen.glExtTransactionsdata
+            sAd.fromDate = fromDate
+            sAd.tillDate = tillDate
+            dgvJournal.DataSource = sj.Invoices(sAd, My.Settings.UserID, m_UserS)
+            txtCaptionText.Text = fromDate.ToShortDateString & " - " & tillDate.ToShortDateString & "    " & setTotals()
+            journalCaptionText()
+        Catch ex As Exception
+            errmsg = Title & " , Error  - unable to load journal "
+            ErrorMsgWrite.WriteMsg(errmsg, ex.Message, True)
+        End Try
     End Sub
     Private Sub btnSelectNewDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim dlg As New frmbcjrFromToDLG
