@@ -1,4 +1,5 @@
 Imports Microsoft.Win32
+Imports System.Windows.Navigation
 
 Partial Public Class acc_bank_main_page
  

@@ -13,6 +13,7 @@ Imports System.Windows.Controls
 Imports System.Windows.Navigation
 Imports System.Windows.Media.Imaging
 Imports SharedFunctions
+Imports pms_inv.cmbStringFormat
 
 Partial Public Class acc_general_ledger_page
 

@@ -7,6 +7,8 @@ Imports System.Drawing.Printing
 Imports System.Windows.Forms
 Imports System.Drawing
 Imports rem_gen
+Imports TabItem = System.Windows.Controls.TabItem
+Imports System.Windows.Navigation
 
 Public Class acc_gl_trial_bal_page
     Private locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr"

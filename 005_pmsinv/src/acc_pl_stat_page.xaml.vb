@@ -20,6 +20,10 @@ Imports Layout = Siberix.Drawing.Layout
 
 Imports Microsoft.Win32
 Imports SharedFunctions
+Imports pms_inv.ErrorMsgWrite
+Imports TabItem = System.Windows.Controls.TabItem
+Imports Key = System.Windows.Input.Key
+Imports System.Windows.Navigation
 
 Partial Public Class acc_pl_stat_page
     'Supplier statement reports

@@ -15,6 +15,7 @@ Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.Windows.Media
 Imports System.Windows.Navigation
+Imports Drawing = System.Drawing
 
 
 Public Class acc_purchases_invoices_page

@@ -8,6 +8,7 @@ Imports System.Web
 Imports System.IO
 Imports System.Windows.Documents
 Imports System.Data.SqlClient
+Imports Drawing = System.Drawing
 Partial Public Class acc_rpt_2yr_page
     Inherits Page
     Private locationURI As String

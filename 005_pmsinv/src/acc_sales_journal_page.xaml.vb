@@ -557,7 +557,7 @@ Partial Public Class acc_sales_journal_page
     ''' </summary>
     Private Sub loadInvoiceDetails(ByVal InvoiceNo As String, ByVal AccountID As Integer, ByVal Ledger As String, ByVal AccountName As String)
         Dim errmsg As String
-        Cursor.Current = Cursors.WaitCursor
+        System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Dim dlg As New frmInvoiceLinesDLG
         Dim viewOnly As Boolean
         dlg.InvoiceNo = InvoiceNo

@@ -953,9 +953,8 @@ Partial Public Class cmp_attribues_page
         Try
 
             iad = Activator.GetObject(GetType(IadministrationOBLELIO), locationURI)
-            ' The server's result string is not checked; only an exception makes this return
-            ' False.
-            Dim strResult As String = iad.removeAttribute(SelectedValue, type, My.Settings.UserID, m_UserS)
+            ' Only an exception makes this return False.
+            iad.removeAttribute(SelectedValue, type, My.Settings.UserID, m_UserS)
             Return True
 
         Catch ex As Exception
@@ -971,7 +970,7 @@ Partial Public Class cmp_attribues_page
         Me.Cursor = Cursors.Wait
         Try
             iadm = Activator.GetObject(GetType(IadministrationOBLELIO), locationURI)
-            Dim strResult As String = iadm.updateAttribute(SelectedValue, type, description, 0, "", My.Settings.UserID, m_UserS)
+            iadm.updateAttribute(SelectedValue, type, description, 0, "", My.Settings.UserID, m_UserS)
 
             Return True
 
@@ -987,7 +986,7 @@ Partial Public Class cmp_attribues_page
         Me.Cursor = Cursors.Wait
         Try
             iadm = Activator.GetObject(GetType(IadministrationOBLELIO), locationURI)
-            Dim strResult As String = iadm.insertAttribute(My.Settings.UserID, m_UserS, SelectedValue, type, 0, "", 0, "")
+            iadm.insertAttribute(My.Settings.UserID, m_UserS, SelectedValue, type, 0, "", 0, "")
             Return True
         Catch ex As Exception
             Dim strError As String = Me.Title & " , Error - unable to insert new " & type
@@ -1002,7 +1001,7 @@ Partial Public Class cmp_attribues_page
         Try
 
             iadm = Activator.GetObject(GetType(Iadministration), locationURI)
-            Dim strResult As String = iadm.removeTypeAttribute(SelectedValue, type, My.Settings.UserID, m_UserS)
+            iadm.removeTypeAttribute(SelectedValue, type, My.Settings.UserID, m_UserS)
             Return True
 
         Catch ex As Exception
@@ -1015,13 +1014,13 @@ Partial Public Class cmp_attribues_page
     ''' <summary>
     ''' Value and Code matter only for ship methods (standard charge) and job cost or reject types
     ''' (code). Other types keep the defaults 0 and "". Success means the remote call returned
-    ''' without throwing; the returned string is not inspected.
+    ''' without throwing.
     ''' </summary>
     Private Function adminAttributeUpdate(ByVal SelectedValue As Integer, ByVal type As String, ByVal Description As String, Optional ByVal Value As Decimal = 0, Optional ByVal Code As String = "") As Boolean
         Dim iadm As Iadministration
         Try
             iadm = Activator.GetObject(GetType(Iadministration), locationURI)
-            Dim strResult As String = iadm.updateTypeAttribute(SelectedValue, type, Description, Value, Code, My.Settings.UserID, m_UserS)
+            iadm.updateTypeAttribute(SelectedValue, type, Description, Value, Code, My.Settings.UserID, m_UserS)
 
             Return True
 
@@ -1041,7 +1040,7 @@ Partial Public Class cmp_attribues_page
         Try
             iadm = Activator.GetObject(GetType(Iadministration), locationURI)
             ' From this page the fifth and sixth arguments are always 0 and "".
-            Dim strResult As String = iadm.insertTypeAttribute(My.Settings.UserID, m_UserS, SelectedValue, type, 0, "", value, Code)
+            iadm.insertTypeAttribute(My.Settings.UserID, m_UserS, SelectedValue, type, 0, "", value, Code)
             Return True
         Catch ex As Exception
             Dim strError As String = Me.Title & " , Error - unable to insert new " & type
