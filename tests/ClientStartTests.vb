@@ -41,3 +41,74 @@ Public Class ClientStartTests
     End Sub
 
 End Class
+
+' The client's permission checks on what the server's landetor.ILoadPermissions hands back.
+Public Class PermissionsTests
+
+    ' Stands for the server's answer to landetor.ILoadPermissions (the user_permissions procedure):
+    ' table 0 the user's access to the form, table 1 the permission IDs the user holds there.
+    ' Permissions reaches it at the ServerURI of the tests' App.config.
+    Public Class PermissionsServer
+        Inherits MarshalByRefObject
+        Implements landetor.ILoadPermissions
+
+        Private Shared ReadOnly registered As New Lazy(Of Boolean)(
+            Function()
+                System.Runtime.Remoting.Channels.ChannelServices.RegisterChannel(New System.Runtime.Remoting.Channels.Tcp.TcpChannel(40019), False)
+                System.Runtime.Remoting.RemotingServices.Marshal(New PermissionsServer, "Permissions")
+                Return True
+            End Function)
+
+        Public Shared Sub Register()
+            Dim done As Boolean = registered.Value
+        End Sub
+
+        Public Function loadPermissions(ByVal Login As landetor.Login) As DataSet Implements landetor.ILoadPermissions.loadPermissions
+            Dim ds As New DataSet
+            Dim form As DataTable = ds.Tables.Add("Table")
+            form.Columns.Add("FormID", GetType(Integer))
+            Dim ids As DataTable = ds.Tables.Add("Table1")
+            ids.Columns.Add("PermissionsID", GetType(String))
+            If Login.formID = 12 Then
+                form.Rows.Add(12)
+                If Login.UserID = 1 Then ids.Rows.Add("SIJ2")
+                ids.Rows.Add("PRJ2")
+            End If
+            Return ds
+        End Function
+    End Class
+
+    ' verifyPermission tells a refused user so in a message box: this closes it.
+    Private Shared Function closingMessageBoxes(Of T)(ByVal f As Func(Of T)) As T
+        Dim running As Boolean = True
+        Dim closer As New Threading.Thread(
+            Sub()
+                Do While running
+                    For Each w As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList()
+                        w.BeginInvoke(New Action(AddressOf w.Close))
+                    Next
+                    Threading.Thread.Sleep(100)
+                Loop
+            End Sub)
+        closer.IsBackground = True
+        closer.Start()
+        Try
+            Return f()
+        Finally
+            running = False
+        End Try
+    End Function
+
+    <Fact>
+    Public Sub APermissionPassesForTheUserWhoHoldsItAndNotForOneWhoLacksIt()
+        PermissionsServer.Register()
+        Dim holder As New Permissions
+        Assert.True(holder.loadPermissions(1, 12))
+        Assert.True(holder.verifyPermission("SIJ2"))
+        Dim lacking As New Permissions
+        Assert.True(lacking.loadPermissions(2, 12))
+        Assert.True(lacking.verifyPermission("PRJ2"))
+        Assert.False(closingMessageBoxes(Function() lacking.verifyPermission("SIJ2")))
+    End Sub
+
+End Class

@@ -24,6 +24,11 @@ Public Class Permissions
     Public Function loadPermissions(ByVal UserID As Integer, ByVal formID As Integer) As Boolean
         m_dsPermissions.Clear()
         Try
+            Dim lp As landetor.ILoadPermissions = CType(Activator.GetObject(GetType(landetor.ILoadPermissions), locationURI), landetor.ILoadPermissions)
+            Dim lg As New landetor.Login
+            lg.UserID = UserID
+            lg.formID = formID
+            m_dsPermissions = lp.loadPermissions(lg).Copy
             If m_dsPermissions.Tables(0).Rows.Count > 0 Then
                 'permissions loaded ok
             End If
