@@ -36,57 +36,6 @@ Partial Public Class acc_sales_invoices_page
     Dim decimalsInv As Integer = 2
     Dim strRoundDec As String = "N2"
 
-    Friend WithEvents acc_sales_invoices_pg As acc_sales_invoices_page
-    Friend WithEvents btnFilePath As System.Windows.Controls.Button
-    Friend WithEvents btnPDFOpen As System.Windows.Controls.Button
-    Friend WithEvents btneMail As System.Windows.Controls.Button
-    Friend WithEvents btnPrintDatatable As System.Windows.Controls.Button
-    Friend WithEvents btnExcelDatatable As System.Windows.Controls.Button
-    Friend WithEvents btnOK As System.Windows.Controls.Button
-    Friend WithEvents btnHelp As System.Windows.Controls.Button
-    Friend WithEvents lblRowCount As System.Windows.Controls.TextBlock
-    Friend WithEvents btnIndexPrevious As System.Windows.Controls.Button
-    Friend WithEvents btnIndexNext As System.Windows.Controls.Button
-    Friend WithEvents txtAccountID As System.Windows.Controls.TextBlock
-    Friend WithEvents txtAccountName As System.Windows.Controls.TextBlock
-    Friend WithEvents btnEditContracts As System.Windows.Controls.Button
-    Friend WithEvents btnModifyAddresses As System.Windows.Controls.Button
-    Friend WithEvents lblBalance As System.Windows.Controls.TextBlock
-    Friend WithEvents lblShippingReference As System.Windows.Controls.TextBlock
-    Friend WithEvents cmbShippingRefs As System.Windows.Controls.ComboBox
-    Friend WithEvents chkcmbShipping As System.Windows.Controls.CheckBox
-    Friend WithEvents lblShipMethod As System.Windows.Controls.TextBlock
-    Friend WithEvents lblAddress As System.Windows.Controls.TextBlock
-    Friend WithEvents dgvPreview As System.Windows.Forms.DataGridView
-    Friend WithEvents lblRowPreview As System.Windows.Controls.TextBlock
-    Friend WithEvents txtCurrentRowPreview As System.Windows.Controls.TextBox
-    Friend WithEvents btnFindPreview As System.Windows.Controls.Button
-    Friend WithEvents btnPreviousPreview As System.Windows.Controls.Button
-    Friend WithEvents btnNextPreview As System.Windows.Controls.Button
-    Friend WithEvents bntModifyItemSalesPrice As System.Windows.Controls.Button
-    Friend WithEvents lblTotalDiscount As System.Windows.Controls.TextBlock
-    Friend WithEvents txtTotalDiscount As System.Windows.Controls.TextBlock
-    Friend WithEvents lblNet As System.Windows.Controls.TextBlock
-    Friend WithEvents txtNet As System.Windows.Controls.TextBlock
-    Friend WithEvents lblShipmentCharges As System.Windows.Controls.TextBlock
-    Friend WithEvents txtShipmentCharges As System.Windows.Controls.TextBox
-    Friend WithEvents lblTax As System.Windows.Controls.TextBlock
-    Friend WithEvents cmbAddTaxes As System.Windows.Controls.ComboBox
-    Friend WithEvents lblTotalValue As System.Windows.Controls.TextBlock
-    Friend WithEvents txtTotalInvoiceValue As System.Windows.Controls.TextBlock
-    Friend WithEvents lblTotalOutstanding As System.Windows.Controls.TextBlock
-    Friend WithEvents txtOutstanding As System.Windows.Controls.TextBlock
-    Friend WithEvents chkCreditBalanceApply As System.Windows.Controls.CheckBox
-    Friend WithEvents lblTaxStatus As System.Windows.Controls.TextBlock
-    Friend WithEvents chkUseCustomerTaxOnly As System.Windows.Controls.CheckBox
-    Friend WithEvents btnAdditionalTaxes As System.Windows.Controls.Button
-    Friend WithEvents btnSaveTrans As System.Windows.Controls.Button
-    Friend WithEvents txtNotes As System.Windows.Controls.TextBox
-    Friend WithEvents cmbDecimals As System.Windows.Controls.ComboBox
-    Friend WithEvents txtCaptionText As System.Windows.Controls.TextBlock
-    Friend WithEvents lblpdfFilepath As System.Windows.Controls.TextBlock
-    Friend WithEvents lblPDFfilename As System.Windows.Controls.TextBlock
-
     Public WriteOnly Property UserS As String
         Set(ByVal value As String)
             m_UserS = value

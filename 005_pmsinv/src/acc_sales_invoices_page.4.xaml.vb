@@ -7,8 +7,6 @@ Partial Public Class acc_sales_invoices_page
     Inherits System.Windows.Controls.Page
     Implements System.Windows.Markup.IComponentConnector
 
-    Private _contentLoaded As Boolean
-
     ''' <summary>
     ''' Labels keep their caption prefixes, so later code can append values after "Tax:" and similar
     ''' text.
@@ -208,18 +206,5 @@ Partial Public Class acc_sales_invoices_page
         Catch ex As Exception
         End Try
 
-    End Sub
-
-    '''<summary>
-    '''InitializeComponent
-    '''</summary>
-    <System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
-    Public Sub InitializeComponent() Implements System.Windows.Markup.IComponentConnector.InitializeComponent
-        If _contentLoaded Then
-            Return
-        End If
-        _contentLoaded = true
-        Dim resourceLocater As System.Uri = New System.Uri("/pms_inv;component/acc_sales_invoices_page.xaml", System.UriKind.Relative)
-        System.Windows.Application.LoadComponent(Me, resourceLocater)
     End Sub
 End Class
