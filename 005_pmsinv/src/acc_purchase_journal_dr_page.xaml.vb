@@ -448,7 +448,7 @@ Partial Public Class acc_purchase_journal_dr_page
             Dim sAd As New rem_gen.glExtTransactionsdata
             sAd.fromDate = fromDate
             sAd.tillDate = tillDate
-            sAd.intEntity = 1   'debit notes, as the debit note page saves its returns
+            sAd.intEntity = 0   'debit notes: the server journals them (PJR) with DebitCredit 0, credit notes with 1
             dgvJournal.DataSource = rj.loadrjJournaldetails(sAd, My.Settings.UserID, m_UserS)
             txtCaptionText.Text = fromDate.ToShortDateString + " - " + tillDate.ToShortDateString + "    " + setTotals()
             journalCaptionText()
