@@ -3,7 +3,7 @@ Public Class ErrorMsgWrite
     ''' <summary>
     ''' Returns False instead of throwing if writing the file or showing the message fails.
     ''' </summary>
-    Public Shared Function WriteMsg(ByVal Msg As String, ByVal SystemErrorMsg As String) As Boolean
+    Public Shared Function WriteMsg(ByVal Msg As String, ByVal SystemErrorMsg As String, Optional ByVal display As Boolean = True) As Boolean
         Try
             ' The log goes in the current working directory, which is not always the program
             ' folder.
@@ -16,7 +16,7 @@ Public Class ErrorMsgWrite
             sw.WriteLine()
             sw.Close()
 
-            MsgBox(Msg & ", " & SystemErrorMsg)
+            If display = True Then MsgBox(Msg & ", " & SystemErrorMsg)
         Catch exMsg As Exception
             MsgBox("pmsInventory Operations  Error - unable to write error message")
             Return False

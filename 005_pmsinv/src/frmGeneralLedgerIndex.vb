@@ -2,6 +2,7 @@ Imports System.Data.SqlClient
 Imports System.Drawing.Printing
 Imports Microsoft.Win32
 Imports rem_gen
+Imports pms_inv.ErrorMsgWrite
 
 Public Class frmGeneralLedgerIndex
     Public dtGLIndex As New DataTable

@@ -59,7 +59,7 @@ Public Class frmInvWhereUsed
 
     Private Sub loadAssignToAssembly()
         Try
-            Dim itemsDS As DataSet
+            Dim itemsDS As DataTable
             ' GetObject only builds a proxy, so the server is first reached in loadParentItems.
             ' Connection errors surface there and are caught below.
             Dim msIBOM As Ibom = CType(Activator.GetObject(GetType(Ibom), locationURI), Ibom)

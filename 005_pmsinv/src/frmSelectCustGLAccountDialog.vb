@@ -1,6 +1,7 @@
 Imports Microsoft.Win32
 Imports System.IO
 Imports SharedFunctions
+Imports pms_inv.ErrorMsgWrite
 Public Class frmSelectCustGLAccountDialog
     
     ''' <summary>

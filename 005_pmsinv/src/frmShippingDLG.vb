@@ -1857,7 +1857,7 @@ Public Class frmShippingDLG
         Dim ctc As New CopyToClipBoard
         ' The grid is bound to dtLines, so this copies the current order lines.
         Dim dt As DataTable = DataGrid1.DataSource
-        Dim myClipboard As DataObject
+        Dim myClipboard As String
         myClipboard = ctc.CopyToClipBoard(dt)
         'set clipboard text
         Windows.Forms.Clipboard.SetDataObject(myClipboard, True)

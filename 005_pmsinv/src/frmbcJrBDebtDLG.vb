@@ -1,4 +1,4 @@
-Imports pms_inv.SharedFunctions
+Imports SharedFunctions
 Imports pms_inv.ErrorMsgWrite
 
 ''' <summary>
