@@ -108,7 +108,6 @@ Partial Class frmAdrDetailsDLG
         '
         'cmbAddressType
         '
-        Me.cmbAddressType.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbAddressType.Location = New System.Drawing.Point(96, 42)
         Me.cmbAddressType.Size = New System.Drawing.Size(160, 21)
         Me.cmbAddressType.Name = "cmbAddressType"

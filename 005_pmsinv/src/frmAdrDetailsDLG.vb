@@ -43,13 +43,17 @@ Public Class frmAdrDetailsDLG
         Me.Top = (Screen.PrimaryScreen.Bounds.Height - Me.Height) / 2
         Me.Text = "Addresses: " & AccountName
         lblAccount.Text = AccountID.ToString & "   " & AccountName
-        loadTypes()
         If dtAddresses.Rows.Count = 0 Then loadAddresses()
         If pos < 0 Or pos > dtAddresses.Rows.Count - 1 Then pos = 0
         showAddress()
     End Sub
 
+    ''' <summary>
+    ''' The type list is needed only to choose the type of a new address; a shown address carries its
+    ''' own type name.
+    ''' </summary>
     Private Sub loadTypes()
+        If dtTypes.Rows.Count > 0 Then Exit Sub
         Try
             Dim adr As New Addresses
             dtTypes = adr.loadAddressTypes(m_UserID, m_UserS).Copy
@@ -72,7 +76,8 @@ Public Class frmAdrDetailsDLG
 
     ''' <summary>
     ''' Shows row pos, or empty fields when the account has no address yet. The type can only be
-    ''' chosen for a new address, as the server's update keeps the type.
+    ''' chosen for a new address, as the server's update keeps the type, so the combo shows the row's
+    ''' type name.
     ''' </summary>
     Private Sub showAddress()
         newAddress = False
@@ -87,7 +92,8 @@ Public Class frmAdrDetailsDLG
         btnDelete.Enabled = True
         btnUpdate.Enabled = True
         Dim row As DataRow = dtAddresses.Rows(pos)
-        If dtTypes.Rows.Count > 0 Then cmbAddressType.SelectedValue = row("AddressTypeID")
+        cmbAddressType.SelectedIndex = -1
+        cmbAddressType.Text = row.Item(0).ToString
         cmbAddressType.Enabled = False
         txtLine1.Text = row.Item(1).ToString
         txtLine2.Text = row.Item(2).ToString
@@ -127,7 +133,9 @@ Public Class frmAdrDetailsDLG
         ErrorProvider1.Clear()
         clearFields()
         newAddress = True
+        loadTypes()
         cmbAddressType.Enabled = True
+        If cmbAddressType.Items.Count > 0 Then cmbAddressType.SelectedIndex = 0
         btnUpdate.Enabled = True
         btnDelete.Enabled = False
         ' Previous or Next leaves the new address unsaved and shows row pos again.
