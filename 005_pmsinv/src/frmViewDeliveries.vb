@@ -142,8 +142,8 @@ Public Class frmViewDeliveries
 
             dtTabl = New DataTable
 
-            dtTabl = ReportsService.PurchasingPeriodload(dtParams, My.Settings.UserID, _
-            SelectedSupplierID, "all", m_UserS).Copy()
+            dtTabl = ReportsService.PurchasingPeriodload(dtParams, SelectedSupplierID, _
+            "all", My.Settings.UserID, m_UserS).Copy()
 
             ' Hidden columns are left out of the grid and also out of the sort list built below.
             dtTabl.Columns("ConversionRate").ColumnMapping = System.Data.MappingType.Hidden
