@@ -79,4 +79,33 @@ Public Class SharedFunctionsTests
         Assert.Equal("n.a.", getStatusID.returnStatus)
     End Sub
 
+    <Fact>
+    Public Sub WholeNumberTakesDigitsAboveNought()
+        Assert.True(WholeNumber.valid("1"))
+        Assert.True(WholeNumber.valid("250"))
+        Assert.False(WholeNumber.valid("0"))
+        Assert.False(WholeNumber.valid("-3"))
+        Assert.False(WholeNumber.valid("2.5"))
+        Assert.False(WholeNumber.valid(" 7"))
+        Assert.False(WholeNumber.valid(""))
+    End Sub
+
+    <Fact>
+    Public Sub VerifyTimeTakesFourDigitTwentyFourHourTimes()
+        Assert.True(verifyTime.is24HrFormat("0000"))
+        Assert.True(verifyTime.is24HrFormat("2359"))
+        Assert.False(verifyTime.is24HrFormat("2400"))
+        Assert.False(verifyTime.is24HrFormat("1260"))
+        Assert.False(verifyTime.is24HrFormat("930"))
+        Assert.False(verifyTime.is24HrFormat("09:30"))
+    End Sub
+
+    <Fact>
+    Public Sub HasNoWhiteSpaceNeedsTextWithoutSpaces()
+        Assert.True(verifyWhiteSpace.hasNoWhiteSpace("AB-100"))
+        Assert.False(verifyWhiteSpace.hasNoWhiteSpace("AB 100"))
+        Assert.False(verifyWhiteSpace.hasNoWhiteSpace("AB100" & vbTab))
+        Assert.False(verifyWhiteSpace.hasNoWhiteSpace(""))
+    End Sub
+
 End Class
