@@ -7,6 +7,8 @@ Imports System.Drawing.Printing
 Imports System.Windows.Forms
 Imports System.Drawing
 Imports rem_gen
+Imports TabItem = System.Windows.Controls.TabItem
+Imports System.Windows.Navigation
 
 Public Class acc_gl_trial_bal_page
     Private locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr"
@@ -1183,10 +1185,10 @@ Public Class acc_gl_trial_bal_page
         If dtPreview.Rows.Count = 0 Then Exit Sub
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
-            Dim acctShow As acc_gl_account_trans_win
+            Dim acctShow As GeneralLedgerWindow
             Dim mt As TabItem = TabControl1.SelectedItem
             If mt.Name = "TabPageTrialBalance" Then
-                acctShow = New acc_gl_account_trans_win
+                acctShow = New GeneralLedgerWindow
                 acctShow.UserS = m_UserS
                 acctShow.m_AccountID = dgvPreview.SelectedRows(0).Cells("AccountID").Value
                 acctShow.m_AccountName = dgvPreview.SelectedRows(0).Cells("Account").Value
@@ -1195,7 +1197,7 @@ Public Class acc_gl_trial_bal_page
                     Exit Sub
                 End If
             ElseIf mt.Name = "TabPageProfitLoss" Then
-                acctShow = New acc_gl_account_trans_win
+                acctShow = New GeneralLedgerWindow
                 acctShow.UserS = m_UserS
                 acctShow.m_AccountID = dgvPreview.SelectedRows(0).Cells("AccountID").Value
                 acctShow.m_AccountName = dgvPreview.SelectedRows(0).Cells("Account").Value
@@ -1204,7 +1206,7 @@ Public Class acc_gl_trial_bal_page
                     Exit Sub
                 End If
             ElseIf mt.Name = "TabPageBalanceSheet" Then
-                acctShow = New acc_gl_account_trans_win
+                acctShow = New GeneralLedgerWindow
                 acctShow.UserS = m_UserS
                 acctShow.m_AccountID = dgvPreview.SelectedRows(0).Cells("AccountID").Value
                 acctShow.m_AccountName = dgvPreview.SelectedRows(0).Cells("Account").Value

@@ -664,21 +664,53 @@ GO
 -- orders, shipping, purchasing, production
 -- ===========================================================================================
 
--- Statuses of order lines and contracts (pro_cur.StatusID, cu_con/su_con.StatusID). The contract
--- dialogs store 22 for Active and 23 for InActive.
+-- Statuses of order lines, quotations and contracts (pro_cur.StatusID, oe_lns.WorkOrderStatusID,
+-- oe_quo.StatusID, cu_con/su_con.StatusID). The planning and purchasing pages pick 1 New,
+-- 2 Released, 3 Waiting, 6 Ack, 18 OnHold and 29 Subcon (getStatusID); quotations are 1 New,
+-- 3 Waiting, 16 Template, 25 Converted, 18 OnHold; stock orders are saved as 12 Loaded; a line
+-- reserved against a stock order is 27; consignment issues are written shipped (5); prepaid
+-- payments are 20; the contract dialogs store 22 Active and 23 InActive.
 CREATE TABLE pro_st (
     StatusID int NOT NULL CONSTRAINT PK_pro_st PRIMARY KEY,
     Status varchar(50) NOT NULL
 )
 GO
 
+INSERT pro_st(StatusID, Status) VALUES (1, 'New')
+INSERT pro_st(StatusID, Status) VALUES (2, 'Released')
+INSERT pro_st(StatusID, Status) VALUES (3, 'Waiting')
+INSERT pro_st(StatusID, Status) VALUES (4, 'Process Started')
+INSERT pro_st(StatusID, Status) VALUES (5, 'Shipped')
+INSERT pro_st(StatusID, Status) VALUES (6, 'Ack')
+INSERT pro_st(StatusID, Status) VALUES (12, 'Loaded')
+INSERT pro_st(StatusID, Status) VALUES (16, 'Template')
+INSERT pro_st(StatusID, Status) VALUES (18, 'OnHold')
+INSERT pro_st(StatusID, Status) VALUES (20, 'Paid')
 INSERT pro_st(StatusID, Status) VALUES (22, 'Active')
 INSERT pro_st(StatusID, Status) VALUES (23, 'InActive')
+INSERT pro_st(StatusID, Status) VALUES (25, 'Converted')
+INSERT pro_st(StatusID, Status) VALUES (27, 'Reserved')
+INSERT pro_st(StatusID, Status) VALUES (29, 'Subcon')
+GO
+
+-- Sales order line types (oe_lns.ItemOrderTypeID); the order entry page offers them by name.
+CREATE TABLE oe_ty (
+    OrderTypeID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oe_ty PRIMARY KEY,
+    OrderType varchar(50) NOT NULL,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oe_ty_DateRaised DEFAULT getdate()
+)
+GO
+
+INSERT oe_ty(OrderType) VALUES ('Standard')
 GO
 
 -- Current works and purchase order lines (the back order book). ItemOrderSourceID 1 is a stock
--- order, 2 a sales order; BuildBuy as inv_in; Source the supplier AccountID of a purchase;
--- StockOrderX 1 once the line is taken out of the open book.
+-- order, 2 a sales order; BuildBuy as inv_in; Source the supplier AccountID of a purchase ('0'
+-- while none is chosen); QtyReceived what has been received or completed so far; StockOrderX 1
+-- once the line is reserved against a stock order. SaleItem 1 marks a sales order line's own job
+-- (JobNo is then its oe_lns.WorkOrderID); WorkOrderID and ParentItem tie a sub-assembly job to
+-- the order and assembly it was raised for. AckDate is text: a date, 'Wait Supplier' or
+-- 'Reserved: <stock order>'.
 CREATE TABLE pro_cur (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_pro_cur PRIMARY KEY,
     JobNo varchar(50) NOT NULL,
@@ -696,14 +728,24 @@ CREATE TABLE pro_cur (
     SaleItem int NOT NULL CONSTRAINT DF_pro_cur_SaleItem DEFAULT 0,
     StockOrderX int NOT NULL CONSTRAINT DF_pro_cur_StockOrderX DEFAULT 0,
     OrderLoaded int NOT NULL CONSTRAINT DF_pro_cur_OrderLoaded DEFAULT 0,
+    WorkOrderID varchar(50) NOT NULL CONSTRAINT DF_pro_cur_WorkOrderID DEFAULT '',
+    ParentItem varchar(50) NOT NULL CONSTRAINT DF_pro_cur_ParentItem DEFAULT '',
     UserID int NOT NULL CONSTRAINT DF_pro_cur_UserID DEFAULT 0,
     DateRaised datetime NOT NULL CONSTRAINT DF_pro_cur_DateRaised DEFAULT getdate(),
     DateReq datetime NULL,
-    AckDate datetime NULL
+    AckDate varchar(50) NULL
 )
 GO
 
--- Completed works and purchase order lines. BuildBuyStock as inv_in.BuildBuy.
+CREATE INDEX IX_pro_cur_JobNo ON pro_cur(JobNo)
+GO
+
+-- Completed works and purchase order lines: one row per completion or goods receipt (so a
+-- line received in parts has several). BuildBuyStock as inv_in.BuildBuy; OrderQty the quantity
+-- ordered, OrderQtyReceived the quantity made or received this time; UnitPrice the purchase price
+-- in the supplier's currency (received lines) or the unit cost (made lines). Received lines keep
+-- the supplier's advice note and, once the purchase invoice is entered, its number
+-- (PurchaseInvoiceNo, '' until then).
 CREATE TABLE ar_lns (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_ar_lns PRIMARY KEY,
     JobNo varchar(50) NOT NULL,
@@ -712,26 +754,60 @@ CREATE TABLE ar_lns (
     OrderQtyReceived int NOT NULL CONSTRAINT DF_ar_lns_OrderQtyReceived DEFAULT 0,
     BuildBuyStock int NOT NULL CONSTRAINT DF_ar_lns_BuildBuyStock DEFAULT 0,
     StockOrderX int NOT NULL CONSTRAINT DF_ar_lns_StockOrderX DEFAULT 0,
+    ItemOrderSourceID int NOT NULL CONSTRAINT DF_ar_lns_ItemOrderSourceID DEFAULT 1,
     UnitPrice decimal(19,4) NOT NULL CONSTRAINT DF_ar_lns_UnitPrice DEFAULT 0,
     Source varchar(50) NOT NULL CONSTRAINT DF_ar_lns_Source DEFAULT '0',
+    WorkOrderID varchar(50) NOT NULL CONSTRAINT DF_ar_lns_WorkOrderID DEFAULT '',
+    PurchaseReference varchar(50) NOT NULL CONSTRAINT DF_ar_lns_PurchaseReference DEFAULT '',
+    PurchaseContractNo varchar(50) NOT NULL CONSTRAINT DF_ar_lns_PurchaseContractNo DEFAULT '',
+    ShipMethodID int NOT NULL CONSTRAINT DF_ar_lns_ShipMethodID DEFAULT 0,
+    AdviceNoteNo varchar(50) NOT NULL CONSTRAINT DF_ar_lns_AdviceNoteNo DEFAULT '',
+    DropShipRef varchar(50) NOT NULL CONSTRAINT DF_ar_lns_DropShipRef DEFAULT '',
+    PurchaseInvoiceNo varchar(50) NOT NULL CONSTRAINT DF_ar_lns_PurchaseInvoiceNo DEFAULT '',
+    StoreID int NOT NULL CONSTRAINT DF_ar_lns_StoreID DEFAULT 0,
+    StoreLocation varchar(50) NOT NULL CONSTRAINT DF_ar_lns_StoreLocation DEFAULT '',
+    LotReference varchar(50) NOT NULL CONSTRAINT DF_ar_lns_LotReference DEFAULT '',
+    UserID int NOT NULL CONSTRAINT DF_ar_lns_UserID DEFAULT 0,
     DateRaised datetime NOT NULL CONSTRAINT DF_ar_lns_DateRaised DEFAULT getdate(),
     DateReq datetime NULL,
     DateCompleted datetime NULL
 )
 GO
 
--- Work centres (operations) of a plant; WorkCentresDB's oblelio_* procedures keep them.
-CREATE TABLE oblelio_op (
-    OpID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oblelio_op PRIMARY KEY,
-    OpNo varchar(50) NOT NULL,
-    OpName varchar(50) NOT NULL CONSTRAINT DF_oblelio_op_OpName DEFAULT '',
-    PlantID int NOT NULL CONSTRAINT DF_oblelio_op_PlantID DEFAULT 0,
-    OperationTypeID int NOT NULL CONSTRAINT DF_oblelio_op_OperationTypeID DEFAULT 0,
-    DateRaised datetime NOT NULL CONSTRAINT DF_oblelio_op_DateRaised DEFAULT getdate()
+CREATE INDEX IX_ar_lns_Source ON ar_lns(Source, AdviceNoteNo)
+GO
+
+-- Rejects logged when a works order is completed (inv_rj_log_insert); TypeID is an inv_rj_ty.
+CREATE TABLE inv_rj_log (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_inv_rj_log PRIMARY KEY,
+    JobNo varchar(50) NOT NULL,
+    ItemNumber varchar(50) NOT NULL,
+    TypeID int NOT NULL,
+    Qty int NOT NULL,
+    DateRaised datetime NOT NULL CONSTRAINT DF_inv_rj_log_DateRaised DEFAULT getdate()
 )
 GO
 
--- Sales order lines: open (oe_lns) and shipped or closed (ar_oe_lns, same columns).
+-- Job costs booked to a completed works order: Qty made times Units of job cost type CodeID
+-- (inv_dc_type) at UnitCost, taken from the item's fixed build costs (inv_bf).
+CREATE TABLE ar_lns_dc (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_ar_lns_dc PRIMARY KEY,
+    JobNo varchar(50) NOT NULL,
+    ItemNumber varchar(50) NOT NULL,
+    CodeID int NOT NULL,
+    Qty int NOT NULL,
+    Unit decimal(19,4) NOT NULL CONSTRAINT DF_ar_lns_dc_Unit DEFAULT 0,
+    UnitCost decimal(19,4) NOT NULL CONSTRAINT DF_ar_lns_dc_UnitCost DEFAULT 0,
+    PlantID int NOT NULL CONSTRAINT DF_ar_lns_dc_PlantID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_ar_lns_dc_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Sales order lines: open (oe_lns) and shipped or closed (ar_oe_lns, same columns). UnitPrice is
+-- in the company's currency (the customer's price divided by ConversionRate); CostBuild or
+-- CostBuy the item's average value when the line was taken. Shipped lines carry InvoiceNo
+-- 'Not_Invoiced' until the sales invoice is saved; ShipmentCharges (in the customer's currency)
+-- sit on the first line of each shipment. WorkOrderAckDate is text like pro_cur.AckDate.
 CREATE TABLE oe_lns (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oe_lns PRIMARY KEY,
     WorkOrderID varchar(50) NOT NULL,
@@ -759,10 +835,13 @@ CREATE TABLE oe_lns (
     WorkOrderStatusID int NOT NULL CONSTRAINT DF_oe_lns_WorkOrderStatusID DEFAULT 0,
     UserID int NOT NULL CONSTRAINT DF_oe_lns_UserID DEFAULT 0,
     WorkOrderRaised datetime NOT NULL CONSTRAINT DF_oe_lns_WorkOrderRaised DEFAULT getdate(),
-    WorkOrderAckDate datetime NULL,
+    WorkOrderAckDate varchar(50) NULL,
     DateReq datetime NULL,
     DateShipped datetime NULL
 )
+GO
+
+CREATE INDEX IX_oe_lns_WorkOrderID ON oe_lns(WorkOrderID)
 GO
 
 CREATE TABLE ar_oe_lns (
@@ -792,9 +871,197 @@ CREATE TABLE ar_oe_lns (
     WorkOrderStatusID int NOT NULL CONSTRAINT DF_ar_oe_lns_WorkOrderStatusID DEFAULT 0,
     UserID int NOT NULL CONSTRAINT DF_ar_oe_lns_UserID DEFAULT 0,
     WorkOrderRaised datetime NOT NULL CONSTRAINT DF_ar_oe_lns_WorkOrderRaised DEFAULT getdate(),
-    WorkOrderAckDate datetime NULL,
+    WorkOrderAckDate varchar(50) NULL,
     DateReq datetime NULL,
     DateShipped datetime NULL
+)
+GO
+
+CREATE INDEX IX_ar_oe_lns_ShippingRefNo ON ar_oe_lns(ShippingRefNo)
+GO
+
+-- Quotation numbers: oe_get_quo_ids takes the next one for either kind of quotation.
+CREATE TABLE oe_quo_ids (
+    QuotationID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oe_quo_ids PRIMARY KEY,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oe_quo_ids_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Quotations to customers (items SourceID 1). TotalValue is in the customer's currency.
+CREATE TABLE oe_quo (
+    QuotationID int NOT NULL CONSTRAINT PK_oe_quo PRIMARY KEY,
+    AccountID int NOT NULL,
+    QuotationName varchar(50) NOT NULL CONSTRAINT DF_oe_quo_QuotationName DEFAULT '',
+    StatusID int NOT NULL CONSTRAINT DF_oe_quo_StatusID DEFAULT 1,
+    TotalValue decimal(19,4) NOT NULL CONSTRAINT DF_oe_quo_TotalValue DEFAULT 0,
+    ShipMethodID int NOT NULL CONSTRAINT DF_oe_quo_ShipMethodID DEFAULT 0,
+    AddressID int NOT NULL CONSTRAINT DF_oe_quo_AddressID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oe_quo_DateRaised DEFAULT getdate(),
+    LastUpdated datetime NOT NULL CONSTRAINT DF_oe_quo_LastUpdated DEFAULT getdate()
+)
+GO
+
+-- Quotations to people who are not customers yet (items SourceID 2), in the company's currency.
+CREATE TABLE oe_quo_nc (
+    QuotationID int NOT NULL CONSTRAINT PK_oe_quo_nc PRIMARY KEY,
+    CustomerName varchar(50) NOT NULL,
+    Discount decimal(19,4) NOT NULL CONSTRAINT DF_oe_quo_nc_Discount DEFAULT 0,
+    TotalValue decimal(19,4) NOT NULL CONSTRAINT DF_oe_quo_nc_TotalValue DEFAULT 0,
+    ShipMethodID int NOT NULL CONSTRAINT DF_oe_quo_nc_ShipMethodID DEFAULT 0,
+    eMail varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_eMail DEFAULT '',
+    TelNo varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_TelNo DEFAULT '',
+    Contact varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_Contact DEFAULT '',
+    AddLine1 varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_AddLine1 DEFAULT '',
+    AddLine2 varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_AddLine2 DEFAULT '',
+    AddLine3 varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_AddLine3 DEFAULT '',
+    AddPostCode varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_AddPostCode DEFAULT '',
+    AddCountry varchar(50) NOT NULL CONSTRAINT DF_oe_quo_nc_AddCountry DEFAULT '',
+    StatusID int NOT NULL CONSTRAINT DF_oe_quo_nc_StatusID DEFAULT 1,
+    LastContacted datetime NOT NULL CONSTRAINT DF_oe_quo_nc_LastContacted DEFAULT getdate(),
+    DateRaised datetime NOT NULL CONSTRAINT DF_oe_quo_nc_DateRaised DEFAULT getdate()
+)
+GO
+
+-- The items of both kinds of quotation: SourceID 1 a customer's, 2 a non-customer's.
+CREATE TABLE oe_quo_lns (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oe_quo_lns PRIMARY KEY,
+    QuotationID int NOT NULL,
+    SourceID int NOT NULL,
+    ItemNumber varchar(50) NOT NULL,
+    OrderQty int NOT NULL,
+    UnitPrice decimal(19,4) NOT NULL CONSTRAINT DF_oe_quo_lns_UnitPrice DEFAULT 0,
+    ItemDiscount decimal(19,4) NOT NULL CONSTRAINT DF_oe_quo_lns_ItemDiscount DEFAULT 0,
+    OrderTypeID int NOT NULL CONSTRAINT DF_oe_quo_lns_OrderTypeID DEFAULT 0
+)
+GO
+
+CREATE INDEX IX_oe_quo_lns_Quotation ON oe_quo_lns(QuotationID, SourceID)
+GO
+
+-- Payments taken with a prepaid (point of sale) order, in the customer's currency.
+CREATE TABLE oe_pos_trn (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oe_pos_trn PRIMARY KEY,
+    SalesRef varchar(50) NOT NULL,
+    AccountID int NOT NULL,
+    PayMethod varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_PayMethod DEFAULT '',
+    CCType varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_CCType DEFAULT '',
+    CCNO varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_CCNO DEFAULT '',
+    CName varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_CName DEFAULT '',
+    ValidFrom varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_ValidFrom DEFAULT '',
+    ValidTo varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_ValidTo DEFAULT '',
+    AuthNo varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_AuthNo DEFAULT '',
+    CHQNo varchar(50) NOT NULL CONSTRAINT DF_oe_pos_trn_CHQNo DEFAULT '',
+    TotalValue decimal(19,4) NOT NULL CONSTRAINT DF_oe_pos_trn_TotalValue DEFAULT 0,
+    Paid decimal(19,4) NOT NULL CONSTRAINT DF_oe_pos_trn_Paid DEFAULT 0,
+    CurrencyID int NOT NULL CONSTRAINT DF_oe_pos_trn_CurrencyID DEFAULT 0,
+    StatusID int NOT NULL CONSTRAINT DF_oe_pos_trn_StatusID DEFAULT 20,
+    UserID int NOT NULL CONSTRAINT DF_oe_pos_trn_UserID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oe_pos_trn_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Work station (equipment) types; plant_equip_ref.EquipTypeID is one of these. Kept from the
+-- attributes page (admin_attribute_oblelio_*, list 'oblelio_ws_type').
+CREATE TABLE oblelio_ws_type (
+    WorkStationTypeID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oblelio_ws_type PRIMARY KEY,
+    WorkStationType varchar(50) NOT NULL,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oblelio_ws_type_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Work centres (operations) of a plant with their standard costs and scheduling settings;
+-- WorkCentresDB's oblelio_* procedures keep them.
+CREATE TABLE oblelio_op (
+    OpID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oblelio_op PRIMARY KEY,
+    OpNo varchar(50) NOT NULL,
+    OpName varchar(50) NOT NULL CONSTRAINT DF_oblelio_op_OpName DEFAULT '',
+    PlantID int NOT NULL CONSTRAINT DF_oblelio_op_PlantID DEFAULT 0,
+    OperationTypeID int NOT NULL CONSTRAINT DF_oblelio_op_OperationTypeID DEFAULT 0,
+    OperationDesc varchar(1000) NOT NULL CONSTRAINT DF_oblelio_op_OperationDesc DEFAULT '',
+    CycleTimeStd int NOT NULL CONSTRAINT DF_oblelio_op_CycleTimeStd DEFAULT 0,
+    OpLabourRate decimal(19,4) NOT NULL CONSTRAINT DF_oblelio_op_OpLabourRate DEFAULT 0,
+    OpLabourRateLastUpdated datetime NOT NULL CONSTRAINT DF_oblelio_op_OpLabourRateLastUpdated DEFAULT getdate(),
+    OpExpensesRate decimal(19,4) NOT NULL CONSTRAINT DF_oblelio_op_OpExpensesRate DEFAULT 0,
+    OpExpensesRateLastUpdated datetime NOT NULL CONSTRAINT DF_oblelio_op_OpExpensesRateLastUpdated DEFAULT getdate(),
+    UnitSetUpCostStd decimal(19,4) NOT NULL CONSTRAINT DF_oblelio_op_UnitSetUpCostStd DEFAULT 0,
+    ForwardReleasePeriod int NOT NULL CONSTRAINT DF_oblelio_op_ForwardReleasePeriod DEFAULT 0,
+    InfiniteCapacity bit NOT NULL CONSTRAINT DF_oblelio_op_InfiniteCapacity DEFAULT 0,
+    ContFeedBatchSched int NOT NULL CONSTRAINT DF_oblelio_op_ContFeedBatchSched DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oblelio_op_DateRaised DEFAULT getdate()
+)
+GO
+
+-- The work stations (plant_equip_ref.EquipID) assigned to a work centre.
+CREATE TABLE oblelio_op_ws (
+    OpID int NOT NULL,
+    WorkStationID int NOT NULL,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oblelio_op_ws_DateRaised DEFAULT getdate(),
+    CONSTRAINT PK_oblelio_op_ws PRIMARY KEY (OpID, WorkStationID)
+)
+GO
+
+-- Images and their captions of a work centre, by category.
+CREATE TABLE oblelio_op_image (
+    OpID int NOT NULL,
+    CategoryID int NOT NULL,
+    ImageID varchar(50) NOT NULL,
+    OpImage varbinary(max) NULL,
+    CaptionText varchar(2500) NOT NULL CONSTRAINT DF_oblelio_op_image_CaptionText DEFAULT '',
+    DateRaised datetime NOT NULL CONSTRAINT DF_oblelio_op_image_DateRaised DEFAULT getdate(),
+    CONSTRAINT PK_oblelio_op_image PRIMARY KEY (OpID, CategoryID, ImageID)
+)
+GO
+
+-- Overtime planned on a work centre's shift: minutes on day DayID of year YearID.
+CREATE TABLE oblelio_overtime (
+    OpID int NOT NULL,
+    PlantID int NOT NULL,
+    ShiftName varchar(50) NOT NULL,
+    YearID int NOT NULL,
+    DayID int NOT NULL,
+    OverTime int NOT NULL CONSTRAINT DF_oblelio_overtime_OverTime DEFAULT 0,
+    OverTimeRatio decimal(19,4) NOT NULL CONSTRAINT DF_oblelio_overtime_OverTimeRatio DEFAULT 1,
+    UserID int NOT NULL CONSTRAINT DF_oblelio_overtime_UserID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_oblelio_overtime_DateRaised DEFAULT getdate(),
+    CONSTRAINT PK_oblelio_overtime PRIMARY KEY (OpID, PlantID, ShiftName, YearID, DayID)
+)
+GO
+
+-- Works order operations run on a work centre and work station: when the job arrived, started
+-- and finished there, for the utilisation and waiting time reports.
+CREATE TABLE oblelio_wip (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_oblelio_wip PRIMARY KEY,
+    JobNo varchar(50) NOT NULL,
+    OpID int NOT NULL,
+    WorkStationID int NOT NULL CONSTRAINT DF_oblelio_wip_WorkStationID DEFAULT 0,
+    Qty int NOT NULL CONSTRAINT DF_oblelio_wip_Qty DEFAULT 0,
+    DateArrived datetime NOT NULL CONSTRAINT DF_oblelio_wip_DateArrived DEFAULT getdate(),
+    DateStarted datetime NULL,
+    DateCompleted datetime NULL
+)
+GO
+
+-- Contacts with a customer logged from the order entry page (oeDB numbers them max+1).
+CREATE TABLE cu_crm (
+    TransactionID int NOT NULL CONSTRAINT PK_cu_crm PRIMARY KEY,
+    AccountID int NOT NULL,
+    Description varchar(250) NOT NULL CONSTRAINT DF_cu_crm_Description DEFAULT '',
+    Contact varchar(50) NOT NULL CONSTRAINT DF_cu_crm_Contact DEFAULT '',
+    UserID int NOT NULL CONSTRAINT DF_cu_crm_UserID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_cu_crm_DateRaised DEFAULT getdate()
+)
+GO
+
+-- The production plan (masDB): stock orders planned for items, each to be ready by DateReq.
+CREATE TABLE mas_forecast (
+    ForeCastID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_mas_forecast PRIMARY KEY,
+    StockOrder varchar(50) NOT NULL CONSTRAINT DF_mas_forecast_StockOrder DEFAULT '',
+    ItemNumber varchar(50) NOT NULL,
+    OrderQty int NOT NULL,
+    DateReq datetime NOT NULL,
+    UserID int NOT NULL CONSTRAINT DF_mas_forecast_UserID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_mas_forecast_DateRaised DEFAULT getdate(),
+    LastUpdated datetime NOT NULL CONSTRAINT DF_mas_forecast_LastUpdated DEFAULT getdate()
 )
 GO
 
@@ -802,8 +1069,9 @@ GO
 -- accounts and ledgers
 -- ===========================================================================================
 
--- Customer (sl_trn) and supplier (pl_trn) ledger postings. Balance and BalancePrefix carry the
--- account's running balance after the posting, as in sl_acc/pl_acc.
+-- Customer (sl_trn) and supplier (pl_trn) ledger postings, in the account's currency. Balance and
+-- BalancePrefix ('Dr' or 'Cr') carry the account's running balance after the posting, as
+-- sl_acc/pl_acc Bal and Prefix do.
 CREATE TABLE sl_trn (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_sl_trn PRIMARY KEY,
     AccountID int NOT NULL,
@@ -815,6 +1083,9 @@ CREATE TABLE sl_trn (
     BalancePrefix varchar(50) NOT NULL CONSTRAINT DF_sl_trn_BalancePrefix DEFAULT '',
     DateRaised datetime NOT NULL CONSTRAINT DF_sl_trn_DateRaised DEFAULT getdate()
 )
+GO
+
+CREATE INDEX IX_sl_trn_Account ON sl_trn(AccountID, TransactionID)
 GO
 
 CREATE TABLE pl_trn (
@@ -830,7 +1101,12 @@ CREATE TABLE pl_trn (
 )
 GO
 
--- The sales journal: one row per sales invoice.
+CREATE INDEX IX_pl_trn_Account ON pl_trn(AccountID, TransactionID)
+GO
+
+-- The sales journal: one row per sales invoice. Amounts are in the company's currency (the
+-- customer's amounts divided by ConversionRate, the rate the invoice was raised at); Remaining is
+-- what is still to be paid; Posted 1 once the invoice is posted to the general ledger.
 CREATE TABLE sj_jr_trn (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_sj_jr_trn PRIMARY KEY,
     AccountID int NOT NULL,
@@ -841,12 +1117,14 @@ CREATE TABLE sj_jr_trn (
     TotalTax decimal(19,4) NOT NULL CONSTRAINT DF_sj_jr_trn_TotalTax DEFAULT 0,
     Remaining decimal(19,4) NOT NULL CONSTRAINT DF_sj_jr_trn_Remaining DEFAULT 0,
     CurrencyID int NOT NULL CONSTRAINT DF_sj_jr_trn_CurrencyID DEFAULT 0,
+    ConversionRate decimal(19,6) NOT NULL CONSTRAINT DF_sj_jr_trn_ConversionRate DEFAULT 1,
     TaxCodeID int NOT NULL CONSTRAINT DF_sj_jr_trn_TaxCodeID DEFAULT 0,
+    Posted bit NOT NULL CONSTRAINT DF_sj_jr_trn_Posted DEFAULT 0,
     DateRaised datetime NOT NULL CONSTRAINT DF_sj_jr_trn_DateRaised DEFAULT getdate()
 )
 GO
 
--- The purchase journal: one row per supplier invoice.
+-- The purchase journal: one row per supplier invoice, kept as sj_jr_trn is.
 CREATE TABLE pj_jr_trn (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_pj_jr_trn PRIMARY KEY,
     AccountID int NOT NULL,
@@ -857,21 +1135,245 @@ CREATE TABLE pj_jr_trn (
     InputTax decimal(19,4) NOT NULL CONSTRAINT DF_pj_jr_trn_InputTax DEFAULT 0,
     Remaining decimal(19,4) NOT NULL CONSTRAINT DF_pj_jr_trn_Remaining DEFAULT 0,
     CurrencyID int NOT NULL CONSTRAINT DF_pj_jr_trn_CurrencyID DEFAULT 0,
+    ConversionRate decimal(19,6) NOT NULL CONSTRAINT DF_pj_jr_trn_ConversionRate DEFAULT 1,
     TaxCodeID int NOT NULL CONSTRAINT DF_pj_jr_trn_TaxCodeID DEFAULT 0,
+    Posted bit NOT NULL CONSTRAINT DF_pj_jr_trn_Posted DEFAULT 0,
     DateRaised datetime NOT NULL CONSTRAINT DF_pj_jr_trn_DateRaised DEFAULT getdate()
 )
 GO
 
 -- The returns journal of both ledgers: DebitCredit 1 a customer return (credit note), 0 a return
--- to a supplier (debit note).
+-- to a supplier (debit note). Amounts in the company's currency, as in sj_jr_trn.
 CREATE TABLE sl_pl_jr_rt (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_sl_pl_jr_rt PRIMARY KEY,
     AccountID int NOT NULL,
     DebitCredit int NOT NULL,
     Reference varchar(100) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_Reference DEFAULT '',
+    JournalNo varchar(50) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_JournalNo DEFAULT '',
     Net decimal(19,4) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_Net DEFAULT 0,
     Shipping decimal(19,4) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_Shipping DEFAULT 0,
     Tax decimal(19,4) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_Tax DEFAULT 0,
+    Notes varchar(250) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_Notes DEFAULT '',
+    CurrencyID int NOT NULL CONSTRAINT DF_sl_pl_jr_rt_CurrencyID DEFAULT 0,
+    ConversionRate decimal(19,6) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_ConversionRate DEFAULT 1,
+    TaxCodeID int NOT NULL CONSTRAINT DF_sl_pl_jr_rt_TaxCodeID DEFAULT 0,
+    TaxRate decimal(19,4) NOT NULL CONSTRAINT DF_sl_pl_jr_rt_TaxRate DEFAULT 0,
+    Posted bit NOT NULL CONSTRAINT DF_sl_pl_jr_rt_Posted DEFAULT 0,
     DateRaised datetime NOT NULL CONSTRAINT DF_sl_pl_jr_rt_DateRaised DEFAULT getdate()
+)
+GO
+
+-- The items of a return (credit or debit note, or goods sent back at receiving):
+-- SupplierCustomer is the kind of return the page records (1 booked with a note, 2 sent back
+-- from receiving).
+CREATE TABLE rj_jr_items (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_rj_jr_items PRIMARY KEY,
+    Reference varchar(50) NOT NULL CONSTRAINT DF_rj_jr_items_Reference DEFAULT '',
+    AccountID int NOT NULL,
+    ItemNumber varchar(50) NOT NULL,
+    Qty int NOT NULL,
+    Notes varchar(250) NOT NULL CONSTRAINT DF_rj_jr_items_Notes DEFAULT '',
+    SupplierCustomer int NOT NULL CONSTRAINT DF_rj_jr_items_SupplierCustomer DEFAULT 0,
+    StoreName varchar(50) NOT NULL CONSTRAINT DF_rj_jr_items_StoreName DEFAULT '',
+    StoreLocation varchar(50) NOT NULL CONSTRAINT DF_rj_jr_items_StoreLocation DEFAULT '',
+    TransactionTypeID int NOT NULL CONSTRAINT DF_rj_jr_items_TransactionTypeID DEFAULT 0,
+    UserID int NOT NULL CONSTRAINT DF_rj_jr_items_UserID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_rj_jr_items_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Extra tax codes charged to a customer (SourceID 3) or supplier (SourceID 2) account.
+CREATE TABLE sl_pl_tx (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_sl_pl_tx PRIMARY KEY,
+    SourceID int NOT NULL,
+    AccountID int NOT NULL,
+    CodeID int NOT NULL
+)
+GO
+
+-- General ledger account types: each covers a range of account numbers. The reports place
+-- them: 1 fixed assets, 2 and 9 (bank accounts, as the bank pages look for) current assets,
+-- 3 current liabilities, 4 long term liabilities and 5 capital on the balance sheet; 6 sales,
+-- 7 direct costs and 8 overheads on the profit and loss account. Further types can be added from
+-- the attributes page (TypeID max+1).
+CREATE TABLE gl_acc_type (
+    TypeID int NOT NULL CONSTRAINT PK_gl_acc_type PRIMARY KEY,
+    TypeDesc varchar(50) NOT NULL,
+    LowerLimit int NOT NULL CONSTRAINT DF_gl_acc_type_LowerLimit DEFAULT 0,
+    UpperLimit int NOT NULL CONSTRAINT DF_gl_acc_type_UpperLimit DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_acc_type_DateRaised DEFAULT getdate()
+)
+GO
+
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (1, 'Fixed Assets', 1000, 1999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (2, 'Current Assets', 2000, 2999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (3, 'Current Liabilities', 3000, 3999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (4, 'Long Term Liabilities', 4000, 4499)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (5, 'Capital and Reserves', 4500, 4999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (6, 'Sales', 5000, 5999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (7, 'Direct Costs', 6000, 6999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (8, 'Overheads', 7000, 8999)
+INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (9, 'Bank', 9000, 9999)
+GO
+
+-- The default accounts the pages post to, found by Description (glDefault): each names the
+-- account that carries it (gl_acc.DefaultID).
+CREATE TABLE gl_acc_defaults (
+    DefaultID int NOT NULL CONSTRAINT PK_gl_acc_defaults PRIMARY KEY,
+    Description varchar(50) NOT NULL,
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_acc_defaults_DateRaised DEFAULT getdate()
+)
+GO
+
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (1, 'Sales')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (2, 'Sales-Returns')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (3, 'Sales-Shipping')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (4, 'Counter-Sales')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (5, 'Purchasing-Direct')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (6, 'Purchasing-Returns')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (7, 'Purchasing-Shipping')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (8, 'OutputTax')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (9, 'InputTax')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (10, 'Discount-Allowed')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (11, 'Discount-Received')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (12, 'Debtors')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (13, 'Creditors')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (14, 'BadDebts')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (15, 'Stock')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (16, 'Trading')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (17, 'ProfitLoss')
+GO
+
+-- General ledger accounts; the account number is the user's. DefaultID is the default the
+-- account carries (0 none).
+CREATE TABLE gl_acc (
+    AccountID int NOT NULL CONSTRAINT PK_gl_acc PRIMARY KEY,
+    AccountName varchar(50) NOT NULL,
+    AccountTypeID int NOT NULL,
+    DefaultID int NOT NULL CONSTRAINT DF_gl_acc_DefaultID DEFAULT 0,
+    DateCreated datetime NOT NULL CONSTRAINT DF_gl_acc_DateCreated DEFAULT getdate()
+)
+GO
+
+-- General ledger postings in the company's currency, with the account's running balance after
+-- each (Balance and BalancePrefix 'Dr' or 'Cr'). plClose 'pl' marks the postings that closed the
+-- year's accounts to profit and loss.
+CREATE TABLE gl_acc_trn (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_gl_acc_trn PRIMARY KEY,
+    AccountID int NOT NULL,
+    Amount decimal(19,4) NOT NULL,
+    DebitCredit varchar(50) NOT NULL,
+    JournalNo varchar(50) NOT NULL CONSTRAINT DF_gl_acc_trn_JournalNo DEFAULT '',
+    Reference varchar(100) NOT NULL CONSTRAINT DF_gl_acc_trn_Reference DEFAULT '',
+    Balance decimal(19,4) NOT NULL CONSTRAINT DF_gl_acc_trn_Balance DEFAULT 0,
+    BalancePrefix varchar(50) NOT NULL CONSTRAINT DF_gl_acc_trn_BalancePrefix DEFAULT '',
+    plClose varchar(50) NOT NULL CONSTRAINT DF_gl_acc_trn_plClose DEFAULT '',
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_acc_trn_DateRaised DEFAULT getdate()
+)
+GO
+
+CREATE INDEX IX_gl_acc_trn_Account ON gl_acc_trn(AccountID, TransactionID)
+GO
+
+-- Journal numbers (GLAccDB.getJournalReference takes max+1).
+CREATE TABLE gl_jr (
+    JournalNo int NOT NULL CONSTRAINT PK_gl_jr PRIMARY KEY,
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_jr_DateRaised DEFAULT getdate()
+)
+GO
+
+-- General journal transaction numbers (cjDB.gjrTransactionNo takes max+1): Template 0 a posted
+-- journal, 1 a journal template, 2 a batch (bank payments) template.
+CREATE TABLE gl_gj_trn_ids (
+    TransactionNo int NOT NULL CONSTRAINT PK_gl_gj_trn_ids PRIMARY KEY,
+    Template int NOT NULL CONSTRAINT DF_gl_gj_trn_ids_Template DEFAULT 0,
+    TemplateName varchar(50) NOT NULL CONSTRAINT DF_gl_gj_trn_ids_TemplateName DEFAULT '',
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_gj_trn_ids_DateRaised DEFAULT getdate()
+)
+GO
+
+-- The lines of posted general journals (TransactionID is the gl_gj_trn_ids number).
+CREATE TABLE gl_gj_trn (
+    LineID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_gl_gj_trn PRIMARY KEY,
+    TransactionID int NOT NULL,
+    AccountID int NOT NULL,
+    Ledger varchar(50) NOT NULL CONSTRAINT DF_gl_gj_trn_Ledger DEFAULT '',
+    JournalNo varchar(50) NOT NULL CONSTRAINT DF_gl_gj_trn_JournalNo DEFAULT '',
+    DebitCredit varchar(50) NOT NULL,
+    Dr decimal(19,4) NOT NULL CONSTRAINT DF_gl_gj_trn_Dr DEFAULT 0,
+    Cr decimal(19,4) NOT NULL CONSTRAINT DF_gl_gj_trn_Cr DEFAULT 0,
+    Reference varchar(250) NOT NULL CONSTRAINT DF_gl_gj_trn_Reference DEFAULT '',
+    Description varchar(250) NOT NULL CONSTRAINT DF_gl_gj_trn_Description DEFAULT '',
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_gj_trn_DateRaised DEFAULT getdate()
+)
+GO
+
+-- The lines of saved templates of both kinds (TransactionID is the gl_gj_trn_ids number): a
+-- journal template's lines use Ledger, DebitCredit, Dr, Cr and ConversionRate, a batch template's
+-- Value, TaxCodeID and Method.
+CREATE TABLE gl_gj_template (
+    LineID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_gl_gj_template PRIMARY KEY,
+    TransactionID int NOT NULL,
+    AccountID int NOT NULL,
+    Ledger varchar(50) NOT NULL CONSTRAINT DF_gl_gj_template_Ledger DEFAULT '',
+    DebitCredit varchar(50) NOT NULL CONSTRAINT DF_gl_gj_template_DebitCredit DEFAULT '',
+    Dr decimal(19,4) NOT NULL CONSTRAINT DF_gl_gj_template_Dr DEFAULT 0,
+    Cr decimal(19,4) NOT NULL CONSTRAINT DF_gl_gj_template_Cr DEFAULT 0,
+    ConversionRate decimal(19,6) NOT NULL CONSTRAINT DF_gl_gj_template_ConversionRate DEFAULT 1,
+    Value decimal(19,4) NOT NULL CONSTRAINT DF_gl_gj_template_Value DEFAULT 0,
+    TaxCodeID int NOT NULL CONSTRAINT DF_gl_gj_template_TaxCodeID DEFAULT 0,
+    Method varchar(50) NOT NULL CONSTRAINT DF_gl_gj_template_Method DEFAULT '',
+    Reference varchar(250) NOT NULL CONSTRAINT DF_gl_gj_template_Reference DEFAULT '',
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_gj_template_DateRaised DEFAULT getdate()
+)
+GO
+
+-- The cash book: money received into (Debit) or paid out of (Credit) a bank account (BankID, a
+-- general ledger account), in the company's currency, with the discount given or taken. Ledger is
+-- the ledger of AccountID: 'SL' a customer, 'PL' a supplier, 'GL' a general ledger account.
+-- Posted 1 once posted to the general ledger.
+CREATE TABLE gl_cj (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_gl_cj PRIMARY KEY,
+    BankID int NOT NULL,
+    AccountID int NOT NULL,
+    Ledger varchar(50) NOT NULL,
+    JournalNo varchar(50) NOT NULL CONSTRAINT DF_gl_cj_JournalNo DEFAULT '',
+    Amount decimal(19,4) NOT NULL,
+    Discount decimal(19,4) NOT NULL CONSTRAINT DF_gl_cj_Discount DEFAULT 0,
+    DebitCredit varchar(50) NOT NULL,
+    CurrencyID int NOT NULL CONSTRAINT DF_gl_cj_CurrencyID DEFAULT 0,
+    Reference varchar(50) NOT NULL CONSTRAINT DF_gl_cj_Reference DEFAULT '',
+    Posted bit NOT NULL CONSTRAINT DF_gl_cj_Posted DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_cj_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Tax charged (InputOutPut 1, output tax on sales) or paid (0, input tax on purchases) per tax
+-- code, in the company's currency; Reference is the invoice.
+CREATE TABLE gl_tx_trn (
+    TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_gl_tx_trn PRIMARY KEY,
+    TaxCodeID int NOT NULL,
+    Tax decimal(19,4) NOT NULL,
+    Reference varchar(50) NOT NULL CONSTRAINT DF_gl_tx_trn_Reference DEFAULT '',
+    JournalNo varchar(50) NOT NULL CONSTRAINT DF_gl_tx_trn_JournalNo DEFAULT '',
+    InputOutPut int NOT NULL,
+    DebitCredit varchar(50) NOT NULL CONSTRAINT DF_gl_tx_trn_DebitCredit DEFAULT '',
+    CurrencyID int NOT NULL CONSTRAINT DF_gl_tx_trn_CurrencyID DEFAULT 0,
+    AccountID int NOT NULL CONSTRAINT DF_gl_tx_trn_AccountID DEFAULT 0,
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_tx_trn_DateRaised DEFAULT getdate()
+)
+GO
+
+-- Invoices written off (Ledger 1 sales, 0 purchases), in the account's currency; TransactionsDB
+-- numbers them max+1.
+CREATE TABLE gl_bd_lg (
+    TransactionID int NOT NULL CONSTRAINT PK_gl_bd_lg PRIMARY KEY,
+    AccountID int NOT NULL,
+    Ledger int NOT NULL,
+    InvoiceNo varchar(50) NOT NULL CONSTRAINT DF_gl_bd_lg_InvoiceNo DEFAULT '',
+    BadDebtValue decimal(19,4) NOT NULL,
+    CurrencyID int NULL,
+    Notes varchar(250) NOT NULL CONSTRAINT DF_gl_bd_lg_Notes DEFAULT '',
+    DateRaised datetime NOT NULL CONSTRAINT DF_gl_bd_lg_DateRaised DEFAULT getdate()
 )
 GO
