@@ -1,0 +1,165 @@
+Imports System.Windows.Forms
+Imports pms_inv
+
+' The client's WinForms dialogs (005_pmsinv), opened under Xvfb with their own resources, as the
+' pages open them: the caller's fields set, the dialog shown, buttons pressed, what it hands back
+' read. Calls that reach the server go through the remoting join, where no SQL Server answers.
+<Collection("WinForms")>
+Public Class ClientDialogTests
+    Implements IClassFixture(Of ServerJoin)
+
+    Public Sub New(ByVal join As ServerJoin)
+    End Sub
+
+    ''' <summary>
+    ''' Two address rows in the order the server's add_load gives and its update reads.
+    ''' </summary>
+    Private Shared Function twoAddresses() As DataTable
+        Dim dt As New DataTable("addresses")
+        For Each c As String In {"AddressType", "AddLine1", "AddLine2", "AddLine3", "AddPostCode", "AddLine4", "TelNo", "eMail", "FaxNo", "Contact"}
+            dt.Columns.Add(c)
+        Next
+        dt.Columns.Add("AddressTypeID", GetType(Integer))
+        dt.Columns.Add("AddressID", GetType(Integer))
+        dt.Rows.Add("Invoice", "1 High St", "", "", "AB1 2CD", "UK", "0100", "ann@acme.com", "", "Ann", 1, 10)
+        dt.Rows.Add("Delivery", "2 Low Rd", "Unit 4", "", "EF3 4GH", "UK", "0200", "", "", "Bob", 2, 11)
+        Return dt
+    End Function
+
+    Private Shared Function addressDialog() As frmAdrDetailsDLG
+        Dim dlg As New frmAdrDetailsDLG
+        dlg.UserID = 1
+        dlg.UserS = "user"
+        dlg.AccountID = 12
+        dlg.AccountName = "Acme"
+        dlg.EntityType = 3
+        dlg.dtAddresses = twoAddresses()
+        dlg.pos = 1
+        Return dlg
+    End Function
+
+    <Fact>
+    Public Sub AddressEditorOpensAtTheCallersRowAndPagesThroughTheAddresses()
+        Using drv As New WinFormsDriver, dlg As frmAdrDetailsDLG = addressDialog()
+            drv.Show(dlg)
+            Assert.NotNull(dlg.Icon)
+            Assert.NotNull(CType(drv.Find(dlg, "btnNext"), Button).Image)
+            Assert.Equal("2 Low Rd", drv.Find(dlg, "txtLine1").Text)
+            Assert.Equal("Delivery", drv.Find(dlg, "cmbAddressType").Text)
+            drv.Click(dlg, "btnNext")
+            Assert.Equal("2 Low Rd", drv.Find(dlg, "txtLine1").Text)
+            drv.Click(dlg, "btnPrevious")
+            Assert.Equal("1 High St", drv.Find(dlg, "txtLine1").Text)
+            Assert.Equal("ann@acme.com", drv.Find(dlg, "txteMail").Text)
+            drv.Click(dlg, "cmdOK")
+            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            Assert.False(dlg.Updated)
+            Assert.Empty(drv.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddressEditorSendsNoAddressWithoutAFirstLineOrWithABadEMail()
+        Using drv As New WinFormsDriver, dlg As frmAdrDetailsDLG = addressDialog()
+            drv.Show(dlg)
+            drv.Find(dlg, "txtLine1").Text = " "
+            drv.Find(dlg, "txteMail").Text = "bob at acme"
+            drv.Click(dlg, "btnUpdate")
+            Assert.Equal("Enter the first address line", drv.ErrorOf(dlg, "txtLine1"))
+            Assert.Equal("Enter a valid e-mail address", drv.ErrorOf(dlg, "txteMail"))
+            Assert.False(dlg.Updated)
+            Assert.Equal("2 Low Rd", dlg.dtAddresses.Rows(1)(1))
+            Assert.Empty(drv.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddressEditorKeepsTheAddressWhenTheServerCannotDeleteIt()
+        Using drv As New WinFormsDriver, dlg As frmAdrDetailsDLG = addressDialog()
+            drv.Reply = DialogResult.Yes
+            drv.Show(dlg)
+            drv.Click(dlg, "btnDelete")
+            Assert.Equal("Delete this address?", drv.Messages(0))
+            Assert.StartsWith("Error - unable to delete Address , ", drv.Messages(1))
+            Assert.Equal(2, dlg.dtAddresses.Rows.Count)
+            Assert.False(dlg.Updated)
+            Assert.Equal("2 Low Rd", drv.Find(dlg, "txtLine1").Text)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' One page of the child index as bm_subassy_seamless returns it.
+    ''' </summary>
+    Private Shared Function childPicker() As frmSelectItemIndexDialogBM
+        Dim dlg As New frmSelectItemIndexDialogBM
+        dlg.ParentChildItem = "ASSY-1"
+        dlg.ParentChildIndex = False
+        dlg.UserID = 1
+        dlg.UserS = "user"
+        dlg.LevelsID = 0
+        dlg.dtIndex.Columns.Add("ItemNumber")
+        dlg.dtIndex.Columns.Add("ItemDesc")
+        dlg.dtIndex.Columns.Add("ProcessID", GetType(Integer))
+        dlg.dtIndex.Rows.Add("BOLT-6", "Bolt 6mm", 3)
+        dlg.dtIndex.Rows.Add("NUT-6", "Nut 6mm", 7)
+        Return dlg
+    End Function
+
+    <Fact>
+    Public Sub ChildItemPickerHandsBackTheItemChosen()
+        Using drv As New WinFormsDriver, dlg As frmSelectItemIndexDialogBM = childPicker()
+            drv.Show(dlg)
+            Assert.NotNull(CType(drv.Find(dlg, "cmdOK"), Button).Image)
+            Assert.Equal("BOLT-6", drv.Find(dlg, "cmbItemNo").Text)
+            drv.Click(dlg, "cmdNext")
+            drv.Click(dlg, "cmdOK")
+            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            Assert.False(dlg.cancel)
+            Assert.Equal("NUT-6", dlg.ItemNo)
+            Assert.Equal("Nut 6mm", dlg.ItemDesc)
+            Assert.Equal("7", dlg.ProcessID)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChildItemPickerCancelAnswersOKWithTheCancelFlag()
+        Using drv As New WinFormsDriver, dlg As frmSelectItemIndexDialogBM = childPicker()
+            drv.Show(dlg)
+            drv.Click(dlg, "cmdCancel")
+            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            Assert.True(dlg.cancel)
+            Assert.Null(dlg.ItemNo)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChildItemPickerKeepsItsPageWhenTheServerCannotSearch()
+        Using drv As New WinFormsDriver, dlg As frmSelectItemIndexDialogBM = childPicker()
+            drv.Show(dlg)
+            drv.Find(dlg, "cmbItemNo").Text = "WASHER"
+            drv.Click(dlg, "cmdFind")
+            Assert.Single(drv.Messages)
+            Assert.StartsWith("Select Child Item , Error  - Unable to find the item , bmDB , Database Error 7", drv.Messages(0))
+            Assert.Equal(2, dlg.dtIndex.Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BadDebtWriteDownIsRefusedAboveWhatRemains()
+        Using drv As New WinFormsDriver, dlg As New frmbcJrBDebtDLG
+            dlg.Ledger = "SL"
+            dlg.Remaining = 50D
+            drv.Show(dlg)
+            drv.Find(dlg, "txtValue").Text = "60.00"
+            drv.Click(dlg, "btnMakePayment")
+            Assert.Equal("Save Invoice as a Bad Debt?", Assert.Single(drv.Messages))
+            Assert.Equal("Value cannot be greater than amount remaining", drv.ErrorOf(dlg, "txtValue"))
+            drv.Find(dlg, "txtValue").Text = "5.123456"
+            drv.Click(dlg, "btnMakePayment")
+            Assert.Equal("Value must be in a ##.00 format", drv.ErrorOf(dlg, "txtValue"))
+            Assert.True(dlg.Visible)
+            Assert.False(dlg.Cancel)
+        End Using
+    End Sub
+
+End Class
