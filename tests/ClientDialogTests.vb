@@ -162,4 +162,15 @@ Public Class ClientDialogTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub StoreLabelMarginsMustBeWholeNumbers()
+        Using drv As New WinFormsDriver, dlg As New frmStoresLocPrintDLG
+            drv.Show(dlg)
+            drv.Find(dlg, "txtLeft").Text = "12.5"
+            Assert.Equal("Value must be a whole number", drv.ErrorOf(dlg, "txtLeft"))
+            drv.Find(dlg, "txtLeft").Text = "120"
+            Assert.Equal("", drv.ErrorOf(dlg, "txtLeft"))
+        End Using
+    End Sub
+
 End Class
