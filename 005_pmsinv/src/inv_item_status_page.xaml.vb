@@ -6,7 +6,6 @@ Imports System.Windows.Forms
 Imports rc2
 Imports rem_gen
 
-<Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class inv_item_status_page
     Inherits System.Windows.Controls.Page
     Implements System.Windows.Markup.IComponentConnector
@@ -25,30 +24,6 @@ Partial Public Class inv_item_status_page
     Dim locationURI As String = CType(My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr", String)
     Dim dgvLocationsStyles As Boolean = True
     Dim dtPrint As New DataTable
-
-    Friend WithEvents inv_item_status_pg As inv_item_status_page
-    Friend WithEvents txtCaptionText As System.Windows.Controls.TextBlock
-    Friend WithEvents cmbSearchIndex As System.Windows.Controls.ComboBox
-    Friend WithEvents btnFind As System.Windows.Controls.Button
-    Friend WithEvents btnViewAdditionalSearch As System.Windows.Controls.Button
-    Friend WithEvents cmbItemFilter As System.Windows.Controls.ComboBox
-    Friend WithEvents btnPrintDatatable As System.Windows.Controls.Button
-    Friend WithEvents btnExcelDatatable As System.Windows.Controls.Button
-    Friend WithEvents btnRefresh As System.Windows.Controls.Button
-    Friend WithEvents btnOK As System.Windows.Controls.Button
-    Friend WithEvents btnHelp As System.Windows.Controls.Button
-    Friend WithEvents lblRowCount As System.Windows.Controls.TextBlock
-    Friend WithEvents btnPrevious As System.Windows.Controls.Button
-    Friend WithEvents btnNext As System.Windows.Controls.Button
-    Friend WithEvents lblSelectedItem As System.Windows.Controls.TextBlock
-    Friend WithEvents DataGridView1 As System.Windows.Forms.DataGridView
-    Friend WithEvents TabControl1 As System.Windows.Controls.TabControl
-    Friend WithEvents TabPageInventory As System.Windows.Controls.TabItem
-    Friend WithEvents dgStoreLocations As System.Windows.Forms.DataGridView
-    Friend WithEvents lblReOrderLevel As System.Windows.Controls.TextBlock
-    Friend WithEvents txtReOrderLevel As System.Windows.Controls.TextBox
-    Friend WithEvents lblReOrderQty As System.Windows.Controls.Label
-    Friend WithEvents txtReOrderQty As System.Windows.Controls.TextBox
 
     ''' <summary>
     ''' Passed with every server call this page makes. It must be set before the page loads, because
