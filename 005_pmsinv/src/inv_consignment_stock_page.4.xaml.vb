@@ -8,7 +8,7 @@ Imports System.IO
 Imports SharedFunctions
 Imports rempms.IOprinting
 Imports rempms.iasPDF
-Imports rempms.ErrorMSG
+Imports pms_inv.ErrorMsgWrite
 Partial Public Class inv_consignment_stock_page
     Inherits Page
 

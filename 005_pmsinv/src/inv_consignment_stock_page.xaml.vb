@@ -4,6 +4,8 @@ Imports System.Windows.Threading
 Imports System.Drawing
 Imports System.Drawing.Printing
 Imports System.Windows.Forms
+Imports System.Windows.Controls
+Imports System.Windows.Navigation
 
 
 Partial Public Class inv_consignment_stock_page

@@ -6,7 +6,6 @@ Imports System.Windows.Forms
 Imports System.Windows
 Imports RKLib.ExportData
 Imports System.Runtime.Remoting
-Imports rem_gen.IInventoryForm
 Imports rem_gen
 Imports System.Windows.Controls.Primitives
 Imports System.ComponentModel

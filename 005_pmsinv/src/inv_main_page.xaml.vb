@@ -250,13 +250,13 @@ Public Class inv_main_page
             .EditMode = DataGridViewEditMode.EditOnEnter
             .SelectionMode = DataGridViewSelectionMode.FullRowSelect
             .AllowUserToAddRows = False
-            .ScrollBars = ScrollBars.Both
+            .ScrollBars = System.Windows.Forms.ScrollBars.Both
             .AllowUserToDeleteRows = False
             .RowsDefaultCellStyle.BackColor = Color.White
             .AlternatingRowsDefaultCellStyle.BackColor = Color.AliceBlue
             .AlternatingRowsDefaultCellStyle.ForeColor = Color.Black
             .BackgroundColor = SystemColors.Window
-            .BorderStyle = BorderStyle.None
+            .BorderStyle = System.Windows.Forms.BorderStyle.None
             .ForeColor = Color.Black
             .DefaultCellStyle.SelectionForeColor = Color.Black
             .DefaultCellStyle.SelectionBackColor = Color.LightBlue

@@ -1,7 +1,5 @@
 Imports System.Drawing.Printing
 Imports rem_gen.dtDSParameters
-Imports rem_gen.IinvReports
-Imports rem_gen.IreportsPlanning
 Imports System.Data.SqlClient
 Imports pmsPrintFunctions.ExcelPrintData
 Imports System.Windows.Threading

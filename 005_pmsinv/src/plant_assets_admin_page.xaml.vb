@@ -38,7 +38,7 @@ Partial Public Class plant_assets_admin_page
 
     Private Sub Page_Loaded(ByVal sender As System.Object, ByVal e As System.EventArgs)
         statBarSettings()
-        Cursor.Current = Cursors.WaitCursor
+        System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         ' The search history is filled first so that its first entry can be searched once the
         ' index is loaded.
         loadInvStat99()
@@ -417,7 +417,7 @@ Partial Public Class plant_assets_admin_page
             Else
                 lexpr = 0
             End If
-            Cursor.Current = Cursors.WaitCursor
+            System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             Dim txi As IPlantEquip = CType(Activator.GetObject(GetType(IPlantEquip), locationURI), IPlantEquip) 'keep in this form
             ' Works on a copy of the returned table, so rows added or removed here change only
             ' this copy.
@@ -427,7 +427,7 @@ Partial Public Class plant_assets_admin_page
             dtIndex.Columns("EquipID").ColumnMapping = MappingType.Hidden
             dtIndex.Columns("EquipTypeID").ColumnMapping = MappingType.Hidden
             dgv1.DataSource = dtIndex
-            Cursor.Current = Cursors.Default
+            System.Windows.Forms.Cursor.Current = Cursors.Default
         Catch ex As Exception
             Dim msg As String = Me.Title + " , Error - Unable to load index  "
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
@@ -508,7 +508,7 @@ Partial Public Class plant_assets_admin_page
         End If
     End Sub
     Private Sub findItem(ByVal itemno As String)
-        Cursor.Current = Cursors.WaitCursor
+        System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Dim i As Integer
         ' The filter's item order decides the column: 0 is TagNo, 1 is TagName.
         If cmbIndexFilter.SelectedIndex = 0 Then
@@ -568,7 +568,7 @@ Partial Public Class plant_assets_admin_page
     End Sub
     Private Sub loadPage(ByVal tabname As String)
         setIndexBindings()
-        Cursor.Current = Cursors.WaitCursor
+        System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
         ' These names come from the TabItem x:Name values. Renaming a tab in the XAML stops its
         ' page from loading.
@@ -580,11 +580,11 @@ Partial Public Class plant_assets_admin_page
         ElseIf tabname = "TabPageNew" Then
             txtCaptionText.Text = "New"
         End If
-        Cursor.Current = Cursors.Default
+        System.Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
     '--------------------------------------------------------------------------------------------------------
     Private Sub btnDeleteReference_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Cursor.Current = Cursors.WaitCursor
+        System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Dim response As String
         ' 1 is DialogResult.OK. Cancel returns 2.
         response = CInt(System.Windows.Forms.MessageBox.Show("Delete equipment reference?", Me.Title, MessageBoxButtons.OKCancel, _
@@ -594,7 +594,7 @@ Partial Public Class plant_assets_admin_page
                 Exit Sub
             End If
             Try
-                Cursor.Current = Cursors.WaitCursor
+                System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
                 ' The tag number is kept before the row is removed, for the caption.
                 Dim refd As String = dgv1.SelectedRows(0).Cells("TagNo").Value
                 Dim txa As IPlantEquip = CType(Activator.GetObject(GetType(IPlantEquip), locationURI), IPlantEquip)
@@ -604,7 +604,7 @@ Partial Public Class plant_assets_admin_page
                 dgv1.Rows.RemoveAt(dgv1.SelectedRows(0).Index)
                 dtIndex.AcceptChanges()
                 txtCaptionText.Text = refd + " deleted"
-                Cursor.Current = Cursors.Default
+                System.Windows.Forms.Cursor.Current = Cursors.Default
             Catch ex As Exception
                 Dim msg As String = Me.Title + " , Error - unable to delete reference  "
                 ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
@@ -675,7 +675,7 @@ Partial Public Class plant_assets_admin_page
             Exit Sub
         End If
         Try
-            Cursor.Current = Cursors.WaitCursor
+            System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             Dim txdata As New glExtTransactionsdata
             ' Tag, name, ranges and type come from the grid row, so grid edits are saved together
             ' with the detail fields.
@@ -712,7 +712,7 @@ Partial Public Class plant_assets_admin_page
             dgv1.SelectedRows(0).Cells("EquipTypeID").ErrorText = ""
             setIndexBindings()
             txtCaptionText.Text = "Updated"
-            Cursor.Current = Cursors.Default
+            System.Windows.Forms.Cursor.Current = Cursors.Default
         Catch ex As Exception
             Dim msg As String = Me.Title + " , Error - unable to update details.  "
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
@@ -786,7 +786,7 @@ Partial Public Class plant_assets_admin_page
     End Sub
     '----------------------------------------------------------------------------------------------
     Private Sub btnImageDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Cursor.Current = Cursors.WaitCursor
+        System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         If dgv1.SelectedRows.Count = 0 Then Exit Sub
         Dim response As String
         response = MsgBox("Delete Image?", MsgBoxStyle.OkCancel, Me.Title)
@@ -801,10 +801,10 @@ Partial Public Class plant_assets_admin_page
                 ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
             End Try
         End If 'response
-        Cursor.Current = Cursors.Default
+        System.Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
     Private Sub btnImageInsert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Cursor.Current = Cursors.WaitCursor
+        System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         If Not wfImage.Image Is Nothing Then
             'response
             Dim response As String
@@ -860,7 +860,7 @@ Partial Public Class plant_assets_admin_page
                 End Try
             End If
         End With
-        Cursor.Current = Cursors.Default
+        System.Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
     '------------------------------------------------------------------------------------------
     Private Sub btnSaveAsFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -914,7 +914,7 @@ Partial Public Class plant_assets_admin_page
             Exit Sub
         End If
         Try
-            Cursor.Current = Cursors.WaitCursor
+            System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             Dim txa As IPlantEquip = CType(Activator.GetObject(GetType(IPlantEquip), locationURI), IPlantEquip)
             ' The server returns the new EquipID. The local row needs it for later deletes,
@@ -935,7 +935,7 @@ Partial Public Class plant_assets_admin_page
             dgv1.CurrentCell = dgv1.Rows(0).Cells(0)
             setIndexBindings()
             txtCaptionText.Text = "New reference saved"
-            Cursor.Current = Cursors.Default
+            System.Windows.Forms.Cursor.Current = Cursors.Default
         Catch ex As Exception
             Dim msg As String = Me.Title + " , Error - unable to load new tag no "
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)

@@ -540,7 +540,6 @@ Partial Public Class stock_transfer_page
             .RowHeadersDefaultCellStyle.SelectionBackColor = System.Drawing.Color.LightBlue
             .ColumnHeadersDefaultCellStyle.ForeColor = System.Drawing.Color.Black
             .ColumnHeadersDefaultCellStyle.BackColor = System.Drawing.Color.Silver
-        End With
         ' Clearing first keeps the credits grid from holding duplicate columns.
         dgvCredit.Columns.Clear()
         Dim ItemNumberCol As New DataGridViewTextBoxColumn()
@@ -594,6 +593,7 @@ Partial Public Class stock_transfer_page
         ChgCol.Name = "SetOpeningValue"
         ChgCol.Visible = False
         dgvCredit.Columns.Add(ChgCol)
+        End With
 
         dgvCredit.DataSource = dtCredits
 
