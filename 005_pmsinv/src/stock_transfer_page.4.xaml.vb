@@ -71,12 +71,6 @@ Partial Public Class stock_transfer_page
         e.Handled = True
     End Sub
 
-    Private Sub cmbBranchName_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs)
-        If lf = 0 Then Return
-
-        e.Handled = True
-    End Sub
-
     Private Sub cmbItemNoDebits_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Input.KeyEventArgs)
 
         ' Escape and Enter both run a lookup on the typed text.

@@ -214,15 +214,15 @@ Partial Public Class stock_transfer_page
 
           Dim excel As New ExcelPrintData
           ' The grid must be bound directly to a DataTable, or this cast throws.
-          excel.CopyToExcel(CType(dgvDebit.DataSource, Data.DataTable), "")
+          excel.CopyToExcel(CType(dgvDebit.DataSource, System.Data.DataTable), "")
 
         Case "TabPageImportTransfer"        'credits
           Dim excel As New ExcelPrintData
-          excel.CopyToExcel(CType(dgvCredit.DataSource, Data.DataTable), "")
+          excel.CopyToExcel(CType(dgvCredit.DataSource, System.Data.DataTable), "")
 
         Case "TabPageDebitsHistory"             'electronic item movement logs
           Dim excel As New ExcelPrintData
-          excel.CopyToExcel(CType(dgvDebitLog.DataSource, Data.DataTable), "")
+          excel.CopyToExcel(CType(dgvDebitLog.DataSource, System.Data.DataTable), "")
 
       End Select
 
@@ -235,7 +235,7 @@ Partial Public Class stock_transfer_page
     End Sub
     Private Sub AssemblyStatus()
 
-      Dim pd As New Drawing.Printing.PrintDocument
+      Dim pd As New System.Drawing.Printing.PrintDocument
 
       'sets the page orientation on the print
       pd.DefaultPageSettings.Landscape = True
