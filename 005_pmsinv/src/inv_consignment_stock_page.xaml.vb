@@ -11,47 +11,6 @@ Imports System.Windows.Navigation
 Partial Public Class inv_consignment_stock_page
     Inherits System.Windows.Controls.Page
 
-    Friend WithEvents inv_consignment_stock_pg As inv_consignment_stock_page
-    Friend WithEvents lblpdfFilepath As System.Windows.Controls.TextBlock
-    Friend WithEvents lblPDFfilename As System.Windows.Controls.TextBlock
-    Friend WithEvents txtCaptionText As System.Windows.Controls.TextBlock
-    Friend WithEvents cmbSearchIndex As System.Windows.Controls.ComboBox
-    Friend WithEvents btnNewWarehouse As System.Windows.Controls.Button
-    Friend WithEvents btnAssociateCustomer As System.Windows.Controls.Button
-    Friend WithEvents btnFilePath As System.Windows.Controls.Button
-    Friend WithEvents btnPDFOpen As System.Windows.Controls.Button
-    Friend WithEvents btnPDFStatus As System.Windows.Controls.Button
-    Friend WithEvents btnPrintDatatable As System.Windows.Controls.Button
-    Friend WithEvents btnExcelDatatable As System.Windows.Controls.Button
-    Friend WithEvents btnOK As System.Windows.Controls.Button
-    Friend WithEvents btnHelp As System.Windows.Controls.Button
-    Friend WithEvents lblRowCount As System.Windows.Controls.TextBlock
-    Friend WithEvents txtAccountID As System.Windows.Controls.TextBlock
-    Friend WithEvents txtAccountName As System.Windows.Controls.TextBlock
-    Friend WithEvents btnLocationsModify As System.Windows.Controls.Button
-    Friend WithEvents btnEditContracts As System.Windows.Controls.Button
-    Friend WithEvents btnModifyAddresses As System.Windows.Controls.Button
-    Friend WithEvents cmbAddressType As System.Windows.Controls.ComboBox
-    Friend WithEvents TabControl1 As System.Windows.Controls.TabControl
-    Friend WithEvents TabPageWarehouseStatus As System.Windows.Controls.TabItem
-    Friend WithEvents dgvStatus As System.Windows.Forms.DataGridView
-    Friend WithEvents lblRowPreview As System.Windows.Controls.TextBlock
-    Friend WithEvents txtCurrentRow As System.Windows.Controls.TextBox
-    Friend WithEvents btnFind As System.Windows.Controls.Button
-    Friend WithEvents btnPrevious As System.Windows.Controls.Button
-    Friend WithEvents btnNextPreview As System.Windows.Controls.Button
-    Friend WithEvents btnUpdateReOrderLevels As System.Windows.Controls.Button
-    Friend WithEvents btnSaveUsage As System.Windows.Controls.Button
-    Friend WithEvents txtReference As System.Windows.Controls.TextBox
-    Friend WithEvents cmbPrintAcrobat As System.Windows.Controls.ComboBox
-    Friend WithEvents NumericPrintCopies As System.Windows.Controls.ComboBox
-    Friend WithEvents TabPageHistory As System.Windows.Controls.TabItem
-    Friend WithEvents wfDateTime As System.Windows.Forms.DateTimePicker
-    Friend WithEvents btnPreviousDate As System.Windows.Controls.Button
-    Friend WithEvents btnNextDate As System.Windows.Controls.Button
-    Friend WithEvents ChkMonth As System.Windows.Controls.CheckBox
-    Friend WithEvents dgvHistory As System.Windows.Forms.DataGridView
-
     ''' <summary>
     ''' Holds only the filtered plant rows, in the same order as the cmbSearchIndex items.
     ''' </summary>
