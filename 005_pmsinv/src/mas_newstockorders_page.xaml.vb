@@ -407,6 +407,23 @@ Partial Public Class mas_newstockorders_page
             ErrorMsgWrite.WriteMsg(errorMsg, ex.Message, True)
         End Try
     End Sub
+    ''' <summary>
+    ''' Replaces dtRecords with the planned orders required on StartDate's day, or in its month when
+    ''' ChkMonth is ticked, as ImsReOrderAdmin.Planned returns them. A failed call throws to the
+    ''' caller.
+    ''' </summary>
+    Private Sub productionScheduleDB(ByVal StartDate As DateTime)
+        Dim planObj As ImsReOrderAdmin = CType(Activator.GetObject(GetType(ImsReOrderAdmin), locationURI), ImsReOrderAdmin)
+        Dim period As New plantWRCdata
+        If ChkMonth.IsChecked = True Then
+            period.Date1 = New DateTime(StartDate.Year, StartDate.Month, 1, 0, 0, 0)
+            period.Date2 = period.Date1.AddMonths(1).AddSeconds(-1)
+        Else
+            period.Date1 = New DateTime(StartDate.Year, StartDate.Month, StartDate.Day, 0, 0, 0)
+            period.Date2 = New DateTime(StartDate.Year, StartDate.Month, StartDate.Day, 23, 59, 59)
+        End If
+        dtRecords = planObj.Planned(period, My.Settings.UserID, m_UserS).Copy
+    End Sub
     Private Sub btnFind_Click(sender As System.Object, e As System.EventArgs)
         ' The row number is 1-based, so row 1 is index 0. Out-of-range numbers are ignored.
         If WholeNumber.valid(txtCurrentRow.Text) Then
@@ -846,7 +863,7 @@ Partial Public Class mas_newstockorders_page
                 ' Stage 1 releases the numbered rows and then marks them Loaded in memory. Stage 2
                 ' below runs whether or not this stage threw, and it sends the same dtSave. The
                 ' Exit Sub on an empty dtSave skips both stages.
-                Dim rtn As Integer = invOrder.release(dtSave, 1, 0, 0, 0, My.Settings.UserID, m_UserS)
+                invOrder.release(dtSave, 1, 0, 0, 0, My.Settings.UserID, m_UserS)
                 UpdateStatusAsReleased()
             Catch ex As Exception
                 Dim ErrorMsg As String = Me.Title & " , Error  - unable to save orders  "
