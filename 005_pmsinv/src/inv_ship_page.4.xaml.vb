@@ -423,19 +423,26 @@ Partial Public Class inv_ship_page   ' page start, customer index, sales order s
     End Sub
 
     ''' <summary>
-    ''' The lines of the selected sales order; Show all order lines includes lines with no stock
-    ''' allocated yet.
+    ''' The lines of the selected sales order or, with Show all work orders ticked, every line of
+    ''' the account that has stock allocated. OrderLines takes the account in its second argument,
+    ''' 0 for all accounts, as its other callers pass it.
     ''' </summary>
     Private Sub loadLines()
         Try
-            If dgvShipCustomers.SelectedRows.Count = 0 Then
-                If dtLines IsNot Nothing Then dtLines.Clear()
-                Exit Sub
+            Dim AccountID As Integer = 0
+            If chkAllCustomers.IsChecked <> True And cmbAccountIDs.SelectedIndex >= 0 Then
+                AccountID = CInt(dtIndex.Rows(cmbAccountIDs.SelectedIndex)("AccountID"))
+            End If
+            Dim SalesOrderRef As String = ""
+            If chkBoxShowAllWorkOrders.IsChecked <> True Then
+                If dgvShipCustomers.SelectedRows.Count = 0 Then
+                    If dtLines IsNot Nothing Then dtLines.Clear()
+                    Exit Sub
+                End If
+                SalesOrderRef = CStr(dgvShipCustomers.SelectedRows(0).Cells("SalesOrderRef").Value)
             End If
             Dim objShip As Ishipping = CType(Activator.GetObject(GetType(Ishipping), locationURI), Ishipping)
-            Dim ShowAllOrders As Integer = 0
-            If chkBoxShowAllWorkOrders.IsChecked = True Then ShowAllOrders = 1
-            dtLines = objShip.OrderLines(CStr(dgvShipCustomers.SelectedRows(0).Cells("SalesOrderRef").Value), ShowAllOrders, My.Settings.UserID, m_UserS).Copy
+            dtLines = objShip.OrderLines(SalesOrderRef, AccountID, My.Settings.UserID, m_UserS).Copy
             ' The print page skips hidden columns.
             For Each hideCol As String In New String() {"AccountID", "AddressID", "ShipMethodID", "UnitPrice", "ItemDiscount", "SalesOrderRef", "ContractNo", "CustRef", "UnitDescription", "UnitQty"}
                 If dtLines.Columns.Contains(hideCol) Then dtLines.Columns(hideCol).ColumnMapping = MappingType.Hidden
@@ -577,17 +584,15 @@ Partial Public Class inv_ship_page   ' page start, customer index, sales order s
     End Sub
 
     ''' <summary>
-    ''' Puts one line of the shown sales order on the pick list of its customer and delivery
-    ''' address, starting that pick list, with a new shipping reference, when there is none.
-    ''' Returns False when the line cannot be added.
+    ''' Puts one shown order line on the pick list of its customer and delivery address, starting
+    ''' that pick list, with a new shipping reference, when there is none. Returns False when the
+    ''' line cannot be added.
     ''' </summary>
     Private Function addToPickList(ByVal r As Integer) As Boolean
-        If dgvShipCustomers.SelectedRows.Count = 0 Then Return False
         Try
-            Dim so As DataGridViewRow = dgvShipCustomers.SelectedRows(0)
             Dim ln As DataRow = CType(dgvSalesItems.Rows(r).DataBoundItem, DataRowView).Row
-            Dim AccountID As Integer = CInt(so.Cells("AccountID").Value)
-            Dim AddressID As Integer = CInt(so.Cells("AddressID").Value)
+            Dim AccountID As Integer = CInt(ln("AccountID"))
+            Dim AddressID As Integer = CInt(ln("AddressID"))
             For p As Integer = 0 To dtLinesPB.Rows.Count - 1
                 If CStr(dtLinesPB.Rows(p)("WorkOrderID")) = CStr(ln("WorkOrderID")) Then
                     txtCaptionText.Text = "Order line " & CStr(ln("WorkOrderID")) & " is already on a pick list"
@@ -600,15 +605,22 @@ Partial Public Class inv_ship_page   ' page start, customer index, sales order s
                 If dtPickListCustomers.Rows(c)("AccountID") = AccountID And dtPickListCustomers.Rows(c)("AddressID") = AddressID Then Exit For
             Next
             If c = dtPickListCustomers.Rows.Count Then
+                ' The customer's name comes with the sales order the line belongs to.
+                Dim AccountName As String = AccountID.ToString
+                If dtSalesOrders IsNot Nothing Then
+                    For Each so As DataRow In dtSalesOrders.Rows
+                        If CStr(so("SalesOrderRef")) = CStr(ln("SalesOrderRef")) Then AccountName = CStr(so("Customer")) : Exit For
+                    Next
+                End If
                 Dim objShip As Ishipping = CType(Activator.GetObject(GetType(Ishipping), locationURI), Ishipping)
                 Dim pickNoteRef As String = objShip.shippinggetRefNo(AccountID, My.Settings.UserID, m_UserS)
                 Dim cRow As DataRow = dtPickListCustomers.NewRow
                 cRow("PickNote") = pickNoteRef
                 cRow("AccountID") = AccountID
                 cRow("AddressID") = AddressID
-                cRow("ShipMethodID") = CInt(so.Cells("ShipMethodID").Value)
-                cRow("AccountName") = CStr(so.Cells("Customer").Value)
-                cRow("Customer") = CStr(so.Cells("Customer").Value) & "  " & pickNoteRef
+                cRow("ShipMethodID") = CInt(ln("ShipMethodID"))
+                cRow("AccountName") = AccountName
+                cRow("Customer") = AccountName & "  " & pickNoteRef
                 dtPickListCustomers.Rows.Add(cRow)
                 dtPickListCustomers.AcceptChanges()
                 cmbStockPickCustomers.Items.Add(cRow("Customer"))
@@ -620,9 +632,6 @@ Partial Public Class inv_ship_page   ' page start, customer index, sales order s
                     newRow(dc.ColumnName) = ln(dc.ColumnName)
                 End If
             Next
-            newRow("AccountID") = AccountID
-            newRow("AddressID") = AddressID
-            newRow("SalesOrderRef") = so.Cells("SalesOrderRef").Value
             newRow("Picked") = "No"
             dtLinesPB.Rows.Add(newRow)
             dtLinesPB.AcceptChanges()
