@@ -78,7 +78,7 @@ Public Class Window1
 
             Dim strStarting As String = Me.Title & " , Error - unable to start,  "
             ErrorMsgWrite.WriteMsg(strStarting, exp.Message, True)
-            My.Application.Shutdown()
+            System.Windows.Application.Current.Shutdown()
 
         Catch ex As Exception
 
@@ -301,7 +301,7 @@ Public Class Window1
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         ' Shutdown ends the whole application, including the remoting host, not just this window.
-        My.Application.Shutdown()
+        System.Windows.Application.Current.Shutdown()
     End Sub
 
     Private Sub mnuAdminHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -363,7 +363,7 @@ Public Class Window1
 
             ' This uses the connection string from verifyDBName. If that lookup failed it is still
             ' "Not found", and the connection fails into the catches below.
-            sqlConn = New Microsoft.Data.SqlClient.SqlConnection(My.MySettings.Default.currentDBStr.ToString)
+            sqlConn = New Microsoft.Data.SqlClient.SqlConnection(My.MySettings.Default.currentDBStr.ToString & "TrustServerCertificate=True;")
             srvConn = New Microsoft.SqlServer.Management.Common.ServerConnection(sqlConn)
             srv = New Microsoft.SqlServer.Management.Smo.Server(srvConn)
 
@@ -447,7 +447,7 @@ Public Class Window1
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        My.Application.Shutdown()
+        System.Windows.Application.Current.Shutdown()
     End Sub
 
 
