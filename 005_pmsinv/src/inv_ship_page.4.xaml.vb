@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Windows.Input
 Imports Microsoft.Win32
 Imports pmsPrintFunctions
+Imports SharedFunctions
 Imports rem_gen
 
 Partial Public Class inv_ship_page   ' page start, customer index, sales order selection
