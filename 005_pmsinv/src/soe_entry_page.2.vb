@@ -11,32 +11,6 @@ Imports System.Math
 Partial Public Class soe_entry_page
     Inherits System.Windows.Controls.Page
 
-    Friend WithEvents lblCreditLimit As System.Windows.Controls.TextBlock
-
-    Friend WithEvents lblStatus As System.Windows.Controls.TextBlock
-
-    Friend WithEvents lblType As System.Windows.Controls.TextBlock
-
-    Friend WithEvents lblDiscount As System.Windows.Controls.TextBlock
-
-    Friend WithEvents chkSearchBy As System.Windows.Controls.CheckBox
-
-    Friend WithEvents cmbSearchIndex As System.Windows.Controls.ComboBox
-
-    Friend WithEvents lblRowCount As System.Windows.Controls.TextBlock
-
-    Friend WithEvents cmbAccountIDs As System.Windows.Controls.ComboBox
-
-    Friend WithEvents lblBalance As System.Windows.Controls.TextBlock
-
-    Friend WithEvents TabControl1 As System.Windows.Controls.TabControl
-
-    Friend WithEvents TabPageOrderPreview As System.Windows.Controls.TabItem
-
-    Friend WithEvents cmbLineOrderType As System.Windows.Controls.ComboBox
-
-    Friend WithEvents chkCashSale As System.Windows.Controls.CheckBox
-
 #Region "Import from file"
     ''' <summary>
     ''' Imports CSV lines of item, quantity and price, then verifies each item against the inventory

@@ -22,43 +22,6 @@ Imports System.Windows.Documents.FixedPage
 Partial Public Class soe_entry_page
     Inherits System.Windows.Controls.Page
 
-    Friend WithEvents soe_entry_pg As soe_entry_page
-    Friend WithEvents lblpdfFilepath As System.Windows.Controls.TextBlock
-    Friend WithEvents lblPDFfilename As System.Windows.Controls.TextBlock
-    Friend WithEvents btnIndexFind As System.Windows.Controls.Button
-    Friend WithEvents mnuContractNoQty As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuMnuItemQtyPrice As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuMnuItemQty As System.Windows.Controls.MenuItem
-    Friend WithEvents btnPrintDatatable As System.Windows.Controls.Button
-    Friend WithEvents btnExcelDatatable As System.Windows.Controls.Button
-    Friend WithEvents btnOK As System.Windows.Controls.Button
-    Friend WithEvents btnHelp As System.Windows.Controls.Button
-    Friend WithEvents btnIndexPrevious As System.Windows.Controls.Button
-    Friend WithEvents btnIndexNext As System.Windows.Controls.Button
-    Friend WithEvents btnGoIndex As System.Windows.Controls.Button
-    Friend WithEvents btnEditContracts As System.Windows.Controls.Button
-    Friend WithEvents btnCustomerAttributes As System.Windows.Controls.Button
-    Friend WithEvents btnModifyAddresses As System.Windows.Controls.Button
-    Friend WithEvents cmbNewItem As System.Windows.Controls.ComboBox
-    Friend WithEvents btnAddNewItem As System.Windows.Controls.Button
-    Friend WithEvents btnViewAdditionalSearch As System.Windows.Controls.Button
-    Friend WithEvents dgvPreview As System.Windows.Forms.DataGridView
-    Friend WithEvents lblRowPreview As System.Windows.Controls.TextBlock
-    Friend WithEvents txtCurrentRowPreview As System.Windows.Controls.TextBox
-    Friend WithEvents btnFindPreview As System.Windows.Controls.Button
-    Friend WithEvents btnPreviousPreview As System.Windows.Controls.Button
-    Friend WithEvents btnNextPreview As System.Windows.Controls.Button
-    Friend WithEvents btnRemovePreview As System.Windows.Controls.Button
-    Friend WithEvents bntModifyItemSalesPrice As System.Windows.Controls.Button
-    Friend WithEvents btnConfirmWorkOrder As System.Windows.Controls.Button
-    Friend WithEvents btnSaveAsQuotation1 As System.Windows.Controls.Button
-    Friend WithEvents cmbAddressType As System.Windows.Controls.ComboBox
-    Friend WithEvents dgPriceDetails As System.Windows.Forms.DataGrid
-    Friend WithEvents TabPageQuote As System.Windows.Controls.TabItem
-    Friend WithEvents lblQuoIndex As System.Windows.Controls.TextBlock
-    Friend WithEvents btnPrevQuo As System.Windows.Controls.Button
-    Friend WithEvents btnNextQuo As System.Windows.Controls.Button
-
     Private dtIndex As New DataTable
     Private dtLocations As New DataTable
     Private dtLines As New DataTable("Preview")
