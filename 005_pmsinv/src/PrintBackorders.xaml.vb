@@ -22,26 +22,6 @@ Partial Public Class pur_backorders_print_page
 
   Dim lf As Integer
   Dim m_UserS As String
-
-  Friend WithEvents txtCaptionText As System.Windows.Controls.TextBlock
-
-  Friend WithEvents chkSearchBy As System.Windows.Controls.CheckBox
-
-  Friend WithEvents cmbSearchIndex As System.Windows.Controls.ComboBox
-
-  Friend WithEvents chkViewAllSuppliers As System.Windows.Controls.CheckBox
-
-  Friend WithEvents cmbAccountIDs As System.Windows.Controls.ComboBox
-
-  Friend WithEvents txtDeliveryTime As System.Windows.Controls.TextBox
-
-  Friend WithEvents cmbPrintAcrobat As System.Windows.Controls.ComboBox
-
-  Friend WithEvents NumericPrintCopies As System.Windows.Controls.ComboBox
-
-  Friend WithEvents txtNotes As System.Windows.Controls.TextBox
-
-  Friend WithEvents dgvCurrent As System.Windows.Forms.DataGridView
 #End Region
 
 #Region "load data"

@@ -41,155 +41,10 @@ Partial Public Class pur_backorders_print_page
     End Property
 
     ''' <summary>
-    ''' The whole layout is built in code by InitializeComponent.
+    ''' The layout comes from pur_backorders_print_page.xaml, which InitializeComponent loads.
     ''' </summary>
     Public Sub New()
         InitializeComponent()
-    End Sub
-
-    Private Sub InitializeComponent()
-        pur_backorders_print_pg = Me
-        Me.Name = "pur_backorders_print_pg"
-
-        Dim rootPanel As New DockPanel()
-        rootPanel.Margin = New Thickness(5)
-
-        ' captions
-        Dim captionPanel As New StackPanel()
-        DockPanel.SetDock(captionPanel, Dock.Top)
-        txtCaptionText = New TextBlock() With {.Name = "txtCaptionText", .FontSize = 16, .FontWeight = FontWeights.Bold}
-        lblPurchaseReference = New TextBlock() With {.Name = "lblPurchaseReference"}
-        lblpdfFilepath = New TextBlock() With {.Name = "lblpdfFilepath"}
-        lblPDFfilename = New TextBlock() With {.Name = "lblPDFfilename"}
-        captionPanel.Children.Add(txtCaptionText)
-        captionPanel.Children.Add(lblPurchaseReference)
-        captionPanel.Children.Add(lblpdfFilepath)
-        captionPanel.Children.Add(lblPDFfilename)
-        rootPanel.Children.Add(captionPanel)
-
-        ' search and supplier selection
-        Dim searchPanel As New StackPanel() With {.Orientation = Orientation.Horizontal, .Margin = New Thickness(0, 5, 0, 5)}
-        DockPanel.SetDock(searchPanel, Dock.Top)
-        chkSearchBy = New CheckBox() With {.Name = "chkSearchBy", .Content = "search by", .VerticalAlignment = VerticalAlignment.Center, .Margin = New Thickness(2)}
-        cmbSearchIndex = New ComboBox() With {.Name = "cmbSearchIndex", .Width = 150, .IsEditable = True, .Margin = New Thickness(2)}
-        btnIndexFind = New Button() With {.Name = "btnIndexFind", .Content = "Find", .Margin = New Thickness(2)}
-        btnIndexPrevious = New Button() With {.Name = "btnIndexPrevious", .Content = "<", .Margin = New Thickness(2)}
-        btnIndexNext = New Button() With {.Name = "btnIndexNext", .Content = ">", .Margin = New Thickness(2)}
-        lblRowCount = New TextBlock() With {.Name = "lblRowCount", .VerticalAlignment = VerticalAlignment.Center, .Margin = New Thickness(2)}
-        chkViewAllSuppliers = New CheckBox() With {.Name = "chkViewAllSuppliers", .Content = "All Suppliers", .VerticalAlignment = VerticalAlignment.Center, .Margin = New Thickness(10, 2, 2, 2)}
-        cmbAccountIDs = New ComboBox() With {.Name = "cmbAccountIDs", .Width = 150, .IsEditable = True, .Margin = New Thickness(2)}
-        btnGo = New Button() With {.Name = "btnGo", .Content = "Go", .Margin = New Thickness(2)}
-        bntModifyPurchasePrice = New Button() With {.Name = "bntModifyPurchasePrice", .Content = "Modify Purchase Price", .Margin = New Thickness(2)}
-        btnModifyAddresses = New Button() With {.Name = "btnModifyAddresses", .Content = "Modify Addresses", .Margin = New Thickness(2)}
-        lblBalance = New TextBlock() With {.Name = "lblBalance", .VerticalAlignment = VerticalAlignment.Center, .Margin = New Thickness(2)}
-        searchPanel.Children.Add(chkSearchBy)
-        searchPanel.Children.Add(cmbSearchIndex)
-        searchPanel.Children.Add(btnIndexFind)
-        searchPanel.Children.Add(btnIndexPrevious)
-        searchPanel.Children.Add(btnIndexNext)
-        searchPanel.Children.Add(lblRowCount)
-        searchPanel.Children.Add(chkViewAllSuppliers)
-        searchPanel.Children.Add(cmbAccountIDs)
-        searchPanel.Children.Add(btnGo)
-        searchPanel.Children.Add(bntModifyPurchasePrice)
-        searchPanel.Children.Add(btnModifyAddresses)
-        searchPanel.Children.Add(lblBalance)
-        rootPanel.Children.Add(searchPanel)
-
-        ' command buttons
-        Dim commandPanel As New StackPanel() With {.Orientation = Orientation.Horizontal, .HorizontalAlignment = HorizontalAlignment.Right, .Margin = New Thickness(0, 5, 0, 0)}
-        DockPanel.SetDock(commandPanel, Dock.Bottom)
-        btnPrintDatatable = New Button() With {.Name = "btnPrintDatatable", .Content = "Print", .Width = 75, .Margin = New Thickness(2)}
-        btnExcelDatatable = New Button() With {.Name = "btnExcelDatatable", .Content = "Excel", .Width = 75, .Margin = New Thickness(2)}
-        btnOK = New Button() With {.Name = "btnOK", .Content = "OK", .Width = 75, .Margin = New Thickness(2)}
-        btnHelp = New Button() With {.Name = "btnHelp", .Content = "Help", .Width = 75, .Margin = New Thickness(2)}
-        commandPanel.Children.Add(btnPrintDatatable)
-        commandPanel.Children.Add(btnExcelDatatable)
-        commandPanel.Children.Add(btnOK)
-        commandPanel.Children.Add(btnHelp)
-        rootPanel.Children.Add(commandPanel)
-
-        TabControl1 = New TabControl() With {.Name = "TabControl1"}
-
-        ' release lines
-        TabPageReleaseLines = New TabItem() With {.Name = "TabPageReleaseLines", .Header = "Release Lines"}
-        Dim releasePanel As New DockPanel()
-        Dim releaseButtons As New StackPanel() With {.Width = 150, .Margin = New Thickness(5, 0, 0, 0)}
-        DockPanel.SetDock(releaseButtons, Dock.Right)
-        lblPrintRow = New TextBlock() With {.Name = "lblPrintRow", .Margin = New Thickness(2)}
-        btnPreviousPrint = New Button() With {.Name = "btnPreviousPrint", .Content = "Previous", .Margin = New Thickness(2)}
-        btnNextPrint = New Button() With {.Name = "btnNextPrint", .Content = "Next", .Margin = New Thickness(2)}
-        btnRemovePrint = New Button() With {.Name = "btnRemovePrint", .Content = "Remove", .Margin = New Thickness(2)}
-        btnLoadOrderLine = New Button() With {.Name = "btnLoadOrderLine", .Content = "Add Order Line", .Margin = New Thickness(2)}
-        btnAddAllOrderLines = New Button() With {.Name = "btnAddAllOrderLines", .Content = "Add All Order Lines", .Margin = New Thickness(2)}
-        btnAlternateSuppliers = New Button() With {.Name = "btnAlternateSuppliers", .Content = "Alternate Suppliers", .Margin = New Thickness(2)}
-        btnStockOrder = New Button() With {.Name = "btnStockOrder", .Content = "Stock Order", .Margin = New Thickness(2)}
-        releaseButtons.Children.Add(lblPrintRow)
-        releaseButtons.Children.Add(btnPreviousPrint)
-        releaseButtons.Children.Add(btnNextPrint)
-        releaseButtons.Children.Add(btnRemovePrint)
-        releaseButtons.Children.Add(btnLoadOrderLine)
-        releaseButtons.Children.Add(btnAddAllOrderLines)
-        releaseButtons.Children.Add(btnAlternateSuppliers)
-        releaseButtons.Children.Add(btnStockOrder)
-        releasePanel.Children.Add(releaseButtons)
-        dgvPrint = New System.Windows.Forms.DataGridView() With {.Name = "dgvPrint"}
-        releasePanel.Children.Add(New System.Windows.Forms.Integration.WindowsFormsHost() With {.Child = dgvPrint})
-        TabPageReleaseLines.Content = releasePanel
-        TabControl1.Items.Add(TabPageReleaseLines)
-
-        ' preview lines
-        TabPagePreviewLines = New TabItem() With {.Name = "TabPagePreviewLines", .Header = "Preview Lines"}
-        Dim previewPanel As New DockPanel()
-        Dim previewButtons As New StackPanel() With {.Width = 150, .Margin = New Thickness(5, 0, 0, 0)}
-        DockPanel.SetDock(previewButtons, Dock.Right)
-        lblPreviewRow = New TextBlock() With {.Name = "lblPreviewRow", .Margin = New Thickness(2)}
-        btnPreviousPreview = New Button() With {.Name = "btnPreviousPreview", .Content = "Previous", .Margin = New Thickness(2)}
-        btnNextPreview = New Button() With {.Name = "btnNextPreview", .Content = "Next", .Margin = New Thickness(2)}
-        btnRemovePreview = New Button() With {.Name = "btnRemovePreview", .Content = "Remove", .Margin = New Thickness(2)}
-        wfDateTimeSetDeliveryDate = New System.Windows.Forms.DateTimePicker() With {.Name = "wfDateTimeSetDeliveryDate", .Format = System.Windows.Forms.DateTimePickerFormat.Short}
-        txtDeliveryTime = New TextBox() With {.Name = "txtDeliveryTime", .Margin = New Thickness(2)}
-        cmbDefaultShipMethod = New ComboBox() With {.Name = "cmbDefaultShipMethod", .Margin = New Thickness(2)}
-        btnPrintAll = New Button() With {.Name = "btnPrintAll", .Content = "Print All", .Margin = New Thickness(2)}
-        cmbPrintAcrobat = New ComboBox() With {.Name = "cmbPrintAcrobat", .Margin = New Thickness(2)}
-        NumericPrintCopies = New ComboBox() With {.Name = "NumericPrintCopies", .IsEditable = True, .Margin = New Thickness(2)}
-        btnFilePath = New Button() With {.Name = "btnFilePath", .Content = "File Path", .Margin = New Thickness(2)}
-        btnPDFOpen = New Button() With {.Name = "btnPDFOpen", .Content = "Open PDF", .Margin = New Thickness(2)}
-        btneMail = New Button() With {.Name = "btneMail", .Content = "eMail", .Margin = New Thickness(2)}
-        txtNotes = New TextBox() With {.Name = "txtNotes", .Height = 60, .AcceptsReturn = True, .TextWrapping = TextWrapping.Wrap, .Margin = New Thickness(2)}
-        previewButtons.Children.Add(lblPreviewRow)
-        previewButtons.Children.Add(btnPreviousPreview)
-        previewButtons.Children.Add(btnNextPreview)
-        previewButtons.Children.Add(btnRemovePreview)
-        previewButtons.Children.Add(New TextBlock() With {.Text = "delivery date", .Margin = New Thickness(2)})
-        previewButtons.Children.Add(New System.Windows.Forms.Integration.WindowsFormsHost() With {.Child = wfDateTimeSetDeliveryDate, .Height = 22, .Margin = New Thickness(2)})
-        previewButtons.Children.Add(New TextBlock() With {.Text = "delivery time", .Margin = New Thickness(2)})
-        previewButtons.Children.Add(txtDeliveryTime)
-        previewButtons.Children.Add(New TextBlock() With {.Text = "ship method", .Margin = New Thickness(2)})
-        previewButtons.Children.Add(cmbDefaultShipMethod)
-        previewButtons.Children.Add(btnPrintAll)
-        previewButtons.Children.Add(cmbPrintAcrobat)
-        previewButtons.Children.Add(New TextBlock() With {.Text = "copies", .Margin = New Thickness(2)})
-        previewButtons.Children.Add(NumericPrintCopies)
-        previewButtons.Children.Add(btnFilePath)
-        previewButtons.Children.Add(btnPDFOpen)
-        previewButtons.Children.Add(btneMail)
-        previewButtons.Children.Add(New TextBlock() With {.Text = "notes", .Margin = New Thickness(2)})
-        previewButtons.Children.Add(txtNotes)
-        previewPanel.Children.Add(previewButtons)
-        dgvPreview = New System.Windows.Forms.DataGridView() With {.Name = "dgvPreview"}
-        previewPanel.Children.Add(New System.Windows.Forms.Integration.WindowsFormsHost() With {.Child = dgvPreview})
-        TabPagePreviewLines.Content = previewPanel
-        TabControl1.Items.Add(TabPagePreviewLines)
-
-        ' printed orders
-        TabPagePrintedOrders = New TabItem() With {.Name = "TabPagePrintedOrders", .Header = "Printed Orders"}
-        dgvCurrent = New System.Windows.Forms.DataGridView() With {.Name = "dgvCurrent"}
-        TabPagePrintedOrders.Content = New System.Windows.Forms.Integration.WindowsFormsHost() With {.Child = dgvCurrent}
-        TabControl1.Items.Add(TabPagePrintedOrders)
-
-        rootPanel.Children.Add(TabControl1)
-        Me.Content = rootPanel
     End Sub
 
     ''' <summary>
@@ -362,7 +217,7 @@ Partial Public Class pur_backorders_print_page
         End Try
     End Sub
     Private Sub btnExcelDatatable_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExcelDatatable.Click
-        ' The tab is found by its Name string, so renaming a tab in InitializeComponent means
+        ' The tab is found by its Name string, so renaming a tab in the XAML means
         ' these buttons quietly do nothing for it.
         Dim currentTab As TabItem = TabControl1.SelectedItem
         If currentTab.Name.ToString = "TabPageReleaseLines" Then
