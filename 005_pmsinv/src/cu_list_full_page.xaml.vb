@@ -483,7 +483,7 @@ Class cu_list_full_page
     ''' </summary>
     Private Sub btnAttributes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If dgv1.SelectedRows.Count = 0 Then Exit Sub
-        Dim frm As New frmCustAttributes
+        Dim frm As New cu_admin_attribute_dlg_win
         frm.UserS = m_UserS
         frm.AccountID = CInt(dgv1.SelectedRows.Item(0).Cells("AccountID").Value)
         frm.AccountName = dgv1.SelectedRows.Item(0).Cells("AccountName").Value

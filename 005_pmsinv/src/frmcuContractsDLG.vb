@@ -453,7 +453,7 @@ Public Class frmcuContractsDLG
                 dtInsert.AcceptChanges()
                 record.strEntity = "SL"
                 record.GeneralPurpose = dtInsert.Copy
-                Dim ContractData As DataStruct
+                Dim ContractData As dtDSParameters
                 Dim ContractID As Integer
                 ContractData = objServerObject.insertContract(record, My.Settings.UserID, Me.m_UserS)
                 ' The returned intEntity becomes the new row's TransactionID, which later update
@@ -1002,7 +1002,7 @@ Public Class frmcuContractsDLG
                         ' The whole preview goes to the server in a single insertContract call.
                         record.GeneralPurpose = Me.dtRecords.Copy
                         Dim ItemPriceID As Integer
-                        Dim itempricedata As DataStruct
+                        Dim itempricedata As dtDSParameters
                         itempricedata = objServerObject.insertContract(record, My.Settings.UserID, Me.m_UserS)
                         ItemPriceID = itempricedata.intEntity
                         ' Clearing the item forces a fresh item selection before the next single

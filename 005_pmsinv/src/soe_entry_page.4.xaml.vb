@@ -12,7 +12,7 @@ Partial Public Class soe_entry_page
         Dim row As Integer = cmbAccountIDs.SelectedIndex
         If row < 0 Then Exit Sub
 
-        Dim d As New soe_accountsDetailsDLG
+        Dim d As New cu_admin_attribute_dlg_win
         d.UserS = m_UserS
         d.AccountID = dtIndex.Rows(row)("AccountID")
         d.AccountName = dtIndex.Rows(row)("AccountName")

@@ -708,7 +708,7 @@ Partial Public Class soe_quo_nc_edit_win_dlg
         End If
         Dim quoIndex As Integer = cmbCustomerName.SelectedIndex
 
-        Dim dlgA As New frmAccountDetailsDLG()
+        Dim dlgA As New cu_admin_attribute_dlg_win()
         dlgA.UserS = m_UserS
         dlgA.AccountID = 0
         dlgA.txtNewCustomerName.Text = dtIndex.Rows(quoIndex)("Customer")
