@@ -5,6 +5,9 @@ Imports System.IO
 Imports System.Drawing.Printing
 Imports System.Drawing
 Imports System.Windows.Forms
+Imports Forms = System.Windows.Forms
+Imports TabItem = System.Windows.Controls.TabItem
+Imports System.Windows.Navigation
 
 Class cu_list_full_page
     Private locationURI As String = My.Settings.ConnectProtocol.ToString & _
@@ -436,7 +439,7 @@ Class cu_list_full_page
     Private Sub loadPage(ByVal tabName As String)
         If lf = 0 Then Exit Sub
 
-        Cursor.Current = Cursors.WaitCursor
+        System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
         ' The toolbar starts from the customer tab layout and switches to the address controls
         ' only when that tab is shown.
@@ -466,7 +469,7 @@ Class cu_list_full_page
             loadAdrList()
         End If
         setCaptionttext()
-        Cursor.Current = Cursors.Default
+        System.Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
     ''' <summary>
     ''' A status change reloads whichever tab is selected.
@@ -519,7 +522,7 @@ Class cu_list_full_page
 
         Try
 
-            Cursor.Current = Cursors.WaitCursor
+            System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             If cmbStatusList.SelectedIndex < 0 Then Exit Sub
 
@@ -718,7 +721,7 @@ Class cu_list_full_page
         If lf = 0 Then Exit Sub
         Try
 
-            Cursor.Current = Cursors.WaitCursor
+            System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             ' No address type is selected at first, so the address tab stays empty until one is
             ' picked.

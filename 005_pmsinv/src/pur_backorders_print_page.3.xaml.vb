@@ -8,7 +8,6 @@ Imports System.Drawing
 Imports System.Windows.Forms
 Imports rem__Gen = rem_gen
 
-Imports landetor = landetor
 
 Imports rem_gen
 Imports SharedFunctions

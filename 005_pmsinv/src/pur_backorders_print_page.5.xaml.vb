@@ -14,7 +14,6 @@ Imports System.Runtime.Remoting.Channels
 Imports System.Runtime.Remoting.Channels.Tcp
 
 Imports rem_gen
-Imports rem_gen.IBse
 Imports rem_gen.ImasterItems
 Imports rem_gen.InVol
 
@@ -290,7 +289,7 @@ Partial Public Class pur_backorders_print_page
             dtPreview.AcceptChanges()
 
             ' The purchase order number from row 0 is sent for the whole table.
-            obj2.OrderLineUpdate(dtPreview, cmbDefaultShipMethod.SelectedValue, dtIndex(accRowS).Item("AccountID"), dtPreview.Rows(0).Item("PurchaseOrder"), 2, My.Settings.UserID, m_UserS)
+            obj2.OrderLineUpdate(dtPreview, cmbDefaultShipMethod.SelectedValue, dtIndex.Rows(accRowS).Item("AccountID"), dtPreview.Rows(0).Item("PurchaseOrder"), 2, My.Settings.UserID, m_UserS)
 
         Catch ex As Exception
             Dim msg As String

@@ -16,7 +16,7 @@ Partial Public Class pur_backorders_print_page
             Return
         End If
         Try
-            Cursor.Current = Cursors.WaitCursor
+            System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             Dim myProcessStartInfo As ProcessStartInfo
             Dim myProcess As New Process()
             ' Opens the PDF with the program Windows associates with the file.
@@ -72,7 +72,7 @@ Partial Public Class pur_backorders_print_page
 
     Private Sub eMailInvoice(ByVal MsgFrom As String, ByVal MsgTo As String, ByVal MsgSubject As String, ByVal MsgBody As String)
         Try
-            Cursor.Current = Cursors.WaitCursor
+            System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             Dim attachment As System.Net.Mail.Attachment
             Dim client As System.Net.Mail.SmtpClient

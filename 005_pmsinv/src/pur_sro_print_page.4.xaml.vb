@@ -102,7 +102,7 @@ Partial Public Class pur_sro_print_page
         End If
 
         Try
-            Cursor.Current = Cursors.WaitCursor
+            System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             ' A remote proxy is obtained at locationURI on each click.
             Dim StkBse As IInventoryForm = DirectCast(Activator.GetObject(GetType(IInventoryForm), locationURI), IInventoryForm)
@@ -256,7 +256,7 @@ Partial Public Class pur_sro_print_page
             End If
         End If
 
-        Cursor.Current = Cursors.WaitCursor
+        System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
         ' The "Order_saved" caption marks an order that has already been numbered and released. A
         ' later click skips numbering and release, and only prints or saves the order again.
@@ -437,7 +437,7 @@ Partial Public Class pur_sro_print_page
 
             Dim orderBse As IinvStkReOrder = DirectCast(Activator.GetObject(GetType(IinvStkReOrder), locationURI), IinvStkReOrder)
             ' The whole preview table is sent to the remote service in one call.
-            orderBse.release(dtPreview, 2, 1, dtIndex(intItemIDX).Item("AccountID"), cmbDefaultShipMethod.SelectedValue, My.Settings.UserID, m_UserS)
+            orderBse.release(dtPreview, 2, 1, dtIndex.Rows(intItemIDX).Item("AccountID"), cmbDefaultShipMethod.SelectedValue, My.Settings.UserID, m_UserS)
 
         Catch ex As Exception
             Dim strMsg As String = Title & " , Error  - unable to release stock purchase orders "

@@ -153,7 +153,7 @@ Partial Public Class soe_quo_nc_edit_win_dlg
         Try
             ' define font set
 
-            Dim fontTitle As New Font("Times New Roman", 14, FontStyle.Bold)
+            Dim fontTitle As New Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)
             Dim fontSubTitle As New Font("Arial", 10)
             Dim fontColHdr As New Font("Arial", 7)
             Dim leftMargin As Single = e.MarginBounds.Left

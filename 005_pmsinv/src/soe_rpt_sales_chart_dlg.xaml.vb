@@ -2,7 +2,6 @@ Imports pms_inv.ErrorMsgWrite
 Imports System.Data
 Imports System.Data.SqlClient
 Imports System.Threading.Thread
-Imports rem_gen.IorderEntry
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Media

@@ -10,6 +10,8 @@ Imports System.Runtime.Serialization.Formatters.Binary
 Imports System.IO
 Imports System.Security.Cryptography
 Imports System.Drawing.Drawing2D
+Imports Forms = System.Windows.Forms
+Imports TabItem = System.Windows.Controls.TabItem
 
 Public Partial Class soe_rpt_sum_page
 

@@ -11,14 +11,14 @@ Imports SharedFunctions
 Imports SharedFunctions.verifyDecimal
 Imports SharedFunctions.verifychars
 Imports SharedFunctions.RegionaldateTime
+Imports TabItem = System.Windows.Controls.TabItem
+Imports System.Windows.Navigation
+Imports Key = System.Windows.Input.Key
 
 Imports rem_gen
-Imports rem_gen.Iadministration
 Imports rem_gen.adminstratordata
-Imports rem_gen.IadminSupplier
 Imports rem_gen.dtDSParameters
 
-Imports rem_gen.Isj
 #End Region
 
 Partial Public Class su_admin_page
@@ -1355,7 +1355,7 @@ Partial Public Class su_admin_page
         ' Users with UserType 0 may not open the address editor; the contract editor applies the
         ' same rule.
         If My.Settings.UserType = 0 Then
-            System.Windows.MessageBox.Show("You do not have permission for this action", Title, MessageBoxButton.OK, MessageBoxImage.Information)
+            System.Windows.MessageBox.Show("You do not have permission for this action", Title, System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Information)
             Exit Sub
         End If
 
@@ -1593,7 +1593,7 @@ Partial Public Class su_admin_page
 
     Private Sub btnContractDetails_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If My.Settings.UserType = 0 Then
-            System.Windows.MessageBox.Show("You do not have permission for this action", Title, MessageBoxButton.OK, MessageBoxImage.Information)
+            System.Windows.MessageBox.Show("You do not have permission for this action", Title, System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Information)
             Exit Sub
         End If
 
