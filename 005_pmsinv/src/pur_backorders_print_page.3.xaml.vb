@@ -311,10 +311,10 @@ Partial Public Class pur_backorders_print_page
 
             Dim appPath As String = My.Application.Info.DirectoryPath
             Dim fileReader As System.IO.StreamReader
-            ' The file name is built from the page Name, so each page reads its own saved search
-            ' values from the application folder. The True argument lets the reader detect the
-            ' encoding from a byte order mark.
-            fileReader = New System.IO.StreamReader(appPath & "\" & Me.Name & "index99.txt", True)
+            ' The file name is built from the page Name and the user (spaces and dots stripped), as
+            ' saveIndexes writes it. The True argument lets the reader detect the encoding from a
+            ' byte order mark.
+            fileReader = New System.IO.StreamReader(appPath & "\" & Me.Name & "index" & Replace(Replace(m_UserS, " ", ""), ".", "") & ".txt", True)
             ' Items are appended without clearing first, so calling this twice lists each saved
             ' value twice.
             Do While fileReader.Peek() <> -1
