@@ -42,7 +42,9 @@ Public Class ClientStartTests
 
 End Class
 
-' The client's permission checks on what the server's landetor.ILoadPermissions hands back.
+' The client's permission checks on what the server's landetor.ILoadPermissions hands back. A
+' refused user is told so in a message box, which the WinFormsDriver answers.
+<Collection("WinForms")>
 Public Class PermissionsTests
 
     ' Stands for the server's answer to landetor.ILoadPermissions (the user_permissions procedure):
@@ -78,37 +80,19 @@ Public Class PermissionsTests
         End Function
     End Class
 
-    ' verifyPermission tells a refused user so in a message box: this closes it.
-    Private Shared Function closingMessageBoxes(Of T)(ByVal f As Func(Of T)) As T
-        Dim running As Boolean = True
-        Dim closer As New Threading.Thread(
-            Sub()
-                Do While running
-                    For Each w As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList()
-                        w.BeginInvoke(New Action(AddressOf w.Close))
-                    Next
-                    Threading.Thread.Sleep(100)
-                Loop
-            End Sub)
-        closer.IsBackground = True
-        closer.Start()
-        Try
-            Return f()
-        Finally
-            running = False
-        End Try
-    End Function
-
     <Fact>
     Public Sub APermissionPassesForTheUserWhoHoldsItAndNotForOneWhoLacksIt()
         PermissionsServer.Register()
-        Dim holder As New Permissions
-        Assert.True(holder.loadPermissions(1, 12))
-        Assert.True(holder.verifyPermission("SIJ2"))
-        Dim lacking As New Permissions
-        Assert.True(lacking.loadPermissions(2, 12))
-        Assert.True(lacking.verifyPermission("PRJ2"))
-        Assert.False(closingMessageBoxes(Function() lacking.verifyPermission("SIJ2")))
+        Using driver As New WinFormsDriver
+            Dim holder As New Permissions
+            Assert.True(holder.loadPermissions(1, 12))
+            Assert.True(holder.verifyPermission("SIJ2"))
+            Dim lacking As New Permissions
+            Assert.True(lacking.loadPermissions(2, 12))
+            Assert.True(lacking.verifyPermission("PRJ2"))
+            Assert.False(lacking.verifyPermission("SIJ2"))
+            Assert.Equal("You do not have permission to do this action.(4)", driver.Messages.Single())
+        End Using
     End Sub
 
 End Class
