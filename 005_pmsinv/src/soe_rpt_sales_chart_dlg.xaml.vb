@@ -11,7 +11,7 @@ Partial Public Class soe_rpt_sales_chart_dlg
     Inherits Page
 
     Private m_UserS As String
-    Private locationURI As String 'holds the uniform resource locator - url for webservice
+    Private locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr" 'holds the uniform resource locator - url for webservice
     Private dtChartData As DataTable
     ''' <summary>
     ''' lf stays 0 until Page_Loaded finishes. While it is 0, loadPage and the change handlers
