@@ -155,6 +155,7 @@ Public Class frmMasOEConfQuoteDLG
             Catch ex As Exception
                 Dim strEMessage As String = Me.Text + " , Error  - unable to get Quotation ID  "
                 ErrorMsgWrite.WriteMsg(strEMessage, ex.Message, True)
+                DialogResult = DialogResult.None
                 Exit Sub
             End Try
             saveQuotation(CInt(strQuotationID))
