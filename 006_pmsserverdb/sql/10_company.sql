@@ -394,28 +394,32 @@ GO
 
 -- ---------------------------------------------------------------------------------- addresses
 
--- SourceID 3 customer, 2 supplier. Columns 0-9 are in the order AddressDB.update takes them.
+-- SourceID 1 the company, 2 a supplier, 3 a customer. The pages and AddressDB.update read the
+-- columns by position: 0 the type name, 1-3 the lines, 4 the post code, 5 the country, 6 tel,
+-- 7 e-mail, 8 fax, 9 contact; then AddressTypeID and AddressID, which the grids hide.
 CREATE PROCEDURE add_load
     @SourceID int,
     @AccountID int
 AS
 SET NOCOUNT ON
-SELECT a.AddressID, a.AddLine1, a.AddLine2, a.AddLine3, a.AddPostCode, a.AddLine4, a.TelNo, a.eMail,
-       a.FaxNo, a.Contact, isnull(t.AddressType, '') AS AddressType, a.AddressTypeID, a.SourceID,
-       a.AccountID, a.LastUpdated
+SELECT isnull(t.AddressType, '') AS AddressType, a.AddLine1, a.AddLine2, a.AddLine3, a.AddPostCode, a.AddLine4,
+       a.TelNo, a.eMail, a.FaxNo, a.Contact, a.AddressTypeID, a.AddressID
 FROM add_adr a
 LEFT JOIN add_ty t ON a.AddressTypeID = t.AddressTypeID
 WHERE a.SourceID = @SourceID AND a.AccountID = @AccountID
 ORDER BY t.AddressType
 GO
 
+-- One address in add_load's columns, and FullAdd, its lines on one line for a text box.
 CREATE PROCEDURE add_load_byAddressID
     @AddressID int
 AS
 SET NOCOUNT ON
-SELECT a.AddressID, a.AddLine1, a.AddLine2, a.AddLine3, a.AddPostCode, a.AddLine4, a.TelNo, a.eMail,
-       a.FaxNo, a.Contact, isnull(t.AddressType, '') AS AddressType, a.AddressTypeID, a.SourceID,
-       a.AccountID, a.LastUpdated
+SELECT isnull(t.AddressType, '') AS AddressType, a.AddLine1, a.AddLine2, a.AddLine3, a.AddPostCode, a.AddLine4,
+       a.TelNo, a.eMail, a.FaxNo, a.Contact, a.AddressTypeID, a.AddressID,
+       isnull(stuff(isnull(', ' + nullif(a.AddLine1, ''), '') + isnull(', ' + nullif(a.AddLine2, ''), '')
+                    + isnull(', ' + nullif(a.AddLine3, ''), '') + isnull(', ' + nullif(a.AddPostCode, ''), '')
+                    + isnull(', ' + nullif(a.AddLine4, ''), ''), 1, 2, ''), '') AS FullAdd
 FROM add_adr a
 LEFT JOIN add_ty t ON a.AddressTypeID = t.AddressTypeID
 WHERE a.AddressID = @AddressID

@@ -720,9 +720,10 @@ WHERE b.ChildItem = @ItemNumber
 ORDER BY b.ItemNumber
 GO
 
--- Pages through the items of level LevelsID that are children in a bill of materials: the ten
--- after (Direction 1) or before (0) ChildItem, by item number (Col 0) or description (Col 1);
--- SearchString 1 instead lists those starting with Child.
+-- The items that may be added as a child of the item Child, whose level is LevelsID: items at
+-- that level or below (LevelsID 0 an assembly takes assemblies and items, 1 an item only items),
+-- leaving out Child itself. SearchString 1 finds the ten whose item number (Col 0) or description
+-- (Col 1) starts with ChildItem; 0 pages: the ten after (Direction 1) or before (0) ChildItem.
 CREATE PROCEDURE bm_subassy_seamless
     @Child varchar(30),
     @ChildItem varchar(30),
@@ -732,17 +733,18 @@ CREATE PROCEDURE bm_subassy_seamless
     @SearchString int
 AS
 SET NOCOUNT ON
+SET @ChildItem = isnull(@ChildItem, '')
 SELECT * FROM (
-    SELECT TOP 10 i.ItemNumber AS ChildItem, i.ItemDesc AS Description, i.LevelsID, i.Unit, i.UnitDesc, i.AvgVal
+    SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.ProcessID
     FROM inv_in i
-    WHERE i.LevelsID = @LevelsID AND EXISTS (SELECT 1 FROM bm_prs b WHERE b.ChildItem = i.ItemNumber)
-      AND ((@SearchString = 1 AND ((@Col = 1 AND i.ItemDesc LIKE @Child + '%') OR (@Col <> 1 AND i.ItemNumber LIKE @Child + '%')))
+    WHERE i.LevelsID >= isnull(@LevelsID, 0) AND i.ItemNumber <> isnull(@Child, '')
+      AND ((@SearchString = 1 AND ((@Col = 1 AND i.ItemDesc LIKE @ChildItem + '%') OR (@Col <> 1 AND i.ItemNumber LIKE @ChildItem + '%')))
         OR (@SearchString <> 1 AND @Direction = 1 AND ((@Col = 1 AND i.ItemDesc > @ChildItem) OR (@Col <> 1 AND i.ItemNumber > @ChildItem)))
         OR (@SearchString <> 1 AND @Direction <> 1 AND ((@Col = 1 AND i.ItemDesc < @ChildItem) OR (@Col <> 1 AND i.ItemNumber < @ChildItem))))
     ORDER BY CASE WHEN @SearchString <> 1 AND @Direction <> 1 THEN CASE WHEN @Col = 1 THEN i.ItemDesc ELSE i.ItemNumber END END DESC,
              CASE WHEN @Col = 1 THEN i.ItemDesc ELSE i.ItemNumber END
 ) d
-ORDER BY CASE WHEN @Col = 1 THEN d.Description ELSE d.ChildItem END
+ORDER BY CASE WHEN @Col = 1 THEN d.ItemDesc ELSE d.ItemNumber END
 GO
 
 -- ---------------------------------------------------------------------------------- stock orders

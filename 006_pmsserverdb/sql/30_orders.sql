@@ -529,20 +529,23 @@ WHERE (@ShowAllOrders = 0 OR o.AccountID = @ShowAllOrders)
 ORDER BY o.SalesOrderRef, o.WorkOrderID, sa.StoreLocation
 GO
 
--- The customer's open lines due within ForwardWindow days, with what is allocated to them.
+-- The customer's sales orders (AccountID '0': every customer's) with open lines due within
+-- ForwardWindow days: one row per sales order, with its customer, delivery address and ship
+-- method, the earliest date a line is required and how many lines are open.
 CREATE PROCEDURE shipping_salesorders_load
     @AccountID varchar(50),
     @ForwardWindow int
 AS
 SET NOCOUNT ON
-SELECT o.SalesOrderRef, o.WorkOrderID, o.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description, o.OrderQty,
-       isnull((SELECT sum(sa.Qtya) FROM inv_sa sa WHERE sa.JobNo = o.WorkOrderID AND sa.ItemNumber = o.ItemNumber), 0) AS Allocated,
-       o.DateReq, o.CustOrderRef AS CustomerRef, o.ShipMethodID, o.AddressID
+SELECT o.SalesOrderRef, isnull(sl.AccountName, '') AS Customer, max(o.CustOrderRef) AS CustomerRef,
+       min(o.DateReq) AS DateReq, count(*) AS Lines, o.AccountID, min(o.AddressID) AS AddressID,
+       min(o.ShipMethodID) AS ShipMethodID
 FROM oe_lns o
-LEFT JOIN inv_in i ON o.ItemNumber = i.ItemNumber
+LEFT JOIN sl_acc sl ON o.AccountID = sl.AccountID
 WHERE (isnull(@AccountID, '0') = '0' OR CONVERT(varchar(50), o.AccountID) = @AccountID)
   AND (o.DateReq IS NULL OR o.DateReq < dateadd(day, @ForwardWindow + 1, CONVERT(date, getdate())))
-ORDER BY o.DateReq, o.SalesOrderRef, o.WorkOrderID
+GROUP BY o.SalesOrderRef, o.AccountID, sl.AccountName
+ORDER BY min(o.DateReq), o.SalesOrderRef
 GO
 
 -- Ships ShipQty of an open line from the stock allocated to it at Location: the allocation is
@@ -1640,21 +1643,29 @@ GO
 
 -- ---------------------------------------------------------------------------------- production plan (masDB)
 
--- The planned stock orders required between the dates, with how much of each the order book
--- still has open.
+-- The planned stock orders required between the dates, with the state of the job each was
+-- released as (pro_cur; 'Loaded' once it has left the order book). mas_newstockorders_page
+-- imports CSV rows into this table by position, so the columns keep this order: StockOrder,
+-- ItemNumber, Description, OrderQty, UnitDescription, Unit, DateReq, LeadTime, UnitPrice,
+-- ShipMethodID, BuildBuy, TransactionID, ContractNo, AccountID (the job's source, text as the
+-- page writes a process into it), Status, StatusID; ForeCastID follows for mas_forecast_update.
 CREATE PROCEDURE mas_forecast_load
     @fromDate datetime,
     @tillDate datetime
 AS
 SET NOCOUNT ON
-SELECT f.ForeCastID, f.StockOrder, f.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description, f.OrderQty, f.DateReq,
-       isnull(bb.BuildBuy, '') AS BuildBuy,
-       isnull((SELECT sum(p.OrderQty - p.QtyReceived) FROM pro_cur p WHERE p.JobNo = f.StockOrder), 0) AS OpenQty,
-       isnull(u.UserName, '') AS UserName, f.DateRaised
+SELECT f.StockOrder, f.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description, f.OrderQty,
+       isnull(i.UnitDesc, '') AS UnitDescription, isnull(i.Unit, 1) AS Unit, f.DateReq,
+       isnull(i.DefaultLeadTime, 0) AS LeadTime, isnull(p.UnitPrice, 0) AS UnitPrice,
+       isnull(p.ShipMethodID, 0) AS ShipMethodID, isnull(bb.BuildBuy, '') AS BuildBuy, f.ForeCastID AS TransactionID,
+       isnull(p.PurchaseContractNo, '') AS ContractNo, isnull(p.Source, '0') AS AccountID,
+       isnull(st.Status, 'Loaded') AS Status, isnull(nullif(p.StatusID, 0), 12) AS StatusID, f.ForeCastID
 FROM mas_forecast f
 LEFT JOIN inv_in i ON f.ItemNumber = i.ItemNumber
 LEFT JOIN inv_bb bb ON i.BuildBuy = bb.BuildBuyID
-LEFT JOIN us_users u ON f.UserID = u.UserID
+OUTER APPLY (SELECT TOP 1 c.UnitPrice, c.ShipMethodID, c.PurchaseContractNo, c.Source, c.StatusID FROM pro_cur c
+             WHERE c.JobNo = f.StockOrder AND c.ItemNumber = f.ItemNumber ORDER BY c.TransactionID) p
+LEFT JOIN pro_st st ON p.StatusID = st.StatusID
 WHERE f.DateReq BETWEEN @fromDate AND @tillDate
 ORDER BY f.DateReq, f.ItemNumber
 GO
