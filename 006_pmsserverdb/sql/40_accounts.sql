@@ -377,7 +377,7 @@ CREATE PROCEDURE sj_invoices_load
     @tillDate datetime
 AS
 SET NOCOUNT ON
-SELECT s.TransactionID, s.DateRaised AS [Date], s.AccountID, isnull(sl.AccountName, '') AS Account, s.InvoiceNo, s.JournalNo,
+SELECT s.TransactionID, s.DateRaised AS [Date], s.AccountID, isnull(sl.AccountName, '') AS AccountName, s.InvoiceNo, s.JournalNo,
        s.Net, s.Shipping, s.TotalTax AS Tax, s.Net + s.Shipping + s.TotalTax AS Gross, s.Remaining, s.ConversionRate,
        isnull(c.CurrencySymbol, '') AS CurrencySymbol, s.Posted
 FROM sj_jr_trn s
@@ -388,7 +388,8 @@ ORDER BY s.TransactionID
 GO
 
 -- A customer's (AccountID 0: every customer's) invoices with something still owed, raised at
--- least tillDays days ago, in the customer's currency; table 1 the totals per customer.
+-- least tillDays days ago, in the customer's currency; Paid starts at 0 for the payment the page
+-- allocates to them. Table 1 the totals per customer.
 CREATE PROCEDURE sj_os_invoices_load
     @AccountID int,
     @tillDays int
@@ -396,7 +397,7 @@ AS
 SET NOCOUNT ON
 SELECT s.TransactionID, s.DateRaised AS [Date], s.AccountID, isnull(sl.AccountName, '') AS AccountName, s.InvoiceNo,
        CONVERT(decimal(19,4), (s.Net + s.Shipping + s.TotalTax) * s.ConversionRate) AS OriginalAmount,
-       CONVERT(decimal(19,4), (s.Net + s.Shipping + s.TotalTax - s.Remaining) * s.ConversionRate) AS Paid,
+       CONVERT(decimal(19,4), 0) AS Paid,
        CONVERT(decimal(19,4), s.Remaining * s.ConversionRate) AS Remaining, datediff(day, s.DateRaised, getdate()) AS Days,
        s.ConversionRate, CONVERT(decimal(19,4), s.Net * s.ConversionRate) AS Net,
        CONVERT(decimal(19,4), s.TotalTax * s.ConversionRate) AS Tax, CONVERT(decimal(19,4), s.Shipping * s.ConversionRate) AS Shipping,
@@ -484,7 +485,7 @@ CREATE PROCEDURE pj_invoices_load
     @tillDate datetime
 AS
 SET NOCOUNT ON
-SELECT p.TransactionID, p.DateRaised AS [Date], p.AccountID, isnull(pl.AccountName, '') AS Account, p.InvoiceNo, p.JournalNo,
+SELECT p.TransactionID, p.DateRaised AS [Date], p.AccountID, isnull(pl.AccountName, '') AS AccountName, p.InvoiceNo, p.JournalNo,
        p.Net, p.Shipping, p.InputTax AS Tax, p.Net + p.Shipping + p.InputTax AS Gross, p.Remaining, p.ConversionRate,
        isnull(c.CurrencySymbol, '') AS CurrencySymbol, p.Posted
 FROM pj_jr_trn p
@@ -502,7 +503,7 @@ AS
 SET NOCOUNT ON
 SELECT p.TransactionID, p.DateRaised AS [Date], p.AccountID, isnull(pl.AccountName, '') AS AccountName, p.InvoiceNo,
        CONVERT(decimal(19,4), (p.Net + p.Shipping + p.InputTax) * p.ConversionRate) AS OriginalAmount,
-       CONVERT(decimal(19,4), (p.Net + p.Shipping + p.InputTax - p.Remaining) * p.ConversionRate) AS Paid,
+       CONVERT(decimal(19,4), 0) AS Paid,
        CONVERT(decimal(19,4), p.Remaining * p.ConversionRate) AS Remaining, datediff(day, p.DateRaised, getdate()) AS Days,
        p.ConversionRate, CONVERT(decimal(19,4), p.Net * p.ConversionRate) AS Net,
        CONVERT(decimal(19,4), p.InputTax * p.ConversionRate) AS Tax, CONVERT(decimal(19,4), p.Shipping * p.ConversionRate) AS Shipping,
@@ -652,11 +653,12 @@ SELECT j.TransactionID, j.DateRaised AS [Date], j.AccountID,
        CASE j.Ledger WHEN 'SL' THEN 3 WHEN 'PL' THEN 2 ELSE 1 END AS Ledger, j.Reference, j.JournalNo,
        CASE WHEN j.DebitCredit LIKE 'D%' THEN CONVERT(varchar(50), j.Amount) ELSE '' END AS Dr,
        CASE WHEN j.DebitCredit LIKE 'D%' THEN '' ELSE CONVERT(varchar(50), j.Amount) END AS Cr,
-       j.Discount, j.Amount, j.DebitCredit, j.BankID, j.Posted
+       j.Discount, j.Amount, j.DebitCredit, j.BankID, j.Posted, isnull(nullif(c.ConversionRate, 0), 1) AS ConversionRate
 FROM gl_cj j
 LEFT JOIN sl_acc sl ON j.Ledger = 'SL' AND j.AccountID = sl.AccountID
 LEFT JOIN pl_acc pl ON j.Ledger = 'PL' AND j.AccountID = pl.AccountID
 LEFT JOIN gl_acc g ON j.Ledger NOT IN ('SL', 'PL') AND j.AccountID = g.AccountID
+LEFT JOIN cp_cur c ON j.CurrencyID = c.CurrencyID
 WHERE j.BankID = @BankID AND j.DateRaised BETWEEN @fromDate AND @tillDate
 ORDER BY j.TransactionID
 GO
@@ -687,17 +689,34 @@ SELECT isnull((SELECT TOP 1 CASE BalancePrefix WHEN 'Cr' THEN -Balance ELSE Bala
                WHERE AccountID = @AccountID AND DateRaised <= @tillDate ORDER BY TransactionID DESC), 0) AS ClosingBalance
 GO
 
--- The general journals posted between the dates: table 0 their lines, table 1 one row per
+-- The general journals posted between the dates: table 0 their lines with the account's name and
+-- its balance after the posting (the ledgers keep the posting as 'GJ' and the journal number,
+-- the line as its ledger code 'gl', 'bl', 'sl' or 'pl' and the number); Ledger is 1 on a
+-- general ledger (or bank) account's line, which the page opens, else 0. Table 1 one row per
 -- journal with its totals.
 CREATE PROCEDURE gl_gj_trn_load
     @fromDate datetime,
     @tillDate datetime
 AS
 SET NOCOUNT ON
-SELECT j.TransactionID, j.DateRaised AS [Date], j.JournalNo, j.AccountID, isnull(g.AccountName, '') AS AccountName, j.Ledger,
-       j.DebitCredit, j.Dr, j.Cr, j.Reference, j.Description
+SELECT j.TransactionID, j.DateRaised, j.JournalNo, j.AccountID,
+       isnull(CASE j.Ledger WHEN 'sl' THEN sl.AccountName WHEN 'pl' THEN pl.AccountName ELSE g.AccountName END, '') AS Account,
+       CASE WHEN j.Ledger IN ('gl', 'bl') THEN 1 ELSE 0 END AS Ledger, j.DebitCredit, j.Dr, j.Cr, j.Reference, j.Description,
+       isnull(b.Balance, '') AS Balance
 FROM gl_gj_trn j
 LEFT JOIN gl_acc g ON j.AccountID = g.AccountID
+LEFT JOIN sl_acc sl ON j.AccountID = sl.AccountID
+LEFT JOIN pl_acc pl ON j.AccountID = pl.AccountID
+OUTER APPLY (SELECT TOP 1 CONVERT(varchar(50), t.Balance) + ' ' + t.BalancePrefix AS Balance
+             FROM (SELECT TransactionID, Balance, BalancePrefix FROM gl_acc_trn
+                   WHERE j.Ledger IN ('gl', 'bl') AND AccountID = j.AccountID AND JournalNo = 'GJ' + substring(j.JournalNo, 3, 50)
+                   UNION ALL
+                   SELECT TransactionID, Balance, BalancePrefix FROM sl_trn
+                   WHERE j.Ledger = 'sl' AND AccountID = j.AccountID AND JournalNo = 'GJ' + substring(j.JournalNo, 3, 50)
+                   UNION ALL
+                   SELECT TransactionID, Balance, BalancePrefix FROM pl_trn
+                   WHERE j.Ledger = 'pl' AND AccountID = j.AccountID AND JournalNo = 'GJ' + substring(j.JournalNo, 3, 50)) t
+             ORDER BY t.TransactionID DESC) b
 WHERE j.DateRaised BETWEEN @fromDate AND @tillDate
 ORDER BY j.TransactionID, j.LineID
 SELECT j.TransactionID, min(j.DateRaised) AS [Date], max(j.JournalNo) AS JournalNo, max(j.Description) AS Description,
@@ -1220,7 +1239,9 @@ ORDER BY ty.Code
 GO
 
 -- The cash book entries of one ledger between the dates: Ledger 'sl' the customers' receipts,
--- 'pl' the suppliers' payments, in the company's currency, with the bank they went through.
+-- 'pl' the suppliers' payments, in the company's currency, with the bank they went through. Dr
+-- (money in) and Cr (money out) are text, '0.0000' on the other side, as the pages total and
+-- blank them.
 CREATE PROCEDURE gl_sl_pl_bk_amounts
     @fromDate datetime,
     @tillDate datetime,
@@ -1229,7 +1250,8 @@ AS
 SET NOCOUNT ON
 SELECT j.TransactionID, j.DateRaised AS [Date], j.AccountID,
        isnull(CASE WHEN j.Ledger = 'SL' THEN sl.AccountName ELSE pl.AccountName END, '') AS Account, j.Reference, j.JournalNo,
-       CASE WHEN j.DebitCredit LIKE 'D%' THEN j.Amount ELSE -j.Amount END AS Amount, j.Discount,
+       CONVERT(varchar(50), CASE WHEN j.DebitCredit LIKE 'D%' THEN j.Amount ELSE CONVERT(decimal(19,4), 0) END) AS Dr,
+       CONVERT(varchar(50), CASE WHEN j.DebitCredit LIKE 'D%' THEN CONVERT(decimal(19,4), 0) ELSE j.Amount END) AS Cr, j.Discount,
        isnull(nullif(c.ConversionRate, 0), 1) AS ConversionRate, isnull(b.AccountName, '') AS Bank, j.Posted
 FROM gl_cj j
 LEFT JOIN sl_acc sl ON j.Ledger = 'SL' AND j.AccountID = sl.AccountID
