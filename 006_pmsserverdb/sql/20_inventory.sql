@@ -9,7 +9,8 @@
 -- ---------------------------------------------------------------------------------- item index
 
 -- Items whose ItemNumber (Col 0), ItemDesc (1) or SupplierDesc (2) starts with str, ten at a time
--- in that column's order; CategoryID above 0 keeps one item type.
+-- in that column's order; CategoryID above 0 keeps one item type. BuildBuyID is BuildBuy again for
+-- the item dialog, which takes it as its build or buy choice.
 CREATE PROCEDURE inv_in_str
     @str varchar(50),
     @Col int,
@@ -17,7 +18,8 @@ CREATE PROCEDURE inv_in_str
 AS
 SET NOCOUNT ON
 SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemTypeID, isnull(ty.ItemType, 'n.a.') AS Category,
-       i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal
+       i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal,
+       i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel
 FROM inv_in i
 LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
 WHERE (isnull(@CategoryID, 0) <= 0 OR i.ItemTypeID = @CategoryID)
@@ -35,7 +37,8 @@ AS
 SET NOCOUNT ON
 SELECT * FROM (
     SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemTypeID, isnull(ty.ItemType, 'n.a.') AS Category,
-           i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal
+           i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal,
+           i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel
     FROM inv_in i
     LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
     WHERE (isnull(@CategoryID, 0) <= 0 OR i.ItemTypeID = @CategoryID)
@@ -54,7 +57,8 @@ AS
 SET NOCOUNT ON
 SELECT * FROM (
     SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemTypeID, isnull(ty.ItemType, 'n.a.') AS Category,
-           i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal
+           i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal,
+           i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel
     FROM inv_in i
     LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
     WHERE (isnull(@CategoryID, 0) <= 0 OR i.ItemTypeID = @CategoryID)
@@ -73,7 +77,8 @@ AS
 SET NOCOUNT ON
 SELECT * FROM (
     SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemTypeID, isnull(ty.ItemType, 'n.a.') AS Category,
-           i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal
+           i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal,
+           i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel
     FROM inv_in i
     LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
     WHERE (isnull(@CategoryID, 0) <= 0 OR i.ItemTypeID = @CategoryID)
@@ -364,7 +369,8 @@ GO
 -- ---------------------------------------------------------------------------------- sales prices
 
 -- SingleItem 'yes' lists the price breaks of ItemNumber; otherwise every item's, of one item type
--- when ItemTypeID is above 0.
+-- when ItemTypeID is above 0. AvgInvValue is the item's average value, which the page marks the
+-- price up from.
 CREATE PROCEDURE inv_sp_load
     @ItemNumber varchar(50),
     @SingleItem varchar(50),
@@ -374,7 +380,7 @@ SET NOCOUNT ON
 SELECT s.PriceBreakID, s.ItemNumber, i.ItemDesc AS Description, isnull(ty.ItemType, 'n.a.') AS Category,
        s.PriceTypeID, isnull(pt.PriceType, '') AS PriceType, isnull(pt.PriceType, '') AS [Type], s.QtyBreak,
        s.QtyBreak AS MinQty, s.UnitPrice, s.LeadTime, CONVERT(varchar(50), i.Unit) AS UnitQty,
-       i.UnitDesc AS UnitDescription, s.LastUpdated
+       i.UnitDesc AS UnitDescription, s.LastUpdated, i.AvgVal AS AvgInvValue
 FROM inv_sp s
 JOIN inv_in i ON s.ItemNumber = i.ItemNumber
 LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
@@ -576,7 +582,8 @@ GO
 -- InvBuffer picks the location type (1, 2, 3; 99 or 199 any type); locations in consignment
 -- stores come only with ConsignmentLocation 1. StockTakeAllLocations 1 orders the list by location
 -- for a stock take. UnitValue is the item's average value; [+/-] and Used start at 0 for the
--- pages' own entries.
+-- pages' own entries, and WorkOrderID, UnitPrice, ItemDiscount and ContractNo empty for the
+-- consignment page, which fills them for the lines it issues.
 CREATE PROCEDURE inv_index_locations
     @ItemNumber varchar(50),
     @InvBuffer int,
@@ -591,7 +598,8 @@ SELECT sf.ItemNumber, i.ItemDesc AS Description, sf.StoreID, sf.StoreID AS Plant
        sf.LocationTypeID, sf.LocationTypeID AS TypeID, isnull(lt.LocationCode, '') AS LocationCode,
        isnull(lt.LocationType, '') + ' (' + isnull(lt.LocationCode, '') + ')' AS Both,
        sf.LocStock AS Qty, sf.LotReference, sf.ReOrderLevel, sf.ReOrderQty, sf.LastUpdated,
-       i.AvgVal AS UnitValue, 0 AS [+/-], 0 AS Used, i.Unit, i.UnitDesc
+       i.AvgVal AS UnitValue, 0 AS [+/-], 0 AS Used, i.Unit, i.UnitDesc, CONVERT(varchar(50), '') AS WorkOrderID,
+       CONVERT(decimal(19,4), 0) AS UnitPrice, CONVERT(decimal(19,4), 0) AS ItemDiscount, CONVERT(varchar(50), '') AS ContractNo
 FROM inv_sf sf
 JOIN inv_in i ON sf.ItemNumber = i.ItemNumber
 LEFT JOIN plant_description pd ON sf.StoreID = pd.PlantID
