@@ -10,7 +10,8 @@
 
 -- Items whose ItemNumber (Col 0), ItemDesc (1) or SupplierDesc (2) starts with str, ten at a time
 -- in that column's order; CategoryID above 0 keeps one item type. BuildBuyID is BuildBuy again for
--- the item dialog, which takes it as its build or buy choice.
+-- the item dialog, which takes it as its build or buy choice; the storage page binds the
+-- ItemMaterialID.
 CREATE PROCEDURE inv_in_str
     @str varchar(50),
     @Col int,
@@ -19,7 +20,7 @@ AS
 SET NOCOUNT ON
 SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemTypeID, isnull(ty.ItemType, 'n.a.') AS Category,
        i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal,
-       i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel
+       i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel, i.ItemMaterialID
 FROM inv_in i
 LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
 WHERE (isnull(@CategoryID, 0) <= 0 OR i.ItemTypeID = @CategoryID)
@@ -38,7 +39,7 @@ SET NOCOUNT ON
 SELECT * FROM (
     SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemTypeID, isnull(ty.ItemType, 'n.a.') AS Category,
            i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal,
-           i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel
+           i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel, i.ItemMaterialID
     FROM inv_in i
     LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
     WHERE (isnull(@CategoryID, 0) <= 0 OR i.ItemTypeID = @CategoryID)
@@ -58,7 +59,7 @@ SET NOCOUNT ON
 SELECT * FROM (
     SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemTypeID, isnull(ty.ItemType, 'n.a.') AS Category,
            i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal,
-           i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel
+           i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel, i.ItemMaterialID
     FROM inv_in i
     LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
     WHERE (isnull(@CategoryID, 0) <= 0 OR i.ItemTypeID = @CategoryID)
@@ -78,7 +79,7 @@ SET NOCOUNT ON
 SELECT * FROM (
     SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemTypeID, isnull(ty.ItemType, 'n.a.') AS Category,
            i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal,
-           i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel
+           i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel, i.ItemMaterialID
     FROM inv_in i
     LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
     WHERE (isnull(@CategoryID, 0) <= 0 OR i.ItemTypeID = @CategoryID)
@@ -699,16 +700,22 @@ GO
 
 -- ---------------------------------------------------------------------------------- bills of materials
 
--- The child items of an assembly.
+-- The child items of an assembly, with each child's item type (Category), level (Bom), material
+-- and whether it is built or bought, by name as the assembly page shows them.
 CREATE PROCEDURE bm_assy
     @ItemNumber varchar(30)
 AS
 SET NOCOUNT ON
-SELECT b.ItemNumber, b.ChildItem, isnull(c.ItemDesc, '') AS Description, b.Qty, isnull(c.AvgVal, 0) AS UnitValue,
-       isnull(c.AvgVal, 0) * b.Qty AS Value, isnull(c.LevelsID, 1) AS LevelsID, isnull(c.BuildBuy, 1) AS BuildBuy,
+SELECT b.ItemNumber, isnull(ty.ItemType, 'n.a.') AS Category, b.ChildItem, isnull(c.ItemDesc, '') AS Description, b.Qty,
+       isnull(lv.Levels, '') AS Bom, isnull(m.ItemMaterial, 'n.a.') AS Material, isnull(bb.BuildBuy, '') AS BuildBuy,
+       isnull(c.AvgVal, 0) AS UnitValue, isnull(c.AvgVal, 0) * b.Qty AS Value, isnull(c.LevelsID, 1) AS LevelsID,
        isnull(c.Unit, 1) AS Unit, isnull(c.UnitDesc, '') AS UnitDesc, b.DateRaised, b.LastUpdated
 FROM bm_prs b
 LEFT JOIN inv_in c ON b.ChildItem = c.ItemNumber
+LEFT JOIN inv_ty ty ON c.ItemTypeID = ty.ItemTypeID
+LEFT JOIN bm_ty lv ON c.LevelsID = lv.LevelsID
+LEFT JOIN inv_mat m ON c.ItemMaterialID = m.ItemMaterialID
+LEFT JOIN inv_bb bb ON c.BuildBuy = bb.BuildBuyID
 WHERE b.ItemNumber = @ItemNumber
 ORDER BY b.ChildItem
 GO

@@ -1169,7 +1169,7 @@ CREATE PROCEDURE rpt_period_sales_load
     @AccountID int
 AS
 SET NOCOUNT ON
-SELECT o.DateShipped AS [Date], isnull(sl.AccountName, '') AS Customer, o.ShippingRefNo AS Shippingref, o.WorkOrderID,
+SELECT o.DateShipped AS [Date], isnull(sl.AccountName, '') AS Customer, o.ShippingRefNo AS ShippingRef, o.WorkOrderID,
        o.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description, o.ContractNo, o.OrderQty AS QtyShipped,
        CONVERT(decimal(19,4), o.UnitPrice * o.ConversionRate) AS UnitPrice, o.ItemDiscount AS Discount,
        isnull(sh.ShipMethod, '') AS ShipMethod, isnull(u.UserName, '') AS SalesUserName, o.InvoiceNo, o.AccountID,
@@ -1192,7 +1192,7 @@ CREATE PROCEDURE rpt_period_sales_load2
     @AccountID int
 AS
 SET NOCOUNT ON
-SELECT min(o.DateShipped) AS [Date], o.ShippingRefNo AS Shippingref, o.AccountID, isnull(sl.AccountName, '') AS Customer,
+SELECT min(o.DateShipped) AS [Date], o.ShippingRefNo AS ShippingRef, o.AccountID, isnull(sl.AccountName, '') AS Customer,
        count(*) AS Lines, sum(o.OrderQty) AS QtyShipped,
        CONVERT(decimal(19,4), sum(o.OrderQty * o.UnitPrice * o.ConversionRate * (1 - o.ItemDiscount / 100))) AS NetValue,
        sum(o.ShipmentCharges) AS ShipmentCharges, max(o.ConversionRate) AS ConversionRate, max(o.InvoiceNo) AS InvoiceNo
@@ -1249,7 +1249,8 @@ ORDER BY sl.AccountName
 GO
 
 -- Goods received between the dates from one supplier (AccountID 0: all), at the purchase price in
--- the supplier's currency.
+-- the supplier's currency, with the advice note they came with (DeliveryNote) and where they were
+-- put.
 CREATE PROCEDURE rpt_period_purchasing_load
     @DateFrom datetime,
     @DateTill datetime,
@@ -1258,14 +1259,16 @@ AS
 SET NOCOUNT ON
 SELECT a.DateCompleted AS [Date], isnull(pl.AccountName, '') AS Supplier, a.PurchaseReference AS PurchaseOrder,
        a.JobNo, a.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description, a.PurchaseContractNo AS ContractNo,
-       a.OrderQtyReceived AS QtyReceived, a.UnitPrice, isnull(nullif(c.ConversionRate, 0), 1) AS ConversionRate,
+       a.OrderQty, a.OrderQtyReceived AS QtyReceived, a.UnitPrice, isnull(nullif(c.ConversionRate, 0), 1) AS ConversionRate,
        CONVERT(decimal(19,4), a.OrderQtyReceived * a.UnitPrice / isnull(nullif(c.ConversionRate, 0), 1)) AS [Item Value],
-       a.AdviceNoteNo, isnull(sh.ShipMethod, '') AS ShipMethod, a.StockOrderX, a.PurchaseInvoiceNo, a.Source
+       a.AdviceNoteNo AS DeliveryNote, isnull(pd.PlantName, '') AS Warehouse, a.StoreLocation AS StockLocation, a.LotReference,
+       isnull(sh.ShipMethod, '') AS ShipMethod, a.StockOrderX, a.PurchaseInvoiceNo, a.Source
 FROM ar_lns a
 LEFT JOIN pl_acc pl ON a.Source = CONVERT(varchar(50), pl.AccountID)
 LEFT JOIN cp_cur c ON pl.CurrencyID = c.CurrencyID
 LEFT JOIN inv_in i ON a.ItemNumber = i.ItemNumber
 LEFT JOIN sh_methods sh ON a.ShipMethodID = sh.ShipMethodID
+LEFT JOIN plant_description pd ON a.StoreID = pd.PlantID
 WHERE a.BuildBuyStock = 1 AND a.DateCompleted BETWEEN @DateFrom AND @DateTill
   AND (@AccountID = 0 OR a.Source = CONVERT(varchar(50), @AccountID))
 ORDER BY a.DateCompleted

@@ -449,19 +449,23 @@ GO
 
 -- ---------------------------------------------------------------------------------- purchase journal
 
--- The lines received from a supplier under one advice note, at the supplier's prices, with the
--- purchase invoice each has been billed on ('' until then).
+-- The lines received from a supplier under one advice note (DeliveryNote; empty: every line not
+-- yet billed), at the supplier's prices, with the purchase invoice each has been billed on ('' until
+-- then). ItemDescription and Description2 are the item's own and its supplier's descriptions.
 CREATE PROCEDURE pj_delivery_load
     @AccountID int,
     @DeliveryNote varchar(50)
 AS
 SET NOCOUNT ON
-SELECT a.TransactionID, a.PurchaseReference AS PurchaseOrder, a.JobNo, a.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description,
-       a.PurchaseContractNo AS ContractNo, a.OrderQtyReceived, a.UnitPrice, isnull(i.ItemTaxCodeID, 0) AS ItemTaxCodeID,
-       a.PurchaseInvoiceNo, a.DateCompleted AS DateReceived, a.AdviceNoteNo
+SELECT a.TransactionID, a.PurchaseReference AS PurchaseOrder, a.JobNo, a.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS ItemDescription,
+       isnull(i.SupplierDesc, '') AS Description2, a.PurchaseContractNo AS ContractNo, a.OrderQtyReceived, a.UnitPrice,
+       isnull(i.ItemTaxCodeID, 0) AS ItemTaxCodeID, a.PurchaseInvoiceNo, a.DateCompleted AS DateReceived,
+       a.AdviceNoteNo AS DeliveryNote, isnull(sh.ShipMethod, '') AS ShipMethod
 FROM ar_lns a
 LEFT JOIN inv_in i ON a.ItemNumber = i.ItemNumber
-WHERE a.BuildBuyStock = 1 AND a.Source = CONVERT(varchar(50), @AccountID) AND a.AdviceNoteNo = @DeliveryNote
+LEFT JOIN sh_methods sh ON a.ShipMethodID = sh.ShipMethodID
+WHERE a.BuildBuyStock = 1 AND a.Source = CONVERT(varchar(50), @AccountID)
+  AND ((isnull(@DeliveryNote, '') = '' AND a.PurchaseInvoiceNo = '') OR a.AdviceNoteNo = @DeliveryNote)
 ORDER BY a.TransactionID
 GO
 
