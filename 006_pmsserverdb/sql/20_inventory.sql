@@ -593,7 +593,7 @@ CREATE PROCEDURE inv_index_locations
     @StockTakeAllLocations int = 0
 AS
 SET NOCOUNT ON
-SELECT sf.ItemNumber, i.ItemDesc AS Description, sf.StoreID, sf.StoreID AS PlantID,
+SELECT sf.ItemNumber, i.ItemDesc AS Description, i.ItemDesc AS ItemDescription, sf.StoreID, sf.StoreID AS PlantID,
        isnull(pd.PlantName, '') AS PlantName, isnull(pd.PlantName, '') AS Warehouse, sf.Location,
        sf.Location AS StoreLocation, isnull(pd.PlantName, '') + ': ' + sf.Location AS FullLocation,
        sf.LocationTypeID, sf.LocationTypeID AS TypeID, isnull(lt.LocationCode, '') AS LocationCode,
@@ -939,12 +939,13 @@ CREATE PROCEDURE inv_rpt_stk_tk_mat
     @All int
 AS
 SET NOCOUNT ON
-SELECT sf.ItemNumber, i.ItemDesc AS Description, isnull(pd.PlantName, '') AS Warehouse, sf.Location,
-       sf.LocStock AS Qty, 0 AS [+/-], CASE WHEN @Val = 1 THEN i.AvgVal ELSE 0 END AS UnitValue, sf.LotReference,
-       sf.LastUpdated
+SELECT sf.ItemNumber, i.ItemDesc AS Description, i.ItemDesc AS ItemDescription, isnull(pd.PlantName, '') AS Warehouse,
+       sf.Location, isnull(lt.LocationCode, '') AS LocationCode, sf.LocStock AS Qty, 0 AS [+/-],
+       CASE WHEN @Val = 1 THEN i.AvgVal ELSE 0 END AS UnitValue, sf.LotReference, sf.LastUpdated
 FROM inv_sf sf
 JOIN inv_in i ON sf.ItemNumber = i.ItemNumber
 LEFT JOIN plant_description pd ON sf.StoreID = pd.PlantID
+LEFT JOIN inv_loc_ty lt ON sf.LocationTypeID = lt.LocationTypeID
 WHERE (isnull(@TypeID, 0) <= 0 OR i.ItemTypeID = @TypeID) AND (@All = 1 OR sf.LocStock <> 0)
 ORDER BY sf.Location, sf.ItemNumber
 GO

@@ -110,19 +110,20 @@ VALUES (@WorkOrderID, @ItemNumber, @OrderQty, 2, isnull(@BuildBuy, 1),
 GO
 
 -- The open order lines of a customer (AccountID 0: every customer), with the job's planning
--- status and acknowledged date. Prices are in the customer's currency; Item Value is the line's
--- net value in the company's.
+-- status and acknowledged date. OriginalQty is what was ordered, OrderQty what is still to ship.
+-- Prices are in the customer's currency; Item Value is the line's net value in the company's.
 CREATE PROCEDURE oe_acknowledged_orders_load
     @AccountID int
 AS
 SET NOCOUNT ON
 SELECT o.WorkOrderRaised AS [Date], o.WorkOrderID, isnull(sl.AccountName, '') AS Customer,
        o.CustOrderRef AS CustomerRef, o.ContractNo, o.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description,
+       o.OrderQty + isnull((SELECT sum(a.OrderQty) FROM ar_oe_lns a WHERE a.WorkOrderID = o.WorkOrderID), 0) AS OriginalQty,
        o.OrderQty, CONVERT(decimal(19,4), o.UnitPrice * o.ConversionRate) AS UnitPrice, o.ItemDiscount AS Discount,
        CONVERT(decimal(19,4), o.OrderQty * o.UnitPrice * (1 - o.ItemDiscount / 100)) AS [Item Value],
        o.DateReq AS DateRequired, isnull(p.AckDate, isnull(o.WorkOrderAckDate, '')) AS AckDate,
        isnull(st.Status, 'New') AS Status, isnull(i.NonStock, 0) AS NonStock, o.WorkOrderRaised AS DateRaised,
-       o.SalesOrderRef, o.AccountID
+       o.SalesOrderRef, o.AccountID, o.Notes
 FROM oe_lns o
 LEFT JOIN sl_acc sl ON o.AccountID = sl.AccountID
 LEFT JOIN inv_in i ON o.ItemNumber = i.ItemNumber
