@@ -396,14 +396,15 @@ GO
 
 -- SourceID 1 the company, 2 a supplier, 3 a customer. The pages and AddressDB.update read the
 -- columns by position: 0 the type name, 1-3 the lines, 4 the post code, 5 the country, 6 tel,
--- 7 e-mail, 8 fax, 9 contact; then AddressTypeID and AddressID, which the grids hide.
+-- 7 e-mail, 8 fax, 9 contact; then AddressTypeID and AddressID, which the grids hide. The supplier
+-- page reads PostCode, Country and Contact by name.
 CREATE PROCEDURE add_load
     @SourceID int,
     @AccountID int
 AS
 SET NOCOUNT ON
-SELECT isnull(t.AddressType, '') AS AddressType, a.AddLine1, a.AddLine2, a.AddLine3, a.AddPostCode, a.AddLine4,
-       a.TelNo, a.eMail, a.FaxNo, a.Contact, a.AddressTypeID, a.AddressID
+SELECT isnull(t.AddressType, '') AS AddressType, a.AddLine1, a.AddLine2, a.AddLine3, a.AddPostCode AS PostCode,
+       a.AddLine4 AS Country, a.TelNo, a.eMail, a.FaxNo, a.Contact, a.AddressTypeID, a.AddressID
 FROM add_adr a
 LEFT JOIN add_ty t ON a.AddressTypeID = t.AddressTypeID
 WHERE a.SourceID = @SourceID AND a.AccountID = @AccountID
@@ -415,8 +416,8 @@ CREATE PROCEDURE add_load_byAddressID
     @AddressID int
 AS
 SET NOCOUNT ON
-SELECT isnull(t.AddressType, '') AS AddressType, a.AddLine1, a.AddLine2, a.AddLine3, a.AddPostCode, a.AddLine4,
-       a.TelNo, a.eMail, a.FaxNo, a.Contact, a.AddressTypeID, a.AddressID,
+SELECT isnull(t.AddressType, '') AS AddressType, a.AddLine1, a.AddLine2, a.AddLine3, a.AddPostCode AS PostCode,
+       a.AddLine4 AS Country, a.TelNo, a.eMail, a.FaxNo, a.Contact, a.AddressTypeID, a.AddressID,
        isnull(stuff(isnull(', ' + nullif(a.AddLine1, ''), '') + isnull(', ' + nullif(a.AddLine2, ''), '')
                     + isnull(', ' + nullif(a.AddLine3, ''), '') + isnull(', ' + nullif(a.AddPostCode, ''), '')
                     + isnull(', ' + nullif(a.AddLine4, ''), ''), 1, 2, ''), '') AS FullAdd

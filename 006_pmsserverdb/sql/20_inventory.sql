@@ -193,7 +193,8 @@ GO
 
 -- Table 0: the item's analysis attributes, its standard selling price (lowest quantity break of the
 -- first price type) and UsageAg, the quantity debited from stock over the last year. Table 1: its
--- child items (bill of materials) with their unit values. Table 2: its similar items.
+-- child items (bill of materials) with their unit values, named as bm_assy names them. Table 2: its
+-- similar items.
 CREATE PROCEDURE inv_stockanalysis_load
     @ItemNumber varchar(50)
 AS
@@ -206,10 +207,15 @@ SELECT i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemClassID, i.ItemTypeID, i.
           AND m.DateLogged >= dateadd(year, -1, getdate())) AS UsageAg
 FROM inv_in i
 WHERE i.ItemNumber = @ItemNumber
-SELECT b.ChildItem, isnull(c.ItemDesc, '') AS Description, b.Qty, isnull(c.AvgVal, 0) AS UnitValue,
-       isnull(c.LevelsID, 1) AS LevelsID, b.LastUpdated
+SELECT isnull(ty.ItemType, 'n.a.') AS Category, b.ChildItem, isnull(c.ItemDesc, '') AS Description, b.Qty,
+       isnull(lv.Levels, '') AS Bom, isnull(m.ItemMaterial, 'n.a.') AS Material, isnull(bb.BuildBuy, '') AS BuildBuy,
+       isnull(c.AvgVal, 0) AS UnitValue, isnull(c.LevelsID, 1) AS LevelsID, b.LastUpdated
 FROM bm_prs b
 LEFT JOIN inv_in c ON b.ChildItem = c.ItemNumber
+LEFT JOIN inv_ty ty ON c.ItemTypeID = ty.ItemTypeID
+LEFT JOIN bm_ty lv ON c.LevelsID = lv.LevelsID
+LEFT JOIN inv_mat m ON c.ItemMaterialID = m.ItemMaterialID
+LEFT JOIN inv_bb bb ON c.BuildBuy = bb.BuildBuyID
 WHERE b.ItemNumber = @ItemNumber
 ORDER BY b.ChildItem
 SELECT s.Similar, s.Similar + '  ' + isnull(c.ItemDesc, '') AS SimilarDesc
