@@ -3,9 +3,8 @@ Imports pms_inv
 ' The client's helper classes (Addresses, glTransactions, glGetData, getJournalNo, glDefault,
 ' cmbStringFormat) as the pages call them, on the client's own server address through the remoting
 ' join; no SQL Server runs, so each call that reaches a DB class meets that class's error. Helpers
-' that catch it show a message box, which WinFormsDriver answers and keeps. Bse is left out: both
-' its calls reach cpDB, which shows its error in a message box on the server's remoting thread,
-' and in this one process that thread then stalls the later calls.
+' that catch it show a message box, which WinFormsDriver answers and keeps. Bse is tested in
+' StubCallerTests, beside the quotation PDF that calls it.
 <Collection("WinForms")>
 Public Class ClientHelperTests
     Implements IClassFixture(Of ServerJoin)

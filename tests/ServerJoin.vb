@@ -13,6 +13,11 @@ Public Class ServerJoin
 
     Private Shared ReadOnly registered As New Lazy(Of Boolean)(
         Function()
+            ' Some DB classes show their error in a message box on the remoting thread. Under Mono
+            ' each thread that makes a control is given a WinForms SynchronizationContext and keeps
+            ' it; its posts go to the thread that made the first control, which runs no loop, so
+            ' later HTTP work on that pool thread waits until the 100 s timeout. So none is given.
+            System.Windows.Forms.WindowsFormsSynchronizationContext.AutoInstall = False
             RemotingConfiguration.Configure(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "pms_server_db.exe.config"), False)
             Return True
         End Function)
