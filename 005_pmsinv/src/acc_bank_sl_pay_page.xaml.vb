@@ -697,7 +697,7 @@ Public Class acc_bank_sl_pay_page
         Dim dT5 As New DataTable
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         Try
-            dT5 = glData2.getBalanceOnly(dtIndex.Rows(rowx).Item("AccountID"), 2, My.Settings.UserID, m_UserS)
+            dT5 = glData2.getBalanceOnly(dtIndex.Rows(rowx).Item("AccountID"), 3, My.Settings.UserID, m_UserS)
             Dim Xstr As String = ""
             If dtIndex.Rows(rowx).Item("CurrencyID") <> My.Settings.CurrencyID Then
                 Xstr = " @ " & Format(dtIndex.Rows(rowx).Item("ConversionRate"), "####.00")
