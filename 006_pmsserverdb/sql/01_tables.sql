@@ -146,6 +146,28 @@ CREATE TABLE us_role_permissions (
 )
 GO
 
+-- The permissions a form checks (Permissions.verifyPermission) and the level a role needs on that
+-- form to hold each: prices 153, similar and linked items 118, stock adjustments 126.
+CREATE TABLE us_permissions (
+    PermissionsID varchar(20) NOT NULL CONSTRAINT PK_us_permissions PRIMARY KEY,
+    FormID int NOT NULL,
+    Permission int NOT NULL
+)
+GO
+
+INSERT us_permissions(PermissionsID, FormID, Permission) VALUES ('INVISP2', 153, 2)
+INSERT us_permissions(PermissionsID, FormID, Permission) VALUES ('ASLI2', 118, 2)
+INSERT us_permissions(PermissionsID, FormID, Permission) VALUES ('ISAW2', 126, 2)
+GO
+
+-- The Administrator role, holding every permission, given to the default user.
+SET IDENTITY_INSERT us_roles ON
+INSERT us_roles(RoleID, Role) VALUES (1, 'Administrator')
+SET IDENTITY_INSERT us_roles OFF
+INSERT us_role_permissions(RoleID, FormID, Permission) SELECT DISTINCT 1, FormID, 2 FROM us_permissions
+INSERT us_user_roles(UserID, RoleID) SELECT UserID, 1 FROM us_users WHERE UserName = 'Administrator'
+GO
+
 -- Server errors logged by rem_gen.ServerException (error_message_log_insert).
 CREATE TABLE error_log (
     TransactionID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_error_log PRIMARY KEY,

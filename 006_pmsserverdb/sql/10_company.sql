@@ -261,16 +261,19 @@ DELETE us_user_roles WHERE RoleID = @RoleID
 DELETE us_roles WHERE RoleID = @RoleID
 GO
 
--- What the user's roles allow on one form: the highest permission any of them gives.
+-- What the user's roles allow on one form: the highest permission any of them gives, then the
+-- permission IDs of the form that this level holds (Permissions.verifyPermission reads both).
 CREATE PROCEDURE user_permissions
     @UserID int,
     @formID int
 AS
 SET NOCOUNT ON
-SELECT p.FormID, max(p.Permission) AS Permission
+DECLARE @Permission int
+SELECT @Permission = max(p.Permission)
 FROM us_user_roles ur JOIN us_role_permissions p ON ur.RoleID = p.RoleID
 WHERE ur.UserID = @UserID AND p.FormID = @formID
-GROUP BY p.FormID
+SELECT @formID AS FormID, @Permission AS Permission WHERE @Permission IS NOT NULL
+SELECT PermissionsID FROM us_permissions WHERE FormID = @formID AND Permission <= @Permission
 GO
 
 -- rem_gen.ServerException logs every server error here.
