@@ -9,7 +9,9 @@
 -- ---------------------------------------------------------------------------------- item index
 
 -- Items whose ItemNumber (Col 0), ItemDesc (1) or SupplierDesc (2) starts with str, ten at a time
--- in that column's order; CategoryID above 0 keeps one item type.
+-- in that column's order; CategoryID above 0 keeps one item type. BuildBuyID is BuildBuy again for
+-- the item dialog, which takes it as its build or buy choice; the storage page binds the
+-- ItemMaterialID.
 CREATE PROCEDURE inv_in_str
     @str varchar(50),
     @Col int,
@@ -17,7 +19,8 @@ CREATE PROCEDURE inv_in_str
 AS
 SET NOCOUNT ON
 SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemTypeID, isnull(ty.ItemType, 'n.a.') AS Category,
-       i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal
+       i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal,
+       i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel, i.ItemMaterialID
 FROM inv_in i
 LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
 WHERE (isnull(@CategoryID, 0) <= 0 OR i.ItemTypeID = @CategoryID)
@@ -35,7 +38,8 @@ AS
 SET NOCOUNT ON
 SELECT * FROM (
     SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemTypeID, isnull(ty.ItemType, 'n.a.') AS Category,
-           i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal
+           i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal,
+           i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel, i.ItemMaterialID
     FROM inv_in i
     LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
     WHERE (isnull(@CategoryID, 0) <= 0 OR i.ItemTypeID = @CategoryID)
@@ -54,7 +58,8 @@ AS
 SET NOCOUNT ON
 SELECT * FROM (
     SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemTypeID, isnull(ty.ItemType, 'n.a.') AS Category,
-           i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal
+           i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal,
+           i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel, i.ItemMaterialID
     FROM inv_in i
     LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
     WHERE (isnull(@CategoryID, 0) <= 0 OR i.ItemTypeID = @CategoryID)
@@ -73,7 +78,8 @@ AS
 SET NOCOUNT ON
 SELECT * FROM (
     SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemTypeID, isnull(ty.ItemType, 'n.a.') AS Category,
-           i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal
+           i.LevelsID, i.BuildBuy, i.ProcessID, i.NonStock, i.Discontinued, i.Unit, i.UnitDesc, i.AvgVal,
+           i.BuildBuy AS BuildBuyID, i.ItemTaxCodeID, i.ReOrderLevel, i.ItemMaterialID
     FROM inv_in i
     LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
     WHERE (isnull(@CategoryID, 0) <= 0 OR i.ItemTypeID = @CategoryID)
@@ -187,7 +193,8 @@ GO
 
 -- Table 0: the item's analysis attributes, its standard selling price (lowest quantity break of the
 -- first price type) and UsageAg, the quantity debited from stock over the last year. Table 1: its
--- child items (bill of materials) with their unit values. Table 2: its similar items.
+-- child items (bill of materials) with their unit values, named as bm_assy names them. Table 2: its
+-- similar items.
 CREATE PROCEDURE inv_stockanalysis_load
     @ItemNumber varchar(50)
 AS
@@ -200,10 +207,15 @@ SELECT i.ItemNumber, i.ItemDesc, i.SupplierDesc, i.ItemClassID, i.ItemTypeID, i.
           AND m.DateLogged >= dateadd(year, -1, getdate())) AS UsageAg
 FROM inv_in i
 WHERE i.ItemNumber = @ItemNumber
-SELECT b.ChildItem, isnull(c.ItemDesc, '') AS Description, b.Qty, isnull(c.AvgVal, 0) AS UnitValue,
-       isnull(c.LevelsID, 1) AS LevelsID, b.LastUpdated
+SELECT isnull(ty.ItemType, 'n.a.') AS Category, b.ChildItem, isnull(c.ItemDesc, '') AS Description, b.Qty,
+       isnull(lv.Levels, '') AS Bom, isnull(m.ItemMaterial, 'n.a.') AS Material, isnull(bb.BuildBuy, '') AS BuildBuy,
+       isnull(c.AvgVal, 0) AS UnitValue, isnull(c.LevelsID, 1) AS LevelsID, b.LastUpdated
 FROM bm_prs b
 LEFT JOIN inv_in c ON b.ChildItem = c.ItemNumber
+LEFT JOIN inv_ty ty ON c.ItemTypeID = ty.ItemTypeID
+LEFT JOIN bm_ty lv ON c.LevelsID = lv.LevelsID
+LEFT JOIN inv_mat m ON c.ItemMaterialID = m.ItemMaterialID
+LEFT JOIN inv_bb bb ON c.BuildBuy = bb.BuildBuyID
 WHERE b.ItemNumber = @ItemNumber
 ORDER BY b.ChildItem
 SELECT s.Similar, s.Similar + '  ' + isnull(c.ItemDesc, '') AS SimilarDesc
@@ -364,7 +376,8 @@ GO
 -- ---------------------------------------------------------------------------------- sales prices
 
 -- SingleItem 'yes' lists the price breaks of ItemNumber; otherwise every item's, of one item type
--- when ItemTypeID is above 0.
+-- when ItemTypeID is above 0. AvgInvValue is the item's average value, which the page marks the
+-- price up from.
 CREATE PROCEDURE inv_sp_load
     @ItemNumber varchar(50),
     @SingleItem varchar(50),
@@ -374,7 +387,7 @@ SET NOCOUNT ON
 SELECT s.PriceBreakID, s.ItemNumber, i.ItemDesc AS Description, isnull(ty.ItemType, 'n.a.') AS Category,
        s.PriceTypeID, isnull(pt.PriceType, '') AS PriceType, isnull(pt.PriceType, '') AS [Type], s.QtyBreak,
        s.QtyBreak AS MinQty, s.UnitPrice, s.LeadTime, CONVERT(varchar(50), i.Unit) AS UnitQty,
-       i.UnitDesc AS UnitDescription, s.LastUpdated
+       i.UnitDesc AS UnitDescription, s.LastUpdated, i.AvgVal AS AvgInvValue
 FROM inv_sp s
 JOIN inv_in i ON s.ItemNumber = i.ItemNumber
 LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
@@ -576,7 +589,8 @@ GO
 -- InvBuffer picks the location type (1, 2, 3; 99 or 199 any type); locations in consignment
 -- stores come only with ConsignmentLocation 1. StockTakeAllLocations 1 orders the list by location
 -- for a stock take. UnitValue is the item's average value; [+/-] and Used start at 0 for the
--- pages' own entries.
+-- pages' own entries, and WorkOrderID, UnitPrice, ItemDiscount and ContractNo empty for the
+-- consignment page, which fills them for the lines it issues.
 CREATE PROCEDURE inv_index_locations
     @ItemNumber varchar(50),
     @InvBuffer int,
@@ -585,13 +599,14 @@ CREATE PROCEDURE inv_index_locations
     @StockTakeAllLocations int = 0
 AS
 SET NOCOUNT ON
-SELECT sf.ItemNumber, i.ItemDesc AS Description, sf.StoreID, sf.StoreID AS PlantID,
+SELECT sf.ItemNumber, i.ItemDesc AS Description, i.ItemDesc AS ItemDescription, sf.StoreID, sf.StoreID AS PlantID,
        isnull(pd.PlantName, '') AS PlantName, isnull(pd.PlantName, '') AS Warehouse, sf.Location,
        sf.Location AS StoreLocation, isnull(pd.PlantName, '') + ': ' + sf.Location AS FullLocation,
        sf.LocationTypeID, sf.LocationTypeID AS TypeID, isnull(lt.LocationCode, '') AS LocationCode,
        isnull(lt.LocationType, '') + ' (' + isnull(lt.LocationCode, '') + ')' AS Both,
        sf.LocStock AS Qty, sf.LotReference, sf.ReOrderLevel, sf.ReOrderQty, sf.LastUpdated,
-       i.AvgVal AS UnitValue, 0 AS [+/-], 0 AS Used, i.Unit, i.UnitDesc
+       i.AvgVal AS UnitValue, 0 AS [+/-], 0 AS Used, i.Unit, i.UnitDesc, CONVERT(varchar(50), '') AS WorkOrderID,
+       CONVERT(decimal(19,4), 0) AS UnitPrice, CONVERT(decimal(19,4), 0) AS ItemDiscount, CONVERT(varchar(50), '') AS ContractNo
 FROM inv_sf sf
 JOIN inv_in i ON sf.ItemNumber = i.ItemNumber
 LEFT JOIN plant_description pd ON sf.StoreID = pd.PlantID
@@ -691,16 +706,22 @@ GO
 
 -- ---------------------------------------------------------------------------------- bills of materials
 
--- The child items of an assembly.
+-- The child items of an assembly, with each child's item type (Category), level (Bom), material
+-- and whether it is built or bought, by name as the assembly page shows them.
 CREATE PROCEDURE bm_assy
     @ItemNumber varchar(30)
 AS
 SET NOCOUNT ON
-SELECT b.ItemNumber, b.ChildItem, isnull(c.ItemDesc, '') AS Description, b.Qty, isnull(c.AvgVal, 0) AS UnitValue,
-       isnull(c.AvgVal, 0) * b.Qty AS Value, isnull(c.LevelsID, 1) AS LevelsID, isnull(c.BuildBuy, 1) AS BuildBuy,
+SELECT b.ItemNumber, isnull(ty.ItemType, 'n.a.') AS Category, b.ChildItem, isnull(c.ItemDesc, '') AS Description, b.Qty,
+       isnull(lv.Levels, '') AS Bom, isnull(m.ItemMaterial, 'n.a.') AS Material, isnull(bb.BuildBuy, '') AS BuildBuy,
+       isnull(c.AvgVal, 0) AS UnitValue, isnull(c.AvgVal, 0) * b.Qty AS Value, isnull(c.LevelsID, 1) AS LevelsID,
        isnull(c.Unit, 1) AS Unit, isnull(c.UnitDesc, '') AS UnitDesc, b.DateRaised, b.LastUpdated
 FROM bm_prs b
 LEFT JOIN inv_in c ON b.ChildItem = c.ItemNumber
+LEFT JOIN inv_ty ty ON c.ItemTypeID = ty.ItemTypeID
+LEFT JOIN bm_ty lv ON c.LevelsID = lv.LevelsID
+LEFT JOIN inv_mat m ON c.ItemMaterialID = m.ItemMaterialID
+LEFT JOIN inv_bb bb ON c.BuildBuy = bb.BuildBuyID
 WHERE b.ItemNumber = @ItemNumber
 ORDER BY b.ChildItem
 GO
@@ -720,9 +741,10 @@ WHERE b.ChildItem = @ItemNumber
 ORDER BY b.ItemNumber
 GO
 
--- Pages through the items of level LevelsID that are children in a bill of materials: the ten
--- after (Direction 1) or before (0) ChildItem, by item number (Col 0) or description (Col 1);
--- SearchString 1 instead lists those starting with Child.
+-- The items that may be added as a child of the item Child, whose level is LevelsID: items at
+-- that level or below (LevelsID 0 an assembly takes assemblies and items, 1 an item only items),
+-- leaving out Child itself. SearchString 1 finds the ten whose item number (Col 0) or description
+-- (Col 1) starts with ChildItem; 0 pages: the ten after (Direction 1) or before (0) ChildItem.
 CREATE PROCEDURE bm_subassy_seamless
     @Child varchar(30),
     @ChildItem varchar(30),
@@ -732,17 +754,18 @@ CREATE PROCEDURE bm_subassy_seamless
     @SearchString int
 AS
 SET NOCOUNT ON
+SET @ChildItem = isnull(@ChildItem, '')
 SELECT * FROM (
-    SELECT TOP 10 i.ItemNumber AS ChildItem, i.ItemDesc AS Description, i.LevelsID, i.Unit, i.UnitDesc, i.AvgVal
+    SELECT TOP 10 i.ItemNumber, i.ItemDesc, i.ProcessID
     FROM inv_in i
-    WHERE i.LevelsID = @LevelsID AND EXISTS (SELECT 1 FROM bm_prs b WHERE b.ChildItem = i.ItemNumber)
-      AND ((@SearchString = 1 AND ((@Col = 1 AND i.ItemDesc LIKE @Child + '%') OR (@Col <> 1 AND i.ItemNumber LIKE @Child + '%')))
+    WHERE i.LevelsID >= isnull(@LevelsID, 0) AND i.ItemNumber <> isnull(@Child, '')
+      AND ((@SearchString = 1 AND ((@Col = 1 AND i.ItemDesc LIKE @ChildItem + '%') OR (@Col <> 1 AND i.ItemNumber LIKE @ChildItem + '%')))
         OR (@SearchString <> 1 AND @Direction = 1 AND ((@Col = 1 AND i.ItemDesc > @ChildItem) OR (@Col <> 1 AND i.ItemNumber > @ChildItem)))
         OR (@SearchString <> 1 AND @Direction <> 1 AND ((@Col = 1 AND i.ItemDesc < @ChildItem) OR (@Col <> 1 AND i.ItemNumber < @ChildItem))))
     ORDER BY CASE WHEN @SearchString <> 1 AND @Direction <> 1 THEN CASE WHEN @Col = 1 THEN i.ItemDesc ELSE i.ItemNumber END END DESC,
              CASE WHEN @Col = 1 THEN i.ItemDesc ELSE i.ItemNumber END
 ) d
-ORDER BY CASE WHEN @Col = 1 THEN d.Description ELSE d.ChildItem END
+ORDER BY CASE WHEN @Col = 1 THEN d.ItemDesc ELSE d.ItemNumber END
 GO
 
 -- ---------------------------------------------------------------------------------- stock orders
@@ -922,12 +945,13 @@ CREATE PROCEDURE inv_rpt_stk_tk_mat
     @All int
 AS
 SET NOCOUNT ON
-SELECT sf.ItemNumber, i.ItemDesc AS Description, isnull(pd.PlantName, '') AS Warehouse, sf.Location,
-       sf.LocStock AS Qty, 0 AS [+/-], CASE WHEN @Val = 1 THEN i.AvgVal ELSE 0 END AS UnitValue, sf.LotReference,
-       sf.LastUpdated
+SELECT sf.ItemNumber, i.ItemDesc AS Description, i.ItemDesc AS ItemDescription, isnull(pd.PlantName, '') AS Warehouse,
+       sf.Location, isnull(lt.LocationCode, '') AS LocationCode, sf.LocStock AS Qty, 0 AS [+/-],
+       CASE WHEN @Val = 1 THEN i.AvgVal ELSE 0 END AS UnitValue, sf.LotReference, sf.LastUpdated
 FROM inv_sf sf
 JOIN inv_in i ON sf.ItemNumber = i.ItemNumber
 LEFT JOIN plant_description pd ON sf.StoreID = pd.PlantID
+LEFT JOIN inv_loc_ty lt ON sf.LocationTypeID = lt.LocationTypeID
 WHERE (isnull(@TypeID, 0) <= 0 OR i.ItemTypeID = @TypeID) AND (@All = 1 OR sf.LocStock <> 0)
 ORDER BY sf.Location, sf.ItemNumber
 GO

@@ -110,19 +110,20 @@ VALUES (@WorkOrderID, @ItemNumber, @OrderQty, 2, isnull(@BuildBuy, 1),
 GO
 
 -- The open order lines of a customer (AccountID 0: every customer), with the job's planning
--- status and acknowledged date. Prices are in the customer's currency; Item Value is the line's
--- net value in the company's.
+-- status and acknowledged date. OriginalQty is what was ordered, OrderQty what is still to ship.
+-- Prices are in the customer's currency; Item Value is the line's net value in the company's.
 CREATE PROCEDURE oe_acknowledged_orders_load
     @AccountID int
 AS
 SET NOCOUNT ON
 SELECT o.WorkOrderRaised AS [Date], o.WorkOrderID, isnull(sl.AccountName, '') AS Customer,
        o.CustOrderRef AS CustomerRef, o.ContractNo, o.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description,
+       o.OrderQty + isnull((SELECT sum(a.OrderQty) FROM ar_oe_lns a WHERE a.WorkOrderID = o.WorkOrderID), 0) AS OriginalQty,
        o.OrderQty, CONVERT(decimal(19,4), o.UnitPrice * o.ConversionRate) AS UnitPrice, o.ItemDiscount AS Discount,
        CONVERT(decimal(19,4), o.OrderQty * o.UnitPrice * (1 - o.ItemDiscount / 100)) AS [Item Value],
        o.DateReq AS DateRequired, isnull(p.AckDate, isnull(o.WorkOrderAckDate, '')) AS AckDate,
        isnull(st.Status, 'New') AS Status, isnull(i.NonStock, 0) AS NonStock, o.WorkOrderRaised AS DateRaised,
-       o.SalesOrderRef, o.AccountID
+       o.SalesOrderRef, o.AccountID, o.Notes
 FROM oe_lns o
 LEFT JOIN sl_acc sl ON o.AccountID = sl.AccountID
 LEFT JOIN inv_in i ON o.ItemNumber = i.ItemNumber
@@ -529,20 +530,23 @@ WHERE (@ShowAllOrders = 0 OR o.AccountID = @ShowAllOrders)
 ORDER BY o.SalesOrderRef, o.WorkOrderID, sa.StoreLocation
 GO
 
--- The customer's open lines due within ForwardWindow days, with what is allocated to them.
+-- The customer's sales orders (AccountID '0': every customer's) with open lines due within
+-- ForwardWindow days: one row per sales order, with its customer, delivery address and ship
+-- method, the earliest date a line is required and how many lines are open.
 CREATE PROCEDURE shipping_salesorders_load
     @AccountID varchar(50),
     @ForwardWindow int
 AS
 SET NOCOUNT ON
-SELECT o.SalesOrderRef, o.WorkOrderID, o.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description, o.OrderQty,
-       isnull((SELECT sum(sa.Qtya) FROM inv_sa sa WHERE sa.JobNo = o.WorkOrderID AND sa.ItemNumber = o.ItemNumber), 0) AS Allocated,
-       o.DateReq, o.CustOrderRef AS CustomerRef, o.ShipMethodID, o.AddressID
+SELECT o.SalesOrderRef, isnull(sl.AccountName, '') AS Customer, max(o.CustOrderRef) AS CustomerRef,
+       min(o.DateReq) AS DateReq, count(*) AS Lines, o.AccountID, min(o.AddressID) AS AddressID,
+       min(o.ShipMethodID) AS ShipMethodID
 FROM oe_lns o
-LEFT JOIN inv_in i ON o.ItemNumber = i.ItemNumber
+LEFT JOIN sl_acc sl ON o.AccountID = sl.AccountID
 WHERE (isnull(@AccountID, '0') = '0' OR CONVERT(varchar(50), o.AccountID) = @AccountID)
   AND (o.DateReq IS NULL OR o.DateReq < dateadd(day, @ForwardWindow + 1, CONVERT(date, getdate())))
-ORDER BY o.DateReq, o.SalesOrderRef, o.WorkOrderID
+GROUP BY o.SalesOrderRef, o.AccountID, sl.AccountName
+ORDER BY min(o.DateReq), o.SalesOrderRef
 GO
 
 -- Ships ShipQty of an open line from the stock allocated to it at Location: the allocation is
@@ -1166,7 +1170,7 @@ CREATE PROCEDURE rpt_period_sales_load
     @AccountID int
 AS
 SET NOCOUNT ON
-SELECT o.DateShipped AS [Date], isnull(sl.AccountName, '') AS Customer, o.ShippingRefNo AS Shippingref, o.WorkOrderID,
+SELECT o.DateShipped AS [Date], isnull(sl.AccountName, '') AS Customer, o.ShippingRefNo AS ShippingRef, o.WorkOrderID,
        o.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description, o.ContractNo, o.OrderQty AS QtyShipped,
        CONVERT(decimal(19,4), o.UnitPrice * o.ConversionRate) AS UnitPrice, o.ItemDiscount AS Discount,
        isnull(sh.ShipMethod, '') AS ShipMethod, isnull(u.UserName, '') AS SalesUserName, o.InvoiceNo, o.AccountID,
@@ -1189,7 +1193,7 @@ CREATE PROCEDURE rpt_period_sales_load2
     @AccountID int
 AS
 SET NOCOUNT ON
-SELECT min(o.DateShipped) AS [Date], o.ShippingRefNo AS Shippingref, o.AccountID, isnull(sl.AccountName, '') AS Customer,
+SELECT min(o.DateShipped) AS [Date], o.ShippingRefNo AS ShippingRef, o.AccountID, isnull(sl.AccountName, '') AS Customer,
        count(*) AS Lines, sum(o.OrderQty) AS QtyShipped,
        CONVERT(decimal(19,4), sum(o.OrderQty * o.UnitPrice * o.ConversionRate * (1 - o.ItemDiscount / 100))) AS NetValue,
        sum(o.ShipmentCharges) AS ShipmentCharges, max(o.ConversionRate) AS ConversionRate, max(o.InvoiceNo) AS InvoiceNo
@@ -1246,7 +1250,8 @@ ORDER BY sl.AccountName
 GO
 
 -- Goods received between the dates from one supplier (AccountID 0: all), at the purchase price in
--- the supplier's currency.
+-- the supplier's currency, with the advice note they came with (DeliveryNote) and where they were
+-- put.
 CREATE PROCEDURE rpt_period_purchasing_load
     @DateFrom datetime,
     @DateTill datetime,
@@ -1255,14 +1260,16 @@ AS
 SET NOCOUNT ON
 SELECT a.DateCompleted AS [Date], isnull(pl.AccountName, '') AS Supplier, a.PurchaseReference AS PurchaseOrder,
        a.JobNo, a.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description, a.PurchaseContractNo AS ContractNo,
-       a.OrderQtyReceived AS QtyReceived, a.UnitPrice, isnull(nullif(c.ConversionRate, 0), 1) AS ConversionRate,
+       a.OrderQty, a.OrderQtyReceived AS QtyReceived, a.UnitPrice, isnull(nullif(c.ConversionRate, 0), 1) AS ConversionRate,
        CONVERT(decimal(19,4), a.OrderQtyReceived * a.UnitPrice / isnull(nullif(c.ConversionRate, 0), 1)) AS [Item Value],
-       a.AdviceNoteNo, isnull(sh.ShipMethod, '') AS ShipMethod, a.StockOrderX, a.PurchaseInvoiceNo, a.Source
+       a.AdviceNoteNo AS DeliveryNote, isnull(pd.PlantName, '') AS Warehouse, a.StoreLocation AS StockLocation, a.LotReference,
+       isnull(sh.ShipMethod, '') AS ShipMethod, a.StockOrderX, a.PurchaseInvoiceNo, a.Source
 FROM ar_lns a
 LEFT JOIN pl_acc pl ON a.Source = CONVERT(varchar(50), pl.AccountID)
 LEFT JOIN cp_cur c ON pl.CurrencyID = c.CurrencyID
 LEFT JOIN inv_in i ON a.ItemNumber = i.ItemNumber
 LEFT JOIN sh_methods sh ON a.ShipMethodID = sh.ShipMethodID
+LEFT JOIN plant_description pd ON a.StoreID = pd.PlantID
 WHERE a.BuildBuyStock = 1 AND a.DateCompleted BETWEEN @DateFrom AND @DateTill
   AND (@AccountID = 0 OR a.Source = CONVERT(varchar(50), @AccountID))
 ORDER BY a.DateCompleted
@@ -1640,21 +1647,29 @@ GO
 
 -- ---------------------------------------------------------------------------------- production plan (masDB)
 
--- The planned stock orders required between the dates, with how much of each the order book
--- still has open.
+-- The planned stock orders required between the dates, with the state of the job each was
+-- released as (pro_cur; 'Loaded' once it has left the order book). mas_newstockorders_page
+-- imports CSV rows into this table by position, so the columns keep this order: StockOrder,
+-- ItemNumber, Description, OrderQty, UnitDescription, Unit, DateReq, LeadTime, UnitPrice,
+-- ShipMethodID, BuildBuy, TransactionID, ContractNo, AccountID (the job's source, text as the
+-- page writes a process into it), Status, StatusID; ForeCastID follows for mas_forecast_update.
 CREATE PROCEDURE mas_forecast_load
     @fromDate datetime,
     @tillDate datetime
 AS
 SET NOCOUNT ON
-SELECT f.ForeCastID, f.StockOrder, f.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description, f.OrderQty, f.DateReq,
-       isnull(bb.BuildBuy, '') AS BuildBuy,
-       isnull((SELECT sum(p.OrderQty - p.QtyReceived) FROM pro_cur p WHERE p.JobNo = f.StockOrder), 0) AS OpenQty,
-       isnull(u.UserName, '') AS UserName, f.DateRaised
+SELECT f.StockOrder, f.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description, f.OrderQty,
+       isnull(i.UnitDesc, '') AS UnitDescription, isnull(i.Unit, 1) AS Unit, f.DateReq,
+       isnull(i.DefaultLeadTime, 0) AS LeadTime, isnull(p.UnitPrice, 0) AS UnitPrice,
+       isnull(p.ShipMethodID, 0) AS ShipMethodID, isnull(bb.BuildBuy, '') AS BuildBuy, f.ForeCastID AS TransactionID,
+       isnull(p.PurchaseContractNo, '') AS ContractNo, isnull(p.Source, '0') AS AccountID,
+       isnull(st.Status, 'Loaded') AS Status, isnull(nullif(p.StatusID, 0), 12) AS StatusID, f.ForeCastID
 FROM mas_forecast f
 LEFT JOIN inv_in i ON f.ItemNumber = i.ItemNumber
 LEFT JOIN inv_bb bb ON i.BuildBuy = bb.BuildBuyID
-LEFT JOIN us_users u ON f.UserID = u.UserID
+OUTER APPLY (SELECT TOP 1 c.UnitPrice, c.ShipMethodID, c.PurchaseContractNo, c.Source, c.StatusID FROM pro_cur c
+             WHERE c.JobNo = f.StockOrder AND c.ItemNumber = f.ItemNumber ORDER BY c.TransactionID) p
+LEFT JOIN pro_st st ON p.StatusID = st.StatusID
 WHERE f.DateReq BETWEEN @fromDate AND @tillDate
 ORDER BY f.DateReq, f.ItemNumber
 GO
