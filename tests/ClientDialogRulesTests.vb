@@ -960,4 +960,187 @@ Public Class ClientDialogRulesTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub PurchaseOrderIsAllocatedOnlyToAStockOrderWithRoomForIt()
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As New frmStockOrdersAllocationDLG
+            ServerDoor.Answers("rem_gen.IplanningUpdates.loadStockOrderAllocations") = table("JobNo,ItemNumber,OrderQty:Int32,Allocated:Int32",
+                                                                                              New Object() {"S1", "BOLT-6", 10, 8}, New Object() {"S2", "BOLT-6", 20, 10})
+            ServerDoor.Answers("rem_gen.IplanningUpdates.StockOrderAllocationsupdate") = Nothing
+            dlg.UserID = 1
+            dlg.UserS = "user"
+            dlg.OrderQty = 5
+            dlg.ItemNumber = "BOLT-6"
+            dlg.PurchaseOrder = "PO77"
+            drv.Show(dlg)
+            Dim grid As DataGrid = member(Of DataGrid)(dlg, "dgOnOrder")
+            Dim lines As DataTable = CType(grid.DataSource, DataTable)
+            Assert.Equal("", lines.Rows(0).GetColumnError("JobNo"))
+            Assert.Equal("Available for reservation", lines.Rows(1).GetColumnError("JobNo"))
+            grid.CurrentRowIndex = 0
+            drv.Click(dlg, "cmdUpdateSupplierDetails")
+            Assert.Equal({"Allocate JobNo  to Stock JobNo S1 ?", "Order qty greater then then available qty"}, drv.Messages)
+            Assert.Equal(8, lines.Rows(0)("Allocated"))
+            Assert.Equal(5, dlg.OrderQty)
+            grid.CurrentRowIndex = 1
+            drv.Click(dlg, "cmdUpdateSupplierDetails")
+            Assert.Equal("Allocate JobNo  to Stock JobNo S2 ?", drv.Messages(2))
+            Assert.Equal(15, lines.Rows(1)("Allocated"))
+            Assert.Equal(0, dlg.OrderQty)
+            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            Assert.False(dlg.cancel)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WhereUsedHandsBackTheParentAssemblyClicked()
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As New frmInvWhereUsed
+            ServerDoor.Answers("rem_gen.Ibom.loadParentItems") = table("ItemNumber,QtyItemNo", New Object() {"ASSY-1", "2 x ASSY-1"}, New Object() {"ASSY-2", "4 x ASSY-2"})
+            dlg.UserID = 1
+            dlg.UserS = "user"
+            dlg.ItemNumber = "BOLT-6"
+            dlg.LevelsID = 0
+            drv.Show(dlg)
+            Dim list As ListBox = CType(drv.Find(dlg, "ListAssy"), ListBox)
+            Assert.Equal("4 x ASSY-2", list.GetItemText(list.Items(1)))
+            Assert.Equal(-1, list.SelectedIndex)
+            drv.Click(dlg, "cmdOK")
+            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            Assert.False(dlg.find)
+            list.SelectedIndex = 1
+            raise(list, "OnClick")
+            Assert.True(dlg.find)
+            Assert.Equal("ASSY-2", dlg.findItem)
+            Assert.Empty(drv.Messages)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' One account row as the index finds of cuAdminDB and suAdminDB give it.
+    ''' </summary>
+    Private Shared Function accountRow(ByVal id As Integer, ByVal name As String) As DataTable
+        Return table("AccountID:Int32,AccountName,CurrencyID:Int32,CurrencySymbol,TaxCodeID:Int32,ShipMethodID:Int32,ConversionRate:Decimal",
+                     New Object() {id, name, 2, "$", 3, 1, 1.25D})
+    End Function
+
+    ''' <summary>
+    ''' As frmViewDeliveries opens it, for a user with no account saved from an earlier pick.
+    ''' </summary>
+    <Fact>
+    Public Sub SupplierPickerFindsByWholeNumberAndHandsBackTheSupplierShown()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\Beltevex\su_acc_index1", False)
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As New frmSelectSuppGLAccountDialog
+            ServerDoor.Answers("rem_gen.IadminSupplier.indexFind") = accountRow(30, "Nuts Ltd")
+            dlg.UserID = 1
+            dlg.UserS = "user"
+            drv.Show(dlg)
+            Dim shown As Integer = drv.Messages.Count
+            Dim number As ComboBox = CType(drv.Find(dlg, "cmbAccountID"), ComboBox)
+            number.Text = "3O"
+            drv.Click(dlg, "cmdFind")
+            Assert.Equal("Value must be a whole number", drv.Messages(shown))
+            number.Text = "30"
+            drv.Click(dlg, "cmdFind")
+            Assert.Equal("Nuts Ltd", drv.Find(dlg, "txtAccountName").Text)
+            Assert.Equal("30", number.Items(0).ToString)
+            ServerDoor.Answers("rem_gen.IadminSupplier.indexFind") = accountRow(0, "").Clone()
+            number.Text = "31"
+            drv.Click(dlg, "cmdFind")
+            Assert.Equal("Account not found.", drv.Messages(shown + 1))
+            Assert.Equal("30", number.Text)
+            number.Text = "x"
+            drv.Click(dlg, "cmdOK")
+            Assert.Equal("AccountID is not in a correct format.", drv.Messages(shown + 2))
+            Assert.Equal(DialogResult.None, dlg.DialogResult)
+            number.Text = "30"
+            drv.Click(dlg, "cmdOK")
+            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            Assert.False(dlg.cancel)
+            Assert.Equal(30, dlg.AccountID)
+            Assert.Equal("Nuts Ltd", dlg.AccountName)
+            Assert.Equal("$", dlg.CurrencySymbol)
+            Assert.Equal(3, dlg.TaxCodeID)
+            Assert.Equal(1.25D, dlg.ConversionRate)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' As the sales reports open it, for a user with no account saved from an earlier pick.
+    ''' </summary>
+    <Fact>
+    Public Sub CustomerPickerFindsByWholeNumberAndHandsBackTheCustomerShown()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\Beltevex\cu_acc_index1", False)
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As New frmSelectCustGLAccountDialog
+            ServerDoor.Answers("rem_gen.IadminCustomer.indexFind") = accountRow(12, "Acme Ltd")
+            dlg.UserID = 1
+            dlg.UserS = "user"
+            drv.Show(dlg)
+            Dim shown As Integer = drv.Messages.Count
+            Dim number As ComboBox = CType(drv.Find(dlg, "cmbAccountID"), ComboBox)
+            number.Text = "12a"
+            drv.Click(dlg, "cmdFind")
+            Assert.Equal("Value must be a whole number", drv.Messages(shown))
+            number.Text = "12"
+            drv.Click(dlg, "cmdFind")
+            Assert.Equal("Acme Ltd", drv.Find(dlg, "txtAccountName").Text)
+            ServerDoor.Answers("rem_gen.IadminCustomer.indexFind") = accountRow(0, "").Clone()
+            number.Text = "13"
+            drv.Click(dlg, "cmdFind")
+            Assert.Equal("Account not found.", drv.Messages(shown + 1))
+            drv.Click(dlg, "cmdOK")
+            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            Assert.False(dlg.cancel)
+            Assert.Equal(12, dlg.AccountID)
+            Assert.Equal("Acme Ltd", dlg.AccountName)
+            Assert.Equal(2, dlg.CurrencyID)
+            Assert.Equal(1, dlg.ShipMethodID)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' As the order and stock pages open it, for a user with no item or details setting saved; the
+    ''' server finds the item and its stock locations.
+    ''' </summary>
+    <Fact>
+    Public Sub ProductPickerHandsBackTheItemFoundAndTheStockLocationChosen()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\Beltevex\InvItemIndexOE", False)
+        ' The client keeps the attributes in inv_attributes.xml beside itself once it has read them;
+        ' another test's may be there, so this one starts without it and leaves it as it found it.
+        Dim cached As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(frmAdmin).Assembly.Location), "inv_attributes.xml")
+        Dim kept As Byte() = If(IO.File.Exists(cached), IO.File.ReadAllBytes(cached), Nothing)
+        IO.File.Delete(cached)
+        Dim attributes As New DataSet
+        attributes.Tables.Add(table("ItemType,ItemTypeID:Int32", New Object() {"Fastener", 6}))
+        Try
+            Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As New frmSelectItemIndexOEDialog
+                ServerDoor.Answers("rem_gen.Iadministration.loadItemTypeClass") = attributes
+                ServerDoor.Answers("rem_gen.IitemIndex.loadItemIndex") = table("ItemNumber,ItemDesc,SupplierDesc,Discontinued:Boolean,NonStock:Boolean,BuildBuyID:Int32,LevelsID:Int32,ItemTypeID:Int32,ProcessID,ReOrderLevel:Int32,Unit:Int32,UnitDesc,ItemTaxCodeID:Int32",
+                                                                               New Object() {"BOLT-6", "Bolt 6mm", "M6 bolt", False, False, 1, 2, 6, "P1", 50, 1, "each", 3})
+                ServerDoor.Answers("rem_gen.IInventoryForm.loadLocations") = table("PlantName,Location,LocationCode,Qty:Int32,LotReference",
+                                                                                   New Object() {"Main", "A-01", "BIN1", 40, "L7"}, New Object() {"Main", "B-02", "BIN2", 12, "L9"})
+                dlg.UserID = 1
+                dlg.UserS = "user"
+                drv.Show(dlg)
+                Assert.Equal("Bolt 6mm", drv.Find(dlg, "txtItemDesc").Text)
+                Assert.Equal("Buy", drv.Find(dlg, "cmbBuildBuy").Text)
+                Dim details As CheckBox = CType(drv.Find(dlg, "CheckAdditionalDetails"), CheckBox)
+                raise(details, "OnClick")
+                Assert.True(details.Checked)
+                Dim stock As ListBox = CType(drv.Find(dlg, "ListBoxItems"), ListBox)
+                Assert.Equal("Main  -  B-02 BIN2  -  12", stock.Items(1))
+                stock.SelectedIndex = 1
+                drv.Click(dlg, "cmdOK")
+                Assert.Equal(DialogResult.OK, dlg.DialogResult)
+                Assert.False(dlg.cancel)
+                Assert.Equal("BOLT-6", dlg.ItemNo)
+                Assert.Equal("Bolt 6mm", dlg.ItemDesc)
+                Assert.Equal("Buy", dlg.BuildBuy)
+                Assert.Equal(3, dlg.TaxCodeID)
+                Assert.Equal("B-02", dlg.StoreLocation)
+                Assert.Equal("L9", dlg.LotReference)
+                Assert.Empty(drv.Messages)
+            End Using
+        Finally
+            If kept Is Nothing Then IO.File.Delete(cached) Else IO.File.WriteAllBytes(cached, kept)
+        End Try
+    End Sub
 End Class
