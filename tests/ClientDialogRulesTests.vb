@@ -1143,4 +1143,48 @@ Public Class ClientDialogRulesTests
             If kept Is Nothing Then IO.File.Delete(cached) Else IO.File.WriteAllBytes(cached, kept)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' As cmp_tax_admin_page opens it with the company's codes; the server takes a new code and
+    ''' hands back the codes again.
+    ''' </summary>
+    <Fact>
+    Public Sub TaxCodesAreAddedOnlyByAnAdministratorAndANewCodeMustBeNewWithARateUpTo100()
+        Dim codes As DataTable = table("TaxCodeID:Int32,TaxType:Int32,TaxCode,Description,TaxRate:Decimal,TaxShipping:Boolean,Accum:Boolean",
+                                       New Object() {3, 1, "VAT", "Standard rate", 20D, True, False}, New Object() {4, 1, "ZERO", "Zero rated", 0D, False, False})
+        Dim reloaded As DataTable = codes.Copy()
+        reloaded.Rows.Add(5, 1, "EXP", "Export", 0D, False, False)
+        Dim s As Object = clientSettings()
+        Try
+            Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As New frmTaxCodesModify
+                ServerDoor.Answers("rem_gen.IBse.insertTaxCode") = Nothing
+                ServerDoor.Answers("rem_gen.IBse.loadTxCodes") = reloaded
+                dlg.dtTaxCode = codes.Copy()
+                drv.Show(dlg)
+                Assert.Equal("VAT", drv.Find(dlg, "txtTaxCode").Text)
+                Assert.True(CType(drv.Find(dlg, "ChkTaxShipping"), CheckBox).Checked)
+                s("UserType") = 0
+                drv.Click(dlg, "btnAddNewItem")
+                s("UserType") = 2
+                drv.Click(dlg, "btnAddNewItem")
+                Assert.Equal({"You do not have permission for this action", "Tax Code exists"}, drv.Messages)
+                drv.Find(dlg, "txtTaxCode").Text = ""
+                drv.Find(dlg, "txtTaxRate").Text = "120"
+                drv.Click(dlg, "btnAddNewItem")
+                Assert.Equal("Tax code must be specified", drv.ErrorOf(dlg, "txtTaxCode"))
+                Assert.Equal("Value must be in a ##.00 format", drv.ErrorOf(dlg, "txtTaxRate"))
+                Assert.False(dlg.Updated)
+                drv.Find(dlg, "txtTaxCode").Text = "EXP"
+                drv.Find(dlg, "txtTaxRate").Text = "0"
+                drv.Click(dlg, "btnAddNewItem")
+                Assert.True(dlg.Updated)
+                Assert.Equal(3, dlg.dtTaxCode.Rows.Count)
+                Assert.Equal(DialogResult.None, dlg.DialogResult)
+                Assert.Equal(2, drv.Messages.Count)
+            End Using
+        Finally
+            s("UserType") = 0
+        End Try
+    End Sub
+
 End Class
