@@ -5,8 +5,10 @@ Imports pms_inv
 ' The rules of the client's other WinForms dialogs (005_pmsinv), each opened under Xvfb as its
 ' callers open it: the caller's fields set, the dialog shown, values entered, buttons pressed, what
 ' the caller reads checked. Where a dialog reaches the server, the remoting join answers with the DB
-' class's error, as no SQL Server runs here. The permission stand-in is not registered by these
-' tests and no dialog here loads permissions, so a Permissions check with nothing loaded passes.
+' class's error, as no SQL Server runs here, or ServerDoor with the rows a test gives for a read. No
+' dialog here loads permissions, so a Permissions check with nothing loaded passes. The dialogs
+' keep settings under HKCU\Software\Beltevex, shared by every run: a test sets what it reads, or
+' removes a dialog's key where it is about a user with nothing saved.
 <Collection("WinForms")>
 Public Class ClientDialogRulesTests
     Implements IClassFixture(Of ServerJoin)
@@ -249,6 +251,7 @@ Public Class ClientDialogRulesTests
             drv.Click(dlg, "btnClose")
             Assert.False(dlg.Cancel)
             charged.Text = "twelve"
+            ' Mono's ToolStripTextBox raises TextChanged twice for one change, so the box shows twice.
             Assert.Equal("Value must be in a ####.00 format", drv.Messages.Distinct().Single())
             drv.Click(dlg, "btnClose")
             Assert.True(dlg.Cancel)
