@@ -1,6 +1,10 @@
 Imports System.Reflection
 Imports System.Windows.Forms
 
+' Under Mono the test host now and then crashed natively when test collections started side by
+' side (WinForms, drawing and remoting starting on several threads), so they run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Drives one of the client's WinForms dialogs on the test thread (under Xvfb): shows it without
 ''' a modal loop, clicks its buttons, reads its controls by name, and answers every message box
