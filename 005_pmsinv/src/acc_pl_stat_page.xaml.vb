@@ -20,7 +20,6 @@ Imports Layout = Siberix.Drawing.Layout
 
 Imports Microsoft.Win32
 Imports SharedFunctions
-Imports pms_inv.ErrorMsgWrite
 Imports TabItem = System.Windows.Controls.TabItem
 Imports Key = System.Windows.Input.Key
 Imports System.Windows.Navigation

@@ -4,7 +4,6 @@ Imports rem_gen
 Imports rems = System.Drawing.Printing
 Imports SharedFunctions
 Imports pmsPrintFunctions
-Imports pms_inv.ErrorMsgWrite
 Partial Public Class acc_rpt_baddebts
     Inherits System.Windows.Controls.Page
 

@@ -2,7 +2,6 @@ Imports System.Data.SqlClient
 Imports System.Drawing.Printing
 Imports Microsoft.Win32
 Imports rem_gen
-Imports pms_inv.ErrorMsgWrite
 
 Public Class frmGeneralLedgerIndex
     Public dtGLIndex As New DataTable

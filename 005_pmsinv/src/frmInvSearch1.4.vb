@@ -8,7 +8,6 @@ Imports System.Data.SqlClient
 Imports System.Drawing.Printing
 Imports System.Drawing
 Imports System.Windows.Forms
-Imports pms_inv.ErrorMsgWrite
 Partial Public Class frmInvSearch1
     Inherits System.Windows.Forms.Form
 

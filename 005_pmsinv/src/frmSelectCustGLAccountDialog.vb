@@ -1,7 +1,6 @@
 Imports Microsoft.Win32
 Imports System.IO
 Imports SharedFunctions
-Imports pms_inv.ErrorMsgWrite
 Public Class frmSelectCustGLAccountDialog
     
     ''' <summary>

@@ -1,7 +1,6 @@
 Imports System.Drawing.Printing ' used for print
 Imports System.Drawing
 Imports System.IO
-Imports pms_inv.ErrorMsgWrite
 Imports System.Text
 Imports Microsoft.VisualBasic
 Imports System.Xml

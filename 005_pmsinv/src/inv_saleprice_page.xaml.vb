@@ -19,7 +19,6 @@ Imports Siberix.Drawing
 Imports Siberix.Drawing.Layout
 Imports Siberix.PDF
 Imports System.IO
-Imports pms_inv.ErrorMsgWrite
 
 Imports System.Drawing.Imaging
 

@@ -3,7 +3,6 @@ Imports System.Web
 
 Imports System.Security.Cryptography
 Imports System.IO
-Imports pms_inv.ErrorMsgWrite
 Imports Microsoft.win32
 Imports System.Drawing
 Imports System.Windows.Controls

@@ -6,7 +6,6 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Navigation
 Imports Microsoft.Win32
-Imports pms_inv.ErrorMsgWrite
 
 Partial Public Class pur_sro_print_page
     Inherits Page

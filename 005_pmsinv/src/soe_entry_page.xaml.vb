@@ -18,7 +18,6 @@ Imports System.Windows.Media.Animation
 Imports System.Windows.Media.Effects
 Imports System.Net.Mail
 Imports System.Windows.Documents.FixedPage
-Imports pms_inv.ErrorMsgWrite
 
 Partial Public Class soe_entry_page
     Inherits System.Windows.Controls.Page
