@@ -120,4 +120,12 @@ Public Shared Function returnMonthNameShort(ByVal MonthID As Integer) As String
     End If
     Return monthName
 End Function
+''' <summary>
+''' The end of the period that starts at PeriodStart: of that day for "This Day", the first entry of
+''' the pages' period lists (oneDay), else of that month.
+''' </summary>
+Public Shared Function periodEnd(ByVal PeriodStart As Date, ByVal oneDay As Boolean) As Date
+    If oneDay Then Return PeriodStart.AddDays(1).AddSeconds(-1)
+    Return PeriodStart.AddMonths(1).AddSeconds(-1)
+End Function
 End Class

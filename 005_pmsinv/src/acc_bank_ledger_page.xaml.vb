@@ -564,10 +564,8 @@ Partial Public Class acc_bank_ledger_page
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             If usePeriodDate = True Or fromDate = Nothing Then
-                ' The chosen period runs from its PeriodStart to the end of that day ("This Day",
-                ' the first entry) or of that month; the date dialog then opens on this range.
                 fromDate = CDate(dtAccountPeriods.Rows(cmbSelectedPeriod.SelectedIndex).Item("PeriodStart")).Date
-                If cmbSelectedPeriod.SelectedIndex = 0 Then tillDate = fromDate.AddDays(1).AddSeconds(-1) Else tillDate = fromDate.AddMonths(1).AddSeconds(-1)
+                tillDate = SharedFunctions.glPeriods.periodEnd(fromDate, cmbSelectedPeriod.SelectedIndex = 0)
             End If
             Dim cj As rem_gen.IcJgJ = DirectCast(Activator.GetObject(GetType(rem_gen.IcJgJ), locationURI), rem_gen.IcJgJ)
             Dim glCdata As New rem_gen.glExtTransactionsdata
