@@ -60,21 +60,6 @@ Public Class ClientDialogRulesTests
     End Function
 
     ''' <summary>
-    ''' A table as the server hands it back: "Name" for a text column, "Name:Int32" for others.
-    ''' </summary>
-    Private Shared Function table(ByVal columns As String, ByVal ParamArray rows As Object()()) As DataTable
-        Dim dt As New DataTable("Table")
-        For Each c As String In columns.Split(","c)
-            Dim parts As String() = c.Split(":"c)
-            dt.Columns.Add(parts(0), If(parts.Length > 1, Type.GetType("System." & parts(1)), GetType(String)))
-        Next
-        For Each r As Object() In rows
-            dt.Rows.Add(r)
-        Next
-        Return dt
-    End Function
-
-    ''' <summary>
     ''' Table 5 of the attributes cache as InvBaseDB.attributes gives it: ordered by TransactionType.
     ''' </summary>
     Private Shared Function transactionTypes() As DataTable

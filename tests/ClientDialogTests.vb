@@ -15,15 +15,9 @@ Public Class ClientDialogTests
     ''' Two address rows in the order the server's add_load gives and its update reads.
     ''' </summary>
     Private Shared Function twoAddresses() As DataTable
-        Dim dt As New DataTable("addresses")
-        For Each c As String In {"AddressType", "AddLine1", "AddLine2", "AddLine3", "AddPostCode", "AddLine4", "TelNo", "eMail", "FaxNo", "Contact"}
-            dt.Columns.Add(c)
-        Next
-        dt.Columns.Add("AddressTypeID", GetType(Integer))
-        dt.Columns.Add("AddressID", GetType(Integer))
-        dt.Rows.Add("Invoice", "1 High St", "", "", "AB1 2CD", "UK", "0100", "ann@acme.com", "", "Ann", 1, 10)
-        dt.Rows.Add("Delivery", "2 Low Rd", "Unit 4", "", "EF3 4GH", "UK", "0200", "", "", "Bob", 2, 11)
-        Return dt
+        Return table(AddressColumns & ",AddressTypeID:Int32,AddressID:Int32",
+                     New Object() {"Invoice", "1 High St", "", "", "AB1 2CD", "UK", "0100", "ann@acme.com", "", "Ann", 1, 10},
+                     New Object() {"Delivery", "2 Low Rd", "Unit 4", "", "EF3 4GH", "UK", "0200", "", "", "Bob", 2, 11})
     End Function
 
     Private Shared Function addressDialog() As frmAdrDetailsDLG

@@ -25,18 +25,6 @@ Public Class StubCallerTests
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
     End Sub
 
-    ' Address rows in the column order of the server's address load.
-    Private Shared Function addresses(ByVal ParamArray rows()() As Object) As DataTable
-        Dim dt As New DataTable("addresses")
-        For Each c As String In {"AddressType", "AddLine1", "AddLine2", "AddLine3", "AddPostCode", "AddLine4", "TelNo", "eMail", "FaxNo", "Contact"}
-            dt.Columns.Add(c)
-        Next
-        For Each r As Object() In rows
-            dt.Rows.Add(r)
-        Next
-        Return dt
-    End Function
-
     ' The strings the pages' content streams show, in drawing order, joined by "|".
     Private Shared Function pdfText(ByVal file As String) As String
         Dim words As New List(Of String)
@@ -64,9 +52,9 @@ Public Class StubCallerTests
         key.SetValue("filepath", folder)
         Try
             Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As New frmMasQuotePDFDLG
-                ServerDoor.Answers("rem_gen.Iaddresses.load") = addresses({"Sales", "1 Mill Lane", "Leeds", "", "LS1 1AA", "UK", "0113", "", "", "Sue"})
+                ServerDoor.Answers("rem_gen.Iaddresses.load") = table(AddressColumns, {"Sales", "1 Mill Lane", "Leeds", "", "LS1 1AA", "UK", "0113", "", "", "Sue"})
                 dlg.UserS = "user"
-                dlg.dtCadr = addresses({"Invoice", "1 High St", "", "", "AB1 2CD", "UK", "0100", "", "", ""},
+                dlg.dtCadr = table(AddressColumns, {"Invoice", "1 High St", "", "", "AB1 2CD", "UK", "0100", "", "", ""},
                                        {"Purchasing", "9 Dock Rd", "Hull", "", "HU1 9ZZ", "UK", "0200", "buy@acme.example", "", "Bob"})
                 Dim lines As New DataTable
                 For Each c As String In {"ItemNumber", "Description", "UnitDescription"}
