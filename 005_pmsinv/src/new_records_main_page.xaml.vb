@@ -208,57 +208,6 @@ Public Class new_records_main_page
         getRecordsCount()
     End Sub
 
-#Region "New records links"
-
-    ''' <summary>
-    ''' Each link opens the page that takes in the records its text names, passing on the user's
-    ''' session.
-    ''' </summary>
-    Private Sub lnkItems_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles lnkItems.Click
-        Dim pg As New import_items_page
-        pg.UserS = m_UserS
-        NavigationService.Navigate(pg)
-    End Sub
-    Private Sub lnkLocations_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles lnkLocations.Click
-        Dim pg As New import_item_locs_page
-        pg.UserS = m_UserS
-        NavigationService.Navigate(pg)
-    End Sub
-    Private Sub lnkSalePrices_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles lnkSalePrices.Click
-        Dim pg As New import_items_saleprices_page
-        pg.UserS = m_UserS
-        NavigationService.Navigate(pg)
-    End Sub
-    Private Sub lnkCustAdmin_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles lnkCustAdmin.Click
-        Dim pg As New cu_admin_import_page
-        pg.UserS = m_UserS
-        NavigationService.Navigate(pg)
-    End Sub
-    Private Sub lnkSuppAdmin_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles lnkSuppAdmin.Click
-        Dim pg As New su_admin_import_page
-        pg.UserS = m_UserS
-        NavigationService.Navigate(pg)
-    End Sub
-    ''' <summary>
-    ''' Supplier purchase prices are kept on the Purchase Prices tab of supplier administration.
-    ''' </summary>
-    Private Sub lnkSuppAdminPrices_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles lnkSuppAdminPrices.Click
-        Dim pg As New su_admin_page
-        pg.UserS = m_UserS
-        NavigationService.Navigate(pg)
-    End Sub
-    ''' <summary>
-    ''' Stock is credited into its locations on the Receive Transfer tab, which imports item,
-    ''' location, quantity and unit value.
-    ''' </summary>
-    Private Sub lnkStock_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles lnkStock.Click
-        Dim pg As New stock_transfer_page
-        pg.UserS = m_UserS
-        NavigationService.Navigate(pg)
-    End Sub
-
-#End Region
-
 #Region "Table data"
 
     Private Function loadValueRanges() As Boolean
