@@ -3,9 +3,11 @@ Imports System.Data
 Imports System.Drawing
 Imports System.Drawing.Printing
 Imports System.Windows.Forms
+Imports Page = System.Windows.Controls.Page
+Imports TabItem = System.Windows.Controls.TabItem
 
 Partial Public Class mas_rpt_deliveries
-    Inherits System.Windows.Controls.Page
+    Inherits Page
 
     Dim locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr"
     ''' <summary>
@@ -44,7 +46,7 @@ Partial Public Class mas_rpt_deliveries
         ' it here, before the first setPage and loadPage, keeps the pickers and tab control from
         ' loading data while the page is still being built.
         lf = 1
-        Dim ti As System.Windows.Controls.TabItem
+        Dim ti As TabItem
         ti = TabControl1.SelectedItem
         setPage(ti.Name.ToString)
         loadPage(ti.Name.ToString)
@@ -381,7 +383,7 @@ Partial Public Class mas_rpt_deliveries
         SelectedSupplierID = 0
         gridStyle()
         lf = 1
-        Dim ti As System.Windows.Controls.TabItem
+        Dim ti As TabItem
         ti = TabControl1.SelectedItem
         loadPage(ti.Name.ToString)
 
@@ -404,7 +406,7 @@ Partial Public Class mas_rpt_deliveries
             lblselectedSupplierName.Text = newdlg.AccountID.ToString & "   " & newdlg.AccountName
             SelectedSupplierID = newdlg.AccountID
 
-            Dim ti As System.Windows.Controls.TabItem
+            Dim ti As TabItem
             ti = TabControl1.SelectedItem
             loadPage(ti.Name.ToString)
 
@@ -414,7 +416,7 @@ Partial Public Class mas_rpt_deliveries
 
     Private Sub TabControl1_SelectionChanged(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         If lf = 0 Then Exit Sub
-        Dim ti As System.Windows.Controls.TabItem
+        Dim ti As TabItem
         ti = TabControl1.SelectedItem
         setPage(ti.Name.ToString)
         loadPage(ti.Name.ToString)
@@ -512,7 +514,7 @@ Partial Public Class mas_rpt_deliveries
     End Sub
     Private Sub wfdateDayTimePicker_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles wfdateTimeDayPicker.ValueChanged
         If lf = 0 Then Exit Sub
-        Dim ti As System.Windows.Controls.TabItem
+        Dim ti As TabItem
 
         ti = TabControl1.SelectedItem
 
@@ -521,7 +523,7 @@ Partial Public Class mas_rpt_deliveries
     End Sub
 
     Private Sub btnPreviousDay_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Dim ti As System.Windows.Controls.TabItem
+        Dim ti As TabItem
 
         ti = TabControl1.SelectedItem
         If ti.Name.ToString = "TabPageDay" Then
@@ -537,7 +539,7 @@ Partial Public Class mas_rpt_deliveries
     End Sub
 
     Private Sub btnNextDay_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Dim ti As System.Windows.Controls.TabItem
+        Dim ti As TabItem
 
         ti = TabControl1.SelectedItem
         If ti.Name.ToString = "TabPageDay" Then
@@ -650,7 +652,7 @@ Partial Public Class mas_rpt_deliveries
     ''' </summary>
     Private Sub wfdateTimeTillPeriodPicker_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles wfdateTimeTillPeriodPicker.ValueChanged
         If lf = 0 Then Exit Sub
-        Dim ti As System.Windows.Controls.TabItem
+        Dim ti As TabItem
 
         ti = TabControl1.SelectedItem
 

@@ -7,6 +7,7 @@ Imports Siberix.PDF
 Imports System.Windows.Forms
 Imports System.Windows.Controls
 Imports System.Windows.Media
+Imports Drawing = System.Drawing
 Imports SharedFunctions
 
 Partial Public Class stock_transfer_page
@@ -80,23 +81,23 @@ Partial Public Class stock_transfer_page
             .AllowUserToAddRows = False
             .ScrollBars = ScrollBars.Both
             .AllowUserToDeleteRows = False
-            .RowsDefaultCellStyle.BackColor = System.Drawing.Color.White
-            .AlternatingRowsDefaultCellStyle.BackColor = System.Drawing.Color.AliceBlue
-            .AlternatingRowsDefaultCellStyle.ForeColor = System.Drawing.Color.Black
-            .BackgroundColor = System.Drawing.SystemColors.Window
-            .ForeColor = System.Drawing.Color.Black
-            .DefaultCellStyle.SelectionForeColor = System.Drawing.Color.Black
-            .DefaultCellStyle.SelectionBackColor = System.Drawing.Color.LightBlue
+            .RowsDefaultCellStyle.BackColor = Drawing.Color.White
+            .AlternatingRowsDefaultCellStyle.BackColor = Drawing.Color.AliceBlue
+            .AlternatingRowsDefaultCellStyle.ForeColor = Drawing.Color.Black
+            .BackgroundColor = Drawing.SystemColors.Window
+            .ForeColor = Drawing.Color.Black
+            .DefaultCellStyle.SelectionForeColor = Drawing.Color.Black
+            .DefaultCellStyle.SelectionBackColor = Drawing.Color.LightBlue
             .AutoGenerateColumns = True
             .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
 
             .ReadOnly = True
-            .RowHeadersDefaultCellStyle.ForeColor = System.Drawing.Color.Black
-            .RowHeadersDefaultCellStyle.BackColor = System.Drawing.Color.Silver
-            .RowHeadersDefaultCellStyle.SelectionBackColor = System.Drawing.Color.LightBlue
+            .RowHeadersDefaultCellStyle.ForeColor = Drawing.Color.Black
+            .RowHeadersDefaultCellStyle.BackColor = Drawing.Color.Silver
+            .RowHeadersDefaultCellStyle.SelectionBackColor = Drawing.Color.LightBlue
 
-            .ColumnHeadersDefaultCellStyle.ForeColor = System.Drawing.Color.Black
-            .ColumnHeadersDefaultCellStyle.BackColor = System.Drawing.Color.Silver
+            .ColumnHeadersDefaultCellStyle.ForeColor = Drawing.Color.Black
+            .ColumnHeadersDefaultCellStyle.BackColor = Drawing.Color.Silver
 
 
         End With
