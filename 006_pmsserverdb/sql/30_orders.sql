@@ -679,6 +679,45 @@ GO
 
 -- ---------------------------------------------------------------------------------- receiving
 
+-- Qty of the order line JobNo's item, received or made at StoreLocation, is allocated to the job it
+-- is for: the sales order line or sub-assembly it was ordered for or, for a stock order, the jobs
+-- reserved against it, earliest first.
+CREATE PROCEDURE pro_cur_allocate_in
+    @JobNo varchar(50),
+    @ItemNumber varchar(50),
+    @Qty int,
+    @StoreID int,
+    @StoreLocation varchar(50),
+    @TransactionTypeID int,
+    @UserID int
+AS
+SET NOCOUNT ON
+DECLARE @ForJob varchar(50), @Parent varchar(50), @BuildBuy int, @Left int, @Need int, @Part int
+SELECT @ForJob = CASE WHEN SaleItem = 1 THEN JobNo WHEN WorkOrderID <> '' THEN WorkOrderID END,
+       @Parent = ParentItem, @BuildBuy = BuildBuy
+FROM pro_cur WHERE JobNo = @JobNo
+IF @ForJob IS NOT NULL
+    EXEC inv_sa_insert @ForJob, @ItemNumber, @Qty, @StoreID, @StoreLocation, @Parent, @TransactionTypeID, @UserID, @BuildBuy
+ELSE
+BEGIN
+    SET @Left = @Qty
+    WHILE @Left > 0
+    BEGIN
+        SET @ForJob = NULL
+        SELECT TOP 1 @ForJob = r.JobNo,
+               @Need = r.OrderQty - isnull((SELECT sum(sa.Qtya) FROM inv_sa sa WHERE sa.JobNo = r.JobNo AND sa.ItemNumber = r.ItemNumber), 0)
+        FROM pro_cur r
+        WHERE r.StockOrderX = 1 AND r.PurchaseReference = @JobNo AND r.ItemNumber = @ItemNumber
+          AND r.OrderQty > isnull((SELECT sum(sa.Qtya) FROM inv_sa sa WHERE sa.JobNo = r.JobNo AND sa.ItemNumber = r.ItemNumber), 0)
+        ORDER BY r.DateReq, r.TransactionID
+        IF @ForJob IS NULL BREAK
+        SET @Part = CASE WHEN @Need < @Left THEN @Need ELSE @Left END
+        EXEC inv_sa_insert @ForJob, @ItemNumber, @Part, @StoreID, @StoreLocation, '', @TransactionTypeID, @UserID, @BuildBuy
+        SET @Left = @Left - @Part
+    END
+END
+GO
+
 -- Receives QtyReceived of a purchase order line (the adapter runs it per line received): the
 -- stock is credited to the location (a non-stock item has none), the receipt is written to ar_lns
 -- under the supplier's advice note for the purchase invoice, and the line is closed once received
@@ -717,32 +756,7 @@ BEGIN
     EXEC inv_dc @ItemNumber, 'Credit', @QtyReceived, @StoreLocation, @TransactionTypeID, @UserID, @Reference, 0, 0
     IF isnull(@LotReference, '') <> ''
         UPDATE inv_sf SET LotReference = @LotReference WHERE ItemNumber = @ItemNumber AND Location = @StoreLocation
-    DECLARE @ForJob varchar(50), @Parent varchar(50), @BuildBuy int, @Left int, @Need int, @Qty int
-    SELECT @ForJob = CASE WHEN SaleItem = 1 THEN JobNo WHEN WorkOrderID <> '' THEN WorkOrderID END,
-           @Parent = ParentItem, @BuildBuy = BuildBuy
-    FROM pro_cur WHERE JobNo = @JobNo
-    IF @ForJob IS NOT NULL
-        EXEC inv_sa_insert @ForJob, @ItemNumber, @QtyReceived, @StoreID, @StoreLocation, @Parent, @TransactionTypeID,
-             @UserID, @BuildBuy
-    ELSE
-    BEGIN
-        -- A stock order: what comes in goes to the jobs reserved against it, earliest first.
-        SET @Left = @QtyReceived
-        WHILE @Left > 0
-        BEGIN
-            SET @ForJob = NULL
-            SELECT TOP 1 @ForJob = r.JobNo,
-                   @Need = r.OrderQty - isnull((SELECT sum(sa.Qtya) FROM inv_sa sa WHERE sa.JobNo = r.JobNo AND sa.ItemNumber = r.ItemNumber), 0)
-            FROM pro_cur r
-            WHERE r.StockOrderX = 1 AND r.PurchaseReference = @JobNo AND r.ItemNumber = @ItemNumber
-              AND r.OrderQty > isnull((SELECT sum(sa.Qtya) FROM inv_sa sa WHERE sa.JobNo = r.JobNo AND sa.ItemNumber = r.ItemNumber), 0)
-            ORDER BY r.DateReq, r.TransactionID
-            IF @ForJob IS NULL BREAK
-            SET @Qty = CASE WHEN @Need < @Left THEN @Need ELSE @Left END
-            EXEC inv_sa_insert @ForJob, @ItemNumber, @Qty, @StoreID, @StoreLocation, '', @TransactionTypeID, @UserID, @BuildBuy
-            SET @Left = @Left - @Qty
-        END
-    END
+    EXEC pro_cur_allocate_in @JobNo, @ItemNumber, @QtyReceived, @StoreID, @StoreLocation, @TransactionTypeID, @UserID
 END
 UPDATE pro_cur SET QtyReceived = QtyReceived + @QtyReceived WHERE JobNo = @JobNo
 DELETE pro_cur WHERE JobNo = @JobNo AND QtyReceived >= OrderQty
@@ -899,17 +913,13 @@ CREATE PROCEDURE oblelio_wip_opcomplete_finalupdate
     @rjQty int
 AS
 SET NOCOUNT ON
-DECLARE @Reference varchar(50), @ForJob varchar(50), @Parent varchar(50), @BuildBuy int, @StoreID int,
-        @Left int, @Need int, @Qty int, @PlantID int
+DECLARE @Reference varchar(50), @StoreID int, @PlantID int
 SET @Reference = 'Completed ' + @JobNo
 IF NOT EXISTS (SELECT 1 FROM pro_cur WHERE JobNo = @JobNo)
 BEGIN
     RAISERROR('oblelio_wip_opcomplete_finalupdate: job %s is not in the order book', 16, 1, @JobNo)
     RETURN
 END
-SELECT @ForJob = CASE WHEN SaleItem = 1 THEN JobNo WHEN WorkOrderID <> '' THEN WorkOrderID END,
-       @Parent = ParentItem, @BuildBuy = BuildBuy
-FROM pro_cur WHERE JobNo = @JobNo
 -- the materials allocated to the job are used up
 SELECT @PlantID = max(StoreID) FROM inv_sa WHERE JobNo = @JobNo AND ItemNumber <> @ItemNumber
 INSERT inv_sa_sf_mov(ItemNumber, LogType, Qty, StoreID, StoreLocation, LocationTypeID, TransactionTypeID, Reference,
@@ -934,28 +944,7 @@ IF isnull(@StoreLocation, '') <> '' AND @QR > 0
 BEGIN
     EXEC inv_dc @ItemNumber, 'Credit', @QR, @StoreLocation, @TransactionTypeID, @UserID, @Reference, 0, 0
     SELECT @StoreID = StoreID FROM inv_sf WHERE ItemNumber = @ItemNumber AND Location = @StoreLocation
-    IF @ForJob IS NOT NULL
-        EXEC inv_sa_insert @ForJob, @ItemNumber, @QR, @StoreID, @StoreLocation, @Parent, @TransactionTypeID, @UserID,
-             @BuildBuy
-    ELSE
-    BEGIN
-        -- A stock order: what is made goes to the jobs reserved against it, earliest first.
-        SET @Left = @QR
-        WHILE @Left > 0
-        BEGIN
-            SET @ForJob = NULL
-            SELECT TOP 1 @ForJob = r.JobNo,
-                   @Need = r.OrderQty - isnull((SELECT sum(sa.Qtya) FROM inv_sa sa WHERE sa.JobNo = r.JobNo AND sa.ItemNumber = r.ItemNumber), 0)
-            FROM pro_cur r
-            WHERE r.StockOrderX = 1 AND r.PurchaseReference = @JobNo AND r.ItemNumber = @ItemNumber
-              AND r.OrderQty > isnull((SELECT sum(sa.Qtya) FROM inv_sa sa WHERE sa.JobNo = r.JobNo AND sa.ItemNumber = r.ItemNumber), 0)
-            ORDER BY r.DateReq, r.TransactionID
-            IF @ForJob IS NULL BREAK
-            SET @Qty = CASE WHEN @Need < @Left THEN @Need ELSE @Left END
-            EXEC inv_sa_insert @ForJob, @ItemNumber, @Qty, @StoreID, @StoreLocation, '', @TransactionTypeID, @UserID, @BuildBuy
-            SET @Left = @Left - @Qty
-        END
-    END
+    EXEC pro_cur_allocate_in @JobNo, @ItemNumber, @QR, @StoreID, @StoreLocation, @TransactionTypeID, @UserID
 END
 UPDATE oblelio_wip SET DateCompleted = getdate() WHERE JobNo = @JobNo AND DateCompleted IS NULL
 DELETE pro_cur WHERE JobNo = @JobNo
