@@ -113,12 +113,12 @@ Public Class Window1
         Try
             Dim regKey As RegistryKey
 
-            regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\PMSsrvbkfileoverwrite", True)
 
             If Not regKey Is Nothing Then
-                ' A nonzero stored value turns on overwrite mode, and a missing value reads as 0.
-                Dim io As Integer = regKey.GetValue("value", False)
-                chkOverWriteFile = io
+                ' frmBackup stores the Boolean as text, and CBool reads it back. A missing value
+                ' falls back to False.
+                chkOverWriteFile = CBool(regKey.GetValue("value", False))
             End If
 
         Catch ex As Exception
@@ -185,7 +185,7 @@ Public Class Window1
                    ";Integrated Security=True;User Instance=True;"
                 End If
                 Dim server = New Microsoft.SqlServer.Management.Smo.Server(".\SQLEXPRESS")
-                server.ConnectionContext.ConnectionString = My.MySettings.Default.currentDBStr.ToString
+                server.ConnectionContext.ConnectionString = My.MySettings.Default.currentDBStr.ToString & "TrustServerCertificate=True;"
                 ' The lookup uses currentPath\<currentDB>.mdf, so currentPath and currentDB must
                 ' both be set before this runs.
                 Dim dbs As Microsoft.SqlServer.Management.Smo.Database = server.Databases(currentPath & "\" & My.MySettings.Default.currentDB & ".mdf")
