@@ -167,4 +167,35 @@ Public Class ClientDialogTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub HelpOpensAtTheManualNamedInTheClientsConfig()
+        ' frmHelpDLG reads its URLs from the running program's appSettings, so it is opened in a
+        ' domain that runs on the client's own pms_inv.exe.config.
+        Dim setup As New AppDomainSetup With {.ApplicationBase = AppDomain.CurrentDomain.BaseDirectory,
+            .ConfigurationFile = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "pms_inv.exe.config")}
+        Dim client As AppDomain = AppDomain.CreateDomain("client", Nothing, setup)
+        Try
+            Dim help As HelpInClient = CType(client.CreateInstanceAndUnwrap(GetType(HelpInClient).Assembly.FullName, GetType(HelpInClient).FullName), HelpInClient)
+            Assert.Equal("http://www.vendor.example/manuals/pmsPro/Manual.htm", help.OpenAddress())
+        Finally
+            AppDomain.Unload(client)
+        End Try
+    End Sub
+End Class
+
+''' <summary>
+''' Opens frmHelpDLG in the domain it is made in and gives the first address in its list, or the
+''' message the dialog showed instead.
+''' </summary>
+Public Class HelpInClient
+    Inherits MarshalByRefObject
+
+    Public Function OpenAddress() As String
+        Using driver As New WinFormsDriver, dlg As New frmHelpDLG
+            driver.Show(dlg)
+            If driver.Messages.Count > 0 Then Return driver.Messages(0)
+            Dim address As Object = dlg.GetType().GetProperty("ToolStripComboBoxAddress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dlg, Nothing)
+            Return CType(address, ToolStripComboBox).Items(0).ToString
+        End Using
+    End Function
 End Class
