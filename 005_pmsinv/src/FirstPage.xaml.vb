@@ -143,6 +143,13 @@ Public Class FirstPage
 
     End Sub
 
+    Private Sub Connect_MouseLeftButtonUp(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
+        ' The connection is refreshed on whatever server address frmAdmin leaves in the settings.
+        Dim con As New frmAdmin
+        con.ShowDialog()
+        btnRefresh_Click(sender, e)
+    End Sub
+
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
         Windows.Application.Current.Shutdown()
     End Sub
