@@ -7,10 +7,10 @@
 -- company, users, customers, suppliers, plant, addresses
 -- ===========================================================================================
 
--- The company row. cp_ins makes it; oeIDS and shIDS are the next sales order and shipping numbers
--- (oe_jobno and shipping_ref_raise take them and move them on), oeStart/shStart the numbers they
--- were last set to; slStart and plStart are the last customer and supplier account numbers given
--- (branches share slStart, cpDB.insertBrName).
+-- The company row, seeded after cp_cur with its base currency. oeIDS and shIDS are the next sales
+-- order and shipping numbers (oe_jobno and shipping_ref_raise take them and move them on),
+-- oeStart/shStart the numbers they were last set to; slStart and plStart are the last customer and
+-- supplier account numbers given (branches share slStart, cpDB.insertBrName).
 CREATE TABLE cp_dt (
     AccountID int IDENTITY(1,1) NOT NULL CONSTRAINT PK_cp_dt PRIMARY KEY,
     AccountName varchar(50) NOT NULL,
@@ -59,6 +59,15 @@ CREATE TABLE cp_cur (
     DateRaised datetime NOT NULL CONSTRAINT DF_cp_cur_DateRaised DEFAULT getdate(),
     LastUpdated datetime NOT NULL CONSTRAINT DF_cp_cur_LastUpdated DEFAULT getdate()
 )
+GO
+
+-- The company the database starts with, in its base currency, so the numbering procedures
+-- (oe_jobno, shipping_ref_raise) find their prefixes and next numbers: sales orders and shipping
+-- references both number from 1, without a prefix.
+INSERT cp_cur(Currency, CurrencySymbol, BaseCurrency, ConversionRate)
+VALUES ('Sterling', 'GBP', 'Yes', 1)
+INSERT cp_dt(AccountName, CurrencyID, oeStart, oeIDS, oePrefix, shStart, shIDS, shPrefix)
+SELECT 'Company', CurrencyID, 1, 1, '', 1, 1, '' FROM cp_cur WHERE BaseCurrency = 'Yes'
 GO
 
 -- Tax codes. cpDB numbers new codes max(TaxCodeID)+1.
