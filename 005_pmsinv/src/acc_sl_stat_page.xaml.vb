@@ -1528,7 +1528,7 @@ Partial Public Class acc_sl_stat_page
         frmct.UserS = m_UserS
         frmct.AccountID = dtIndex.Rows(x).Item("AccountID")
         frmct.AccountName = dtIndex.Rows(x).Item("AccountName")
-        frmct.EntityType = 2
+        frmct.EntityType = 3
         frmct.ShowDialog()
         If frmct.DialogResult = Windows.Forms.DialogResult.OK Then
         End If

@@ -498,6 +498,11 @@ Class cu_list_full_page
         frm.strStatusID = dgv1.SelectedRows.Item(0).Cells("Status").Value
         frm.txtTaxNo.Text = dgv1.SelectedRows.Item(0).Cells("TaxNo").Value
         frm.strTaxCodeID = dgv1.SelectedRows.Item(0).Cells("TaxCode").Value
+        ' The dialog saves intTaxCodeID; the list names the code, so its ID comes from the tax
+        ' codes in dsDetails table 4.
+        Dim dvTax As New DataView(dsDetails.Tables(4), "", "TaxCode", DataViewRowState.CurrentRows)
+        Dim iTax As Integer = dvTax.Find(frm.strTaxCodeID)
+        If iTax >= 0 Then frm.intTaxCodeID = dvTax(iTax).Item("TaxCodeID")
         ' Example: 12.5 shows as 12.50 and 0 as .00, since # digits are optional.
         frm.txtDiscount.Text = Format(dgv1.SelectedRows.Item(0).Cells("Discount").Value, "##.00")
         frm.txtCreditLimit.Text = Format(dgv1.SelectedRows.Item(0).Cells("CreditLimit").Value, "##.00")

@@ -160,11 +160,15 @@ INSERT us_permissions(PermissionsID, FormID, Permission) VALUES ('ASLI2', 118, 2
 INSERT us_permissions(PermissionsID, FormID, Permission) VALUES ('ISAW2', 126, 2)
 GO
 
--- The Administrator role, holding every permission, given to the default user.
+-- One role for each user type, named as users_indexload names the type; user_insert and
+-- user_update give a user the role of its type. Each holds every permission, as the first client
+-- let every user have them. The default user holds the Administrator role.
 SET IDENTITY_INSERT us_roles ON
 INSERT us_roles(RoleID, Role) VALUES (1, 'Administrator')
+INSERT us_roles(RoleID, Role) VALUES (2, 'Sales-Purchasing')
+INSERT us_roles(RoleID, Role) VALUES (3, 'Inventory')
 SET IDENTITY_INSERT us_roles OFF
-INSERT us_role_permissions(RoleID, FormID, Permission) SELECT DISTINCT 1, FormID, 2 FROM us_permissions
+INSERT us_role_permissions(RoleID, FormID, Permission) SELECT DISTINCT r.RoleID, p.FormID, 2 FROM us_roles r CROSS JOIN us_permissions p
 INSERT us_user_roles(UserID, RoleID) SELECT UserID, 1 FROM us_users WHERE UserName = 'Administrator'
 GO
 
@@ -205,9 +209,11 @@ CREATE TABLE cu_st (
 )
 GO
 
--- No admin page fills the status tables, so the two statuses every account page offers are here.
+-- No admin page fills the status tables, so the two statuses every account page offers are here,
+-- and New, which a customer made from a new-customer quotation is given.
 INSERT cu_st(CustomerStatus) VALUES ('Active')
 INSERT cu_st(CustomerStatus) VALUES ('Inactive')
+INSERT cu_st(CustomerStatus) VALUES ('New')
 GO
 
 CREATE TABLE cu_rg (

@@ -156,7 +156,8 @@ FROM us_users
 ORDER BY UserName
 GO
 
--- UserPassword is the salted hash the client makes (Auth.pwh). Returns the new UserID.
+-- UserPassword is the salted hash the client makes (Auth.pwh). Returns the new UserID. The user
+-- is given the role of its type (user_update likewise).
 CREATE PROCEDURE user_insert
     @UserName varchar(50),
     @UserPassword varchar(50),
@@ -167,7 +168,10 @@ AS
 SET NOCOUNT ON
 INSERT us_users(UserName, U2, FirstName, LastName, UserType)
 VALUES (@UserName, @UserPassword, isnull(@FirstName, ''), isnull(@LastName, ''), @UserType)
-SELECT CONVERT(int, SCOPE_IDENTITY()) AS UserID
+DECLARE @UserID int = SCOPE_IDENTITY()
+INSERT us_user_roles(UserID, RoleID) SELECT @UserID, RoleID FROM us_roles
+WHERE Role = CASE @UserType WHEN 2 THEN 'Administrator' WHEN 3 THEN 'Sales-Purchasing' WHEN 4 THEN 'Inventory' END
+SELECT @UserID AS UserID
 GO
 
 CREATE PROCEDURE user_update
@@ -182,6 +186,9 @@ SET NOCOUNT ON
 UPDATE us_users SET UserName = @UserName, U2 = @UserPassword, FirstName = isnull(@FirstName, ''),
        LastName = isnull(@LastName, ''), UserType = @UserType, LastUpdated = getdate()
 WHERE UserID = @UserID
+DELETE us_user_roles WHERE UserID = @UserID
+INSERT us_user_roles(UserID, RoleID) SELECT @UserID, RoleID FROM us_roles
+WHERE Role = CASE @UserType WHEN 2 THEN 'Administrator' WHEN 3 THEN 'Sales-Purchasing' WHEN 4 THEN 'Inventory' END
 SELECT @UserID AS UserID
 GO
 

@@ -14,12 +14,14 @@
 
 -- ---------------------------------------------------------------------------------- order entry
 
--- Table 0 the sales order line types, table 1 the ship methods with their standard charge.
+-- Table 0 the sales order line types, table 1 the ship methods with their standard charge (Both,
+-- the two as the attributes page and the ship-methods report list them).
 CREATE PROCEDURE oe_attributes_load
 AS
 SET NOCOUNT ON
 SELECT OrderTypeID, OrderType FROM oe_ty ORDER BY OrderTypeID
-SELECT ShipMethodID, ShipMethod, StdCharge FROM sh_methods ORDER BY ShipMethod
+SELECT ShipMethodID, ShipMethod, StdCharge, ShipMethod + '  ' + ltrim(str(StdCharge, 10, 2)) AS Both
+FROM sh_methods ORDER BY ShipMethod
 GO
 
 -- The next sales order (or job) number, from the company's counter. The caller passes an account

@@ -1303,13 +1303,16 @@ GROUP BY tx.TaxCodeID, tx.TaxCode, tx.TaxRate, tx.Description
 ORDER BY tx.TaxCode
 GO
 
--- The items that carry a tax code.
+-- The items that carry a tax code, with BuildBuy as its text (frmInvRatesDLG adds a mapped item
+-- with the item dialog's Build or Buy).
 CREATE PROCEDURE gl_rpt_txInv
     @TaxCodeID int
 AS
 SET NOCOUNT ON
-SELECT i.ItemNumber, i.ItemDesc AS Description, isnull(ty.ItemType, '') AS Category
+SELECT i.ItemNumber, i.ItemDesc AS ItemDescription, isnull(bb.BuildBuy, '') AS BuildBuy,
+       isnull(ty.ItemType, '') AS Category
 FROM inv_in i
+LEFT JOIN inv_bb bb ON i.BuildBuy = bb.BuildBuyID
 LEFT JOIN inv_ty ty ON i.ItemTypeID = ty.ItemTypeID
 WHERE i.ItemTaxCodeID = @TaxCodeID
 ORDER BY i.ItemNumber

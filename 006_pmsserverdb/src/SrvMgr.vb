@@ -1464,7 +1464,7 @@ Public Class SrvMgr
     End Sub
     Function insertUser(ByVal um As userMgtdata, ByVal UserID As Integer, ByVal userS As String) As userMgtdata Implements IUserMgt.insertUser
         Dim usrDB As New UserFormDB
-        um.UserID = UserFormDB.insertUser(um.UserName, um.Password, um.FirstName, um.LastName, um.RoleID, UserID, userS)
+        um.UserID = UserFormDB.insertUser(um.UserName, um.Password, um.FirstName, um.LastName, um.UserTypeID, UserID, userS)
         Return um
     End Function
     Sub UpdateUser(ByVal um As userMgtdata, ByVal UserType As Integer, ByVal UserIDSender As Integer, ByVal userS As String) Implements IUserMgt.UpdateUser
