@@ -595,7 +595,7 @@ Partial Public Class inv_ship_page   ' page start, customer index, sales order s
             Dim AccountID As Integer = CInt(ln("AccountID"))
             Dim AddressID As Integer = CInt(ln("AddressID"))
             For p As Integer = 0 To dtLinesPB.Rows.Count - 1
-                If CStr(dtLinesPB.Rows(p)("WorkOrderID")) = CStr(ln("WorkOrderID")) Then
+                If CStr(dtLinesPB.Rows(p)("WorkOrderID")) = CStr(ln("WorkOrderID")) And CStr(dtLinesPB.Rows(p)("Location")) = CStr(ln("Location")) Then
                     txtCaptionText.Text = "Order line " & CStr(ln("WorkOrderID")) & " is already on a pick list"
                     Return True
                 End If

@@ -19,7 +19,7 @@ Partial Public Class inv_ship_page
 
 #Region "Fields - shipfiltereddatagridview"
     Dim m_UserS As String
-    Dim dtLines As DataTable
+    Dim dtLines As New DataTable
     Dim dtLinesPB As DataTable
     Dim dtPickListCustomers As DataTable
     Dim locationURI As String

@@ -724,6 +724,9 @@ CREATE TABLE oe_ty (
 GO
 
 INSERT oe_ty(OrderType) VALUES ('Standard')
+INSERT oe_ty(OrderType) VALUES ('SalesOrder')
+INSERT oe_ty(OrderType) VALUES ('Contract')
+INSERT oe_ty(OrderType) VALUES ('Service')
 GO
 
 -- Current works and purchase order lines (the back order book). ItemOrderSourceID 1 is a stock

@@ -1109,7 +1109,8 @@ GO
 
 -- Allocates Qtya of the item's free stock at StoreLocation to the job (JobNo, for ParentItem):
 -- the stock stays at the location but moves from inv_sf into inv_sa until inv_sa_issue issues it or
--- inv_del_sa releases it. The transaction type and BuildBuy of the caller are not part of an
+-- inv_del_sa releases it. An allocation is added to the job's row for the item and location, so
+-- the job keeps one row each. The transaction type and BuildBuy of the caller are not part of an
 -- allocation.
 CREATE PROCEDURE inv_sa_insert
     @JobNo varchar(50),
@@ -1133,7 +1134,9 @@ BEGIN
 END
 UPDATE inv_sf SET LocStock = LocStock - @Qtya, LastUpdated = getdate()
 WHERE ItemNumber = @ItemNumber AND Location = @StoreLocation
-INSERT inv_sa(JobNo, ItemNumber, ParentItem, StoreID, StoreLocation, LocationTypeID, Qtya, UserID)
-VALUES (@JobNo, @ItemNumber, isnull(@ParentItem, ''), CASE WHEN @StoreID > 0 THEN @StoreID ELSE @Store END,
-        @StoreLocation, @LocationTypeID, @Qtya, @UserID)
+UPDATE inv_sa SET Qtya = Qtya + @Qtya WHERE JobNo = @JobNo AND ItemNumber = @ItemNumber AND StoreLocation = @StoreLocation
+IF @@ROWCOUNT = 0
+    INSERT inv_sa(JobNo, ItemNumber, ParentItem, StoreID, StoreLocation, LocationTypeID, Qtya, UserID)
+    VALUES (@JobNo, @ItemNumber, isnull(@ParentItem, ''), CASE WHEN @StoreID > 0 THEN @StoreID ELSE @Store END,
+            @StoreLocation, @LocationTypeID, @Qtya, @UserID)
 GO

@@ -14,11 +14,12 @@
 
 -- ---------------------------------------------------------------------------------- order entry
 
--- Table 0 the sales order line types, table 1 the ship methods with their standard charge.
+-- Table 0 the sales order line types in name order (the page indexes them by a view sorted on
+-- OrderType), table 1 the ship methods with their standard charge.
 CREATE PROCEDURE oe_attributes_load
 AS
 SET NOCOUNT ON
-SELECT OrderTypeID, OrderType FROM oe_ty ORDER BY OrderTypeID
+SELECT OrderTypeID, OrderType FROM oe_ty ORDER BY OrderType
 SELECT ShipMethodID, ShipMethod, StdCharge FROM sh_methods ORDER BY ShipMethod
 GO
 
@@ -1004,8 +1005,10 @@ BEGIN
     ORDER BY LocStock DESC, Location
     SET @Qty = CASE WHEN @Held < @Left THEN @Held ELSE @Left END
     UPDATE inv_sf SET LocStock = LocStock - @Qty, LastUpdated = getdate() WHERE ItemNumber = @ItemNumber AND Location = @Location
-    INSERT inv_sa(JobNo, ItemNumber, ParentItem, StoreID, StoreLocation, LocationTypeID, Qtya)
-    VALUES (@JobNo, @ItemNumber, isnull(@Parent, ''), @StoreID, @Location, @TypeID, @Qty)
+    UPDATE inv_sa SET Qtya = Qtya + @Qty WHERE JobNo = @JobNo AND ItemNumber = @ItemNumber AND StoreLocation = @Location
+    IF @@ROWCOUNT = 0
+        INSERT inv_sa(JobNo, ItemNumber, ParentItem, StoreID, StoreLocation, LocationTypeID, Qtya)
+        VALUES (@JobNo, @ItemNumber, isnull(@Parent, ''), @StoreID, @Location, @TypeID, @Qty)
     SET @Left = @Left - @Qty
 END
 UPDATE p SET StockOrderX = 1, StatusID = 27, AckDate = 'Reserved: stock'
