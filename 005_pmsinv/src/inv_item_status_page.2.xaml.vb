@@ -176,8 +176,8 @@ Partial Public Class inv_item_status_page
         If DataGridView1.SelectedRows.Count = 0 Then Exit Sub
 
         Try
-            ' Only rows reserved to a job open the release dialog. Unreserved rows already hold
-            ' "n.a." from loadLocations.
+            ' Only rows reserved to a job open the release dialog. Unreserved rows hold "n.a." as
+            ' their JobNo from the server.
             If dgStoreLocations.SelectedRows(0).Cells("JobNo").Value = "n.a." Then
                 Exit Sub
             End If

@@ -838,8 +838,8 @@ Partial Public Class pur_released_update_page
     End Sub
     ''' <summary>
     ''' Sends the selected row's current cell values, including the hidden Source and StatusID, to
-    ''' the server. The modified flags are cleared only if the call succeeds; on failure they stay
-    ''' set.
+    ''' the server; the quantity still to come goes with what was received added back, as the whole
+    ''' order. The modified flags are cleared only if the call succeeds; on failure they stay set.
     ''' </summary>
     Private Sub btnUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If dgv1.SelectedRows.Count = 0 Then Exit Sub
@@ -847,7 +847,7 @@ Partial Public Class pur_released_update_page
         Try
             Dim pord As rem_gen.IpurchasingOrders = CType(Activator.GetObject(GetType(rem_gen.IpurchasingOrders), locationURI), rem_gen.IpurchasingOrders)
             pord.updatePrintedOrder(dgv1.SelectedRows.Item(0).Cells.Item("PurchaseOrder").Value _
-                                    , dgv1.SelectedRows.Item(0).Cells.Item("OrderQty").Value _
+                                    , dgv1.SelectedRows.Item(0).Cells.Item("OrderQty").Value + dgv1.SelectedRows.Item(0).DataBoundItem("QtyReceived") _
                                     , dgv1.SelectedRows.Item(0).Cells.Item("Source").Value _
                                     , dgv1.SelectedRows.Item(0).Cells.Item("StatusID").Value _
                                     , dgv1.SelectedRows.Item(0).Cells.Item("AckDate").Value _

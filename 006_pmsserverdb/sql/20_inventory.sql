@@ -92,8 +92,8 @@ GO
 -- ---------------------------------------------------------------------------------- item details
 
 -- Table 0: the item, with OnOrder (open works and purchase orders) and Req (open sales order
--- lines). Table 1: its stock per location (Stock) and its allocations (Reserved, with the job);
--- Stock and Reserved are text, the page puts 'n.a.' in the empty ones.
+-- lines). Table 1: its stock per location (Stock, JobNo 'n.a.') and its allocations (Reserved, with
+-- the job); Stock and Reserved are text, the page puts 'n.a.' in the empty ones.
 CREATE PROCEDURE inv_details_load
     @ItemNumber varchar(50)
 AS
@@ -110,7 +110,7 @@ SELECT Warehouse, Location, LocationCode, Stock, Reserved, LotReference, JobNo, 
 FROM (
     SELECT isnull(pd.PlantName, '') AS Warehouse, sf.Location, isnull(lt.LocationCode, '') AS LocationCode,
            CONVERT(varchar(20), sf.LocStock) AS Stock, CONVERT(varchar(20), NULL) AS Reserved,
-           sf.LotReference, CONVERT(varchar(50), '') AS JobNo, CONVERT(varchar(50), '') AS WorkOrderID, 0 AS Part
+           sf.LotReference, CONVERT(varchar(50), 'n.a.') AS JobNo, CONVERT(varchar(50), '') AS WorkOrderID, 0 AS Part
     FROM inv_sf sf
     LEFT JOIN plant_description pd ON sf.StoreID = pd.PlantID
     LEFT JOIN inv_loc_ty lt ON sf.LocationTypeID = lt.LocationTypeID
@@ -241,24 +241,29 @@ UPDATE inv_in SET ItemDesc = @ItemDesc, SupplierDesc = isnull(@SupplierDesc, '')
 WHERE ItemNumber = @ItemNumber
 GO
 
--- Table 0: the item's open sales order works orders (ItemOrderSourceID 2), table 1 its open stock
--- orders (ItemOrderSourceID 1), table 2 its completed works and purchase orders.
+-- Table 0: the item's open sales order works orders (ItemOrderSourceID 2; StockOrder the stock
+-- order a line is reserved against), table 1 its open stock orders (ItemOrderSourceID 1), table 2
+-- its completed works and purchase orders.
 CREATE PROCEDURE inv_order_details
     @ItemNumber varchar(50)
 AS
 SET NOCOUNT ON
-SELECT p.JobNo AS StockOrder, p.ItemNumber, p.OrderQty, p.QtyReceived, isnull(bb.BuildBuy, '') AS BuildBuy,
-       p.Source, p.StatusID, p.DateRaised, p.DateReq, p.AckDate, p.StockOrderX, i.NonStock, i.ReSetCostsOnOrderComp
+SELECT p.JobNo, p.PurchaseReference AS StockOrder, p.ItemNumber, p.OrderQty, p.QtyReceived,
+       isnull(bb.BuildBuy, '') AS BuildBuy, p.Source, p.StatusID, isnull(st.Status, '') AS Status, p.DateRaised,
+       p.DateReq, p.AckDate, p.StockOrderX, i.NonStock, i.ReSetCostsOnOrderComp
 FROM pro_cur p
 JOIN inv_in i ON p.ItemNumber = i.ItemNumber
 LEFT JOIN inv_bb bb ON p.BuildBuy = bb.BuildBuyID
+LEFT JOIN pro_st st ON p.StatusID = st.StatusID
 WHERE p.ItemNumber = @ItemNumber AND p.ItemOrderSourceID = 2
 ORDER BY p.DateReq
-SELECT p.JobNo AS StockOrder, p.ItemNumber, p.OrderQty, p.QtyReceived, isnull(bb.BuildBuy, '') AS BuildBuy,
-       p.Source, p.StatusID, p.DateRaised, p.DateReq, p.AckDate, p.StockOrderX, i.NonStock, i.ReSetCostsOnOrderComp
+SELECT p.JobNo, p.ItemNumber, p.OrderQty, p.QtyReceived, isnull(bb.BuildBuy, '') AS BuildBuy,
+       p.Source, p.StatusID, isnull(st.Status, '') AS Status, p.DateRaised, p.DateReq, p.AckDate, p.StockOrderX,
+       i.NonStock, i.ReSetCostsOnOrderComp
 FROM pro_cur p
 JOIN inv_in i ON p.ItemNumber = i.ItemNumber
 LEFT JOIN inv_bb bb ON p.BuildBuy = bb.BuildBuyID
+LEFT JOIN pro_st st ON p.StatusID = st.StatusID
 WHERE p.ItemNumber = @ItemNumber AND p.ItemOrderSourceID = 1 AND p.StockOrderX = 0
 ORDER BY p.DateReq
 SELECT a.JobNo AS StockOrder, a.ItemNumber, a.OrderQty, a.OrderQtyReceived AS QtyReceived,

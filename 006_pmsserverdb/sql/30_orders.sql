@@ -618,8 +618,8 @@ GO
 
 -- Purchase order lines of a supplier (AccountID 0: every supplier): OrderLoaded 0 the bought
 -- lines not yet released (printed) to a supplier, 1 those released and not yet received in full
--- (OrderQty is what is still to come). UnitPrice is the line's price, else the supplier's
--- contract price, in the supplier's currency.
+-- (OrderQty is what is still to come, QtyReceived what has come). UnitPrice is the line's price,
+-- else the supplier's contract price, in the supplier's currency.
 CREATE PROCEDURE po_orderlines_load
     @AccountID int,
     @OrderLoaded int
@@ -627,7 +627,7 @@ AS
 SET NOCOUNT ON
 SELECT p.JobNo AS PurchaseOrder, p.ItemNumber, isnull(i.ItemDesc, 'n.a.') AS Description,
        CASE WHEN p.PurchaseContractNo <> '' THEN p.PurchaseContractNo ELSE isnull(c.ContractNo, '') END AS ContractNo,
-       p.OrderQty - p.QtyReceived AS OrderQty,
+       p.OrderQty - p.QtyReceived AS OrderQty, p.QtyReceived,
        CASE WHEN p.UnitPrice <> 0 THEN p.UnitPrice ELSE c.UnitPrice END AS UnitPrice,
        isnull(i.Unit, 1) AS UnitQty, isnull(i.UnitDesc, '') AS UnitDescription, p.DateReq,
        isnull(p.AckDate, '') AS AckDate, isnull(st.Status, '') AS Status, p.StatusID, p.Source,
