@@ -459,7 +459,7 @@ Partial Public Class inv_consignment_stock_page
             .Columns.Add(xCol)
 
             xCol = New DataGridViewTextBoxColumn
-            xCol.DataPropertyName = "WorkOrderID"
+            xCol.DataPropertyName = "OrderRef"
 
             xCol.HeaderText = "WorkOrderID"
             xCol.FillWeight = 85

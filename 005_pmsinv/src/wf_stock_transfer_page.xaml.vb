@@ -215,14 +215,16 @@ Partial Public Class stock_transfer_page
     Private Sub btnDeleteBranch_Click(sender As Object, e As EventArgs)
         If cmbBranchName.Items.Count = 0 Then Exit Sub
         Dim resultYN As String = Windows.Forms.MessageBox.Show("Delete selected branch record?", Title, System.Windows.Forms.MessageBoxButtons.OKCancel)
-        ' The remote update runs before the item is removed, so a failed call leaves the list as
-        ' it was.
+        ' The remote update runs before the row and both combo items are removed, so a failed
+        ' call leaves them as they were.
         If resultYN = DialogResult.OK Then
             Try
                 Windows.Forms.Cursor.Current = Cursors.WaitCursor
                 Dim loc As rem_gen.IBse
                 loc = DirectCast(Activator.GetObject(GetType(rem_gen.IBse), locationURI), rem_gen.IBse)
                 loc.updateBR(dtBranchIndex.Rows(cmbBranchName.SelectedIndex).Item("AccountID"), "", 2, My.Settings.UserID, m_UserS)
+                dtBranchIndex.Rows.RemoveAt(cmbBranchName.SelectedIndex)
+                cmbBranchIndexLog.Items.RemoveAt(cmbBranchName.SelectedIndex)
                 cmbBranchName.Items.RemoveAt(cmbBranchName.SelectedIndex)
             Catch ex As Exception
                 Dim strMessage As String = Title + " , Error  - Unable to delete branch record"

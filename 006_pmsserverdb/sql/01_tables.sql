@@ -17,7 +17,7 @@ CREATE TABLE cp_dt (
     RegistrationNo varchar(50) NOT NULL CONSTRAINT DF_cp_dt_RegistrationNo DEFAULT '',
     VatNo varchar(50) NOT NULL CONSTRAINT DF_cp_dt_VatNo DEFAULT '',
     AccountYearStart datetime NOT NULL CONSTRAINT DF_cp_dt_AccountYearStart DEFAULT getdate(),
-    ValMethod varchar(50) NOT NULL CONSTRAINT DF_cp_dt_ValMethod DEFAULT 'avg',
+    ValMethod varchar(50) NOT NULL CONSTRAINT DF_cp_dt_ValMethod DEFAULT 'AVG',
     CurrencyID int NOT NULL CONSTRAINT DF_cp_dt_CurrencyID DEFAULT 0,
     UseLogo int NOT NULL CONSTRAINT DF_cp_dt_UseLogo DEFAULT 0,
     Logo varbinary(max) NULL,
@@ -486,7 +486,8 @@ INSERT inv_sp_ty(PriceType) VALUES ('Standard')
 GO
 
 -- Stock transaction types of the movement log. The pages pick these by name; 1 is also the
--- opening credit of a new location (StorDB.insertLocation).
+-- opening credit of a new location (StorDB.insertLocation), and 4, 5, 7 and 8 are the IDs that
+-- receiving, branch transfers, credit / debit notes and consignment issues post.
 CREATE TABLE inv_trn_ty (
     TransactionTypeID int NOT NULL CONSTRAINT PK_inv_trn_ty PRIMARY KEY,
     TransactionType varchar(50) NOT NULL
@@ -496,9 +497,13 @@ GO
 INSERT inv_trn_ty(TransactionTypeID, TransactionType) VALUES (1, 'Stock Adjustment')
 INSERT inv_trn_ty(TransactionTypeID, TransactionType) VALUES (2, 'Transfer')
 INSERT inv_trn_ty(TransactionTypeID, TransactionType) VALUES (3, 'Consignment Transfer')
-INSERT inv_trn_ty(TransactionTypeID, TransactionType) VALUES (4, 'Production Issue')
-INSERT inv_trn_ty(TransactionTypeID, TransactionType) VALUES (5, 'Production Complete')
+INSERT inv_trn_ty(TransactionTypeID, TransactionType) VALUES (4, 'Goods Received')
+INSERT inv_trn_ty(TransactionTypeID, TransactionType) VALUES (5, 'Branch Transfer')
 INSERT inv_trn_ty(TransactionTypeID, TransactionType) VALUES (6, 'Ship')
+INSERT inv_trn_ty(TransactionTypeID, TransactionType) VALUES (7, 'Credit / Debit Note')
+INSERT inv_trn_ty(TransactionTypeID, TransactionType) VALUES (8, 'Consignment Issue')
+INSERT inv_trn_ty(TransactionTypeID, TransactionType) VALUES (9, 'Production Issue')
+INSERT inv_trn_ty(TransactionTypeID, TransactionType) VALUES (10, 'Production Complete')
 GO
 
 -- Job cost types (fixed build costs, inv_bf.CodeID) and discrepancy / reject types.

@@ -586,11 +586,12 @@ GO
 -- ---------------------------------------------------------------------------------- stock locations
 
 -- The stock locations: one item's (ItemNumber) or every item's, of one plant (StoreID above 0).
--- InvBuffer picks the location type (1, 2, 3; 99 or 199 any type); locations in consignment
--- stores come only with ConsignmentLocation 1. StockTakeAllLocations 1 orders the list by location
--- for a stock take. UnitValue is the item's average value; [+/-] and Used start at 0 for the
--- pages' own entries, and WorkOrderID, UnitPrice, ItemDiscount and ContractNo empty for the
--- consignment page, which fills them for the lines it issues.
+-- InvBuffer picks the location type (1, 2, 3; 99 or 199 any type); ConsignmentLocation 1 adds the
+-- consignment (type 3) locations, and locations in consignment stores come only with it.
+-- StockTakeAllLocations 1 orders the list by location for a stock take. UnitValue is the item's
+-- average value; [+/-] and Used start at 0 for the pages' own entries, and WorkOrderID, UnitPrice,
+-- ItemDiscount and ContractNo empty for the consignment page, which fills them for the lines it
+-- issues.
 CREATE PROCEDURE inv_index_locations
     @ItemNumber varchar(50),
     @InvBuffer int,
@@ -613,7 +614,7 @@ LEFT JOIN plant_description pd ON sf.StoreID = pd.PlantID
 LEFT JOIN inv_loc_ty lt ON sf.LocationTypeID = lt.LocationTypeID
 WHERE (isnull(@ItemNumber, '') = '' OR sf.ItemNumber = @ItemNumber)
   AND (isnull(@StoreID, 0) <= 0 OR sf.StoreID = @StoreID)
-  AND (@InvBuffer IN (99, 199) OR sf.LocationTypeID = @InvBuffer)
+  AND (@InvBuffer IN (99, 199) OR sf.LocationTypeID = @InvBuffer OR (@ConsignmentLocation = 1 AND sf.LocationTypeID = 3))
   AND (@ConsignmentLocation = 1 OR isnull(pd.PlantTypeID, 1) <> 2)
 ORDER BY CASE WHEN @StockTakeAllLocations = 1 THEN sf.Location ELSE sf.ItemNumber END, sf.Location, sf.ItemNumber
 GO
@@ -693,12 +694,13 @@ DELETE inv_sf WHERE ItemNumber = @ItemNumber AND Location = @StoreLocation
 GO
 
 -- Stocked items that have no location yet, in the shape StorDB.insertLocation takes back (a
--- location and opening CreditQty to fill in, UnitValue the item's average value).
+-- location and opening CreditQty to fill in, UnitValue the item's average value), in the column
+-- order of the import page's table, which a CSV file is then loaded into by position.
 CREATE PROCEDURE inv_no_locations
 AS
 SET NOCOUNT ON
-SELECT i.ItemNumber, i.ItemDesc AS Description, CONVERT(varchar(50), '') AS Warehouse, 0 AS StoreID,
-       CONVERT(varchar(50), '') AS Location, 1 AS LocationTypeID, 0 AS CreditQty, i.AvgVal AS UnitValue
+SELECT i.ItemNumber, i.ItemDesc AS Description, CONVERT(varchar(50), '') AS Warehouse,
+       CONVERT(varchar(50), '') AS Location, 0 AS CreditQty, i.AvgVal AS UnitValue, 0 AS StoreID, 1 AS LocationTypeID
 FROM inv_in i
 WHERE i.NonStock = 0 AND NOT EXISTS (SELECT 1 FROM inv_sf sf WHERE sf.ItemNumber = i.ItemNumber)
 ORDER BY i.ItemNumber
@@ -804,15 +806,14 @@ GO
 -- The stock of every item and its value by the company's valuation method: 'avg' at the item's
 -- average value, 'fifo' as its latest receipts (the oldest were used first), 'lifo' as its
 -- earliest receipts; receipts are the credits of the transaction log, at their logged unit value.
--- Stock in vendor managed locations (type 3) is not the company's and is left out.
 CREATE FUNCTION inv_stock_value(@Method varchar(10))
 RETURNS TABLE
 AS
 RETURN
 WITH stock AS (
     SELECT i.ItemNumber, i.AvgVal,
-           isnull((SELECT sum(sf.LocStock) FROM inv_sf sf WHERE sf.ItemNumber = i.ItemNumber AND sf.LocationTypeID <> 3), 0)
-         + isnull((SELECT sum(sa.Qtya) FROM inv_sa sa WHERE sa.ItemNumber = i.ItemNumber AND sa.LocationTypeID <> 3), 0) AS Qty
+           isnull((SELECT sum(sf.LocStock) FROM inv_sf sf WHERE sf.ItemNumber = i.ItemNumber), 0)
+         + isnull((SELECT sum(sa.Qtya) FROM inv_sa sa WHERE sa.ItemNumber = i.ItemNumber), 0) AS Qty
     FROM inv_in i
     WHERE i.NonStock = 0
 ),
@@ -822,7 +823,7 @@ receipts AS (
                             ORDER BY CASE WHEN @Method = 'lifo' THEN m.TransactionID ELSE -m.TransactionID END
                             ROWS UNBOUNDED PRECEDING) - m.Qty AS Before
     FROM inv_sa_sf_mov m
-    WHERE m.LogType = 'Credit' AND m.LocationTypeID <> 3
+    WHERE m.LogType = 'Credit'
 ),
 layered AS (
     SELECT s.ItemNumber, sum(CASE WHEN s.Qty - r.Before < r.Qty THEN s.Qty - r.Before ELSE r.Qty END
@@ -937,8 +938,9 @@ FROM (
 ORDER BY d.ItemNumber
 GO
 
--- Stock-take sheet: the stock per location of the items of one item type (TypeID above 0, else
--- every type); Val 1 gives the unit values, All 1 keeps locations with no stock.
+-- Stock-take sheet: the stock per location of the items of one item type (TypeID above 0) or, sent
+-- negated, one bill of materials level; Val 199 gives the unit values (99 leaves them 0), All 1
+-- keeps locations with no stock.
 CREATE PROCEDURE inv_rpt_stk_tk_mat
     @TypeID int,
     @Val int,
@@ -947,12 +949,12 @@ AS
 SET NOCOUNT ON
 SELECT sf.ItemNumber, i.ItemDesc AS Description, i.ItemDesc AS ItemDescription, isnull(pd.PlantName, '') AS Warehouse,
        sf.Location, isnull(lt.LocationCode, '') AS LocationCode, sf.LocStock AS Qty, 0 AS [+/-],
-       CASE WHEN @Val = 1 THEN i.AvgVal ELSE 0 END AS UnitValue, sf.LotReference, sf.LastUpdated
+       CASE WHEN @Val = 199 THEN i.AvgVal ELSE 0 END AS UnitValue, sf.LotReference, sf.LastUpdated
 FROM inv_sf sf
 JOIN inv_in i ON sf.ItemNumber = i.ItemNumber
 LEFT JOIN plant_description pd ON sf.StoreID = pd.PlantID
 LEFT JOIN inv_loc_ty lt ON sf.LocationTypeID = lt.LocationTypeID
-WHERE (isnull(@TypeID, 0) <= 0 OR i.ItemTypeID = @TypeID) AND (@All = 1 OR sf.LocStock <> 0)
+WHERE ((@TypeID > 0 AND i.ItemTypeID = @TypeID) OR (@TypeID <= 0 AND i.LevelsID = -@TypeID)) AND (@All = 1 OR sf.LocStock <> 0)
 ORDER BY sf.Location, sf.ItemNumber
 GO
 

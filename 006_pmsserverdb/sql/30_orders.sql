@@ -898,11 +898,12 @@ UPDATE pro_cur SET StatusID = @StatusID WHERE JobNo = @JobNo
 UPDATE oe_lns SET WorkOrderStatusID = @StatusID WHERE WorkOrderID = @JobNo
 GO
 
--- Closes a works order: QR made are credited to StoreLocation (none for a non-stock item) at the
+-- Completes a works order: QR made are credited to StoreLocation (none for a non-stock item) at the
 -- item's average value, the materials allocated to the job are issued to it, the completion and
--- the job's fixed build costs are logged, and the job leaves the order book. The stock made for a
--- sales order line, a sub-assembly or a reserved stock order is allocated to the job it is for.
--- rjQty is the shortfall written off; its reject is logged by inv_rj_log_insert.
+-- the job's fixed build costs are logged, and QR is added to the job's QtyReceived; the job leaves
+-- the order book once QtyReceived and rjQty cover its OrderQty, else the rest stays on back order.
+-- The stock made for a sales order line, a sub-assembly or a reserved stock order is allocated to
+-- the job it is for. rjQty is the shortfall written off; its reject is logged by inv_rj_log_insert.
 CREATE PROCEDURE oblelio_wip_opcomplete_finalupdate
     @JobNo varchar(50),
     @ItemNumber varchar(50),
@@ -947,7 +948,8 @@ BEGIN
     EXEC pro_cur_allocate_in @JobNo, @ItemNumber, @QR, @StoreID, @StoreLocation, @TransactionTypeID, @UserID
 END
 UPDATE oblelio_wip SET DateCompleted = getdate() WHERE JobNo = @JobNo AND DateCompleted IS NULL
-DELETE pro_cur WHERE JobNo = @JobNo
+UPDATE pro_cur SET QtyReceived = QtyReceived + @QR WHERE JobNo = @JobNo
+DELETE pro_cur WHERE JobNo = @JobNo AND QtyReceived + @rjQty >= OrderQty
 GO
 
 -- The reject (discrepancy) of a completed job.
