@@ -19,4 +19,13 @@ Class HomePage
         frm.ShowDialog()
     End Sub
 
+    ' The credit notes are posted through the debit notes' journal page, opened for them.
+    Private Sub lnkCreditNotesJournal_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
+        Dim pg As New acc_purchase_journal_dr_page
+        pg.intEntity = 1
+        pg.Ledger = "cn"
+        pg.Title = "Sales Journal - Credit Notes"
+        NavigationService.Navigate(pg)
+    End Sub
+
 End Class

@@ -797,7 +797,7 @@ Partial Public Class acc_bank_pl_pay_page
             End If
 
             If dt.Rows(0).Item("Prefix") = "Dr" And chkDebitBalanceApply.IsChecked Then
-                txtTotalPayment.Text = CDec(dt.Rows(0).Item("Balance")).ToString("N2")
+                txtTotalPayment.Text = CDec(dt.Rows(0).Item("Bal")).ToString("N2")
                 txtCaptionText.Text = "UseBalance"
                 txtCaptionText.ToolTip = "Payment Status - Use Balance "
             End If

@@ -709,8 +709,8 @@ Public Class acc_bank_sl_pay_page
                 System.Windows.Forms.MessageBox.Show("Apply Credit Balance can only be used for a credit balance", "", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk)
                 chkCreditBalanceApply.IsChecked = False
             End If
-            If dT5.Rows(0).Item("Prefix") = "Dr" And chkCreditBalanceApply.IsChecked = True Then
-                txtTotalPayment.Text = CDec(dT5.Rows(0).Item("Balance")).ToString("N2")
+            If dT5.Rows(0).Item("Prefix") <> "Dr" And chkCreditBalanceApply.IsChecked = True Then
+                txtTotalPayment.Text = CDec(dT5.Rows(0).Item("Bal")).ToString("N2")
                 txtCaptionText.Text = "UseBalance"
                 txtCaptionText.ToolTip = "Payment Status - Use Balance "
             End If
@@ -1156,7 +1156,7 @@ Public Class acc_bank_sl_pay_page
         Dim accountName As String = dtIndex.Rows(rowX).Item("AccountName")
         Dim invoiceNo As String = dgvPreview.SelectedRows(0).Cells("InvoiceNo").Value
         Dim accountID As Integer = dtIndex.Rows(rowX).Item("AccountID")
-        Dim ledger As String = "PL"
+        Dim ledger As String = "SL"
         Dim invoiceDate As Date = dgvPreview.SelectedRows(0).Cells("Date").Value
         Dim shipping As Decimal = dgvPreview.SelectedRows(0).Cells("Shipping").Value
         Dim tax As Decimal = dgvPreview.SelectedRows(0).Cells("Tax").Value

@@ -1201,7 +1201,7 @@ Partial Public Class acc_general_ledger_page
 
             ' A nonzero balance in either direction needs a second confirmation before the account
             ' is deleted.
-            If Math.Abs(dtIndex.Rows(Indx).Item("Bal")) > 0 Then
+            If Math.Abs(getBalance()) > 0 Then
                 answer1 = System.Windows.Forms.MessageBox.Show("Balance not closed off. Delete anyway?", Title, Windows.Forms.MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
                 If answer1 = vbCancel Then
                     Exit Sub

@@ -24,6 +24,9 @@ Partial Public Class acc_purchase_journal_dr_page
     Dim fromDate As Date
     Dim tillDate As Date
     Dim usePeriodDate As Boolean
+    ' HomePage opens this page for the credit notes with 1 and "cn"; debit notes are 0 and "dn".
+    Public intEntity As Integer = 0
+    Public Ledger As String = "dn"
 
     Private Sub Page_Loaded(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
@@ -432,8 +435,8 @@ Partial Public Class acc_purchase_journal_dr_page
     End Sub
 
     ''' <summary>
-    ''' Loads the debit notes (purchase returns) of the chosen period, or of the dates picked with
-    ''' Select Dates, and shows the range with the totals.
+    ''' Loads the debit notes (purchase returns), or the credit notes, of the chosen period, or of
+    ''' the dates picked with Select Dates, and shows the range with the totals.
     ''' </summary>
     Private Sub loadJournalDetails()
         Try
@@ -446,7 +449,7 @@ Partial Public Class acc_purchase_journal_dr_page
             Dim sAd As New rem_gen.glExtTransactionsdata
             sAd.fromDate = fromDate
             sAd.tillDate = tillDate
-            sAd.intEntity = 0   'debit notes: the server journals them (PJR) with DebitCredit 0, credit notes with 1
+            sAd.intEntity = intEntity   'debit notes: the server journals them (PJR) with DebitCredit 0, credit notes with 1
             dgvJournal.DataSource = rj.loadrjJournaldetails(sAd, My.Settings.UserID, m_UserS)
             txtCaptionText.Text = fromDate.ToShortDateString + " - " + tillDate.ToShortDateString + "    " + setTotals()
             journalCaptionText()
@@ -552,9 +555,9 @@ Partial Public Class acc_purchase_journal_dr_page
         Dim setSale = New frmSIJglPostDLG
         setSale.Text = "Post to General Ledger"
         setSale.UserID = My.Settings.UserID
-        setSale.Ledger = "dn"
+        setSale.Ledger = Ledger
         setSale.UserS = m_UserS
-        ' The whole bound table is handed to the posting dialog, with ledger code "dn".
+        ' The whole bound table is handed to the posting dialog, with ledger code "dn" or "cn".
         setSale.dtTransactions = dgvJournal.DataSource
 
         If setSale.ShowDialog Then

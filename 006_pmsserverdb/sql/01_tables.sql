@@ -1239,7 +1239,7 @@ INSERT gl_acc_type(TypeID, TypeDesc, LowerLimit, UpperLimit) VALUES (9, 'Bank', 
 GO
 
 -- The default accounts the pages post to, found by Description (glDefault): each names the
--- account that carries it (gl_acc.DefaultID).
+-- account that carries it (gl_acc.DefaultID); 1 'No defaults' is the one for every other account.
 CREATE TABLE gl_acc_defaults (
     DefaultID int NOT NULL CONSTRAINT PK_gl_acc_defaults PRIMARY KEY,
     Description varchar(50) NOT NULL,
@@ -1247,7 +1247,7 @@ CREATE TABLE gl_acc_defaults (
 )
 GO
 
-INSERT gl_acc_defaults(DefaultID, Description) VALUES (1, 'Sales')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (1, 'No defaults')
 INSERT gl_acc_defaults(DefaultID, Description) VALUES (2, 'Sales-Returns')
 INSERT gl_acc_defaults(DefaultID, Description) VALUES (3, 'Sales-Shipping')
 INSERT gl_acc_defaults(DefaultID, Description) VALUES (4, 'Counter-Sales')
@@ -1264,15 +1264,16 @@ INSERT gl_acc_defaults(DefaultID, Description) VALUES (14, 'BadDebts')
 INSERT gl_acc_defaults(DefaultID, Description) VALUES (15, 'Stock')
 INSERT gl_acc_defaults(DefaultID, Description) VALUES (16, 'Trading')
 INSERT gl_acc_defaults(DefaultID, Description) VALUES (17, 'ProfitLoss')
+INSERT gl_acc_defaults(DefaultID, Description) VALUES (18, 'Sales')
 GO
 
 -- General ledger accounts; the account number is the user's. DefaultID is the default the
--- account carries (0 none).
+-- account carries (1 none).
 CREATE TABLE gl_acc (
     AccountID int NOT NULL CONSTRAINT PK_gl_acc PRIMARY KEY,
     AccountName varchar(50) NOT NULL,
     AccountTypeID int NOT NULL,
-    DefaultID int NOT NULL CONSTRAINT DF_gl_acc_DefaultID DEFAULT 0,
+    DefaultID int NOT NULL CONSTRAINT DF_gl_acc_DefaultID DEFAULT 1,
     DateCreated datetime NOT NULL CONSTRAINT DF_gl_acc_DateCreated DEFAULT getdate()
 )
 GO

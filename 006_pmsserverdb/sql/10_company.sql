@@ -561,7 +561,8 @@ SET NOCOUNT ON
 SELECT TransactionID, AccountID, ContractNo, ItemNumber FROM cu_con WHERE ContractNo = @ContractNo
 GO
 
--- Accounts whose balance is on side Prefix (1 Dr, 2 Cr) and above Balance.
+-- Accounts whose balance is on side Prefix and above Balance. The page sends 2 for the usual
+-- (debit) balances and 1 for credit ones, the other way round from sl_acc.Prefix (1 Dr, 2 Cr).
 CREATE PROCEDURE cu_rpt_all_bal
     @Prefix int,
     @Balance decimal(19,4)
@@ -572,7 +573,7 @@ SELECT g.AccountID, g.AccountName, CASE g.Prefix WHEN 1 THEN 'Dr' ELSE 'Cr' END 
        isnull(c.ConversionRate, 1.0) AS ConversionRate, g.CreditLimit
 FROM sl_acc g
 LEFT JOIN cp_cur c ON g.CurrencyID = c.CurrencyID
-WHERE g.Prefix = @Prefix AND g.Bal > @Balance
+WHERE g.Prefix = 3 - @Prefix AND g.Bal > @Balance
 ORDER BY g.Bal DESC, g.AccountID
 GO
 

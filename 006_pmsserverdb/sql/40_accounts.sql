@@ -40,7 +40,8 @@ VALUES (@AccountID, @Amount, @DebitCredit, isnull(@JournalNo, ''), isnull(@Refer
         CASE WHEN @Balance < 0 THEN 'Cr' ELSE 'Dr' END, isnull(@plClose, ''), isnull(@DateRaised, getdate()))
 GO
 
--- A receipt into or payment out of a bank account, in the company's currency (the cash book).
+-- A receipt into or payment out of a bank account, in the company's currency (the cash book);
+-- the bank's own general ledger account moves with it, on the cash book's side.
 CREATE PROCEDURE gl_cashjournal_insert
     @AccountID int,
     @Ledger varchar(50),
@@ -56,6 +57,7 @@ SET NOCOUNT ON
 INSERT gl_cj(BankID, AccountID, Ledger, JournalNo, Amount, Discount, DebitCredit, CurrencyID, Reference)
 VALUES (isnull(@BankID, 0), @AccountID, isnull(@Ledger, ''), isnull(@JournalNo, ''), isnull(@Amount, 0),
         isnull(@Discount, 0), @DebitCredit, isnull(@CurrencyID, 0), isnull(@Reference, ''))
+EXEC gl_post_insert @BankID, @Amount, @DebitCredit, @JournalNo, @Reference, NULL, ''
 GO
 
 -- A sales invoice into the sales journal. The amounts come in the customer's currency and are
@@ -668,8 +670,8 @@ ORDER BY j.TransactionID
 GO
 
 -- Reconciling a bank account: table 0 its general ledger postings between the dates with the
--- running balance, table 1 the cash book entries of the period not yet posted to it, table 2 the
--- balance at the start and at the end of the period.
+-- running balance, table 1 the cash book entries of the period whose other side is not yet
+-- posted, table 2 the balance at the start and at the end of the period.
 CREATE PROCEDURE gl_cjr_recon_load
     @AccountID int,
     @fromDate datetime,
@@ -879,7 +881,7 @@ BEGIN
 END
 ELSE IF @Attribute = 'gl_defaults'
 BEGIN
-    UPDATE gl_acc SET DefaultID = 0 WHERE DefaultID = @AttributeTypeID
+    UPDATE gl_acc SET DefaultID = 1 WHERE DefaultID = @AttributeTypeID
     DELETE gl_acc_defaults WHERE DefaultID = @AttributeTypeID
 END
 ELSE
@@ -940,11 +942,11 @@ ORDER BY g.AccountID
 GO
 
 -- The trial balance: every account's balance now, in the Dr or Cr column (text, blank on the other
--- side); table 1 the totals.
+-- side); table 1 the totals. AccountID is text, as the page's totals row leaves it blank.
 CREATE PROCEDURE gl_rpt_trialb_load
 AS
 SET NOCOUNT ON
-SELECT g.AccountID, isnull(ty.TypeDesc, '') AS Category, g.AccountName AS Account,
+SELECT CONVERT(varchar(50), g.AccountID) AS AccountID, isnull(ty.TypeDesc, '') AS Category, g.AccountName AS Account,
        CASE WHEN b.BalancePrefix = 'Dr' THEN CONVERT(varchar(50), b.Balance) ELSE '' END AS Dr,
        CASE WHEN b.BalancePrefix = 'Cr' THEN CONVERT(varchar(50), b.Balance) ELSE '' END AS Cr,
        b.Balance AS ClosingBalance, b.BalancePrefix

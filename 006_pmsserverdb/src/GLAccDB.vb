@@ -109,7 +109,7 @@ Public Class GLAccDB
     Public Shared Sub removeCurrentGLDefault(ByVal AccountID As Integer, ByVal GLDefaultID As Integer, ByVal UserID As Integer, ByVal userS As String)
 
         Dim conn As New SqlConnection(My.Settings.currentDBStr)
-        Dim cmd As New SqlCommand("Update gl_acc set DefaultID =0 where AccountID=@AccountID", conn)
+        Dim cmd As New SqlCommand("Update gl_acc set DefaultID =1 where AccountID=@AccountID", conn)
         cmd.Parameters.Add("@AccountID", SqlDbType.Int, 10).Value = AccountID
         cmd.Parameters.Add("@GLDefaultID", SqlDbType.Int, 10).Value = GLDefaultID
         cmd.CommandType = CommandType.Text
