@@ -802,14 +802,14 @@ Partial Public Class cmp_usermgt_page
                 userdata.FirstName = txtFirstName.Text
                 userdata.LastName = txtLastName.Text
 
-                Obj.UpdateUser(userdata, UserRole.RoleID(cmbNewUserType.SelectedIndex), My.Settings.UserID, m_UserS)
+                Obj.UpdateUser(userdata, cmbUserType.SelectedIndex, My.Settings.UserID, m_UserS)
 
                 ' After a successful call the grid is updated in place and the list is not
                 ' reloaded. The dates shown for the row stay as loaded.
                 dgv1.Rows(iRow).Cells("UserName").Value = txtUserName.Text
                 dgv1.Rows(iRow).Cells("FirstName").Value = txtFirstName.Text
                 dgv1.Rows(iRow).Cells("LastName").Value = txtLastName.Text
-                dgv1.Rows(iRow).Cells("UserType").Value = UserRole.RoleID(cmbNewUserType.SelectedIndex)
+                dgv1.Rows(iRow).Cells("UserType").Value = cmbUserType.SelectedIndex
                 dgv1.Rows(iRow).Cells("UserRole").Value = cmbUserType.Text
 
                 txtUserName.Background = Brushes.White
