@@ -139,6 +139,16 @@ Public Class ClientDialogTests
     End Sub
 
     <Fact>
+    Public Sub AddressEditorAndChildItemPickerNameEveryButton()
+        Using drv As New WinFormsDriver, adr As frmAdrDetailsDLG = addressDialog(), bm As frmSelectItemIndexDialogBM = childPicker()
+            drv.Show(adr)
+            drv.Show(bm)
+            Assert.Empty(drv.Unnamed(adr))
+            Assert.Empty(drv.Unnamed(bm))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BadDebtWriteDownIsRefusedAboveWhatRemains()
         Using drv As New WinFormsDriver, dlg As New frmbcJrBDebtDLG
             dlg.Ledger = "SL"

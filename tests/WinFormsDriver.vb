@@ -70,6 +70,32 @@ Public Class WinFormsDriver
         Return ep.GetError(Find(f, name))
     End Function
 
+    ''' <summary>
+    ''' The names of the buttons under c that show neither Text nor a tooltip.
+    ''' </summary>
+    Public Function Unnamed(ByVal c As Control) As List(Of String)
+        Dim names As New List(Of String)
+        For Each child As Control In c.Controls
+            If TypeOf child Is Button AndAlso child.Text = "" AndAlso TipOf(child) = "" Then names.Add(child.Name)
+            names.AddRange(Unnamed(child))
+        Next
+        Return names
+    End Function
+
+    ''' <summary>
+    ''' SetToolTip hooks the control's MouseEnter, so a ToolTip is found among that event's handlers
+    ''' (Mono keys the event by Control.MouseEnterEvent).
+    ''' </summary>
+    Private Function TipOf(ByVal c As Control) As String
+        Dim events As System.ComponentModel.EventHandlerList = CType(GetType(System.ComponentModel.Component).GetProperty("Events", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(c, Nothing), System.ComponentModel.EventHandlerList)
+        Dim enter As [Delegate] = events(GetType(Control).GetField("MouseEnterEvent", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing))
+        If enter Is Nothing Then Return ""
+        For Each h As [Delegate] In enter.GetInvocationList()
+            If TypeOf h.Target Is ToolTip Then Return CType(h.Target, ToolTip).GetToolTip(c)
+        Next
+        Return ""
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         boxTimer.Dispose()
     End Sub

@@ -46,6 +46,21 @@ Public Class frmAdrDetailsDLG
         If dtAddresses.Rows.Count = 0 Then loadAddresses()
         If pos < 0 Or pos > dtAddresses.Rows.Count - 1 Then pos = 0
         showAddress()
+        toolTips()
+    End Sub
+
+    Private Sub toolTips()
+        Dim toolTip1 As New ToolTip()
+        toolTip1.ShowAlways = True
+        toolTip1.AutoPopDelay = 5000
+        toolTip1.InitialDelay = 500
+        toolTip1.SetToolTip(btnPrevious, "Previous")
+        toolTip1.SetToolTip(btnNext, "Next")
+        toolTip1.SetToolTip(btnAddNewItem, "Add")
+        toolTip1.SetToolTip(btnUpdate, "Update")
+        toolTip1.SetToolTip(btnDelete, "Delete")
+        toolTip1.SetToolTip(cmdOK, "OK")
+        toolTip1.SetToolTip(cmdCancel, "Cancel")
     End Sub
 
     ''' <summary>

@@ -44,6 +44,19 @@ Public Class frmSelectItemIndexDialogBM
             getNext(1)
         End If
         indexBindings()
+        toolTips()
+    End Sub
+
+    Private Sub toolTips()
+        Dim toolTip1 As New ToolTip()
+        toolTip1.ShowAlways = True
+        toolTip1.AutoPopDelay = 5000
+        toolTip1.InitialDelay = 500
+        toolTip1.SetToolTip(cmdPrevious, "Previous")
+        toolTip1.SetToolTip(cmdNext, "Next")
+        toolTip1.SetToolTip(cmdFind, "Find")
+        toolTip1.SetToolTip(cmdOK, "OK")
+        toolTip1.SetToolTip(cmdCancel, "Cancel")
     End Sub
 
     ''' <summary>
