@@ -156,8 +156,19 @@ FROM us_users
 ORDER BY UserName
 GO
 
--- UserPassword is the salted hash the client makes (Auth.pwh). Returns the new UserID. The user
--- is given the role of its type (user_update likewise).
+-- Gives the user the role of its type (2 Administrator, 3 Sales-Purchasing, 4 Inventory) in place
+-- of the roles it had; user_insert and user_update run it.
+CREATE PROCEDURE user_role_set
+    @UserID int,
+    @UserType int
+AS
+SET NOCOUNT ON
+DELETE us_user_roles WHERE UserID = @UserID
+INSERT us_user_roles(UserID, RoleID) SELECT @UserID, RoleID FROM us_roles
+WHERE Role = CASE @UserType WHEN 2 THEN 'Administrator' WHEN 3 THEN 'Sales-Purchasing' WHEN 4 THEN 'Inventory' END
+GO
+
+-- UserPassword is the salted hash the client makes (Auth.pwh). Returns the new UserID.
 CREATE PROCEDURE user_insert
     @UserName varchar(50),
     @UserPassword varchar(50),
@@ -169,8 +180,7 @@ SET NOCOUNT ON
 INSERT us_users(UserName, U2, FirstName, LastName, UserType)
 VALUES (@UserName, @UserPassword, isnull(@FirstName, ''), isnull(@LastName, ''), @UserType)
 DECLARE @UserID int = SCOPE_IDENTITY()
-INSERT us_user_roles(UserID, RoleID) SELECT @UserID, RoleID FROM us_roles
-WHERE Role = CASE @UserType WHEN 2 THEN 'Administrator' WHEN 3 THEN 'Sales-Purchasing' WHEN 4 THEN 'Inventory' END
+EXEC user_role_set @UserID, @UserType
 SELECT @UserID AS UserID
 GO
 
@@ -186,9 +196,7 @@ SET NOCOUNT ON
 UPDATE us_users SET UserName = @UserName, U2 = @UserPassword, FirstName = isnull(@FirstName, ''),
        LastName = isnull(@LastName, ''), UserType = @UserType, LastUpdated = getdate()
 WHERE UserID = @UserID
-DELETE us_user_roles WHERE UserID = @UserID
-INSERT us_user_roles(UserID, RoleID) SELECT @UserID, RoleID FROM us_roles
-WHERE Role = CASE @UserType WHEN 2 THEN 'Administrator' WHEN 3 THEN 'Sales-Purchasing' WHEN 4 THEN 'Inventory' END
+EXEC user_role_set @UserID, @UserType
 SELECT @UserID AS UserID
 GO
 

@@ -993,7 +993,7 @@ CREATE PROCEDURE pln_sa_function
     @UseQty int
 AS
 SET NOCOUNT ON
-DECLARE @Left int, @Location varchar(50), @Held int, @Qty int, @StoreID int, @TypeID int, @Parent varchar(50)
+DECLARE @Left int, @Location varchar(50), @Held int, @Qty int, @StoreID int, @Parent varchar(50)
 IF (SELECT isnull(sum(LocStock), 0) FROM inv_sf WHERE ItemNumber = @ItemNumber AND LocationTypeID = 1 AND LocStock > 0) < @UseQty
 BEGIN
     RAISERROR('pln_sa_function: less than %d of %s is free', 16, 1, @UseQty, @ItemNumber)
@@ -1003,16 +1003,12 @@ SELECT @Parent = ParentItem FROM pro_cur WHERE JobNo = @JobNo
 SET @Left = @UseQty
 WHILE @Left > 0
 BEGIN
-    SELECT TOP 1 @Location = Location, @Held = LocStock, @StoreID = StoreID, @TypeID = LocationTypeID
+    SELECT TOP 1 @Location = Location, @Held = LocStock, @StoreID = StoreID
     FROM inv_sf WITH (UPDLOCK)
     WHERE ItemNumber = @ItemNumber AND LocationTypeID = 1 AND LocStock > 0
     ORDER BY LocStock DESC, Location
     SET @Qty = CASE WHEN @Held < @Left THEN @Held ELSE @Left END
-    UPDATE inv_sf SET LocStock = LocStock - @Qty, LastUpdated = getdate() WHERE ItemNumber = @ItemNumber AND Location = @Location
-    UPDATE inv_sa SET Qtya = Qtya + @Qty WHERE JobNo = @JobNo AND ItemNumber = @ItemNumber AND StoreLocation = @Location
-    IF @@ROWCOUNT = 0
-        INSERT inv_sa(JobNo, ItemNumber, ParentItem, StoreID, StoreLocation, LocationTypeID, Qtya)
-        VALUES (@JobNo, @ItemNumber, isnull(@Parent, ''), @StoreID, @Location, @TypeID, @Qty)
+    EXEC inv_sa_insert @JobNo, @ItemNumber, @Qty, @StoreID, @Location, @Parent, 0, 0, 0
     SET @Left = @Left - @Qty
 END
 UPDATE p SET StockOrderX = 1, StatusID = 27, AckDate = 'Reserved: stock'
