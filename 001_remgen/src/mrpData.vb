@@ -87,6 +87,7 @@ Imports System
 
     Public Property LastRunDate() As DateTime
         Get
+            If m_LastRunDate Is Nothing Then Return Nothing
             Return CDate(m_LastRunDate)
         End Get
         Set(ByVal Value As DateTime)
