@@ -28,12 +28,12 @@ Public Class SaveDataTable
             delimiter = ""
             For column As Integer = 0 To dt.Columns.Count - 1
                 If dt.Columns(column).ColumnMapping <> MappingType.Hidden Then
-                    If IsDBNull(dt.Rows(row)(column)) Then
-                        ' This writes back into the caller's table, and the empty field is then
+                    Dim s As String = ""
+                    If Not IsDBNull(dt.Rows(row)(column)) Then
+                        ' A null field is left empty here, and the empty field is then
                         ' written as "-".
-                        dt.Rows(row)(column) = ""
+                        s = dt.Rows(row)(column)
                     End If
-                    Dim s As String = dt.Rows(row)(column)
                     If s = "" Then s = "-"
                     writer.Write(delimiter + s)
                     delimiter = ", "
