@@ -18,6 +18,8 @@ Public Shared Function hhmmComponent(ByVal hhInt As String, ByVal mmInt As Strin
         timeString = hh & "0" & mm
     ElseIf hh.Length = 0 And mm.Length = 1 Then
         timeString = "000" & mm
+    ElseIf hh.Length = 0 And mm.Length = 2 Then
+        timeString = "00" & mm
     Else
         timeString = hh & mm
     End If
