@@ -12,7 +12,7 @@ Public Shared Function valid(ByVal source As String) As Boolean
         source = source & ".00"
     End If
     regexSingle = New Regex("^\d{0,}\.\d{0,4}$")
-    If regexSingle.IsMatch(source) = True Then
+    If regexSingle.IsMatch(source) = True AndAlso source <> "." Then
         returnVal = True
     End If
     If returnVal = True Then
