@@ -57,9 +57,10 @@ Partial Public Class acc_sales_invoices_page
             ' or the page load.
             Try
                 Dim regKey As Microsoft.Win32.RegistryKey
-                regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, True)
+                regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, False)
                 If Not regKey Is Nothing Then
                     filePath = regKey.GetValue("filepath", "")
+                    regKey.Close()
                 End If
             Catch ex As Exception
                 filePath = ""
@@ -71,11 +72,12 @@ Partial Public Class acc_sales_invoices_page
             Try
                 txtNotes.Text = "Invoice is payable in accordance with our credit terms"
                 Dim regKey As Microsoft.Win32.RegistryKey
-                regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, True)
+                regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, False)
                 If Not regKey Is Nothing Then
                     ' GetValue returns an empty string when "Notes" is missing, so the default
                     ' text above stays only when the whole key is absent.
                     txtNotes.Text = regKey.GetValue("Notes", "")
+                    regKey.Close()
                 End If
             Catch ex As Exception
                 txtNotes.Text = ""
@@ -83,11 +85,13 @@ Partial Public Class acc_sales_invoices_page
 
             Try
                 Dim regKey2 As Microsoft.Win32.RegistryKey
-                regKey2 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, True)
+                regKey2 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, False)
                 If Not regKey2 Is Nothing Then
+                    Dim decValue As Object = regKey2.GetValue("decimals", 0)
+                    regKey2.Close()
                     ' An index outside the combo's range throws here, and the empty catch leaves
                     ' the selection unchanged.
-                    cmbDecimals.SelectedIndex = regKey2.GetValue("decimals", 0)
+                    cmbDecimals.SelectedIndex = decValue
                 End If
             Catch ex As Exception
             End Try
@@ -319,7 +323,7 @@ Partial Public Class acc_sales_invoices_page
 
                         ' Date cells are parsed back from their formatted text so they print as a
                         ' short date without a time.
-                        If dgvPreview.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvPreview.Rows(lp).Cells(i).FormattedValue.ToString).ToShortDateString, drawFontArial8Reg, System.Drawing.Brushes.Black, rec, sf)
                         Else
                             e.Graphics.DrawString(dgvPreview.Rows(lp).Cells(i).FormattedValue.ToString, drawFontArial8Reg, System.Drawing.Brushes.Black, rec, sf)
@@ -350,6 +354,10 @@ Partial Public Class acc_sales_invoices_page
             ' The footer text is drawn at the bottom margin edge, below the line at Bottom - 15.
             e.Graphics.DrawString("Page: " + pc.ToString, drawFontArial8Reg, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " + Now + "  Printed by: " + My.Settings.UserName, drawFontArial8Reg, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            sf.Dispose()
+            drawFont.Dispose()
+            drawFontArial10Reg.Dispose()
+            drawFontArial8Reg.Dispose()
         Catch ex As Exception
             Dim strC As String = Me.Title + " , Error  - unable to print transactions  "
 
@@ -373,14 +381,14 @@ Partial Public Class acc_sales_invoices_page
     End Sub
 
     ''' <summary>
-    ''' Reads My.Settings.DecimalsRound, not the combo. Any value other than 2 or 4 leaves the
-    ''' previous precision unchanged.
+    ''' Only cmbDecimals index 0 (2 places) or 1 (4 places) changes the pair; any other value keeps
+    ''' the current one.
     ''' </summary>
     Private Sub setDecimalPoints()
-        If My.Settings.DecimalsRound = 2 Then
+        If cmbDecimals.SelectedIndex = 0 Then
             decimalsInv = 2
             strRoundDec = "N2"
-        ElseIf My.Settings.DecimalsRound = 4 Then
+        ElseIf cmbDecimals.SelectedIndex = 1 Then
             decimalsInv = 4
             strRoundDec = "N4"
         End If
