@@ -171,7 +171,9 @@ Public Class FirstPage
         Try
 
             purchase99.vp()
-
+        Catch
+        End Try
+        Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             Dim c1 As IUserMgt = CType(Activator.GetObject(GetType(rem_gen.IUserMgt), locationURI), rem_gen.IUserMgt)
             Dim dt As New DataTable
@@ -188,8 +190,11 @@ Public Class FirstPage
 
             End If
 
-        Catch
-
+        Catch ex As Exception
+            Dim sMsg As String = Title + " , Error  - unable to check server database "
+            ErrorMsgWrite.WriteMsg(sMsg, ex.Message, True)
+            lblStatus.Text = "Unable to check server database"
+            Exit Sub
         End Try
 
         If login() = False Then
