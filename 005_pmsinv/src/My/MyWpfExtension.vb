@@ -90,7 +90,11 @@ Namespace My
                     ' The type is recorded before the constructor runs, so any re-entrant access
                     ' from inside that constructor is caught by the check above.
                     s_WindowBeingCreated.Add(GetType(T), Nothing)
-                    Return New T()
+                    Try
+                        Return New T()
+                    Finally
+                        s_WindowBeingCreated.Remove(GetType(T))
+                    End Try
                 End If
                 ' An existing instance is always returned as is, so each window type has one
                 ' shared instance per property.
