@@ -34,6 +34,7 @@ Public Class Permissions
             End If
         Catch ex As Exception
             Dim sMsg As String = "Permissions , Error  - unable to read user permissions."
+            ErrorMsgWrite.WriteMsg(sMsg, ex.Message)
             Return False
         End Try
         Return True
