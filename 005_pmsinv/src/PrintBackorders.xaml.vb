@@ -320,6 +320,8 @@ Partial Public Class pur_backorders_print_page
         Dim Beltevex1 As RegistryKey = Beltevex.CreateSubKey(Me.Name)
         Beltevex1.SetValue("filter", f.ToString)
         Beltevex1.Close()
+        Beltevex.Close()
+        software.Close()
       End If
     Catch ex As Exception
 
@@ -343,6 +345,8 @@ Partial Public Class pur_backorders_print_page
         Dim Beltevex1 As RegistryKey = Beltevex.CreateSubKey(Me.Name)
         Beltevex1.SetValue("filepath", filepath)
         Beltevex1.Close()
+        Beltevex.Close()
+        software.Close()
       End If
     Catch ex As Exception
 
@@ -364,6 +368,8 @@ Partial Public Class pur_backorders_print_page
         Dim Beltevex1 As RegistryKey = Beltevex.CreateSubKey(Me.Name)
         Beltevex1.SetValue("DeliveryTime", txtDeliveryTime.Text)
         Beltevex1.Close()
+        Beltevex.Close()
+        software.Close()
       End If
     Catch ex As Exception
 
@@ -385,6 +391,8 @@ Partial Public Class pur_backorders_print_page
         Dim Beltevex1 As RegistryKey = Beltevex.CreateSubKey(Me.Name)
         Beltevex1.SetValue("Notes", txtNotes.Text)
         Beltevex1.Close()
+        Beltevex.Close()
+        software.Close()
       End If
     Catch ex As Exception
 
@@ -408,6 +416,8 @@ Partial Public Class pur_backorders_print_page
         Dim Beltevex1 As RegistryKey = Beltevex.CreateSubKey(Me.Name)
         Beltevex1.SetValue("position", cmbPrintAcrobat.SelectedIndex)
         Beltevex1.Close()
+        Beltevex.Close()
+        software.Close()
       End If
     Catch ex As Exception
 
@@ -430,6 +440,8 @@ Partial Public Class pur_backorders_print_page
         Dim Beltevex1 As RegistryKey = Beltevex.CreateSubKey(Me.Name)
         Beltevex1.SetValue("copies", NumericPrintCopies.Text)
         Beltevex1.Close()
+        Beltevex.Close()
+        software.Close()
       End If
     Catch ex As Exception
 
