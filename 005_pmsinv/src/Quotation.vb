@@ -23,7 +23,7 @@ Public Class Quotation
 
 
     Public Function saveAsFileOnly(ByVal filepath As String) As Boolean
-        If Not EMail.valid(Me.dtBadr.Rows(0).Item("eMail")) Then
+        If Not EMail.valid(Me.dtBadr.Rows(Me.caccounts).Item("eMail")) Then
             MsgBox("accounts email address format incorrect.")
             Return False
         End If
@@ -51,6 +51,7 @@ Public Class Quotation
         Dim dv As New DataView(dtBadr)
         dv.Sort = "AddressType"
         Me.caccounts = dv.Find("Accounts")
+        If Me.caccounts <> -1 Then Me.caccounts = dtBadr.Rows.IndexOf(dv(Me.caccounts).Row)
         If Me.caccounts = -1 Then
             MsgBox("Company accounts address not defined.")
             Return False
@@ -64,6 +65,7 @@ Public Class Quotation
         Dim dv2 As New DataView(dtCadr)
         dv2.Sort = "AddressType"
         Me.cinvoice = dv2.Find("Accounts")
+        If Me.cinvoice <> -1 Then Me.cinvoice = dtCadr.Rows.IndexOf(dv2(Me.cinvoice).Row)
         If Me.cinvoice = -1 Then
             MsgBox("Customer accounts address not defined.")
             Return False
@@ -74,6 +76,10 @@ Public Class Quotation
                 Exit For
             End If
         Next
+        If cdelivery = dtCadr.Rows.Count Then
+            MsgBox("Customer delivery address not defined.")
+            Return False
+        End If
 
         Return True
     End Function
