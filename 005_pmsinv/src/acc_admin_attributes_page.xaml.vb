@@ -183,9 +183,9 @@ Class acc_admin_attributes_page
         Dim tabName As String
         Dim item As TabItem = CType(Me.TabControl1.SelectedItem, TabItem)
         tabName = item.Name.ToString
-        Me.txt2.Visibility = Windows.Visibility.Collapsed
+        If tabName <> "TabPageAccountTypes" Then Me.txt2.Visibility = Windows.Visibility.Collapsed
         Me.txtSelectedItem.Width = 225
-        Me.lbl2.Visibility = Windows.Visibility.Collapsed
+        If tabName <> "TabPageAccountTypes" Then Me.lbl2.Visibility = Windows.Visibility.Collapsed
         Me.txtSelectedItem.Text = ""
         Me.txt2.Text = ""
         Try
@@ -251,6 +251,7 @@ Class acc_admin_attributes_page
             Dim msg As String
             msg = Title + ",  " + "Error - unable to insert new " & Attribute & " type"
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
+            Me.Cursor = Cursors.Arrow
             Return False
 
 
@@ -269,6 +270,7 @@ Class acc_admin_attributes_page
             Dim msg As String
             msg = Title & ", " & "Error - unable to delete Account " & Type & " type."
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
+            Me.Cursor = Cursors.Arrow
             Return False
 
         End Try
@@ -286,6 +288,7 @@ Class acc_admin_attributes_page
             Dim msg As String
             msg = Title & ", " & "Error - unable to delete Account " & Type & " type."
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
+            Me.Cursor = Cursors.Arrow
             Return False
 
         End Try
@@ -380,6 +383,7 @@ Class acc_admin_attributes_page
                 Catch ex As Exception
                     Dim ErrMsg As String = "Database error - unable to insert new Account AccountType.  "
                     ErrorMsgWrite.WriteMsg(ErrMsg, ex.Message, True)
+                    Me.Cursor = Cursors.Arrow
                     Return
 
                 End Try
