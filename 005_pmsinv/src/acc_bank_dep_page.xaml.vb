@@ -295,7 +295,7 @@ Public Class acc_bank_dep_page
 
                         ' Date cells are reprinted as short dates, and all other cells use the
                         ' grid's formatted text.
-                        If dgvPreview.Rows(lp).Cells(col).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(col).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(col).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgvPreview.Rows(lp).Cells(col).FormattedValue.ToString).ToShortDateString, pf, System.Drawing.Brushes.Black, rect, sf)
                         Else
                             e.Graphics.DrawString(dgvPreview.Rows(lp).Cells(col).FormattedValue.ToString, pf, System.Drawing.Brushes.Black, rect, sf)
@@ -326,6 +326,10 @@ Public Class acc_bank_dep_page
             pc = pc + 1
             e.Graphics.DrawString("Page: " & pc.ToString, pf, System.Drawing.Brushes.Black, CSng(e.MarginBounds.Right - 50), e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, pf, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            pf.Dispose()
+            pp.Dispose()
+            pp2.Dispose()
+            sf.Dispose()
         Catch ex As Exception
             Dim strHead As String = Me.Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(strHead, ex.Message, True)
@@ -701,6 +705,9 @@ Public Class acc_bank_dep_page
     End Sub
 
     Private Sub dgvPreview_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvPreview.CellEndEdit
+        If dgvPreview.Columns(e.ColumnIndex).Name = "Value" Then
+            dgvPreview.Rows(e.RowIndex).Cells("Tax").Value = Decimal.Round(((dgvPreview.Rows(e.RowIndex).Cells("Value").Value * dgvPreview.Rows(e.RowIndex).Cells("TaxRate").Value) / (100.0 + dgvPreview.Rows(e.RowIndex).Cells("TaxRate").Value)), 4)
+        End If
         setCaptionText()
         dgvPreview.Rows(e.RowIndex).ErrorText = String.Empty
     End Sub
@@ -728,8 +735,8 @@ Public Class acc_bank_dep_page
         dgvPreview.SelectedRows.Item(0).Cells("Value").Value = txtBankEntryValue.Text
         ' Tax is taken out of a tax-inclusive gross value, rounded to 4 places: Value × Rate /
         ' (100 + Rate). For example, 120.00 at 20% gives 120 × 20 / 120 = 20.0000 tax and 100.00
-        ' net, and 100.00 at 20% gives 16.6667. Only this path (Go or Enter in the value box)
-        ' recalculates Tax; editing Value in the grid updates the total but leaves Tax as it was.
+        ' net, and 100.00 at 20% gives 16.6667. Editing Value in the grid recalculates Tax the
+        ' same way.
         dgvPreview.SelectedRows(0).Cells("Tax").Value = Decimal.Round(((dgvPreview.SelectedRows(0).Cells("Value").Value * dgvPreview.SelectedRows(0).Cells("TaxRate").Value) / (100.0 + dgvPreview.SelectedRows(0).Cells("TaxRate").Value)), 4)
         dtPreview.AcceptChanges()
 
@@ -739,6 +746,8 @@ Public Class acc_bank_dep_page
     Private Sub setCaptionText()
         Dim rowindex As Integer
         Dim netvalue As Decimal
+
+        If txtCaptionText.Text = "Transaction Saved" Then Exit Sub
 
         For rowindex = 0 To dtPreview.Rows.Count - 1
             ' The total is the sum of gross values, with tax included.
@@ -848,9 +857,9 @@ Public Class acc_bank_dep_page
         dt = glt.dtTransactions.Clone
 
         For rowindex = 0 To dtPreview.Rows.Count - 1
-            ' One tax journal row is added for every row with a tax code, whatever its Value. Rows
-            ' skipped by the posting loop because their Value is not above zero still appear here.
-            If dtPreview.Rows(rowindex).Item("TaxCodeID") > 0 Then
+            ' One tax journal row is added for every row with a tax code and a Value above zero,
+            ' matching the rows posted by the loop above.
+            If dtPreview.Rows(rowindex).Item("TaxCodeID") > 0 AndAlso dtPreview.Rows(rowindex).Item("Value") > 0 Then
                 tRow = dt.NewRow
                 tRow("Tax") = dtPreview.Rows(rowindex).Item("Tax")
                 tRow("TaxCodeID") = dtPreview.Rows(rowindex).Item("TaxCodeID")
@@ -900,6 +909,8 @@ Public Class acc_bank_dep_page
                 regKey3 = regKey2.CreateSubKey(Me.Name)
                 regKey3.SetValue("method", Me.cmbDefaultPayMethod.SelectedIndex.ToString)
                 regKey3.Close()
+                regKey2.Close()
+                regKey.Close()
             End If
 
         Catch
@@ -921,6 +932,8 @@ Public Class acc_bank_dep_page
                 regKey3 = regKey2.CreateSubKey(Me.Name)
                 regKey3.SetValue("taxcode", Me.cmbDefaultTaxCode.SelectedIndex.ToString)
                 regKey3.Close()
+                regKey2.Close()
+                regKey.Close()
             End If
 
         Catch
