@@ -65,7 +65,7 @@ Partial Public Class acc_bank_exp_page
             setdgvPreview_Style()
             lblInvoiceAmount.Text = "Payment Value " & My.Settings.CurrencySymbol
             ' Enables template loading on combo selection. lf is only cleared during a template
-            ' delete.
+            ' delete or save.
             lf = 1
         Catch ex As Exception
             Dim errorMsg As String = Me.Title & " , Error  - unable to load form  "
@@ -227,7 +227,7 @@ Partial Public Class acc_bank_exp_page
                         End If
                         ' DateTime cells are printed as short dates. Other cells print their
                         ' grid-formatted text.
-                        If dgvPreview.Rows(lp).Cells(col).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(col).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(col).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgvPreview.Rows(lp).Cells(col).FormattedValue.ToString).ToShortDateString, myFont, Brushes.Black, cellRect, myFormat)
                         Else
                             e.Graphics.DrawString(dgvPreview.Rows(lp).Cells(col).FormattedValue.ToString, myFont, Brushes.Black, cellRect, myFormat)
@@ -254,6 +254,10 @@ Partial Public Class acc_bank_exp_page
             pc += 1
             e.Graphics.DrawString("Page: " + pc.ToString, myFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " + Now() + "  Printed by: " & My.Settings.UserName, myFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            myHeaderFont.Dispose()
+            myHeaderFont1.Dispose()
+            myFont.Dispose()
+            myFormat.Dispose()
         Catch ex As Exception
             Dim errorMsg As String = Me.Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(errorMsg, ex.Message, True)
@@ -568,12 +572,15 @@ Partial Public Class acc_bank_exp_page
     End Sub
 
     Private Sub dgvPreview_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles dgvPreview.CellEndEdit
+        If dgvPreview.Columns(e.ColumnIndex).Name = "Value" Then
+            dgvPreview.Rows(e.RowIndex).Cells("Tax").Value = Decimal.Round(((dgvPreview.Rows(e.RowIndex).Cells("Value").Value * dgvPreview.Rows(e.RowIndex).Cells("TaxRate").Value) / (100.0 + dgvPreview.Rows(e.RowIndex).Cells("TaxRate").Value)), 4)
+        End If
         setCaptionText()
         dgvPreview.Rows(e.RowIndex).ErrorText = String.Empty
     End Sub
 
     Private Sub dgvPreview_Click(sender As Object, e As EventArgs) Handles dgvPreview.Click
-        setCaptionText()
+        If txtCaptionText.Text <> "Transaction Saved" Then setCaptionText()
         setTextBinding()
     End Sub
     Private Sub modifyPreview()
@@ -590,8 +597,8 @@ Partial Public Class acc_bank_exp_page
         dgvPreview.SelectedRows(0).Cells("Value").Value = txtBankEntryValue.Text
         ' The stored value includes tax, so this takes the tax portion out of it: Value × Rate ÷
         ' (100 + Rate), rounded to 4 places. For example, 115.00 at 15% gives 115 × 15 ÷ 115 =
-        ' 15.0000 tax. Tax is recalculated only here and when a template loads; editing the Value
-        ' cell in the grid leaves Tax unchanged.
+        ' 15.0000 tax. Tax is also recalculated when a template loads and when the Value cell is
+        ' edited in the grid.
         dgvPreview.SelectedRows(0).Cells("Tax").Value = Decimal.Round(((dgvPreview.SelectedRows(0).Cells("Value").Value * dgvPreview.SelectedRows(0).Cells("TaxRate").Value) / (100.0 + dgvPreview.SelectedRows(0).Cells("TaxRate").Value)), 4)
 
         dtPreview.AcceptChanges()
@@ -686,9 +693,9 @@ Partial Public Class acc_bank_exp_page
         Dim dtTx As New DataTable
         ' Clone copies only the structure, so the tax rows follow glTrn's transaction layout.
         dtTx = glTrn.dtTransactions.Clone
-        ' Rows for the tax journal are selected by tax code ID alone.
+        ' Rows for the tax journal are selected by tax code ID, among rows posted to the ledger.
         For dtRow As Integer = 0 To dtPreview.Rows.Count - 1
-            If (dtPreview.Rows(dtRow).Item("TaxCodeID") > 0) Then
+            If (dtPreview.Rows(dtRow).Item("TaxCodeID") > 0) AndAlso (dtPreview.Rows(dtRow).Item("Value") > 0) Then
                 Dim tRow As DataRow = dtTx.NewRow
                 tRow("Tax") = dtPreview.Rows(dtRow).Item("Tax")
                 tRow("TaxCodeID") = dtPreview.Rows(dtRow).Item("TaxCodeID")
@@ -726,6 +733,7 @@ Partial Public Class acc_bank_exp_page
         ' The same 2 is passed to every template call on this page. getTrnID returns 0 if the call
         ' fails.
         Dim trnNo As Integer = getTrnID(2)
+        If trnNo = 0 Then Exit Sub
         Try
             Dim jsrw As IcJgJ
             jsrw = Activator.GetObject(GetType(IcJgJ), locationURI)
@@ -738,7 +746,9 @@ Partial Public Class acc_bank_exp_page
             newDataRow.strEntity = cmbTemplate.Text
             newDataRow.intEntity = trnNo
             jsrw.blTemplateInsert(newDataRow, My.Settings.UserID, m_UserS)
+            lf = 0
             loadTemplateIndex()
+            lf = 1
         Catch ex As Exception
             Dim errorMsg As String = Me.Title & " Unable to save template."
             ErrorMsgWrite.WriteMsg(errorMsg, ex.Message, True)
@@ -797,7 +807,7 @@ Partial Public Class acc_bank_exp_page
             Next
             If dtTempIndex.Rows.Count > 0 Then
                 ' Selecting index 0 raises SelectionChanged. Unless lf is 0, that loads the first
-                ' template and replaces the current grid rows, including straight after a save.
+                ' template and replaces the current grid rows.
                 cmbTemplate.SelectedIndex = 0
             End If
 
@@ -807,7 +817,7 @@ Partial Public Class acc_bank_exp_page
         End Try
     End Sub
     Private Sub cmbTemplate_SelectionChanged(sender As Object, e As System.Windows.RoutedEventArgs)
-        ' lf is 0 while a template is being deleted, so removing the selected item does not reload
+        ' lf is 0 while a template is being deleted or saved, so changing the selection does not reload
         ' a template into the grid.
         If lf = 0 Then Exit Sub
         loadTemplate()
@@ -867,6 +877,8 @@ Partial Public Class acc_bank_exp_page
                 regKey = regKeySoftware.CreateSubKey(Me.Name)
                 regKey.SetValue("method", cmbDefaultPayMethod.SelectedIndex.ToString)
                 regKey.Close()
+                regKeySoftware.Close()
+                regKeyAppRoot.Close()
             End If
 
         Catch
@@ -888,6 +900,8 @@ Partial Public Class acc_bank_exp_page
                 regKey = regKeySoftware.CreateSubKey(Me.Name)
                 regKey.SetValue("taxcode", cmbDefaultTaxCode.SelectedIndex.ToString)
                 regKey.Close()
+                regKeySoftware.Close()
+                regKeyAppRoot.Close()
             End If
 
         Catch
