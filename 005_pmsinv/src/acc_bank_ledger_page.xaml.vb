@@ -189,9 +189,9 @@ Partial Public Class acc_bank_ledger_page
     Private Sub dgvJournal_Print(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
 
-            Dim fnt12B As System.Drawing.Font = New System.Drawing.Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)
-            Dim fnt10 As System.Drawing.Font = New System.Drawing.Font("Arial", 10)
-            Dim fnt08 As System.Drawing.Font = New System.Drawing.Font("Arial", 7)
+            Using fnt12B As System.Drawing.Font = New System.Drawing.Font("Times New Roman", 14, System.Drawing.FontStyle.Bold), _
+                fnt10 As System.Drawing.Font = New System.Drawing.Font("Arial", 10), _
+                fnt08 As System.Drawing.Font = New System.Drawing.Font("Arial", 7)
 
             Dim x As Single
             Dim y As Single
@@ -271,7 +271,7 @@ Partial Public Class acc_bank_ledger_page
 
                         ' Date cells are parsed back from their displayed text so the printout
                         ' always shows the short date form.
-                        If dgvJournal.Rows(lp).Cells(j).ValueType.ToString = "System.DateTime" Then
+                        If dgvJournal.Rows(lp).Cells(j).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvJournal.Rows(lp).Cells(j).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgvJournal.Rows(lp).Cells(j).FormattedValue.ToString).ToShortDateString, fnt08, System.Drawing.Brushes.Black, rect, stringFormat)
                         Else
                             e.Graphics.DrawString(dgvJournal.Rows(lp).Cells(j).FormattedValue.ToString, fnt08, System.Drawing.Brushes.Black, rect, stringFormat)
@@ -310,6 +310,8 @@ Partial Public Class acc_bank_ledger_page
 
 
             e.Graphics.DrawString("Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, fnt08, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            stringFormat.Dispose()
+            End Using
         Catch ex As Exception
             Dim msg As String
             msg = Me.Title + " , Error  - unable to print transactions  "
@@ -586,8 +588,8 @@ Partial Public Class acc_bank_ledger_page
         Dim dlg As New frmbcjrFromToDLG
         ' The dialog opens on the current range. A new range replaces the period selection only
         ' when the dialog returns OK and its cancel flag is not set.
-        dlg.DateTimePicker1.Value = fromDate
-        dlg.DateTimePicker2.Value = tillDate
+        If fromDate >= dlg.DateTimePicker1.MinDate Then dlg.DateTimePicker1.Value = fromDate
+        If tillDate >= dlg.DateTimePicker2.MinDate Then dlg.DateTimePicker2.Value = tillDate
 
         dlg.ShowDialog()
         If dlg.DialogResult = DialogResult.OK Then
