@@ -55,9 +55,10 @@ Partial Public Class acc_bank_pl_pay_page
 
         Try
             Dim key As RegistryKey
-            key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not key Is Nothing Then
                 Dim a As Integer = key.GetValue("filter", 0)
+                key.Close()
                 ' The stored value is "-1" for checked, and any non-zero value reads as checked.
                 chkSearchBy.IsChecked = (a <> 0)
             End If
@@ -290,7 +291,7 @@ Partial Public Class acc_bank_pl_pay_page
 
                         ' Date cells are reparsed and printed as short dates. This drops any time
                         ' part the formatted value might show.
-                        If dgvPreview.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(i).FormattedValue) <> "" Then
 
                             e.Graphics.DrawString( _
                                 Date.Parse(dgvPreview.Rows(lp).Cells(i).FormattedValue.ToString).ToShortDateString, _
@@ -327,6 +328,10 @@ Partial Public Class acc_bank_pl_pay_page
             e.Graphics.DrawString("Page: " & pc.ToString, fsm, Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " _
             & Now() & "  Printed by: " & My.Settings.UserName, fsm, Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            f10b.Dispose()
+            f10.Dispose()
+            fsm.Dispose()
+            ss.Dispose()
 
         Catch ex As Exception
             Dim ErrorString As String = Title & " , Error  - unable to print transactions  "
@@ -574,7 +579,7 @@ Partial Public Class acc_bank_pl_pay_page
                 ' combo is rebuilt.
                 lf = 0
                 dtIndex.Clear()
-                dtIndex = dtData.Copy
+                dtIndex = dtData.Clone
                 cmbAccountIDs.Items.Clear()
                 For Each row As DataRow In dtData.Rows
                     dtIndex.ImportRow(row)
@@ -819,6 +824,7 @@ Partial Public Class acc_bank_pl_pay_page
         ' getBalance switches the status to UseBalance and sets the total to the balance, but only
         ' for a Dr balance.
         getBalance()
+        setInvoicesBind()
     End Sub
 
     Private Sub RadioODaysMore_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -1068,7 +1074,7 @@ Partial Public Class acc_bank_pl_pay_page
     Private Sub payInvoice()
         If dgvPreview.Rows.Count = 0 Then Exit Sub
         ' Reversals cannot be allocated to invoices; a reverse payment is posted only as a total.
-        If txtCaptionText.Text = "Transaction_Type" Then
+        If txtCaptionText.Text = "Preview" Then
             Windows.Forms.MessageBox.Show("Payment Method not selected", "Supplier Payments", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
             Exit Sub
         End If
@@ -1076,7 +1082,7 @@ Partial Public Class acc_bank_pl_pay_page
             Windows.Forms.MessageBox.Show("Invoices cannot be reverse paid", "Supplier Payments", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
             Exit Sub
         End If
-        If txtCaptionText.Text = "Saved" Then
+        If txtCaptionText.Text = "Payment Saved" Then
             Exit Sub
         End If
         ' txtTotalPayment must hold a number here. clearPayments sets it to "0.00" for that
@@ -1433,10 +1439,10 @@ Partial Public Class acc_bank_pl_pay_page
                 paySupplierInvoicesDebitBalanceDB("PL", jrnlNo, dCash, dDiscount)
             End If
 
-            ' This status blocks a second Post of the same allocations until the screen is
-            ' cleared.
-            txtCaptionText.Text = "Payment Saved"
             getBalance()
+            ' This status blocks a second Post of the same allocations until the screen is
+            ' cleared. It is set after getBalance, which may set UseBalance.
+            txtCaptionText.Text = "Payment Saved"
             ledgerBal()
 
         End If
@@ -1541,12 +1547,13 @@ Partial Public Class acc_bank_pl_pay_page
 
     Private Sub clearPayments()
         Dim i As Integer
+        Dim posted As Boolean = (txtCaptionText.Text = "Payment Saved")
         txtInvoicePaidValue.Text = ""
         txtDiscount.Text = ""
         txtTotalPayment.Text = ""
         txtCaptionText.Text = "Preview"
         txtCaptionText.ToolTip = "Status"
-        txtInvoicePaidValue.Text = "Invoices Paid: 0.00"
+        txtInvoicesValueTotalPaid.Text = "Invoices Paid: 0.00"
         lblDiscount.Text = "Discount"
         ' Clearing also turns off debit balance mode and resets the status to Preview, so every
         ' caller starts a new transaction from scratch.
@@ -1557,9 +1564,9 @@ Partial Public Class acc_bank_pl_pay_page
         dtTotals.Clear()
         If dgvPreview.Rows.Count > 0 Then
             For i = 0 To dgvPreview.Rows.Count - 1
-                ' Each row's Paid is moved back into Remaining and Paid is zeroed, which undoes
-                ' the allocations made on the grid. The allocation table is emptied as well.
-                dgvPreview.Rows(i).Cells("Remaining").Value = dgvPreview.Rows(i).Cells("Remaining").Value + dgvPreview.Rows(i).Cells("Paid").Value
+                ' Unless the payment was posted, each row's Paid is moved back into Remaining;
+                ' Paid is then zeroed. The allocation table is emptied as well.
+                If Not posted Then dgvPreview.Rows(i).Cells("Remaining").Value = dgvPreview.Rows(i).Cells("Remaining").Value + dgvPreview.Rows(i).Cells("Paid").Value
                 dgvPreview.Rows(i).Cells("Paid").Value = 0.0
             Next
             dsInvoices.AcceptChanges()
@@ -1582,8 +1589,8 @@ Partial Public Class acc_bank_pl_pay_page
         PJclose.Remaining = dgvPreview.SelectedRows(0).Cells("Remaining").Value
         PJclose.ConversionRate = dgvPreview.SelectedRows(0).Cells("ConversionRate").Value
         PJclose.txtValue.Text = Format((dgvPreview.SelectedRows(0).Cells("Remaining").Value), "####.0000")
-        PJclose.ShowDialog()
         PJclose.lblRemaining.Text = "Values: " + dtIndex.Rows(idx).Item("CurrencySymbol")
+        PJclose.ShowDialog()
         If PJclose.DialogResult = Windows.Forms.DialogResult.OK Then
             If Not PJclose.Cancel Then
                 dgvPreview.SelectedRows(0).Cells("Remaining").Value = dgvPreview.SelectedRows(0).Cells("Remaining").Value - CDec(PJclose.txtValue.Text)
@@ -1705,6 +1712,8 @@ Partial Public Class acc_bank_pl_pay_page
                 key4 = key3.CreateSubKey(Me.Name)
                 key4.SetValue("filter", b)
                 key4.Close()
+                key3.Close()
+                key2.Close()
             End If
         Catch ex As Exception
 
