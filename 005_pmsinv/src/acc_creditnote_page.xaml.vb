@@ -9,6 +9,7 @@ Imports Microsoft.Win32
 Partial Public Class acc_creditnote_page
 
     Dim JournalNo As String
+    Dim CreditNoteAccountID As String = ""
     Dim creditValuePrev As Decimal = 0.0
     ''' <summary>
     ''' Must be set before the page loads, because Page_Loaded already sends m_UserS to the server
@@ -84,6 +85,7 @@ Partial Public Class acc_creditnote_page
             If regKey IsNot Nothing Then
                 Dim x As Integer = CInt(regKey.GetValue("filter", 0))
                 chkSearchBy.IsChecked = (x <> 0)
+                regKey.Close()
 
             End If
 
@@ -96,6 +98,7 @@ Partial Public Class acc_creditnote_page
 
             If regKey IsNot Nothing Then
                 NumericPrintCopies.Text = (CStr(regKey.GetValue("copies", 1)))
+                regKey.Close()
 
             End If
         Catch ex As Exception
@@ -111,6 +114,7 @@ Partial Public Class acc_creditnote_page
                 ' Setting SelectedIndex raises cmbDecimals_SelectionChanged, but lf is still 0, so
                 ' setDecimalPoints does not run at load.
                 cmbDecimals.SelectedIndex = (CInt(regKey.GetValue("decimals", 0)))   ' CInt
+                regKey.Close()
 
             End If
         Catch ex As Exception
@@ -243,6 +247,7 @@ Partial Public Class acc_creditnote_page
             Forms.MessageBox.Show("Company accounts address not defined.", "Document create", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End If
+        adrFr = dtBadr.Rows.IndexOf(dv(adrFr).Row)
 
         dtCadr.Clear()
         dtCadr = bseAdr.loadAddress(CInt(dtIndex.Rows(adIndex).Item("AccountID")), 3, My.Settings.UserID, m_UserS).Copy   ' customer add
@@ -255,6 +260,7 @@ Partial Public Class acc_creditnote_page
             Forms.MessageBox.Show("Customer accounts address not defined.", "Document create", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End If
+        adrTo = dtCadr.Rows.IndexOf(dv1(adrTo).Row)
 
         Return True
 
@@ -341,12 +347,14 @@ Partial Public Class acc_creditnote_page
                 Dim logoBytes As Byte() = DirectCast(dt1.Rows(0).Item("Logo"), Byte())
 
                 ' Image.FromStream needs its stream to stay open while the image is in use, so the
-                ' MemoryStream is left open here.
+                ' MemoryStream is left open until the image has been drawn.
                 Dim strmBLOB As New MemoryStream(logoBytes)
                 strmBLOB.Position = 0
 
                 Dim bm As Drawing.Image = Drawing.Image.FromStream(strmBLOB)
                 e.Graphics.DrawImage(bm, logoleft, currentY, bm.Width, bm.Height)
+                bm.Dispose()
+                strmBLOB.Dispose()
 
 
             End If
@@ -360,8 +368,8 @@ Partial Public Class acc_creditnote_page
         currentY = currentY + adrFactor
         e.Graphics.DrawString("Accounts", adrfont, Brushes.Black, leftmargin, currentY)
         currentY = currentY + adrFactor
-        ' adrFr and adrTo are the positions returned by Find in printLoadData and are used as row
-        ' indexes here. Address fields are read by column position 1 to 9, so the column order of
+        ' adrFr and adrTo are the table row indexes of the rows that printLoadData found. Address
+        ' fields are read by column position 1 to 9, so the column order of
         ' the address tables is relied on.
         e.Graphics.DrawString(CStr(dtBadr.Rows(adrFr).Item(1)), adrfont, Brushes.Black, leftmargin, currentY)
         currentY = currentY + adrFactor
@@ -495,6 +503,12 @@ Partial Public Class acc_creditnote_page
 
             e.Graphics.DrawString("Tax No:  " & My.Settings.VatNo, ifont, Brushes.Black, leftmargin, currentY)
         End If
+        pfont.Dispose()
+        invfont.Dispose()
+        adrfont.Dispose()
+        ifont.Dispose()
+        myPen.Dispose()
+        dPen.Dispose()
 
 
     End Sub
@@ -584,6 +598,7 @@ Partial Public Class acc_creditnote_page
         currentY = currentY + llineFactor
         p1 = New Drawing.Point(e.MarginBounds.Left, currentY)
         p2 = New Drawing.Point(e.MarginBounds.Right, currentY)
+        myPen.Dispose()
         myPen = New Pen(Brushes.Black, 1)
         e.Graphics.DrawLine(myPen, p1, p2)
         currentY = currentY + llineFactor
@@ -710,6 +725,11 @@ Partial Public Class acc_creditnote_page
         ' The page number is drawn 40 units inside the right margin on every page.
         e.Graphics.DrawString("Page: " & pc.ToString, lnfont, Brushes.Black, e.MarginBounds.Right - 40, currentY)
         leftmargin = leftmargin + cellfactor
+        pfont.Dispose()
+        invfont.Dispose()
+        cfont.Dispose()
+        lnfont.Dispose()
+        myPen.Dispose()
 
     End Sub
     Private Sub btnExcelDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -730,15 +750,15 @@ Partial Public Class acc_creditnote_page
         e.Handled = True
     End Sub
     ''' <summary>
-    ''' The decimals combo only triggers this; the places come from My.Settings.DecimalsRound. Any
-    ''' value other than 2 or 4 leaves the current setting.
+    ''' Only cmbDecimals index 0 (2 places) or 1 (4 places) changes the pair; any other value keeps
+    ''' the current one.
     ''' </summary>
     Private Sub setDecimalPoints()
         ' constant accross all currencies!!
-        If My.Settings.DecimalsRound = 2 Then
+        If cmbDecimals.SelectedIndex = 0 Then
             decimalsInv = 2
             strRoundDec = "N2"
-        ElseIf My.Settings.DecimalsRound = 4 Then
+        ElseIf cmbDecimals.SelectedIndex = 1 Then
             decimalsInv = 4
             strRoundDec = "N4"
         Else
@@ -951,7 +971,7 @@ Partial Public Class acc_creditnote_page
             If dtOE.Rows.Count > 0 Then
                 lf = 0
                 dtIndex.Clear()
-                dtIndex = dtOE.Copy
+                dtIndex = dtOE.Clone
                 cmbAccountIDs.Items.Clear()
                 Dim ct As Integer
                 For Each iRow As DataRow In dtOE.Rows
@@ -1273,11 +1293,16 @@ Partial Public Class acc_creditnote_page
                     drValue = drValue + tl
                 End If
                 ' ReCalc 1 recomputes the tax from the net value. Otherwise the row's saved Tax
-                ' amount is passed as the base, and addTaxCode applies the code's rate to it.
+                ' amount is charged as entered.
                 If dtCustomerCodes.Rows(K)("ReCalc") = 1 Then '-1 recal else apply
                     tl = tl + addTaxCode(drValue, CInt(dtCustomerCodes.Rows(K)("TaxCodeID")), CBool(dtCustomerCodes.Rows(K)("TaxShipping")), CBool(dtCustomerCodes.Rows(K)("Accum")), CInt(dtCustomerCodes.Rows(K)("Standard")))
                 Else
-                    tl = tl + addTaxCode(dtCustomerCodes.Rows(K)("Tax"), CInt(dtCustomerCodes.Rows(K)("TaxCodeID")), CBool(dtCustomerCodes.Rows(K)("TaxShipping")), CBool(dtCustomerCodes.Rows(K)("Accum")), CInt(dtCustomerCodes.Rows(K)("Standard")))
+                    addTaxCode(0, CInt(dtCustomerCodes.Rows(K)("TaxCodeID")), CBool(dtCustomerCodes.Rows(K)("TaxShipping")), CBool(dtCustomerCodes.Rows(K)("Accum")), CInt(dtCustomerCodes.Rows(K)("Standard")))
+                    Dim drEntered As DataRow = dtInvoiceTaxCodes.Rows(dtInvoiceTaxCodes.Rows.Count - 1)
+                    drEntered("Tax") = Decimal.Round(CDec(dtCustomerCodes.Rows(K)("Tax")), 4)
+                    drEntered("Total") = CStr(drEntered("TaxCode")) & " Tax: " & Format(drEntered("Tax"), "####.00")
+                    dtInvoiceTaxCodes.AcceptChanges()
+                    tl = tl + CDec(drEntered("Tax"))
                 End If
             Next
             If cmbAddTaxes.Items.Count > 0 Then
@@ -1557,8 +1582,9 @@ Partial Public Class acc_creditnote_page
                 ' Only this caption records that the note has been posted. Any code that sets
                 ' txtCaptionText.Text to another value lets the next click take a new journal
                 ' number and post again. That includes clearNote, cmdItemsClear and the items
-                ' save. While the caption reads "Credit Note Saved", a click only reprints.
-                If txtCaptionText.Text <> "Credit Note Saved" Then ' third call = cancel
+                ' save. While the caption reads "Credit Note Saved", a click for the same
+                ' customer only reprints.
+                If txtCaptionText.Text <> "Credit Note Saved" OrElse CreditNoteAccountID <> dtIndex.Rows(I).Item("AccountID").ToString Then ' third call = cancel
                     Forms.Cursor.Current = Forms.Cursors.WaitCursor
                     Dim glx As New getJournalNo
                     If Not glx.f(My.Settings.UserID, m_UserS) Then
@@ -1618,6 +1644,7 @@ Partial Public Class acc_creditnote_page
                     End If
 
                     txtCaptionText.Text = "Credit Note Saved"
+                    CreditNoteAccountID = dtIndex.Rows(I).Item("AccountID").ToString
                 End If
                 ' Runs after every confirmed click, also when the note was posted earlier.
                 ' Cancelling the print dialog does not undo the posting.
@@ -1783,6 +1810,7 @@ Partial Public Class acc_creditnote_page
     End Sub
     Private Sub btnNextItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
+        If dgvPreview.SelectedRows.Count = 0 Then Exit Sub
         If dgvPreview.SelectedRows(0).Index < dgvPreview.Rows.Count - 1 Then
             dgvPreview.CurrentCell = dgvPreview.Rows(dgvPreview.CurrentCell.RowIndex + 1).Cells(0)
             setTextPositionItem()
@@ -1793,6 +1821,7 @@ Partial Public Class acc_creditnote_page
     Private Sub btnPrevItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
 
+        If dgvPreview.SelectedRows.Count = 0 Then Exit Sub
         If dgvPreview.SelectedRows(0).Index > 0 Then
             dgvPreview.CurrentCell = dgvPreview.Rows(dgvPreview.CurrentCell.RowIndex - 1).Cells(0)
             setTextPositionItem()
@@ -1970,18 +1999,24 @@ Partial Public Class acc_creditnote_page
                 dtPreview.AcceptChanges()
 
                 Forms.Cursor.Current = Forms.Cursors.WaitCursor
-                Dim cr As rem_gen.IreturnsJournal = CType(Activator.GetObject(GetType(rem_gen.IreturnsJournal), locationURI), rem_gen.IreturnsJournal)
+                Try
+                    Dim cr As rem_gen.IreturnsJournal = CType(Activator.GetObject(GetType(rem_gen.IreturnsJournal), locationURI), rem_gen.IreturnsJournal)
 
-                Dim dtdsp As New rem_gen.dtDSParameters
-                ' The whole table goes to the server together with the reference text and the
-                ' selected account.
-                dtdsp.GeneralPurpose = dtPreview.Copy
-                dtdsp.strEntity = txtItemsReference.Text
-                dtdsp.AccountID = CInt(dtIndex.Rows(l).Item("AccountID"))
-                dtdsp.intEntity = 1 '  'ReturnMode
-                dtdsp.userID = My.Settings.UserID
-                dtdsp.intEntity2 = 7
-                cr.rjJournalItemsInsert(dtdsp, My.Settings.UserID, m_UserS)
+                    Dim dtdsp As New rem_gen.dtDSParameters
+                    ' The whole table goes to the server together with the reference text and the
+                    ' selected account.
+                    dtdsp.GeneralPurpose = dtPreview.Copy
+                    dtdsp.strEntity = txtItemsReference.Text
+                    dtdsp.AccountID = CInt(dtIndex.Rows(l).Item("AccountID"))
+                    dtdsp.intEntity = 1 '  'ReturnMode
+                    dtdsp.userID = My.Settings.UserID
+                    dtdsp.intEntity2 = 7
+                    cr.rjJournalItemsInsert(dtdsp, My.Settings.UserID, m_UserS)
+                Catch ex As Exception
+                    Dim val As String = Me.Title & " , Error  - unable to save returned items  "
+                    ErrorMsgWrite.WriteMsg(val, ex.Message, True)
+                    Exit Sub
+                End Try
 
                 txtCaptionText.Text = "Saved"
             End If
@@ -2027,10 +2062,12 @@ Partial Public Class acc_creditnote_page
 
                     dtPreview.BeginLoadData()
                     regexObjParameters = New Regex("^([^,]+),([^,]\s*)$")
-                    ' Five fields: the first must be non-empty, the others may be empty.
+                    ' Five fields, Item, Qty, Warehouse, Location and Notes as the menu names them:
+                    ' the first must be non-empty, the others may be empty.
                     ln = "^([^,]+),([^,]*),([^,]*),([^,]*),([^,]*)$"
                     If Regex.Matches(txt, ln, RegexOptions.Multiline).Count = 0 Then
                         Forms.MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        dtPreview.EndLoadData()
                         Exit Sub
                     End If
                     ' With RegexOptions.Multiline, $ matches before "\n" but not before "\r". On
@@ -2041,7 +2078,7 @@ Partial Public Class acc_creditnote_page
                         ' A first field of exactly "ItemNumber" is taken as the header line and
                         ' skipped. A header spelled any other way is loaded as a data row.
                         If csvMatch.Groups(1).Value.ToString <> "ItemNumber" Then
-                            values = New Object() {csvMatch.Groups(1).Value.ToString, csvMatch.Groups(2).Value.ToString.TrimEnd, csvMatch.Groups(3).Value.TrimEnd, csvMatch.Groups(4).Value.TrimEnd, csvMatch.Groups(5).Value.TrimEnd}
+                            values = New Object() {csvMatch.Groups(1).Value.ToString, "", csvMatch.Groups(3).Value.TrimEnd, csvMatch.Groups(4).Value.TrimEnd, csvMatch.Groups(2).Value.ToString.TrimEnd, csvMatch.Groups(5).Value.TrimEnd}
                             ' dtPreview has no primary key, so LoadDataRow always appends and rows
                             ' already in the grid are kept. Values fill the columns by position,
                             ' in the order defined in setdgvPreview_Style.
@@ -2075,11 +2112,12 @@ Partial Public Class acc_creditnote_page
                     ln = "^([^,]*),([^,]*),([^,]*)$"
                     If Regex.Matches(txt, ln, RegexOptions.Multiline).Count = 0 Then
                         Forms.MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        dtPreview.EndLoadData()
                         Exit Sub
                     End If
                     For Each csvMatch In Regex.Matches(txt, ln, RegexOptions.Multiline)
                         If csvMatch.Groups(1).Value.ToString <> "ItemNumber" Then
-                            values = New Object() {csvMatch.Groups(1).Value.ToString, csvMatch.Groups(2).Value.ToString.TrimEnd, "", "", csvMatch.Groups(3).Value.TrimEnd}
+                            values = New Object() {csvMatch.Groups(1).Value.ToString, "", "", "", csvMatch.Groups(2).Value.ToString.TrimEnd, csvMatch.Groups(3).Value.TrimEnd}
                             dtPreview.LoadDataRow(values, False)
                         End If
                     Next
@@ -2169,7 +2207,7 @@ Partial Public Class acc_creditnote_page
                     drow.SetColumnError("Warehouse", "Invalid Warehouse ")
                 Else
                     Dim plntID As Integer
-                    plntID = dt.Rows(pntr)("PlantID")
+                    plntID = dv(pntr)("PlantID")
                     ' The mismatch test is made only when the location lookup found a row.
                     If dtcat.Rows.Count > 0 Then
                         If (plntID <> dtcat.Rows(0)("PlantID")) Then
@@ -2272,6 +2310,8 @@ Partial Public Class acc_creditnote_page
                 Dim newkey As Microsoft.Win32.RegistryKey = sSubKey.CreateSubKey(Me.Name)
                 newkey.SetValue("filter", chk.ToString)
                 newkey.Close()
+                sSubKey.Close()
+                myreg.Close()
             End If
 
         Catch ex As Exception
@@ -2291,18 +2331,21 @@ Partial Public Class acc_creditnote_page
                 Dim newkey As Microsoft.Win32.RegistryKey = sSubKey.CreateSubKey(Me.Name)
                 newkey.SetValue("copies", NumericPrintCopies.Text)
                 newkey.Close()
+                sSubKey.Close()
+                myreg.Close()
             End If
         Catch ex As Exception
         End Try
 
         Try
             Dim regKey As Microsoft.Win32.RegistryKey
-            regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
 
-            If regKey IsNot Nothing Then
+            If regKey IsNot Nothing AndAlso cmbDecimals.SelectedIndex < 0 Then
                 cmbDecimals.SelectedIndex = (CInt(regKey.GetValue("decimals", 0)))   ' CInt
 
             End If
+            If regKey IsNot Nothing Then regKey.Close()
 
 
         Catch ex As Exception
@@ -2325,6 +2368,8 @@ Partial Public Class acc_creditnote_page
                 Dim newkey As Microsoft.Win32.RegistryKey = sSubKey.CreateSubKey(Me.Name)
                 newkey.SetValue("decimals", cmbDecimals.SelectedIndex)
                 newkey.Close()
+                sSubKey.Close()
+                myreg.Close()
             End If
         Catch ex As Exception
         End Try
