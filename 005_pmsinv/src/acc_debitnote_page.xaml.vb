@@ -18,6 +18,7 @@ Partial Public Class acc_debitnote_page
     Dim adrFr, adrTo As Integer
     Dim dtSadr As New DataTable, dtBadr As New DataTable
     Dim DebitNoteNo As String = ""
+    Dim DebitNoteAccountID As String = ""
     Dim m_UserS As String
     ''' <summary>
     ''' Remote server address, in the form &lt;protocol&gt;://&lt;server&gt;:&lt;port&gt;/SrvMgr.
@@ -80,6 +81,7 @@ Partial Public Class acc_debitnote_page
                 ' box.
                 Dim int_check As Integer = key.GetValue("filter", 0)
                 chkSearchBy.IsChecked = int_check
+                key.Close()
 
             End If
         Catch ex As Exception
@@ -90,6 +92,7 @@ Partial Public Class acc_debitnote_page
             key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Name, True)
             If key IsNot Nothing Then
                 NumericPrintCopies.Text = key.GetValue("copies", 1)
+                key.Close()
             End If
         Catch ex As Exception
             NumericPrintCopies.Text = 1
@@ -101,6 +104,7 @@ Partial Public Class acc_debitnote_page
             If key IsNot Nothing Then
                 ' Stored index 0 means 2 decimals and 1 means 4.
                 cmbDecimals.SelectedIndex = key.GetValue("decimals", 0)
+                key.Close()
             End If
         Catch ex As Exception
             cmbDecimals.SelectedIndex = 0
@@ -251,6 +255,7 @@ Partial Public Class acc_debitnote_page
                      MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End If
+        adrFr = dtBadr.Rows.IndexOf(BaView(adrFr).Row)
 
         dtSadr.Clear()
         dtSadr = badd.loadAddress(dtIndex.Rows(i).Item("AccountID"), 2, My.Settings.UserID, m_UserS).Copy  'supplier adress
@@ -262,6 +267,7 @@ Partial Public Class acc_debitnote_page
                                      MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End If
+        adrTo = dtSadr.Rows.IndexOf(SaView(adrTo).Row)
 
         Return True
 
@@ -353,6 +359,8 @@ Partial Public Class acc_debitnote_page
                 Dim img As System.Drawing.Image = System.Drawing.Image.FromStream(mspic)
 
                 e.Graphics.DrawImage(img, xposp3, ypos, img.Width, img.Height)
+                img.Dispose()
+                mspic.Dispose()
             End If
         End If
 
@@ -513,6 +521,13 @@ Partial Public Class acc_debitnote_page
         If My.Settings.VatNo > "" Then
             e.Graphics.DrawString("Tax No:  " + My.Settings.VatNo, catSubSmall, Brushes.Black, xpos, ypos)
         End If
+
+        catHead.Dispose()
+        catBody.Dispose()
+        catSub.Dispose()
+        catSubSmall.Dispose()
+        p.Dispose()
+        p2.Dispose()
 
 
     End Sub
@@ -767,6 +782,12 @@ Partial Public Class acc_debitnote_page
         pc += 1
         e.Graphics.DrawString("Page: " + pc.ToString, catBody1, System.Drawing.Brushes.Black, e.MarginBounds.Right - 40, ypos)
         xpos += cat
+        catHead.Dispose()
+        catBody.Dispose()
+        catSub.Dispose()
+        catBody1.Dispose()
+        p.Dispose()
+        p1.Dispose()
 
     End Sub
 
@@ -776,13 +797,14 @@ Partial Public Class acc_debitnote_page
     End Sub
 
     ''' <summary>
-    ''' Only DecimalsRound 2 or 4 changes the pair; any other value keeps the current one.
+    ''' Only cmbDecimals index 0 (2 places) or 1 (4 places) changes the pair; any other value keeps
+    ''' the current one.
     ''' </summary>
     Private Sub setDecimalPoints()
-        If My.Settings.DecimalsRound = 2 Then
+        If cmbDecimals.SelectedIndex = 0 Then
             decimalsInv = 2
             strRoundDec = "N2"
-        ElseIf My.Settings.DecimalsRound = 4 Then
+        ElseIf cmbDecimals.SelectedIndex = 1 Then
             decimalsInv = 4
             strRoundDec = "N4"
         End If
@@ -931,7 +953,7 @@ Partial Public Class acc_debitnote_page
             strWarehouse.DataPropertyName = "Warehouse"
             strWarehouse.HeaderText = "Warehouse"
             strWarehouse.Name = "Warehouse"
-            strDesc.FillWeight = 85
+            strWarehouse.FillWeight = 85
             strWarehouse.ReadOnly = True
             .Columns.Add(strWarehouse)
 
@@ -1032,7 +1054,7 @@ Partial Public Class acc_debitnote_page
                 ' binds the new account.
                 lf = 0
                 dtIndex.Clear()
-                dtIndex = dt.Copy
+                dtIndex = dt.Clone
                 cmbAccountIDs.Items.Clear()
 
                 For Each row In dt.Rows
@@ -1343,12 +1365,17 @@ Partial Public Class acc_debitnote_page
                     taxableVal = taxableVal + accum
                 End If
 
-                ' ReCalc 1 taxes the net value (plus accum). Any other ReCalc passes the row's
-                ' stored Tax to addTaxCode as the base instead.
+                ' ReCalc 1 taxes the net value (plus accum). Any other ReCalc charges the row's
+                ' stored Tax as entered.
                 If dtSupplierCodes.Rows(i).Item("ReCalc") = 1 Then
                     accum = accum + addTaxCode(taxableVal, dtSupplierCodes.Rows(i).Item("TaxCodeID"), dtSupplierCodes.Rows(i).Item("TaxShipping"), dtSupplierCodes.Rows(i).Item("Accum"), dtSupplierCodes.Rows(i).Item("Standard"))
                 Else
-                    accum = accum + addTaxCode(dtSupplierCodes.Rows(i).Item("Tax"), dtSupplierCodes.Rows(i).Item("TaxCodeID"), dtSupplierCodes.Rows(i).Item("TaxShipping"), dtSupplierCodes.Rows(i).Item("Accum"), dtSupplierCodes.Rows(i).Item("Standard"))
+                    addTaxCode(0, dtSupplierCodes.Rows(i).Item("TaxCodeID"), dtSupplierCodes.Rows(i).Item("TaxShipping"), dtSupplierCodes.Rows(i).Item("Accum"), dtSupplierCodes.Rows(i).Item("Standard"))
+                    Dim rowEntered As DataRow = dtInvoiceTaxCodes.Rows(dtInvoiceTaxCodes.Rows.Count - 1)
+                    rowEntered("Tax") = Decimal.Round(CDec(dtSupplierCodes.Rows(i).Item("Tax")), 4)
+                    rowEntered("Total") = rowEntered("TaxCode") + " Tax: " + Format(rowEntered("Tax"), "####.00")
+                    dtInvoiceTaxCodes.AcceptChanges()
+                    accum = accum + rowEntered("Tax")
                 End If
 
             Next
@@ -1539,7 +1566,7 @@ Partial Public Class acc_debitnote_page
                 row.Item("Accum") = frmTxAdd.chkTaxTotal.Checked 'only used with line items
 
                 ' Unchecked, the tax is recomputed from the net value on every recalculation
-                ' (ReCalc 1). Checked, the stored Tax is used as the base (ReCalc 0).
+                ' (ReCalc 1). Checked, the stored Tax is charged as entered (ReCalc 0).
                 If frmTxAdd.chkReCalc.Checked = False Then
                     row.Item("ReCalc") = 1
                 Else
@@ -1611,9 +1638,10 @@ Partial Public Class acc_debitnote_page
             End If
 
             ' The caption doubles as the posted flag. Once it reads "Debit Note Saved", Post only
-            ' reprints. clearNote resets it to "Status". A failure before the end leaves it
+            ' reprints while the same supplier is selected. clearNote resets it to "Status". A
+            ' failure before the end leaves it
             ' unchanged, so the next Post takes a new journal number and posts from the start.
-            If txtCaptionText.Text <> "Debit Note Saved" Then
+            If txtCaptionText.Text <> "Debit Note Saved" OrElse DebitNoteAccountID <> dtIndex.Rows(i).Item("AccountID").ToString Then
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
                 Dim jp As New getJournalNo
@@ -1669,6 +1697,7 @@ Partial Public Class acc_debitnote_page
                     Exit Sub
                 End If
                 txtCaptionText.Text = "Debit Note Saved"
+                DebitNoteAccountID = dtIndex.Rows(i).Item("AccountID").ToString
             End If
 
             printReturnNote()
@@ -1861,6 +1890,7 @@ Partial Public Class acc_debitnote_page
 
     End Sub
     Private Sub btnNextItem_Click(sender As Object, e As EventArgs)
+        If dgvPreview.SelectedRows.Count = 0 Then Exit Sub
         If dgvPreview.SelectedRows(0).Index < dgvPreview.Rows.Count - 1 Then
             dgvPreview.CurrentCell = dgvPreview.Rows((dgvPreview.CurrentCell.RowIndex + 1)).Cells(0)
             setTextPositionItem()
@@ -1868,6 +1898,7 @@ Partial Public Class acc_debitnote_page
     End Sub
 
     Private Sub btnPrevItem_Click(sender As Object, e As EventArgs)
+        If dgvPreview.SelectedRows.Count = 0 Then Exit Sub
         If dgvPreview.SelectedRows(0).Index > 0 Then
             dgvPreview.CurrentCell = dgvPreview.Rows((dgvPreview.CurrentCell.RowIndex - 1)).Cells(0)
             setTextPositionItem()
@@ -2074,18 +2105,23 @@ Partial Public Class acc_debitnote_page
                 dtPreview.AcceptChanges()
 
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-                Dim returnsJournal As IreturnsJournal = CType(Activator.GetObject(GetType(IreturnsJournal), locationURI), IreturnsJournal)
-                Dim dt As New rem_gen.dtDSParameters
+                Try
+                    Dim returnsJournal As IreturnsJournal = CType(Activator.GetObject(GetType(IreturnsJournal), locationURI), IreturnsJournal)
+                    Dim dt As New rem_gen.dtDSParameters
 
-                ' A copy is sent, so later grid edits do not change what was submitted.
-                dt.GeneralPurpose = dtPreview.Copy     'return items
-                dt.strEntity = txtItemsReference.Text
-                dt.AccountID = dtIndex.Rows(i).Item("AccountID")
-                dt.intEntity = 1 'debit 
-                dt.userID = My.Settings.UserID
-                dt.intEntity2 = 7 'audit type 7 (note OE type is 5 and account types are 1 customers, 2suppliers)
+                    ' A copy is sent, so later grid edits do not change what was submitted.
+                    dt.GeneralPurpose = dtPreview.Copy     'return items
+                    dt.strEntity = txtItemsReference.Text
+                    dt.AccountID = dtIndex.Rows(i).Item("AccountID")
+                    dt.intEntity = 1 'debit 
+                    dt.userID = My.Settings.UserID
+                    dt.intEntity2 = 7 'audit type 7 (note OE type is 5 and account types are 1 customers, 2suppliers)
 
-                returnsJournal.rjJournalItemsInsert(dt, My.Settings.UserID, m_UserS)
+                    returnsJournal.rjJournalItemsInsert(dt, My.Settings.UserID, m_UserS)
+                Catch ex As Exception
+                    ErrorMsgWrite.WriteMsg(Title + " , Error  - unable to save returned items  ", ex.Message, True)
+                    Exit Sub
+                End Try
 
                 txtCaptionText.Text = "Saved"
 
@@ -2141,6 +2177,7 @@ Partial Public Class acc_debitnote_page
 
                     If Regex.Matches(strfile, strPattern, RegexOptions.Multiline).Count = 0 Then
                         Forms.MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        dtPreview.EndLoadData()
                         Exit Sub
                     End If
 
@@ -2189,6 +2226,7 @@ Partial Public Class acc_debitnote_page
 
                     If Regex.Matches(strfile, strPattern, RegexOptions.Multiline).Count = 0 Then
                         Forms.MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        dtPreview.EndLoadData()
                         Exit Sub
                     End If
 
@@ -2302,7 +2340,7 @@ Partial Public Class acc_debitnote_page
                 If pAdd < 0 Then
                     dr.SetColumnError("Warehouse", "Invalid Warehouse ")
                 Else
-                    Dim pLoc As Integer = dtPlant.Rows(pAdd).Item("PlantID")
+                    Dim pLoc As Integer = pView(pAdd).Row.Item("PlantID")
                     ' With no location row, the warehouse is checked by name only.
                     If dtStores.Rows.Count > 0 Then
                         If Not pLoc = dtStores.Rows(0).Item("PlantID") Then
@@ -2389,6 +2427,8 @@ Partial Public Class acc_debitnote_page
                 Dim key2 As Microsoft.Win32.RegistryKey = key1.CreateSubKey(Name)
                 key2.SetValue("filter", i.ToString)
                 key2.Close()
+                key1.Close()
+                skey.Close()
             End If
 
         Catch ex As Exception
@@ -2406,6 +2446,8 @@ Partial Public Class acc_debitnote_page
                 Dim key2 As Microsoft.Win32.RegistryKey = key1.CreateSubKey(Name)
                 key2.SetValue("copies", NumericPrintCopies.Text)
                 key2.Close()
+                key1.Close()
+                skey.Close()
             End If
 
         Catch ex As Exception
@@ -2415,7 +2457,7 @@ Partial Public Class acc_debitnote_page
             Dim key As Microsoft.Win32.RegistryKey
             key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Name, True)
             If key IsNot Nothing Then
-                cmbDecimals.SelectedIndex = key.GetValue("decimals", 0)
+                key.Close()
             End If
         Catch ex As Exception
         End Try
@@ -2432,6 +2474,8 @@ Partial Public Class acc_debitnote_page
                 Dim key2 As Microsoft.Win32.RegistryKey = key1.CreateSubKey(Name)
                 key2.SetValue("decimals", cmbDecimals.SelectedIndex)
                 key2.Close()
+                key1.Close()
+                skey.Close()
             End If
         Catch ex As Exception
         End Try
