@@ -75,6 +75,7 @@ Partial Public Class acc_general_ledger_page
 
                     If Not (rkey1 Is Nothing) Then
                         sRegIndex = CInt(rkey1.GetValue("filter", 0))
+                        rkey1.Close()
                         ' A missing key leaves the check box in its XAML state. Any read error is
                         ' ignored, and loading carries on.
                         chkSearchBy.IsChecked = CBool(sRegIndex)
@@ -194,6 +195,7 @@ Partial Public Class acc_general_ledger_page
 
         Catch ex As Exception
             Dim s As String = Title + ",  Error - unable to load index "
+            ErrorMsgWrite.WriteMsg(s, ex.Message, True)
             Return False
         End Try
     End Function
@@ -383,7 +385,7 @@ Partial Public Class acc_general_ledger_page
 
                         ' Date cells are printed as short dates only, with the time of day
                         ' dropped.
-                        If dgvJournal.Rows.Item(lp).Cells(colCount).ValueType.ToString = "System.DateTime" Then
+                        If dgvJournal.Rows.Item(lp).Cells(colCount).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvJournal.Rows.Item(lp).Cells(colCount).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvJournal.Rows.Item(lp).Cells(colCount).FormattedValue.ToString()).ToShortDateString, g_Font, System.Drawing.Brushes.Black, nrectang, newStringFormat)
                         Else
                             e.Graphics.DrawString(dgvJournal.Rows.Item(lp).Cells(colCount).FormattedValue.ToString, g_Font, System.Drawing.Brushes.Black, nrectang, newStringFormat)
@@ -413,6 +415,10 @@ Partial Public Class acc_general_ledger_page
             ' at Bottom - 15.
             e.Graphics.DrawString("Page: " + pc.ToString, g_Font, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " + Now + "  Printed by: " + My.Settings.UserName, g_Font, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            m_Font.Dispose()
+            g_Font.Dispose()
+            m_Font2.Dispose()
+            newStringFormat.Dispose()
         Catch ex As Exception
             Dim s As String = Title + " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(s, ex.Message, True)
@@ -507,8 +513,8 @@ Partial Public Class acc_general_ledger_page
     End Sub
     Private Sub btnSelectNewDate_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim ds As New frmbcjrFromToDLG
-        ds.DateTimePicker1.Value = fromDate
-        ds.DateTimePicker2.Value = tillDate
+        If fromDate >= ds.DateTimePicker1.MinDate Then ds.DateTimePicker1.Value = fromDate
+        If tillDate >= ds.DateTimePicker2.MinDate Then ds.DateTimePicker2.Value = tillDate
         ds.ShowDialog()
         If ds.DialogResult = Windows.Forms.DialogResult.OK Then
             ' Even when the dialog returns OK, a cancel flag leaves the current dates and
@@ -626,12 +632,18 @@ Partial Public Class acc_general_ledger_page
     End Sub
 
     Private Sub btnGo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        findIndex(cmbAccountIDs.Text)
+        lf = 0
+        cmbSearchIndex.Text = cmbAccountIDs.Text
+        lf = 1
+        findIndex(False)
     End Sub
     Private Sub cmbAccountIDs_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Input.KeyEventArgs)
 
         If e.Key = System.Windows.Input.Key.Escape Or e.Key = System.Windows.Input.Key.Escape Or e.Key = System.Windows.Input.Key.Return Then
-            findIndex(cmbAccountIDs.Text)
+            lf = 0
+            cmbSearchIndex.Text = cmbAccountIDs.Text
+            lf = 1
+            findIndex(False)
             e.Handled = True
         End If
     End Sub
@@ -1262,6 +1274,8 @@ Partial Public Class acc_general_ledger_page
             dtJour.strEntity = txtAccountNameUpdateable.Text
             dtJour.EntityType = dtIndex.Rows(i).Item("AccountTypeID")
             dtJour.intEntity = CInt(ListBoxglDefaults.SelectedValue)
+            ot = DirectCast(System.Activator.GetObject(GetType(rem_gen.IglAccountsform), locationURI), rem_gen.IglAccountsform)
+            ot.updateGLAccountdetails(dtJour, My.Settings.UserID, m_UserS)
             dtIndex.Rows(i).Item("AccountName") = txtAccountNameUpdateable.Text
             dtIndex.Rows(i).Item("DefaultID") = ListBoxglDefaults.SelectedValue
             ' Same guard as in delete: the combo item is replaced with lf at 0, so the selection
@@ -1270,8 +1284,6 @@ Partial Public Class acc_general_ledger_page
             cmbAccountIDs.Items(i) = getItem(i, CInt(dtIndex.Rows(i).Item("AccountID")), CStr(dtIndex.Rows(i).Item("AccountName")), "Update")
             cmbAccountIDs.SelectedIndex = i
             lf = 1
-            ot = DirectCast(System.Activator.GetObject(GetType(rem_gen.IglAccountsform), locationURI), rem_gen.IglAccountsform)
-            ot.updateGLAccountdetails(dtJour, My.Settings.UserID, m_UserS)
             ' Clearing the tables empties the cache, so loadGLDefaults fetches again from the
             ' server and reselects this account's default.
             dsDefaults.Tables.Clear()
@@ -1489,6 +1501,8 @@ Partial Public Class acc_general_ledger_page
                 Dim skey3 As Microsoft.Win32.RegistryKey = skey2.CreateSubKey(Me.Name)
                 skey3.SetValue("filter", ival.ToString)
                 skey3.Close()
+                skey2.Close()
+                skey1.Close()
 
             End If
         Catch ex As Exception
