@@ -369,7 +369,7 @@ Partial Public Class acc_generaljournal_entry_page
 
                             format.Trimming = StringTrimming.None
                         End If
-                        If dgvPreview.Rows(lp).Cells(c).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(c).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(c).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvPreview.Rows(lp).Cells(c).FormattedValue.ToString).ToShortDateString, fontSmall, Brushes.Black, rect, format)
                         Else
                             e.Graphics.DrawString(dgvPreview.Rows(lp).Cells(c).FormattedValue.ToString, fontSmall, Brushes.Black, rect, format)
@@ -406,6 +406,10 @@ Partial Public Class acc_generaljournal_entry_page
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, fontSmall, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, fontSmall, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            font.Dispose()
+            rowfont.Dispose()
+            fontSmall.Dispose()
+            format.Dispose()
 
         Catch exp As Exception
             ErrorMsgWrite.WriteMsg(Title & " , Error  - unable to print transactions  ", exp.Message, True)
@@ -481,6 +485,7 @@ Partial Public Class acc_generaljournal_entry_page
         ' for the row being displayed.
         lf = 0
         If dgvPreview.SelectedRows.Count = 0 Then
+            lf = 1
             Return
         End If
 
@@ -774,6 +779,9 @@ Partial Public Class acc_generaljournal_entry_page
             Dim tid As Integer
 
             tid = getTrnID(0)
+            If tid = 0 Then
+                Return
+            End If
 
             Dim jNo As String = m.JournalNo
             DrCr = ""
@@ -890,6 +898,9 @@ Partial Public Class acc_generaljournal_entry_page
         ' The argument 1 asks for a template ID, while posting passes 0. On failure the server is
         ' not called for an ID again and 0 is returned.
         tID = getTrnID(1)
+        If tID = 0 Then
+            Return
+        End If
         dtPreview.AcceptChanges()
         Try
             Dim trn As IcJgJ = CType(Activator.GetObject(GetType(IcJgJ), locationURI), IcJgJ)
