@@ -271,9 +271,9 @@ Partial Public Class acc_generaljournal_page
         ' print datagridview 
         Try
             ' Printing Parameters
-            Dim HeadersFont As New Font("Times New Roman", 14, FontStyle.Bold)
-            Dim captionFont As New Font("Arial", 10) ' font of column captions
-            Dim RowsFont As New Font("Arial", 7) ' font for data rows
+            Using HeadersFont As New Font("Times New Roman", 14, FontStyle.Bold)
+            Using captionFont As New Font("Arial", 10) ' font of column captions
+            Using RowsFont As New Font("Arial", 7) ' font for data rows
             Dim XPosition As Single = e.MarginBounds.Left ' Initial position of X
             Dim YPosition As Single = e.MarginBounds.Top ' Initial position of Y
             Dim CurrentPrintingRows As Integer = 0
@@ -363,7 +363,7 @@ Partial Public Class acc_generaljournal_page
                         End If
                         ' Date cells are reparsed from their formatted text and printed as
                         ' short dates, matching the "d" format of the Date column.
-                        If dgvJournal.Rows(lp).Cells(j).ValueType.ToString = "System.DateTime" Then                       ' draw string in the rectangle
+                        If dgvJournal.Rows(lp).Cells(j).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvJournal.Rows(lp).Cells(j).FormattedValue) <> "" Then                       ' draw string in the rectangle
                             e.Graphics.DrawString(DateTime.Parse(dgvJournal.Rows(lp).Cells(j).FormattedValue.ToString).ToShortDateString, RowsFont, Brushes.Black, rec, StringFormate)
                         Else
                             e.Graphics.DrawString(dgvJournal.Rows(lp).Cells(j).FormattedValue.ToString, RowsFont, Brushes.Black, rec, StringFormate)
@@ -401,6 +401,10 @@ Partial Public Class acc_generaljournal_page
             ' before Print.
             e.Graphics.DrawString("Page: " & pc.ToString, RowsFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, RowsFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            StringFormate.Dispose()
+            End Using
+            End Using
+            End Using
         Catch ex As Exception
             ' Error Msg
             ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to print transactions  ", ex.Message, True)
@@ -485,8 +489,8 @@ Partial Public Class acc_generaljournal_page
     End Sub
     Private Sub btnSelectNewDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim frmUseDates As New frmbcjrFromToDLG
-        frmUseDates.DateTimePicker1.Value = fromDate ' automatically set the date range to the date last loaded
-        frmUseDates.DateTimePicker2.Value = tillDate
+        If fromDate >= frmUseDates.DateTimePicker1.MinDate Then frmUseDates.DateTimePicker1.Value = fromDate ' automatically set the date range to the date last loaded
+        If tillDate >= frmUseDates.DateTimePicker2.MinDate Then frmUseDates.DateTimePicker2.Value = tillDate
         frmUseDates.ShowDialog()
         If frmUseDates.DialogResult = Windows.Forms.DialogResult.OK Then
             ' Use these dates
