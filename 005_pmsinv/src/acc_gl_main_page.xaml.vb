@@ -216,7 +216,7 @@ Public Class acc_gl_main_page
                             End If
                             ' Date cells are parsed back from their displayed text and redrawn as
                             ' a short date, so a time part never reaches the page.
-                            If dgv1.Rows(lp).Cells(counter).ValueType.ToString = "System.DateTime" Then
+                            If dgv1.Rows(lp).Cells(counter).ValueType.ToString = "System.DateTime" AndAlso dgv1.Rows(lp).Cells(counter).FormattedValue.ToString <> "" Then
                                 e.Graphics.DrawString(Date.Parse(dgv1.Rows(lp).Cells(counter).FormattedValue.ToString).ToShortDateString, smFont, System.Drawing.Brushes.Black, r2, sf)
                             Else
                                 e.Graphics.DrawString(dgv1.Rows(lp).Cells(counter).FormattedValue.ToString, smFont, System.Drawing.Brushes.Black, r2, sf)
@@ -244,6 +244,10 @@ Public Class acc_gl_main_page
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, smFont, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, smFont, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            textFont.Dispose()
+            captionFont.Dispose()
+            smFont.Dispose()
+            sf.Dispose()
         Catch ex As Exception
             Dim myTitle As String = Me.Title + " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(myTitle, ex.Message, True)
@@ -330,6 +334,7 @@ Public Class acc_gl_main_page
             Exit Sub
         End If
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+        Try
         Dim i As Integer
         Dim sDate, eDate As DateTime
         If ChkMonth.IsChecked = False Then
@@ -373,6 +378,10 @@ Public Class acc_gl_main_page
         Next
 
         readDataset()
+        Catch ex As Exception
+            Dim myTitle As String = Me.Title + " , Error - unable to load transactions "
+            ErrorMsgWrite.WriteMsg(myTitle, ex.Message, True)
+        End Try
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
     Private Sub readDataset()
@@ -431,14 +440,16 @@ Public Class acc_gl_main_page
                 'Assign the parameters:
                 myFrmgl.UserS = m_UserS
                 ' The grid must have "AccountID" and "Account" columns. Any failure here is
-                ' ignored silently.
+                ' reported below.
                 myFrmgl.m_AccountID = dgv1.SelectedRows(0).Cells("AccountID").Value()
                 myFrmgl.m_AccountName = dgv1.SelectedRows(0).Cells("Account").Value()
                 myFrmgl.ShowDialog()
                 If myFrmgl.DialogResult = True Then
                 End If
             End If
-        Catch
+        Catch ex As Exception
+            Dim myTitle As String = Me.Title + " , Error - unable to open account transactions "
+            ErrorMsgWrite.WriteMsg(myTitle, ex.Message, True)
         End Try
     End Sub
 
