@@ -77,7 +77,11 @@ Partial Public Class acc_gl_main_post_page
                     Dim mybytes As Byte() = CType(dt.Rows(0).Item("Logo"), Byte())
                     Dim stream As New MemoryStream
                     stream.Write(mybytes, 0, mybytes.Length)
-                    Dim logoBitmap As New System.Drawing.Bitmap(stream)
+                    stream.Position = 0
+                    Dim logoBitmap As System.Drawing.Bitmap
+                    Using sourceBitmap As New System.Drawing.Bitmap(stream)
+                        logoBitmap = New System.Drawing.Bitmap(sourceBitmap)
+                    End Using
                     stream.Close()
                     wfLogo.SizeMode = System.Windows.Forms.PictureBoxSizeMode.CenterImage
                     wfLogo.Image = logoBitmap
@@ -213,6 +217,8 @@ Partial Public Class acc_gl_main_post_page
                 mySubKey2 = mySubKey.CreateSubKey("BCJ")
                 mySubKey2.SetValue("bankaccountID", AccountID)
                 mySubKey2.Close()
+                mySubKey.Close()
+                myKey.Close()
             End If
 
         Catch ex As Exception
