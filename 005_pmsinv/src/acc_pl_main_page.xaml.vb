@@ -183,11 +183,10 @@ Partial Public Class acc_pl_main_page
     End Sub
 
     Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        Dim titleFont As New Font("Times New Roman", 14, FontStyle.Bold)
+        Dim subtitleFont As New Font("Arial", 10)
+        Dim rowFont As New Font("Arial", 7)
         Try
-
-            Dim titleFont As New Font("Times New Roman", 14, FontStyle.Bold)
-            Dim subtitleFont As New Font("Arial", 10)
-            Dim rowFont As New Font("Arial", 7)
 
             Dim counter As Integer
             Dim ColPerPage As Integer
@@ -275,7 +274,7 @@ Partial Public Class acc_pl_main_page
                         End If
 
                         ' Date cells are drawn as short dates instead of their formatted value.
-                        If dgv1.Rows(lp).Cells(counter).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(counter).ValueType.ToString = "System.DateTime" AndAlso dgv1.Rows(lp).Cells(counter).FormattedValue.ToString <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgv1.Rows(lp).Cells(counter).FormattedValue.ToString).ToShortDateString, rowFont, Brushes.Black, rectBody, format)
 
                         Else
@@ -310,6 +309,7 @@ Partial Public Class acc_pl_main_page
 
             e.Graphics.DrawString("Page: " + pc.ToString, rowFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " + Now + "  Printed by: " + My.Settings.UserName, rowFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            format.Dispose()
 
         Catch er As Exception
 
@@ -317,6 +317,10 @@ Partial Public Class acc_pl_main_page
             ms = Me.Title + " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(ms, er.Message, True) 'write to file 
 
+        Finally
+            titleFont.Dispose()
+            subtitleFont.Dispose()
+            rowFont.Dispose()
         End Try
     End Sub
 
@@ -393,6 +397,7 @@ Partial Public Class acc_pl_main_page
         txtCaptionText.Text = "Status"
         If lf = 0 Then Exit Sub
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
+        Try
 
         Dim i As Integer
         Dim d1, d2 As Date
@@ -463,7 +468,13 @@ Partial Public Class acc_pl_main_page
             End If
         Next
         readDataset()
-        System.Windows.Forms.Cursor.Current = Cursors.Default
+        Catch er As Exception
+            Dim ms As String
+            ms = Me.Title + " , Error  - unable to load "
+            ErrorMsgWrite.WriteMsg(ms, er.Message, True) 'write to file 
+        Finally
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+        End Try
     End Sub
 
     Private Sub readDataset()
@@ -561,13 +572,14 @@ Partial Public Class acc_pl_main_page
             End If
 
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-            Dim p1 As System.Diagnostics.Process = New System.Diagnostics.Process()
+            Using p1 As System.Diagnostics.Process = New System.Diagnostics.Process()
             ' Starting a process with a document path opens the file in the application associated
             ' with it.
             Dim psi As System.Diagnostics.ProcessStartInfo = New System.Diagnostics.ProcessStartInfo(docPath)
 
             p1.StartInfo = psi
             p1.Start()
+            End Using
 
         Catch er As Exception
             Dim mT As String
