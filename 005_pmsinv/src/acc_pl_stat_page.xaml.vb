@@ -78,18 +78,21 @@ Partial Public Class acc_pl_stat_page
         setdgvPreview_Style()
 
         Try
-            Dim rkCpy As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            Dim rkCpy As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not rkCpy Is Nothing Then
                 ' A missing fromDate value falls back to the current date.
-                wfdateTimeFromPicker.Value = CDate(rkCpy.GetValue("fromDate", Now))
+                Dim fromVal As Object = rkCpy.GetValue("fromDate", Now)
+                rkCpy.Close()
+                wfdateTimeFromPicker.Value = CDate(fromVal)
             End If
         Catch ex As Exception
         End Try
         lblSummaryReportDebitBalance.Text = "Balance Exceeding " + My.Settings.CurrencySymbol
         Try
-            Dim rkCpy As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            Dim rkCpy As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not rkCpy Is Nothing Then
                 Dim retVal As Integer = rkCpy.GetValue("filter", 0)
+                rkCpy.Close()
                 ' The stored value is the string "-1" or "0", converted on assignment to the
                 ' Integer; any non-zero value means search by name.
                 chkSearchBy.IsChecked = IIf(retVal = 0, False, True)
@@ -98,18 +101,20 @@ Partial Public Class acc_pl_stat_page
         End Try
 
         Try
-            Dim rkCpy As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            Dim rkCpy As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not rkCpy Is Nothing Then
                 filepath = CStr(rkCpy.GetValue("filepath", ""))
+                rkCpy.Close()
             End If
         Catch ex As Exception
             filepath = ""
         End Try
 
         Try
-            Dim rkCpy As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            Dim rkCpy As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not rkCpy Is Nothing Then
                 txtBalanceRpt.Text = CStr(rkCpy.GetValue("balance", "0"))
+                rkCpy.Close()
             End If
         Catch ex As Exception
             txtBalanceRpt.Text = 0
@@ -309,7 +314,7 @@ Partial Public Class acc_pl_stat_page
                         End If
                         ' Date cells are parsed back from their displayed text and printed as
                         ' short dates, so no time part appears.
-                        If dgvPreview.Rows(lp).Cells(j).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(j).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(j).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvPreview.Rows(lp).Cells(j).FormattedValue.ToString).ToShortDateString, smallFont, Brushes.Black, lCellRect, drawFormat)
                         Else
                             e.Graphics.DrawString(dgvPreview.Rows(lp).Cells(j).FormattedValue.ToString, smallFont, Brushes.Black, lCellRect, drawFormat)
@@ -343,6 +348,10 @@ Partial Public Class acc_pl_stat_page
             e.Graphics.DrawString("Page: " + pc.ToString, smallFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
 
             e.Graphics.DrawString("Date Printed: " + Now + "  Printed by: " + My.Settings.UserName, smallFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            drawFormat.Dispose()
+            captionFont.Dispose()
+            headerFont.Dispose()
+            smallFont.Dispose()
 
         Catch ex As Exception
             Dim strMessage As String = Me.Title & " , Error  - unable to print transactions  "
@@ -413,6 +422,7 @@ Partial Public Class acc_pl_stat_page
         ' address exists, and the PDF is abandoned.
         dv2.Sort = "AddressType"
         adrFr = dv2.Find("Accounts")
+        If adrFr <> -1 Then adrFr = dtBadr.Rows.IndexOf(dv2(adrFr).Row)
         If adrFr = -1 Then
             MessageBox.Show("Company accounts address not defined.", "Document create", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
@@ -425,6 +435,7 @@ Partial Public Class acc_pl_stat_page
         Dim dv1 As DataView = New DataView(dtSadr)
         dv1.Sort = "AddressType"
         adrTo = dv1.Find("Accounts")
+        If adrTo <> -1 Then adrTo = dtSadr.Rows.IndexOf(dv1(adrTo).Row)
 
         If adrTo = -1 Then
             MessageBox.Show("Supplier accounts address not defined.", "Document create", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -448,12 +459,13 @@ Partial Public Class acc_pl_stat_page
         tbCtrl = TabControl1.SelectedItem
         ' Only the Statement and Outstanding Invoices tabs produce a PDF; on the Balances tab no
         ' file is written. Setting IsChecked in code does not raise the Click handler, so clearing
-        ' show-all here does not reload the grid.
+        ' show-all here is followed by an explicit reload of the invoices grid.
         If tbCtrl.Name = "TabPageStatement" Then
             chkShowAll.IsChecked = False
             If Not SaveAsPDFStatement() Then Exit Sub
         ElseIf tbCtrl.Name = "TabPageInvoices" Then
             chkShowAll.IsChecked = False
+            If Not getOsInvoices() Then Exit Sub
             If Not SaveAsPDFInvoices() Then Exit Sub
 
         End If
@@ -860,8 +872,11 @@ Partial Public Class acc_pl_stat_page
             fullpath = filepath + "\" + filename + ".pdf"
             ' FileMode.Create replaces an existing file of the same name.
             stream = New FileStream(fullpath, FileMode.Create, FileAccess.Write)
-            doc.Generate(stream)
-            stream.Close()
+            Try
+                doc.Generate(stream)
+            Finally
+                stream.Close()
+            End Try
             ' btneMail compares this label against its XAML default "pdf filename" to decide
             ' whether a PDF exists. The label text is also put into the e-mail body.
             lblPDFfilename.Text = "file: " + filename + ".pdf"
@@ -1255,8 +1270,11 @@ Partial Public Class acc_pl_stat_page
             Dim stream As FileStream
             fullpath = filepath + "\" + filename + ".pdf"
             stream = New FileStream(fullpath, FileMode.Create, FileAccess.Write)
-            doc.Generate(stream)
-            stream.Close()
+            Try
+                doc.Generate(stream)
+            Finally
+                stream.Close()
+            End Try
             ' Unlike the statement, this label holds the bare file name without the "file: "
             ' prefix.
             lblPDFfilename.Text = filename + ".pdf"
@@ -1282,11 +1300,15 @@ Partial Public Class acc_pl_stat_page
                 Exit Sub
             End If
 
-            If EMail.valid(dtBadr.Rows(adrFr)("eMail")) = False Then
+            Dim mFrom As String = dtBadr.Rows(adrFr)("eMail").ToString
+            Dim mTo As String = dtSadr.Rows(adrTo)("eMail").ToString
+            If mFrom.StartsWith("email: ") Then mFrom = mFrom.Substring(7)
+            If mTo.StartsWith("email: ") Then mTo = mTo.Substring(7)
+            If EMail.valid(mFrom) = False Then
                 MessageBox.Show("Company email format incorrect", "Document send", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
-            If EMail.valid(dtSadr.Rows(adrTo)("eMail")) = False Then
+            If EMail.valid(mTo) = False Then
                 MessageBox.Show("Supplier email format incorrect", "Document send", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
@@ -1305,7 +1327,7 @@ Partial Public Class acc_pl_stat_page
                 MsgSubject = "Outstanding Invoices"
             End If
 
-            eMailInvoice(dtBadr.Rows(adrFr)("eMail"), dtSadr.Rows(adrTo)("eMail"), MsgSubject, "file attachment " + lblPDFfilename.Text)
+            eMailInvoice(mFrom, mTo, MsgSubject, "file attachment " + lblPDFfilename.Text)
 
         Catch ex As Exception
             Dim strMessage As String = Me.Title & " , Error  - unable to create email data "
@@ -1316,15 +1338,16 @@ Partial Public Class acc_pl_stat_page
         Try
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            Dim eml = New MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
+            Using eml As New MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
             Dim attach As System.Net.Mail.Attachment
             attach = New System.Net.Mail.Attachment(fullpath)
             eml.Attachments.Add(attach)
             ' The server name comes from settings, and the message is sent with the current
             ' Windows user's credentials.
-            Dim smtp = New SmtpClient(My.Settings.MailServer)
+            Using smtp As New SmtpClient(My.Settings.MailServer)
             smtp.UseDefaultCredentials = True
             smtp.Send(eml)
+            End Using
 
             Dim tab1 As TabItem
             tab1 = TabControl1.SelectedItem
@@ -1340,12 +1363,12 @@ Partial Public Class acc_pl_stat_page
             writer1.WriteLine()
             writer1.WriteLine("{0}  {1}  {2}  {3}", Now, lblPDFfilename.Text, MsgFrom, MsgTo)
             writer1.Close()
-            eml.Dispose()
+            End Using
 
         Catch ex As System.FormatException
             ' Only FormatException is handled here; any other failure reaches the handler in
             ' btneMail.
-            WriteMsg(Me.Title & " - Unable to email", ex.InnerException.Message.ToString + "  " + ex.Message, True)
+            WriteMsg(Me.Title & " - Unable to email", If(ex.InnerException IsNot Nothing, ex.InnerException.Message + "  ", "") + ex.Message, True)
         End Try
     End Sub
     Private Sub loadOEStat99()
@@ -1456,7 +1479,7 @@ Partial Public Class acc_pl_stat_page
                 lf = 0
                 dtIndex.Clear()
 
-                dtIndex = dt.Copy
+                dtIndex = dt.Clone
                 Dim j As Integer = 0
                 cmbAccountIDs.Items.Clear()
                 For Each r In dt.Rows
@@ -1704,9 +1727,9 @@ Partial Public Class acc_pl_stat_page
 
         If TabCtrl.Name = "TabPageStatement" Then
             lf = 0
-            Me.cmbSearchIndex.Text = (Me.dgvPreview.SelectedRows(0).Cells("AccountID").Value)
+            Me.cmbSearchIndex.Text = dtIndex.Rows(Me.cmbAccountIDs.SelectedIndex)(If(chkSearchBy.IsChecked.GetValueOrDefault(), "AccountName", "AccountID")).ToString
             lf = 1
-            Me.findIndex(False)
+            Me.findIndex(Me.cmbSearchIndex.Text)
         ElseIf TabCtrl.Name = "TabPageInvoices" Then
             ' Cells are read by name, so the invoice columns from setdgvInvoiceColumns must be
             ' bound, hidden ones included.
@@ -2162,6 +2185,8 @@ Partial Public Class acc_pl_stat_page
                 ' Persist registry data to your created key
                 rkSubKey.SetValue("filter", iSearch.ToString)
                 rkSubKey.Close()
+                rkOrg.Close()
+                rkSft.Close()
             Else
                 rkApp.SetValue("filter", iSearch.ToString)
                 rkApp.Close()
@@ -2181,6 +2206,8 @@ Partial Public Class acc_pl_stat_page
                 ' Persist registry data to your created key
                 rkSubKey.SetValue("filepath", filepath)
                 rkSubKey.Close()
+                rkOrg.Close()
+                rkSft.Close()
             Else
                 rkApp.SetValue("filepath", filepath)
                 rkApp.Close()
@@ -2200,6 +2227,8 @@ Partial Public Class acc_pl_stat_page
                 ' Persist registry data to your created key
                 rkSubKey.SetValue("balance", txtBalanceRpt.Text)
                 rkSubKey.Close()
+                rkOrg.Close()
+                rkSft.Close()
             Else
                 rkApp.SetValue("balance", txtBalanceRpt.Text)
                 rkApp.Close()
@@ -2219,6 +2248,8 @@ Partial Public Class acc_pl_stat_page
                 ' Persist registry data to your created key
                 rkSubKey.SetValue("fromDate", Me.wfdateTimeFromPicker.Value.ToString)
                 rkSubKey.Close()
+                rkOrg.Close()
+                rkSft.Close()
             Else
                 ' fromDate is stored as culture-formatted text and read back with CDate, so it
                 ' round-trips under the same regional settings.
