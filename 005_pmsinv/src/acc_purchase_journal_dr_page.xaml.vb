@@ -234,7 +234,7 @@ Partial Public Class acc_purchase_journal_dr_page
                             stf.Trimming = StringTrimming.None
                         End If
                         'just print date part of datetime not the time part
-                        If dgvJournal.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgvJournal.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvJournal.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvJournal.Rows(lp).Cells(i).FormattedValue.ToString).ToShortDateString, fontHdFooter, Brushes.Black, rect, stf)
                         Else
                             e.Graphics.DrawString(dgvJournal.Rows(lp).Cells(i).FormattedValue.ToString, fontHdFooter, Brushes.Black, rect, stf)
@@ -268,6 +268,11 @@ Partial Public Class acc_purchase_journal_dr_page
 
             'add date to bottom left 
             e.Graphics.DrawString("Date Printed: " + Now() + "  Printed by: " + My.Settings.UserName, fontHdFooter, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+
+            stf.Dispose()
+            fontTitle.Dispose()
+            fontHd.Dispose()
+            fontHdFooter.Dispose()
 
         Catch ex As Exception
             Dim strTitle As String = Me.Title + " , Error  - unable to print transactions  "
@@ -462,8 +467,8 @@ Partial Public Class acc_purchase_journal_dr_page
         Dim dateFromTill = New frmbcjrFromToDLG
         ' The dialog opens pre-filled with the current range. The range changes only when the
         ' result is OK and cancel is not set.
-        dateFromTill.DateTimePicker1.Value = fromDate
-        dateFromTill.DateTimePicker2.Value = tillDate
+        If fromDate >= dateFromTill.DateTimePicker1.MinDate Then dateFromTill.DateTimePicker1.Value = fromDate
+        If tillDate >= dateFromTill.DateTimePicker2.MinDate Then dateFromTill.DateTimePicker2.Value = tillDate
         dateFromTill.ShowDialog()
         If dateFromTill.DialogResult = Windows.Forms.DialogResult.OK Then
             If dateFromTill.cancel Then Exit Sub
