@@ -237,7 +237,7 @@ Partial Public Class acc_purchase_journal_page
 
                         ' Date cells are reparsed so the printout shows a short date whatever the
                         ' cell's display format.
-                        If dgvJournal.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgvJournal.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvJournal.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvJournal.Rows(lp).Cells(i).FormattedValue.ToString()).ToShortDateString(), fntDetails, Brushes.Black, ColumnText, stringFormat)
                         Else
                             e.Graphics.DrawString(dgvJournal.Rows(lp).Cells(i).FormattedValue.ToString(), fntDetails, Brushes.Black, ColumnText, stringFormat)
@@ -268,6 +268,10 @@ Partial Public Class acc_purchase_journal_page
 
             ' The footer is drawn at the bottom margin edge, below the line drawn 15 above it.
             e.Graphics.DrawString("Date Printed: " & Now() & "  Printed by: " + My.Settings.UserName, fntDetails, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            stringFormat.Dispose()
+            fntGroup.Dispose()
+            fntHead.Dispose()
+            fntDetails.Dispose()
 
         Catch ex As Exception
             Dim msg As String = Title + " , Error  - unable to print transactions  "
@@ -477,8 +481,8 @@ Partial Public Class acc_purchase_journal_page
 
         ' The dialog opens on the range used last. Before any range is chosen, both fields still
         ' hold their default Date value.
-        dlg2.DateTimePicker1.Value = fromDate
-        dlg2.DateTimePicker2.Value = tillDate
+        If fromDate >= dlg2.DateTimePicker1.MinDate Then dlg2.DateTimePicker1.Value = fromDate
+        If tillDate >= dlg2.DateTimePicker2.MinDate Then dlg2.DateTimePicker2.Value = tillDate
         dlg2.ShowDialog()
 
         ' Both the OK result and the dialog's own cancel flag must agree before the range is
