@@ -63,6 +63,7 @@ Public Class acc_purchases_invoices_page
             If rkApp IsNot Nothing Then
                 Dim filter As Integer = rkApp.GetValue("filter", 0)
                 chkSearchBy.IsChecked = filter <> 0
+                rkApp.Close()
             End If
         Catch ex As Exception
         End Try
@@ -236,7 +237,7 @@ Public Class acc_purchases_invoices_page
                             Format.Trimming = Drawing.StringTrimming.None
                         End If
                         ' Date cells are re-parsed so the print shows the short date only.
-                        If dgvPreview.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgvPreview.Rows(lp).Cells(i).FormattedValue.ToString).ToShortDateString, PrintBodyFont, System.Drawing.Brushes.Black, r1, Format)
                         Else
                             e.Graphics.DrawString(dgvPreview.Rows(lp).Cells(i).FormattedValue.ToString, PrintBodyFont, System.Drawing.Brushes.Black, r1, Format)
@@ -267,6 +268,10 @@ Public Class acc_purchases_invoices_page
 
             e.Graphics.DrawString("Date Printed: " & Microsoft.VisualBasic.Now & "  Printed by: " & My.Settings.UserName,
                 PrintBodyFont, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            PrintCaptionFont.Dispose()
+            PrintHeaderFont.Dispose()
+            PrintBodyFont.Dispose()
+            Format.Dispose()
 
         Catch ex As Exception
             Dim strMessage As String = Me.Title & " , Error  - unable to print transactions  "
@@ -389,6 +394,7 @@ Public Class acc_purchases_invoices_page
 
             Dim ColUnit As New Forms.DataGridViewTextBoxColumn
             ColUnit.DataPropertyName = "UnitPrice"
+            ColUnit.Name = "UnitPrice"
             ColUnit.HeaderText = "UnitPrice"
             ColUnit.FillWeight = 75
             .Columns.Add(ColUnit)
@@ -485,7 +491,7 @@ Public Class acc_purchases_invoices_page
             If dt.Rows.Count > 0 Then
                 lf = 0
                 dtIndex.Clear()
-                dtIndex = dt.Copy
+                dtIndex = dt.Clone
                 cmbAccountIDs.Items.Clear()
                 Dim itemNo As Integer
                 For Each SuppRow As DataRow In dt.Rows
@@ -781,6 +787,7 @@ Public Class acc_purchases_invoices_page
         If dgvPreview.Columns(e.ColumnIndex).Name = "UnitPrice" Then
             If verifyDecimal.valid(e.FormattedValue.ToString) = False Then
                 dgvPreview.CurrentCell.ErrorText = "Price must be in a  ##.00 format"
+                e.Cancel = True
             ElseIf verifyDecimal.valid(e.FormattedValue.ToString) = True Then
                 dgvPreview.CurrentCell.ErrorText = "--"
                 dgvPreview.CurrentCell.ErrorText = ""
@@ -860,9 +867,13 @@ Public Class acc_purchases_invoices_page
                 If dtSupplierCodes.Rows(i).Item("ReCalc") = 1 Then
                     runningTax = Me.addTaxCode(taxChargeBase, CInt(dtSupplierCodes.Rows(i).Item("TaxCodeID")), CBool(dtSupplierCodes.Rows(i).Item("TaxShipping")), CBool(dtSupplierCodes.Rows(i).Item("Accum")), CInt(dtSupplierCodes.Rows(i).Item("Standard"))) + runningTax
                 Else
-                    ' With ReCalc other than 1, the stored Tax amount is passed to addTaxCode as
-                    ' the base in place of the charge base.
-                    runningTax = Me.addTaxCode(CDec(dtSupplierCodes.Rows(i).Item("Tax")), CInt(dtSupplierCodes.Rows(i).Item("TaxCodeID")), CBool(dtSupplierCodes.Rows(i).Item("TaxShipping")), CBool(dtSupplierCodes.Rows(i).Item("Accum")), CInt(dtSupplierCodes.Rows(i).Item("Standard"))) + runningTax
+                    ' With ReCalc other than 1, the stored Tax amount is charged as entered.
+                    Me.addTaxCode(0, CInt(dtSupplierCodes.Rows(i).Item("TaxCodeID")), CBool(dtSupplierCodes.Rows(i).Item("TaxShipping")), CBool(dtSupplierCodes.Rows(i).Item("Accum")), CInt(dtSupplierCodes.Rows(i).Item("Standard")))
+                    Dim drEntered As DataRow = dtInvoiceTaxCodes.Rows(dtInvoiceTaxCodes.Rows.Count - 1)
+                    drEntered.Item("Tax") = Decimal.Round(CDec(dtSupplierCodes.Rows(i).Item("Tax")), 4)
+                    drEntered.Item("Total") = CStr(drEntered.Item("TaxCode")) & " Tax: " & Format(drEntered.Item("Tax"), "####.00")
+                    dtInvoiceTaxCodes.AcceptChanges()
+                    runningTax = CDec(drEntered.Item("Tax")) + runningTax
                 End If
             Next
             'taxCodes are applied to line charges
@@ -1139,7 +1150,7 @@ Public Class acc_purchases_invoices_page
                 drHeader.Item("Accum") = editTaxCodes.chkTaxTotal.Checked
                 ' The mapping is inverted. An unchecked chkReCalc stores ReCalc = 1, so the tax is
                 ' recomputed from the base each time. A checked box stores 0, so the entered
-                ' amount is kept as the base.
+                ' amount is charged as entered.
                 If editTaxCodes.chkReCalc.Checked = False Then
                     drHeader.Item("ReCalc") = 1
                 Else
@@ -1356,6 +1367,8 @@ Public Class acc_purchases_invoices_page
                 Dim newAppKey As RegistryKey = newMainKey.CreateSubKey(Me.Name)
                 newAppKey.SetValue("filter", filter.ToString)
                 newAppKey.Close()
+                newMainKey.Close()
+                rk.Close()
             End If
         Catch ex As Exception
         End Try
