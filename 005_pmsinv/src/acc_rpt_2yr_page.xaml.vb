@@ -161,10 +161,10 @@ Partial Public Class acc_rpt_2yr_page
     Private Sub assyS_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
 
+        Dim printFont1 As New Drawing.Font("Times New Roman", 14, Drawing.FontStyle.Bold)
+        Dim printFont As New Drawing.Font("Arial", 10)
+        Dim tFont As New Drawing.Font("Arial", 7)
         Try
-            Dim printFont1 As New Drawing.Font("Times New Roman", 14, Drawing.FontStyle.Bold)
-            Dim printFont As New Drawing.Font("Arial", 10)
-            Dim tFont As New Drawing.Font("Arial", 7)
             Dim tcolwidth As Integer
             Dim fcount As Integer
             Dim xpos As Single = e.MarginBounds.Left
@@ -238,7 +238,7 @@ Partial Public Class acc_rpt_2yr_page
                         End If
                         ' Date cells are reprinted as short dates, whatever the grid's display
                         ' format.
-                        If dgv1.Rows(lp).Cells(g).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(g).ValueType.ToString = "System.DateTime" AndAlso dgv1.Rows(lp).Cells(g).FormattedValue.ToString <> "" Then
 
                             Dim dt1 As Date = Date.Parse(dgv1.Rows(lp).Cells(g).FormattedValue.ToString)
                             stringForPage = dt1.ToShortDateString
@@ -278,6 +278,10 @@ Partial Public Class acc_rpt_2yr_page
         Catch ex As Exception
             Dim mjs1 As String = Me.Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(mjs1, ex.Message, True)
+        Finally
+            printFont1.Dispose()
+            printFont.Dispose()
+            tFont.Dispose()
         End Try
     End Sub
     Private Sub loadTypeandCurrency()
@@ -426,8 +430,10 @@ Partial Public Class acc_rpt_2yr_page
             If frms.DialogResult = True Then
 
             End If
-        Catch
-
+        Catch ex As Exception
+            Dim mjs1 As String = Me.Title & " , Error - unable to open account transactions"
+            ErrorMsgWrite.WriteMsg(mjs1, ex.Message, True)
         End Try
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
 End Class
