@@ -173,9 +173,9 @@ Partial Public Class acc_rpt_baddebts
             Dim dgHeight As Single          '  Printing cell height for Font ft10
             Dim numLinesPerPage As Single   'number of lines that fit on a page
             'set up the print fonts
-            Dim ft11 As New Font("Times New Roman", 14, FontStyle.Bold)
-            Dim ft10 As New Font("Arial", 10)
-            Dim ft7 As New Font("Arial", 7)
+            Using ft11 As New Font("Times New Roman", 14, FontStyle.Bold), _
+                ft10 As New Font("Arial", 10), _
+                ft7 As New Font("Arial", 7)
 
             'set up x and y coordinates for start printing point
             Dim printX As Single = e.MarginBounds.Left
@@ -224,7 +224,7 @@ Partial Public Class acc_rpt_baddebts
 
             'print the headers 
             Dim colPrintX As Single
-            Dim sf As New StringFormat()
+            Using sf As New StringFormat()
 
             sf.Trimming = StringTrimming.EllipsisCharacter
             For c = 0 To dgv1.Columns.Count - 1
@@ -269,7 +269,7 @@ Partial Public Class acc_rpt_baddebts
                         End If
                         ' Date cells are parsed back from their display text so that only the
                         ' short date prints and the time is dropped.
-                        If dgv1.Rows(lp).Cells(j).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(j).ValueType.ToString = "System.DateTime" AndAlso dgv1.Rows(lp).Cells(j).FormattedValue.ToString <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgv1.Rows(lp).Cells(j).FormattedValue.ToString).ToShortDateString(), _
                               ft7, _
                               Brushes.Black, _
@@ -315,6 +315,8 @@ Partial Public Class acc_rpt_baddebts
             ' the rule.
             e.Graphics.DrawString("Page: " & pc.ToString, ft7, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, ft7, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            End Using
+            End Using
         Catch ex As Exception
             WriteMsg(Me.Title & " , Error  - unable to print transactions  ", ex.Message, True)
             Exit Sub
