@@ -449,7 +449,7 @@ Public Class acc_rpt_chart_journal_page
         Dim col As String = DirectCast(e.AddedItems(0), ComboBoxItem).Content.ToString
         ' With getNewData False, the existing dtChartData is only re-charted with a different
         ' value column. The dates and the empty journal code are not sent to the service.
-        Call loadChartDataJournal(Now, Now, "", 0, False, col)
+        Call loadChartDataJournal(wfdateTimeFromPicker.Value, wfdateTimeTillPicker.Value, "", 0, False, col)
         ' This stops the bubbled SelectionChanged from reaching TabControl1_SelectionChanged above
         ' it.
         e.Handled = True    'handle the event
