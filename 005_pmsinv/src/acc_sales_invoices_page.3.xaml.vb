@@ -664,7 +664,7 @@ Partial Public Class acc_sales_invoices_page
             If CDec(txtTotalDiscount.Text) > 0 Then
                 page.Graphics.DrawString(page.Width - 150, ust, "Discount")
                 ' The discount is shown as a negative amount.
-                page.Graphics.DrawString(page.Width - 80, ust, cur & " " & -CDbl(CDec(txtTotalDiscount.Text).ToString(strRoundDec)))
+                page.Graphics.DrawString(page.Width - 80, ust, cur & " -" & CDec(txtTotalDiscount.Text).ToString(strRoundDec))
                 ust = ust + 10
             End If
 
@@ -794,9 +794,11 @@ Partial Public Class acc_sales_invoices_page
             ' invoice number replaces the earlier PDF.
             fs = New FileStream(fullPath, FileMode.Create, FileAccess.Write)
 
-            doc.Generate(fs)
-
-            fs.Close()
+            Try
+                doc.Generate(fs)
+            Finally
+                fs.Close()
+            End Try
 
         Catch ex As Exception
             Dim shortMsg As String
