@@ -95,20 +95,22 @@ Partial Public Class acc_sales_invoices_page
     Private Sub eMailInvoice(ByVal MsgFrom As String, ByVal MsgTo As String, ByVal MsgSubject As String, ByVal MsgBody As String)
         ' sends email to MsgTo at MsgFrom, email also includes filename as file  - uses the configured smtp server
 
+        Dim email As MailMessage = Nothing
         Try
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-            Dim email As New MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
+            email = New MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
 
             ' The attachment reads the file at fullPath; a missing file throws an exception that
             ' is not a FormatException, so it passes to the Catch in btneMail_Click.
             Dim attachFile As New Attachment(fullPath)
             email.Attachments.Add(attachFile)
-            Dim mailer As New SmtpClient(My.Settings.MailServer)
+            Using mailer As New SmtpClient(My.Settings.MailServer)
 
-            ' The mail server is given the logged-on Windows user's credentials, not a stored name
-            ' and password.
-            mailer.UseDefaultCredentials = True
-            mailer.Send(email)
+                ' The mail server is given the logged-on Windows user's credentials, not a stored name
+                ' and password.
+                mailer.UseDefaultCredentials = True
+                mailer.Send(email)
+            End Using
 
             ' The caption changes and the log is written only after Send returns, so a failed send
             ' is neither shown as sent nor logged.
@@ -120,13 +122,12 @@ Partial Public Class acc_sales_invoices_page
             logFile.WriteLine("{0} {1} {2} {3}", Now(), lblPDFfilename.Text, MsgFrom, MsgTo)
             logFile.Close()
 
-            ' Disposing the message also releases the attachment's hold on the PDF; this line is
-            ' only reached after a successful send.
-            email.Dispose()
-
         Catch ex As FormatException
-            ErrorMsgWrite.WriteMsg(Title & " - Unable to email", ex.InnerException.Message & "  " & ex.Message, True)
+            ErrorMsgWrite.WriteMsg(Title & " - Unable to email", If(ex.InnerException IsNot Nothing, ex.InnerException.Message, "") & "  " & ex.Message, True)
 
+        Finally
+            ' Disposing the message also releases the attachment's hold on the PDF.
+            If email IsNot Nothing Then email.Dispose()
         End Try
 
     End Sub
@@ -165,6 +166,8 @@ Partial Public Class acc_sales_invoices_page
                 Dim pmysubkey1 As Microsoft.Win32.RegistryKey = schkey.CreateSubKey(Name)
                 pmysubkey1.SetValue("filepath", filePath)
                 pmysubkey1.Close()
+                schkey.Close()
+                regHKCU.Close()
             End If
 
         Catch ex As Exception
@@ -183,6 +186,8 @@ Partial Public Class acc_sales_invoices_page
                 Dim pmysubkey1 As Microsoft.Win32.RegistryKey = schkey.CreateSubKey(Name)
                 pmysubkey1.SetValue("Notes", txtNotes.Text)
                 pmysubkey1.Close()
+                schkey.Close()
+                regHKCU.Close()
             End If
         Catch ex As Exception
         End Try
@@ -202,6 +207,8 @@ Partial Public Class acc_sales_invoices_page
                 Dim pmysubkey1 As Microsoft.Win32.RegistryKey = schkey.CreateSubKey(Name)
                 pmysubkey1.SetValue("decimals", cmbDecimals.SelectedIndex.ToString)
                 pmysubkey1.Close()
+                schkey.Close()
+                regHKCU.Close()
             End If
         Catch ex As Exception
         End Try
