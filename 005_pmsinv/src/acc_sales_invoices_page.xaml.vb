@@ -54,8 +54,12 @@ Partial Public Class acc_sales_invoices_page
             ' Only lines without their own item tax code go into the customer-code base. Lines
             ' with an item code are taxed separately further down.
             For k As Integer = 0 To (dtPreview.Rows.Count - 1)
+                If dtPreview.Rows(k)("ItemTaxCodeID") > 0 AndAlso Rates(dtPreview.Rows(k)("ItemTaxCodeID")) = -1 Then
+                    System.Windows.Forms.MessageBox.Show("Item " + dtPreview.Rows(k)("ItemNumber") + " has an invalid taxcode", Title, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+                    dtPreview.Rows(k)("ItemTaxCodeID") = 0
+                End If
                 If dtPreview.Rows(k)("ItemTaxCodeID") = 0 Then
-                    item_discount = (dtPreview.Rows(k)("UnitPrice") * dtPreview.Rows(k)("ItemDiscount")) / 100
+                    item_discount = (dtPreview.Rows(k)("UnitPrice") * dtPreview.Rows(k)("OrderQty") * dtPreview.Rows(k)("ItemDiscount")) / 100
                     taxable_value = taxable_value + (dtPreview.Rows(k)("UnitPrice") * dtPreview.Rows(k)("OrderQty")) - item_discount
                 End If
             Next
@@ -115,10 +119,14 @@ Partial Public Class acc_sales_invoices_page
                     accum_taxes = addTaxCode(tot_taxable_value, dtCustCodes.Rows(k)("TaxCodeID"), CBool(dtCustCodes.Rows(k)("TaxShipping")), _
                                            CBool(dtCustCodes.Rows(k)("Accum")), dtCustCodes.Rows(k)("Standard")) + accum_taxes
                 Else
-                    ' When ReCalc is not 1, the row's stored Tax is passed as the base that the
-                    ' code's rate is applied to, not the line totals.
-                    accum_taxes = addTaxCode(dtCustCodes.Rows(k)("Tax"), dtCustCodes.Rows(k)("TaxCodeID"), CBool(dtCustCodes.Rows(k)("TaxShipping")), _
-                                            CBool(dtCustCodes.Rows(k)("Accum")), dtCustCodes.Rows(k)("Standard")) + accum_taxes
+                    ' When ReCalc is not 1, the row's stored Tax is charged as entered.
+                    addTaxCode(0, dtCustCodes.Rows(k)("TaxCodeID"), CBool(dtCustCodes.Rows(k)("TaxShipping")), _
+                                            CBool(dtCustCodes.Rows(k)("Accum")), dtCustCodes.Rows(k)("Standard"))
+                    Dim drEntered As DataRow = dtInvoiceTaxCodes.Rows(dtInvoiceTaxCodes.Rows.Count - 1)
+                    drEntered("Tax") = Decimal.Round(CDec(dtCustCodes.Rows(k)("Tax")), 4)
+                    drEntered("Total") = CStr(drEntered("TaxCode")) & " Tax: " & Format(drEntered("Tax"), "####.00")
+                    dtInvoiceTaxCodes.AcceptChanges()
+                    accum_taxes = CDec(drEntered("Tax")) + accum_taxes
                 End If
             Next
             ' item tax codes
@@ -130,7 +138,7 @@ Partial Public Class acc_sales_invoices_page
                         System.Windows.Forms.MessageBox.Show("Item " + dtPreview.Rows(k)("ItemNumber") + " has an invalid taxcode", Title, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
                         dtPreview.Rows(k)("ItemTaxCodeID") = 0
                     End If
-                    item_discount = (dtPreview.Rows(k)("UnitPrice") * dtPreview.Rows(k)("ItemDiscount")) / 100
+                    item_discount = (dtPreview.Rows(k)("UnitPrice") * dtPreview.Rows(k)("OrderQty") * dtPreview.Rows(k)("ItemDiscount")) / 100
 
                     tot_taxable_value = dtPreview.Rows(k)("UnitPrice") * dtPreview.Rows(k)("OrderQty") - (item_discount)
                     If Not isTaxCodeLoaded(tot_taxable_value, dtPreview.Rows(k)("ItemTaxCodeID"), 99) Then
@@ -232,7 +240,7 @@ Partial Public Class acc_sales_invoices_page
 
     End Sub
     Private Function shipTax(ByVal rate As Decimal, ByVal k As Integer) As Decimal
-        If dtShippingIndex.Rows(k)("TaxShipping") = False Then
+        If dtShippingIndex.Rows(k)("TaxShipping") = True Then
             Dim ship_tax As Decimal = (CDec(txtShipmentCharges.Text) * rate) / 100.0
             Return Decimal.Round(ship_tax, 4)
 
@@ -352,6 +360,7 @@ Partial Public Class acc_sales_invoices_page
         If dgvPreview.Columns(e.ColumnIndex).Name = "ItemDiscount" Then
             If SharedFunctions.verifyDecimalPercentage.valid(e.FormattedValue.ToString()) = False Then
                 dgvPreview.CurrentCell.ErrorText = "Discount must be in a  ##.00 format"
+                e.Cancel = True
                 Exit Sub
             End If
             dgvPreview.CurrentCell.ErrorText = "--"
@@ -365,6 +374,7 @@ Partial Public Class acc_sales_invoices_page
 
             If SharedFunctions.verifyDecimal.valid(e.FormattedValue.ToString()) = False Then
                 dgvPreview.CurrentCell.ErrorText = "Price must be in a  ##.00 format"
+                e.Cancel = True
                 Exit Sub
             End If
             dgvPreview.CurrentCell.ErrorText = "--"
