@@ -230,7 +230,7 @@ Partial Public Class acc_sales_journal_page
                         End If
                         ' Date cells are parsed back from their formatted text so the printout
                         ' always shows the short date form, whatever the cell format.
-                        If dgvJournal.Rows(lp).Cells(c).ValueType.ToString = "System.DateTime" Then
+                        If dgvJournal.Rows(lp).Cells(c).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvJournal.Rows(lp).Cells(c).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgvJournal.Rows(lp).Cells(c).FormattedValue.ToString).ToShortDateString, printFont, Brushes.Black, TextRect, drawFormat)
                         Else
                             e.Graphics.DrawString(dgvJournal.Rows(lp).Cells(c).FormattedValue.ToString, printFont, Brushes.Black, TextRect, drawFormat)
@@ -263,6 +263,11 @@ Partial Public Class acc_sales_journal_page
         Catch ex As System.Exception
             errmsg = Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(errmsg, ex.Message, True)
+        Finally
+            If fHeader IsNot Nothing Then fHeader.Dispose()
+            If fLine IsNot Nothing Then fLine.Dispose()
+            If printFont IsNot Nothing Then printFont.Dispose()
+            If drawFormat IsNot Nothing Then drawFormat.Dispose()
         End Try
 
     End Sub
@@ -445,8 +450,8 @@ Partial Public Class acc_sales_journal_page
     Private Sub btnSelectNewDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim dlg As New frmbcjrFromToDLG
         ' The dialog opens on the range currently in use.
-        dlg.DateTimePicker1.Value = fromDate
-        dlg.DateTimePicker2.Value = tillDate
+        If fromDate >= dlg.DateTimePicker1.MinDate Then dlg.DateTimePicker1.Value = fromDate
+        If tillDate >= dlg.DateTimePicker2.MinDate Then dlg.DateTimePicker2.Value = tillDate
         dlg.ShowDialog()
         If dlg.DialogResult = DialogResult.OK Then
             ' An OK result can still carry the dialog's cancel flag; in that case the range and
