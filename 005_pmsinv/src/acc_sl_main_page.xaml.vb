@@ -207,9 +207,7 @@ Partial Public Class acc_sl_main_page
         Try
 
             'set fonts and variables here
-            Dim captionFont As Font = New Font("Times New Roman", 14, FontStyle.Bold)
-            Dim titleFont As Font = New Font("Arial", 10)
-            Dim fPrintFont As Font = New System.Drawing.Font("Arial", 7)
+            Using captionFont As Font = New Font("Times New Roman", 14, FontStyle.Bold), titleFont As Font = New Font("Arial", 10), fPrintFont As Font = New System.Drawing.Font("Arial", 7)
 
             Dim xpos As Single
             xpos = e.MarginBounds.Left
@@ -318,7 +316,7 @@ Partial Public Class acc_sl_main_page
 
                         ' Date cells are parsed back from their formatted text and printed as
                         ' short dates.
-                        If dgv1.Rows(lp).Cells(k).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(k).ValueType.ToString = "System.DateTime" AndAlso dgv1.Rows(lp).Cells(k).FormattedValue.ToString <> "" Then
 
                             e.Graphics.DrawString(DateTime.Parse(dgv1.Rows(lp).Cells(k).FormattedValue.ToString).ToShortDateString, fPrintFont, Brushes.Black, rc, dgvLeft)
 
@@ -359,6 +357,8 @@ Partial Public Class acc_sl_main_page
             'add a bottom
             e.Graphics.DrawString("Page: " + pc.ToString, fPrintFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " + CType(Now(), String) + "  Printed by: " + My.Settings.UserName, fPrintFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            dgvLeft.Dispose()
+            End Using
 
         Catch ex As Exception
 
@@ -468,6 +468,8 @@ Partial Public Class acc_sl_main_page
 
         System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
 
+        Try
+
         Dim i As Integer
 
         'load data here
@@ -521,7 +523,7 @@ Partial Public Class acc_sl_main_page
             loData.tillDate = endDate
             dgv1.DataSource = loSjActions.Invoices(loData, My.Settings.UserID, m_UserS)
             ' Columns are looked up by name, so the server result must contain each column hidden
-            ' here. The lookup yields Nothing for a missing name, and this method has no Try.
+            ' here. The lookup yields Nothing for a missing name, and the error is caught and logged below.
             dgv1.Columns("AccountID").Visible = False
         ElseIf tabName = "TabPageCustomerReceipts" Then
             Dim loJT As Iaccounts_rpt
@@ -565,6 +567,14 @@ Partial Public Class acc_sl_main_page
         Next
 
         readDataset()
+
+        Catch ex As Exception
+
+            'log error
+            Dim strError As String = Me.Title & " , Error  - unable to load "
+            WriteMsg(strError, ex.Message, True)
+
+        End Try
 
         System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
 
