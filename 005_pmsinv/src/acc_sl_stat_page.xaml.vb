@@ -62,11 +62,13 @@ Partial Public Class acc_sl_stat_page
         ' that control at its default.
         Try
             Dim adminProcess As Microsoft.Win32.RegistryKey
-            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not adminProcess Is Nothing Then
+                Dim fromVal As Object = adminProcess.GetValue("fromDate", Now())
+                adminProcess.Close()
                 ' The stored text comes from DateTime.ToString in saveIndexes and is converted
                 ' back with the current culture. If that fails, the picker keeps its default.
-                wfdateTimeFromPicker.Value = adminProcess.GetValue("fromDate", Now())
+                wfdateTimeFromPicker.Value = fromVal
             End If
         Catch ex As Exception
         End Try
@@ -75,29 +77,32 @@ Partial Public Class acc_sl_stat_page
         Try
             Dim adminProcess As Microsoft.Win32.RegistryKey
             Dim ft As Integer
-            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not adminProcess Is Nothing Then
                 ' saveIndexes stores CInt(True) = -1 or 0, so any non-zero value means search by
                 ' name.
                 ft = adminProcess.GetValue("filter", 0)
                 chkSearchBy.IsChecked = ft <> 0
+                adminProcess.Close()
             End If
         Catch ex As Exception
         End Try
         Try
             Dim adminProcess As Microsoft.Win32.RegistryKey
-            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not adminProcess Is Nothing Then
                 filepath = adminProcess.GetValue("filepath", "")
+                adminProcess.Close()
             End If
         Catch ex As Exception
             filepath = ""
         End Try
         Try
             Dim adminProcess As Microsoft.Win32.RegistryKey
-            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not adminProcess Is Nothing Then
                 txtBalanceRpt.Text = adminProcess.GetValue("balance", "0")
+                adminProcess.Close()
             End If
         Catch ex As Exception
             ' A failed read puts "0" in the threshold box.
@@ -241,9 +246,7 @@ Partial Public Class acc_sl_stat_page
             Dim TotalWidth As Integer
             Dim i As Integer
 
-            Dim headfont As New System.Drawing.Font("Times New Roman", 14, Drawing.FontStyle.Bold)
-            Dim subHeadfont As New System.Drawing.Font("Arial", 10)
-            Dim normalfont As New System.Drawing.Font("Arial", 7)
+            Using headfont As New System.Drawing.Font("Times New Roman", 14, Drawing.FontStyle.Bold), subHeadfont As New System.Drawing.Font("Arial", 10), normalfont As New System.Drawing.Font("Arial", 7)
             Dim leftmargin As Single = e.MarginBounds.Left
             Dim topmargin As Single = e.MarginBounds.Top
             Dim rowheigth As Single = normalfont.GetHeight(e.Graphics)
@@ -323,7 +326,7 @@ Partial Public Class acc_sl_stat_page
                         ' Date cells are parsed back from their formatted text and reprinted as a
                         ' short date, so the printout shows no time part. Date.Parse uses the
                         ' current culture.
-                        If dgvPreview.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvPreview.Rows(lp).Cells(i).FormattedValue.ToString).ToShortDateString, normalfont, Drawing.Brushes.Black, rect, m)
                         Else
                             e.Graphics.DrawString(dgvPreview.Rows(lp).Cells(i).FormattedValue.ToString, normalfont, Drawing.Brushes.Black, rect, m)
@@ -351,6 +354,8 @@ Partial Public Class acc_sl_stat_page
             pc = pc + 1
             e.Graphics.DrawString("Page: " + pc.ToString, normalfont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " + Now + "  Printed by: " + My.Settings.UserName, normalfont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            m.Dispose()
+            End Using
         Catch ex As Exception
             Dim pName As String = Me.Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(pName, ex.Message, True)
@@ -442,6 +447,7 @@ Partial Public Class acc_sl_stat_page
             MessageBox.Show("Company accounts address not defined.", "Document create", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
+        adrFr = dtBadr.Rows.IndexOf(firstview(adrFr).Row)
         'customer address
         dtCadr.Clear()
         dtCadr = RetrieveDB.loadAddress(dtIndex.Rows(x).Item("AccountID"), 3, My.Settings.UserID, m_UserS).Copy
@@ -452,6 +458,7 @@ Partial Public Class acc_sl_stat_page
             MessageBox.Show("Customer accounts address not defined.", "Document create", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
+        adrTo = dtCadr.Rows.IndexOf(secondview(adrTo).Row)
         ' Only non-empty fields get a label. The labels are written into the copied rows before
         ' either PDF method reads them, so they appear in the document.
         If dtBadr.Rows(adrFr).Item(6) > "" Then
@@ -491,6 +498,7 @@ Partial Public Class acc_sl_stat_page
             End If
         ElseIf ts.Name = "TabPageInvoices" Then
             chkShowAll.IsChecked = False
+            If Not getOsInvoices() Then Exit Sub
             If Not SaveAsPDFInvoices() Then
                 Exit Sub
             End If
@@ -627,7 +635,7 @@ Partial Public Class acc_sl_stat_page
             txt.Interval = 2
             txt.Style = lstyle
 
-            txt.AddContent("Supplier:   " + dtIndex.Rows(x).Item("AccountName"), sstyle)
+            txt.AddContent("Customer:   " + dtIndex.Rows(x).Item("AccountName"), sstyle)
             txt.AddContent(vbCr) 'line break
             txt.Spacings.Bottom = 20
             txt.Alignment = Siberix.Drawing.Layout.TextAlignment.Left
@@ -837,8 +845,11 @@ Partial Public Class acc_sl_stat_page
             '-------------------------------------------------------------------
             fullpath = filepath & "\" & fname & ".pdf"
             Dim pdf As New FileStream(fullpath, FileMode.Create, FileAccess.Write)
-            doc.Generate(pdf)
-            pdf.Close()
+            Try
+                doc.Generate(pdf)
+            Finally
+                pdf.Close()
+            End Try
             'log file name an path
             lblPDFfilename.Text = "file: " + fname + ".pdf"
 
@@ -1180,8 +1191,11 @@ Partial Public Class acc_sl_stat_page
 
             fullpath = filepath & "\" & fname & ".pdf"
             Dim pdf As New FileStream(fullpath, FileMode.Create, FileAccess.Write)
-            doc.Generate(pdf)
-            pdf.Close()
+            Try
+                doc.Generate(pdf)
+            Finally
+                pdf.Close()
+            End Try
             'log file name an path
             lblPDFfilename.Text = fname + ".pdf"
             Return True
@@ -1209,11 +1223,11 @@ Partial Public Class acc_sl_stat_page
             ' dtBadr, dtCadr, adrFr and adrTo come from the last Create PDF click. The mail
             ' therefore goes to the customer whose PDF was made last, even if another account is
             ' selected now.
-            If Not SharedFunctions.EMail.valid(dtBadr.Rows(adrFr).Item("eMail")) Then
+            If Not SharedFunctions.EMail.valid(plainEMail(dtBadr.Rows(adrFr).Item("eMail"))) Then
                 MessageBox.Show("Company email format incorrect", "Document send", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
-            If Not SharedFunctions.EMail.valid(dtCadr.Rows(adrTo).Item("eMail")) Then
+            If Not SharedFunctions.EMail.valid(plainEMail(dtCadr.Rows(adrTo).Item("eMail"))) Then
                 MessageBox.Show("Customer email format incorrect", "Document send", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
@@ -1229,12 +1243,18 @@ Partial Public Class acc_sl_stat_page
                 messagebody = "Outstanding Invoices"
             End If
             ' The subject names the open tab, and the body names the attached file.
-            eMailInvoice(dtBadr.Rows(adrFr).Item("eMail"), dtCadr.Rows(adrTo).Item("eMail"), messagebody, "file attachment " + lblPDFfilename.Text)
+            eMailInvoice(plainEMail(dtBadr.Rows(adrFr).Item("eMail")), plainEMail(dtCadr.Rows(adrTo).Item("eMail")), messagebody, "file attachment " + lblPDFfilename.Text)
         Catch ex As Exception
             Dim pName As String = Me.Title & " , Error  - unable to create email data "
             ErrorMsgWrite.WriteMsg(pName, ex.Message, True)
         End Try
     End Sub
+
+    Private Function plainEMail(ByVal adr As Object) As String
+        Dim s As String = adr.ToString
+        If s.StartsWith("email: ") Then s = s.Substring(7)
+        Return s
+    End Function
 
 
     ''' <summary>
@@ -1242,16 +1262,18 @@ Partial Public Class acc_sl_stat_page
     ''' updates the caption and appends to the log in the PDF folder.
     ''' </summary>
     Private Sub eMailInvoice(ByVal MsgFrom As String, ByVal MsgTo As String, ByVal MsgSubject As String, ByVal MsgBody As String)
+        Dim message As System.Net.Mail.MailMessage = Nothing
         Try
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-            Dim message As New System.Net.Mail.MailMessage(MsgFrom, MsgTo, _
+            message = New System.Net.Mail.MailMessage(MsgFrom, MsgTo, _
                                                            MsgSubject, MsgBody)
             Dim fileAttachment As New System.Net.Mail.Attachment(fullpath)
             message.Attachments.Add(fileAttachment)
-            Dim smtp As New System.Net.Mail.SmtpClient(My.Settings.MailServer)
+            Using smtp As New System.Net.Mail.SmtpClient(My.Settings.MailServer)
             ' The SMTP server receives the credentials of the logged-on Windows user.
             smtp.UseDefaultCredentials = True
             smtp.Send(message)
+            End Using
             Dim ts As TabItem = TabControl1.SelectedItem
             If ts.Name = "TabPageStatement" Then
                 txtCaptionText.Text = "Statement emailed"
@@ -1261,14 +1283,13 @@ Partial Public Class acc_sl_stat_page
             ' The log is opened in append mode, so it grows with every mail sent.
             Dim SWa As New System.IO.StreamWriter(filepath & "\emailLog-CustomerStatements.txt", True)
             SWa.WriteLine()
-            SWa.WriteLine(Now(), lblPDFfilename.Text, MsgFrom, MsgTo)
+            SWa.WriteLine("{0} {1} {2} {3}", Now(), lblPDFfilename.Text, MsgFrom, MsgTo)
             SWa.Close()
-
-            ' Disposing the message also releases the attachment's hold on the PDF file. This line
-            ' is reached only after a successful send.
-            message.Dispose()
         Catch exc As FormatException
-            ErrorMsgWrite.WriteMsg(Me.Title & " - Unable to email", exc.InnerException.Message.ToString & "  " & exc.Message, True)
+            ErrorMsgWrite.WriteMsg(Me.Title & " - Unable to email", If(exc.InnerException IsNot Nothing, exc.InnerException.Message, "") & "  " & exc.Message, True)
+        Finally
+            ' Disposing the message also releases the attachment's hold on the PDF file.
+            If message IsNot Nothing Then message.Dispose()
         End Try
 
     End Sub
@@ -1380,7 +1401,7 @@ Partial Public Class acc_sl_stat_page
                 ' again before SelectedIndex is set, so that selection loads the tab.
                 lf = 0
                 dtIndex.Clear()
-                dtIndex = dtUsers.Copy
+                dtIndex = dtUsers.Clone
                 Dim i As Integer = 0
                 cmbAccountIDs.Items.Clear()
                 For Each r As DataRow In dtUsers.Rows
@@ -1458,8 +1479,9 @@ Partial Public Class acc_sl_stat_page
             If chkSearchBy.IsChecked = True Then
                 dtUsers = RetrieveDB.indexFind(1, FindString, 1, My.Settings.UserID, m_UserS).Copy
             ElseIf chkSearchBy.IsChecked = False Then
-                ' In ID mode the text must be numeric, or no request is sent.
-                If Not IsNumeric(FindString) Then
+                ' In ID mode the text must be a whole number, or no request is sent.
+                Dim idValue As Long
+                If Not Long.TryParse(FindString, idValue) Then
                     MessageBox.Show("Value must be a whole number", "Index Search", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
@@ -1617,9 +1639,9 @@ Partial Public Class acc_sl_stat_page
         Dim ts As TabItem = TabControl1.SelectedItem
         If ts.Name = "TabPageStatement" Then
             lf = 0
-            cmbSearchIndex.Text = dgvPreview.SelectedRows(0).Cells("AccountID").Value
+            cmbSearchIndex.Text = dtIndex.Rows(cmbAccountIDs.SelectedIndex).Item(If(chkSearchBy.IsChecked.GetValueOrDefault(), "AccountName", "AccountID")).ToString
             lf = 1
-            findIndex(False)
+            findIndex(cmbSearchIndex.Text)
         ElseIf ts.Name = "TabPageInvoices" Then
             Dim acn As String = dgvPreview.SelectedRows(0).Cells("AccountName").Value
             Dim invno As String = dgvPreview.SelectedRows(0).Cells("InvoiceNo").Value
@@ -2111,6 +2133,8 @@ Partial Public Class acc_sl_stat_page
                 Dim adminProcess3 As Microsoft.Win32.RegistryKey = adminProcess2.CreateSubKey(Me.Name)
                 adminProcess3.SetValue("filter", [global].ToString)
                 adminProcess3.Close()
+                adminProcess2.Close()
+                adminProcess1.Close()
             End If
         Catch ex As Exception
             'administrator logon required for write access
@@ -2130,6 +2154,8 @@ Partial Public Class acc_sl_stat_page
                 Dim adminProcess3 As Microsoft.Win32.RegistryKey = adminProcess2.CreateSubKey(Me.Name)
                 adminProcess3.SetValue("filepath", filepath)
                 adminProcess3.Close()
+                adminProcess2.Close()
+                adminProcess1.Close()
             End If
         Catch ex As Exception
             'administrator logon required for write access
@@ -2149,6 +2175,8 @@ Partial Public Class acc_sl_stat_page
                 Dim adminProcess3 As Microsoft.Win32.RegistryKey = adminProcess2.CreateSubKey(Me.Name)
                 adminProcess3.SetValue("balance", txtBalanceRpt.Text)
                 adminProcess3.Close()
+                adminProcess2.Close()
+                adminProcess1.Close()
             End If
         Catch ex As Exception
             'administrator logon required for write access
@@ -2170,6 +2198,8 @@ Partial Public Class acc_sl_stat_page
                 Dim adminProcess3 As Microsoft.Win32.RegistryKey = adminProcess2.CreateSubKey(Me.Name)
                 adminProcess3.SetValue("fromDate", wfdateTimeFromPicker.Value.ToString)
                 adminProcess3.Close()
+                adminProcess2.Close()
+                adminProcess1.Close()
             End If
         Catch ex As Exception
             'administrator logon required for write access
