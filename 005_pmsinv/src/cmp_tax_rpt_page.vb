@@ -529,9 +529,9 @@ Public Class cmp_tax_rpt_page
 
     Private Sub assyS_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
         Try
-            Dim printcaptionFont As New System.Drawing.Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)
-            Dim printRegularFont As New System.Drawing.Font("Arial", 10)
-            Dim mySmallFont As New System.Drawing.Font("Arial", 7)
+            Using printcaptionFont As New System.Drawing.Font("Times New Roman", 14, System.Drawing.FontStyle.Bold), _
+                  printRegularFont As New System.Drawing.Font("Arial", 10), _
+                  mySmallFont As New System.Drawing.Font("Arial", 7)
 
             Dim xpos As Single = e.MarginBounds.Left
             Dim ypos As Single = e.MarginBounds.Top
@@ -627,6 +627,7 @@ Public Class cmp_tax_rpt_page
             ' Bottom - 15.
             e.Graphics.DrawString("Page: " & pc.ToString, mySmallFont, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, mySmallFont, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            End Using
 
 
         Catch ex As Exception
