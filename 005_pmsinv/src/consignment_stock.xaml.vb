@@ -394,11 +394,12 @@ Partial Public Class inv_consignment_stock_page
                 ltable.Width = 570
                 ltable.Measure(DirectCast(larena, Arena).Graphics)
 
-                ' If this row pushes the table bottom past 640 (700 less the 60 margin), it is
-                ' taken back out, the table is drawn with the rows that fit, and a new page is
-                ' started. Lowering i makes Next revisit the same row, so it becomes the first
+                ' If this row pushes the table bottom past 640 (700 less the 60 margin) and the
+                ' table already holds other data rows or starts below the first page's address,
+                ' it is taken back out, the table is drawn with the rows that fit, and a new page
+                ' is started. Lowering i makes Next revisit the same row, so it becomes the first
                 ' data row of the new page's table.
-                If ltable.Top + ltable.Height + 60 > ypos Then
+                If ltable.Top + ltable.Height + 60 > ypos AndAlso (ltable.Rows.Size > 2 OrElse ltable.Top > 45) Then
                     'new page
                     i = i - 1
                     ' Removes the last row, which is the one just added in this pass.
@@ -477,9 +478,12 @@ Partial Public Class inv_consignment_stock_page
 
             ' FileMode.Create replaces any file already at this path.
             Dim stream As New FileStream(fullPath, FileMode.Create, FileAccess.Write)
-            document.Generate(DirectCast(stream, Stream))
-            lblPDFfilename.Text = filename & ".pdf"
-            stream.Close()
+            Try
+                document.Generate(DirectCast(stream, Stream))
+                lblPDFfilename.Text = filename & ".pdf"
+            Finally
+                stream.Close()
+            End Try
 
 
         Catch ex As Exception
