@@ -19,17 +19,17 @@ Namespace converter
                 End If
             End If
 
-            Return value.ToString()
+            Return If(value Is Nothing, String.Empty, value.ToString())
         End Function
 
         Public Function ConvertBack(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
             Dim result As Object
             Dim converter As TypeConverter = TypeDescriptor.GetConverter(targetType)
             result = Nothing
-            ' Otherwise Nothing goes back to the source. ConvertFrom here uses the current
+            ' Otherwise Nothing goes back to the source. ConvertFrom here uses the binding
             ' culture.
             If converter.CanConvertFrom(value.GetType()) Then
-                result = converter.ConvertFrom(value)
+                result = converter.ConvertFrom(Nothing, culture, value)
             End If
 
             Return result
