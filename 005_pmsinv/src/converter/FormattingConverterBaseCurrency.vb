@@ -19,13 +19,22 @@ Namespace converter
                 End If
             End If
 
-            Return value.ToString()
+            Return If(value Is Nothing, String.Empty, value.ToString())
         End Function
 
         Public Function ConvertBack(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
             Dim result As Object
             Dim converter As TypeConverter = TypeDescriptor.GetConverter(targetType)
             result = Nothing
+            Dim strValue As String = TryCast(value, String)
+            If strValue IsNot Nothing AndAlso parameter IsNot Nothing AndAlso Not String.IsNullOrEmpty(parameter.ToString()) Then
+                strValue = strValue.Trim()
+                Dim symbol As String = My.Settings.CurrencySymbol
+                If Not String.IsNullOrEmpty(symbol) AndAlso strValue.StartsWith(symbol) Then
+                    strValue = strValue.Substring(symbol.Length)
+                End If
+                value = strValue.Replace(CultureInfo.CurrentCulture.NumberFormat.NumberGroupSeparator, "")
+            End If
             ' Returns Nothing when targetType's converter can't read the incoming type.
             If converter.CanConvertFrom(value.GetType()) Then
                 result = converter.ConvertFrom(value)
