@@ -317,10 +317,12 @@ Partial Public Class cu_admin_attribute_dlg_win
         If cmbStatus.SelectedIndex < 0 Then
             cmbStatus.ToolTip = "Status must be selected."
             cmbStatus.Background = System.Windows.Media.Brushes.Yellow
+            init = 1
         End If
         If cmbRegion.SelectedIndex < 0 Then
             cmbRegion.ToolTip = "Region must be selected."
             cmbRegion.Background = System.Windows.Media.Brushes.Yellow
+            init = 1
         End If
         If cmbDefaultShipMethod.SelectedIndex < 0 Then
             cmbDefaultShipMethod.ToolTip = "Ship method must be selected."
@@ -388,11 +390,13 @@ Partial Public Class cu_admin_attribute_dlg_win
 
         If objTax.DialogResult = System.Windows.Forms.DialogResult.OK Then
             If objTax.Cancel Then
+                objTax.Dispose()
                 Exit Sub
             End If
 
             ' A TaxCodeID of 0 means nothing was picked.
             If objTax.TaxCodeID = 0 Then
+                objTax.Dispose()
                 Exit Sub
             End If
 
@@ -408,8 +412,12 @@ Partial Public Class cu_admin_attribute_dlg_win
             ' If other codes were already listed, the new one is stored on the server as an
             ' additional tax. If it is the only item, it becomes the account's main code through
             ' intTaxCodeID and a save without closing.
+            cmbTaxCode.SelectedIndex = 0
             If cmbTaxCode.Items.Count > 1 Then
-                Call addTaxes(AccountID, objTax.TaxCodeID)
+                If Not addTaxes(AccountID, objTax.TaxCodeID) Then
+                    dtAddCodes.Rows.RemoveAt(dtAddCodes.Rows.Count - 1)
+                    cmbTaxCode.Items.RemoveAt(cmbTaxCode.Items.Count - 1)
+                End If
             Else
                 intTaxCodeID = objTax.TaxCodeID
                 updateDetails(False)
@@ -463,6 +471,9 @@ Partial Public Class cu_admin_attribute_dlg_win
                 cmbTaxCode.Text = ""
                 intTaxCodeID = 0
                 cmbTaxCode.Items.RemoveAt(0)
+                dtAddCodes.Rows(0).Delete()
+                dtAddCodes.AcceptChanges()
+                If cmbTaxCode.Items.Count > 0 Then cmbTaxCode.SelectedIndex = 0
                 updateDetails(False)
 
             End If
@@ -564,10 +575,12 @@ Partial Public Class cu_admin_attribute_dlg_win
         If cmbStatus.SelectedIndex < 0 Then
             cmbStatus.ToolTip = "Status must be selected."
             cmbStatus.Background = System.Windows.Media.Brushes.Yellow
+            init = 1
         End If
         If cmbRegion.SelectedIndex < 0 Then
             cmbRegion.ToolTip = "Region must be selected."
             cmbRegion.Background = System.Windows.Media.Brushes.Yellow
+            init = 1
         End If
         If cmbDefaultShipMethod.SelectedIndex < 0 Then
             cmbDefaultShipMethod.ToolTip = "Supplier ship method must be selected."
