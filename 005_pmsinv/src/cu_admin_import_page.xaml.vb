@@ -206,9 +206,11 @@ Class cu_admin_import_page
                 ' The key is read once per combo. GetValue returns 0 when the value is missing.
                 ' The stored value is a string written by saveIndexes, so CType converts it. Any
                 ' failure here is ignored and the combo keeps its current selection.
-                rkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                rkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If rkey IsNot Nothing Then
-                    Me.cmbType.SelectedIndex = CType(rkey.GetValue("type", 0), Integer)
+                    Dim savedIndex As Object = rkey.GetValue("type", 0)
+                    rkey.Close()
+                    Me.cmbType.SelectedIndex = CType(savedIndex, Integer)
                 End If
             Catch ex As Exception
 
@@ -219,9 +221,11 @@ Class cu_admin_import_page
             Me.cmbStatus.ItemsSource = dsDetails.Tables(1).DefaultView
             Try
                 Dim rkey As Microsoft.Win32.RegistryKey
-                rkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                rkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If rkey IsNot Nothing Then
-                    Me.cmbStatus.SelectedIndex = CType(rkey.GetValue("status", 0), Integer)
+                    Dim savedIndex As Object = rkey.GetValue("status", 0)
+                    rkey.Close()
+                    Me.cmbStatus.SelectedIndex = CType(savedIndex, Integer)
                 End If
             Catch ex As Exception
 
@@ -232,9 +236,11 @@ Class cu_admin_import_page
             Me.cmbRegion.ItemsSource = dsDetails.Tables(2).DefaultView
             Try
                 Dim rkey As Microsoft.Win32.RegistryKey
-                rkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                rkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If rkey IsNot Nothing Then
-                    Me.cmbRegion.SelectedIndex = CType(rkey.GetValue("region", 0), Integer)
+                    Dim savedIndex As Object = rkey.GetValue("region", 0)
+                    rkey.Close()
+                    Me.cmbRegion.SelectedIndex = CType(savedIndex, Integer)
                 End If
             Catch ex As Exception
 
@@ -250,9 +256,11 @@ Class cu_admin_import_page
             End If
             Try
                 Dim rkey As Microsoft.Win32.RegistryKey
-                rkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                rkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If rkey IsNot Nothing Then
-                    Me.cmbCurrency.SelectedIndex = CType(rkey.GetValue("currency", 0), Integer)
+                    Dim savedIndex As Object = rkey.GetValue("currency", 0)
+                    rkey.Close()
+                    Me.cmbCurrency.SelectedIndex = CType(savedIndex, Integer)
                 End If
             Catch ex As Exception
 
@@ -267,9 +275,11 @@ Class cu_admin_import_page
             Next
             Try
                 Dim rkey As Microsoft.Win32.RegistryKey
-                rkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                rkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If rkey IsNot Nothing Then
-                    Me.cmbTaxCode.SelectedIndex = CType(rkey.GetValue("tax", 0), Integer)
+                    Dim savedIndex As Object = rkey.GetValue("tax", 0)
+                    rkey.Close()
+                    Me.cmbTaxCode.SelectedIndex = CType(savedIndex, Integer)
                 End If
             Catch ex As Exception
 
@@ -321,9 +331,11 @@ Class cu_admin_import_page
             Me.cmbDefaultShipMethod.ItemsSource = dsoeAttributesCache.Tables(1).DefaultView
             Try
                 Dim rkey As Microsoft.Win32.RegistryKey
-                rkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                rkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If rkey IsNot Nothing Then
-                    Me.cmbDefaultShipMethod.SelectedIndex = CType(rkey.GetValue("ship", 0), Integer)
+                    Dim savedIndex As Object = rkey.GetValue("ship", 0)
+                    rkey.Close()
+                    Me.cmbDefaultShipMethod.SelectedIndex = CType(savedIndex, Integer)
                 End If
             Catch ex As Exception
 
@@ -489,14 +501,14 @@ Class cu_admin_import_page
     Private Sub btnNextImport_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' With FullRowSelect, moving CurrentCell also moves the selection, and the next call reads
         ' it back. Next can move onto the new-row line.
-        If dgvImport.SelectedRows(0).Index < dgvImport.Rows.Count - 1 Then
+        If dgvImport.SelectedRows.Count > 0 AndAlso dgvImport.SelectedRows(0).Index < dgvImport.Rows.Count - 1 Then
             dgvImport.CurrentCell = dgvImport.Rows(dgvImport.CurrentCell.RowIndex + 1).Cells(0)
             setErrorStatus()
         End If
     End Sub
 
     Private Sub btnPreviousImport_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        If dgvImport.SelectedRows(0).Index > 0 Then
+        If dgvImport.SelectedRows.Count > 0 AndAlso dgvImport.SelectedRows(0).Index > 0 Then
             dgvImport.CurrentCell = dgvImport.Rows(dgvImport.CurrentCell.RowIndex - 1).Cells(0)
             setErrorStatus()
         End If
@@ -609,9 +621,10 @@ Class cu_admin_import_page
                     ' not match and are skipped without a message. The message only appears when
                     ' no line matches at all. Quoted fields are not recognised, so a comma inside
                     ' a value shifts the count and drops that line.
-                    gh = "^([^,]+),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*)$"
+                    gh = "^([^,\r\n]+),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*)\r?$"
                     If System.Text.RegularExpressions.Regex.Matches(filecontents, gh, System.Text.RegularExpressions.RegexOptions.Multiline).Count = 0 Then
                         System.Windows.Forms.MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                        dtImport.EndLoadData()
                         Return
                     End If
                     For Each intended In System.Text.RegularExpressions.Regex.Matches(filecontents, gh, System.Text.RegularExpressions.RegexOptions.Multiline)
@@ -690,8 +703,11 @@ Class cu_admin_import_page
                     ' Fill matches sheet columns to dtImport by name and, by default, adds any
                     ' unknown sheet column to dtImport. The new rows are appended to those already
                     ' loaded.
-                    da.Fill(dtImport)
-                    conn.Close()
+                    Try
+                        da.Fill(dtImport)
+                    Finally
+                        conn.Close()
+                    End Try
 
                 End If
             End If
@@ -938,9 +954,10 @@ Class cu_admin_import_page
                 ' name as existing, the second SetColumnError replaces the first message.
                 If nrw.Item("AccountName") = "" Then nrw.SetColumnError("AccountName", "Account name must be specified")
                 ' This makes one remote call per row, so 500 rows means 500 round trips. It only
-                ' checks names already stored. Duplicates inside the import are caught by the
-                ' Unique constraint.
+                ' checks names already stored. Duplicates inside the import are checked on the
+                ' next line.
                 If verifyAccNameNewDB(nrw.Item("AccountName")) = False Then nrw.SetColumnError("AccountName", "Account name exists")
+                If nrw.Item("AccountName") <> "" AndAlso dtImport.Select("AccountName = '" & CStr(nrw.Item("AccountName")).Replace("'", "''") & "'").Length > 1 Then nrw.SetColumnError("AccountName", "Account name repeated in import")
 
 
                 ' A blank value takes the default description and ID from the combo. A value with
@@ -1228,6 +1245,8 @@ Class cu_admin_import_page
 
                 MyAppKey.SetValue("type", Me.cmbType.SelectedIndex.ToString)
                 MyAppKey.Close()
+                MySoftwareKey.Close()
+                SoftwareKey.Close()
 
             End If
         Catch ex As Exception
@@ -1252,6 +1271,8 @@ Class cu_admin_import_page
 
                 MyAppKey.SetValue("status", Me.cmbStatus.SelectedIndex.ToString)
                 MyAppKey.Close()
+                MySoftwareKey.Close()
+                SoftwareKey.Close()
 
             End If
 
@@ -1276,6 +1297,8 @@ Class cu_admin_import_page
 
                 MyAppKey.SetValue("region", Me.cmbRegion.SelectedIndex.ToString)
                 MyAppKey.Close()
+                MySoftwareKey.Close()
+                SoftwareKey.Close()
 
             End If
         Catch ex As Exception
@@ -1300,6 +1323,8 @@ Class cu_admin_import_page
 
                 MyAppKey.SetValue("currency", Me.cmbCurrency.SelectedIndex.ToString)
                 MyAppKey.Close()
+                MySoftwareKey.Close()
+                SoftwareKey.Close()
 
             End If
         Catch ex As Exception
@@ -1324,6 +1349,8 @@ Class cu_admin_import_page
 
                 MyAppKey.SetValue("tax", Me.cmbTaxCode.SelectedIndex.ToString)
                 MyAppKey.Close()
+                MySoftwareKey.Close()
+                SoftwareKey.Close()
 
             End If
         Catch ex As Exception
@@ -1349,6 +1376,8 @@ Class cu_admin_import_page
 
                 MyAppKey.SetValue("ship", Me.cmbDefaultShipMethod.SelectedIndex.ToString)
                 MyAppKey.Close()
+                MySoftwareKey.Close()
+                SoftwareKey.Close()
 
             End If
         Catch ex As Exception
