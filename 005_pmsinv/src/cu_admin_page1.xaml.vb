@@ -73,11 +73,12 @@ Partial Public Class cu_admin_page1
                 ' Reading "-1" into an Integer gives -1, and CBool(-1) is True. It is read before
                 ' findIndex below because the mode decides whether the search text is an AccountID
                 ' or a name.
-                regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, True)
+                regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, False)
                 If Not regKey Is Nothing Then
                     Dim myvalue As Integer
                     myvalue = regKey.GetValue("filter", 0)
                     Me.chkSearchBy.IsChecked = CBool(myvalue)
+                    regKey.Close()
                 End If
             Catch ex As Exception
             End Try
@@ -305,7 +306,7 @@ Partial Public Class cu_admin_page1
                 ' Handlers are off while the list is cleared and refilled.
                 lf = 0
                 Me.dtIndex.Clear()
-                Me.dtIndex = dt.Copy
+                Me.dtIndex = dt.Clone
                 Dim ix As Integer
                 Me.cmbAccountIDs.Items.Clear()
                 For Each dr As DataRow In dt.Rows
@@ -644,7 +645,7 @@ Partial Public Class cu_admin_page1
                                 StrFormat.Trimming = StringTrimming.None
                             End If
                             ' DateTime cells are printed as a short date with no time part.
-                            If Me.dgvAddresses.Rows.Item(Me.lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                            If Me.dgvAddresses.Rows.Item(Me.lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Me.dgvAddresses.Rows.Item(Me.lp).Cells(i).FormattedValue.ToString <> "" Then
                                 .Graphics.DrawString(DateTime.Parse(Me.dgvAddresses.Rows.Item(Me.lp).Cells(i).FormattedValue.ToString).ToShortDateString, printfont, System.Drawing.Brushes.Black, rectF, StrFormat)
                             Else
                                 .Graphics.DrawString(Me.dgvAddresses.Rows.Item(Me.lp).Cells(i).FormattedValue.ToString, printfont, System.Drawing.Brushes.Black, rectF, StrFormat)
@@ -671,7 +672,11 @@ Partial Public Class cu_admin_page1
                 Me.pc += 1
                 .Graphics.DrawString("Page: " + Me.pc.ToString, printfont, System.Drawing.Brushes.Black, .MarginBounds.Right - 50, .MarginBounds.Bottom)
                 .Graphics.DrawString(Me.dtIndex.Rows.Item(indx).Item("AccountID").ToString + "     Date Printed: " + Now() + "  Printed by: " + My.Settings.UserName, printfont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds().Bottom)
+                StrFormat.Dispose()
             End With
+            bigfont.Dispose()
+            txtBoxFont.Dispose()
+            printfont.Dispose()
         Catch ex As Exception
             Dim errMsg As String = Me.Title + " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(errMsg, ex.Message, True)
@@ -765,7 +770,7 @@ Partial Public Class cu_admin_page1
                             Else
                                 StrFormat.Trimming = StringTrimming.None
                             End If
-                            If Me.dgvContracts.Rows.Item(Me.lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                            If Me.dgvContracts.Rows.Item(Me.lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Me.dgvContracts.Rows.Item(Me.lp).Cells(i).FormattedValue.ToString <> "" Then
                                 .Graphics.DrawString(DateTime.Parse(Me.dgvContracts.Rows.Item(Me.lp).Cells(i).FormattedValue.ToString).ToShortDateString, printfont, System.Drawing.Brushes.Black, rectF, StrFormat)
                             Else
                                 .Graphics.DrawString(Me.dgvContracts.Rows.Item(Me.lp).Cells(i).FormattedValue.ToString, printfont, System.Drawing.Brushes.Black, rectF, StrFormat)
@@ -790,7 +795,11 @@ Partial Public Class cu_admin_page1
                 Me.pc += 1
                 .Graphics.DrawString("Page: " + Me.pc.ToString, printfont, System.Drawing.Brushes.Black, .MarginBounds.Right - 50, .MarginBounds.Bottom)
                 .Graphics.DrawString(Me.dtIndex.Rows.Item(indx).Item("AccountID").ToString + "     Date Printed: " + Now.ToString + "  Printed by: " + My.Settings.UserName, printfont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds().Bottom)
+                StrFormat.Dispose()
             End With
+            bigfont.Dispose()
+            txtBoxFont.Dispose()
+            printfont.Dispose()
         Catch ex As Exception
             Dim errMsg As String = Me.Title + " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(errMsg, ex.Message, True)
@@ -831,10 +840,10 @@ Partial Public Class cu_admin_page1
         dlg.txtTaxCharged.Visible = False
         dlg.ShowDialog()
         If dlg.DialogResult = System.Windows.Forms.DialogResult.OK Then
-            If dlg.Cancel Then Exit Sub
+            If dlg.Cancel Then dlg.Dispose() : Exit Sub
             Dim indx As Integer = Me.cmbAccountIDs.SelectedIndex
-            If indx < 0 Then Exit Sub
-            If dlg.TaxCodeID = 0 Then Exit Sub
+            If indx < 0 Then dlg.Dispose() : Exit Sub
+            If dlg.TaxCodeID = 0 Then dlg.Dispose() : Exit Sub
             Dim dr As DataRow = Me.dtAddCodes.NewRow
             dr("TaxCodeID") = dlg.TaxCodeID
             dr("TaxCode") = dlg.TaxCode
@@ -845,7 +854,10 @@ Partial Public Class cu_admin_page1
             ' The count already includes the item just added. One item means the list was empty
             ' before.
             If Me.cmbTaxCode.Items.Count > 1 Then
-                addTaxes(Me.dtIndex.Rows(indx).Item("AccountID"), dlg.TaxCodeID)
+                If Not addTaxes(Me.dtIndex.Rows(indx).Item("AccountID"), dlg.TaxCodeID) Then
+                    Me.dtAddCodes.Rows.RemoveAt(Me.dtAddCodes.Rows.Count - 1)
+                    Me.cmbTaxCode.Items.RemoveAt(Me.cmbTaxCode.Items.Count - 1)
+                End If
             ElseIf Me.cmbTaxCode.Items.Count = 1 Then
                 Me.dtIndex.Rows(indx).Item("TaxCodeID") = dlg.TaxCodeID
                 updateDetails()
@@ -893,7 +905,6 @@ Partial Public Class cu_admin_page1
                     cmbTaxCode.Items.RemoveAt(cmbTaxCode.SelectedIndex)
                     cmbTaxCode.SelectedIndex = 0
                 ElseIf cmbTaxCode.SelectedIndex = 0 Then
-                    cmbTaxCode.Text = ""
                     dtIndex.Rows.Item(indx).Item("TaxCodeID") = 0
                     updateDetails()
                     ' Resetting the cache forces getAddTaxes to reload, so row 0 is rebuilt from
@@ -921,8 +932,14 @@ Partial Public Class cu_admin_page1
                 RetVal = System.Windows.Forms.MessageBox.Show("Balance not closed off. Delete anyway?", Me.Title, MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
                 If RetVal = vbCancel Then Exit Sub
             End If
-            Dim myAdmin As rem_gen.IadminCustomer = DirectCast(Activator.GetObject(GetType(rem_gen.IadminCustomer), locationURI), rem_gen.IadminCustomer)
-            myAdmin.deleteRecordSL(Me.dtIndex.Rows(indx).Item("AccountID"), My.Settings.UserID, m_UserS)
+            Try
+                Dim myAdmin As rem_gen.IadminCustomer = DirectCast(Activator.GetObject(GetType(rem_gen.IadminCustomer), locationURI), rem_gen.IadminCustomer)
+                myAdmin.deleteRecordSL(Me.dtIndex.Rows(indx).Item("AccountID"), My.Settings.UserID, m_UserS)
+            Catch ex As Exception
+                Dim errMsg As String = Me.Title + " , Error  - unable to delete account "
+                ErrorMsgWrite.WriteMsg(errMsg, ex.Message, True)
+                Exit Sub
+            End Try
             ' The row is kept and marked with AccountID 0, and the list item gets a "*deleted"
             ' suffix. This keeps dtIndex rows and cmbAccountIDs items at the same indexes.
             Me.dtIndex.Rows(indx).Item("AccountID") = 0
@@ -981,8 +998,7 @@ Partial Public Class cu_admin_page1
             Me.cmbType.Background = System.Windows.Media.Brushes.Yellow
             OK = False
         End If
-        ' A tax code has to be present. This also means dtAddCodes has the row 0 that updateIndex
-        ' reads.
+        ' A tax code has to be present.
         If Me.cmbTaxCode.SelectedIndex < 0 Then
             Me.cmbTaxCode.ToolTip = "Tax code must be selected."
             Me.cmbTaxCode.Background = System.Windows.Media.Brushes.Yellow
@@ -991,10 +1007,12 @@ Partial Public Class cu_admin_page1
         If Me.cmbStatus.SelectedIndex < 0 Then
             Me.cmbStatus.ToolTip = "Status must be selected."
             Me.cmbStatus.Background = System.Windows.Media.Brushes.Yellow
+            OK = False
         End If
         If Me.cmbRegion.SelectedIndex < 0 Then
             Me.cmbRegion.ToolTip = "Region must be selected."
             Me.cmbRegion.Background = System.Windows.Media.Brushes.Yellow
+            OK = False
         End If
 
         If Me.cmbDefaultShipMethod.SelectedIndex < 0 Then
@@ -1081,8 +1099,6 @@ Partial Public Class cu_admin_page1
         Me.dtIndex.Rows.Item(k).Item("CustVatNo") = Me.txtTaxNo.Text
         Me.dtIndex.Rows.Item(k).Item("Discount") = Me.txtDiscount.Text
         Dim indx As Integer = Me.cmbTaxCode.SelectedIndex
-        ' The account's own tax code is always taken from row 0 of dtAddCodes.
-        Me.dtIndex.Rows.Item(k).Item("TaxCodeID") = Me.dtAddCodes.Rows.Item(0).Item("TaxCodeID")
         Me.dtIndex.AcceptChanges()
         ' Handlers are off so that replacing and reselecting item k does not trigger a reload.
         lf = 0
@@ -1478,6 +1494,8 @@ Partial Public Class cu_admin_page1
                 regKey = curKey.CreateSubKey(Me.Name)
                 regKey.SetValue("filter", myvalue.ToString)
                 regKey.Close()
+                curKey.Close()
+                softKey.Close()
             End If
         Catch ex As Exception
 
