@@ -261,7 +261,7 @@ Class cu_list_full_page
 
                         ' Date cells go through their formatted text and print as a short date,
                         ' parsed with the current culture.
-                        If dgv1.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgv1.Rows(lp).Cells(i).FormattedValue.ToString).ToShortDateString, font7, Drawing.Brushes.Black, rectf, format)
                         Else
                             e.Graphics.DrawString(dgv1.Rows(lp).Cells(i).FormattedValue.ToString, font7, Drawing.Brushes.Black, rectf, format)
@@ -300,6 +300,10 @@ Class cu_list_full_page
             e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, font7, _
             System.Drawing.Brushes.Black, e.MarginBounds.Left, _
             CType(e.MarginBounds.Bottom, Single))
+            f8.Dispose()
+            font.Dispose()
+            font7.Dispose()
+            format.Dispose()
         Catch ex As Exception
             Dim strError As String = Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
@@ -382,14 +386,14 @@ Class cu_list_full_page
                 Dim rc As rem_gen.IadminCustomer = CType(Activator.GetObject(GetType(rem_gen.IadminCustomer), _
                                    Me.locationURI), rem_gen.IadminCustomer)
                 dsDetails = rc.Attributes(My.Settings.UserID, m_UserS).Copy
-            End If
 
-            'add blank row
-            Dim rowTat As DataRow = dsDetails.Tables(1).NewRow
-            rowTat("CustomerStatus") = "All Status"
-            rowTat("CustomerStatusID") = 0
-            dsDetails.Tables(1).Rows.Add(rowTat)
-            dsDetails.AcceptChanges()
+                'add blank row
+                Dim rowTat As DataRow = dsDetails.Tables(1).NewRow
+                rowTat("CustomerStatus") = "All Status"
+                rowTat("CustomerStatusID") = 0
+                dsDetails.Tables(1).Rows.Add(rowTat)
+                dsDetails.AcceptChanges()
+            End If
 
             cmbStatusList.DisplayMemberPath = "CustomerStatus"
             cmbStatusList.SelectedValuePath = "CustomerStatusID"
