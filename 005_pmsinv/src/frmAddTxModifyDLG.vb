@@ -22,6 +22,12 @@ Public Class frmAddTxModifyDLG
         End If
     End Sub
     Private Sub cmdLoadItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLoadItem.Click
+        'keeps the dialog open while the tax value is not a valid decimal
+        If Not SharedFunctions.verifyDecimal.valid(txtTaxValue.Text) Then
+            Me.ErrorProvider1.SetError(txtTaxValue, "Value must be in a ##.00 format")
+            Me.DialogResult = Windows.Forms.DialogResult.None
+            Exit Sub
+        End If
 
         'Sets Dialog Result
         Me.DialogResult = Windows.Forms.DialogResult.OK
