@@ -95,7 +95,9 @@ Public Class frmAdrPrintDLG
             If Not regKey Is Nothing Then
                 ' Paper size is stored as an index, not a name. It only matches if the paper list
                 ' comes back in the same order.
-                Me.cmbPaperSize.SelectedIndex = regKey.GetValue("PaperSize", 0)
+                Dim paperIndex As Object = regKey.GetValue("PaperSize", 0)
+                regKey.Close()
+                Me.cmbPaperSize.SelectedIndex = paperIndex
 
             End If
             regKey.Close()
@@ -366,6 +368,11 @@ Public Class frmAdrPrintDLG
 
         topMargin = e.MarginBounds.Bottom
 
+        printFontB.Dispose()
+        printFontT.Dispose()
+        printFont.Dispose()
+        printFont1.Dispose()
+
     End Sub
 
 
@@ -456,6 +463,8 @@ Public Class frmAdrPrintDLG
             regKey3 = regKey2.CreateSubKey("AddPrint")
             regKey3.SetValue("Printer", cmbPrinters.SelectedItem)
             regKey3.Close()
+            regKey2.Close()
+            regKey1.Close()
             Exit Try
 
         Catch ex As Exception
@@ -485,6 +494,8 @@ Public Class frmAdrPrintDLG
             regKey3 = regKey2.CreateSubKey("AddPrint")
             regKey3.SetValue("PaperSize", cmbPaperSize.SelectedIndex)
             regKey3.Close()
+            regKey2.Close()
+            regKey1.Close()
             Exit Try
 
         Catch ex As Exception
@@ -515,6 +526,8 @@ Public Class frmAdrPrintDLG
             regKey3 = regKey2.CreateSubKey("AddPrint")
             regKey3.SetValue("landscape", landscape)
             regKey3.Close()
+            regKey2.Close()
+            regKey1.Close()
             Exit Try
 
         Catch ex As Exception
@@ -544,6 +557,8 @@ Public Class frmAdrPrintDLG
             regKey3 = regKey2.CreateSubKey("AddPrint")
             regKey3.SetValue("left", Me.txtLeft.Text)
             regKey3.Close()
+            regKey2.Close()
+            regKey1.Close()
             Exit Try
 
         Catch ex As Exception
@@ -571,6 +586,8 @@ Public Class frmAdrPrintDLG
             regKey3 = regKey2.CreateSubKey("AddPrint")
             regKey3.SetValue("right", Me.txtRight.Text)
             regKey3.Close()
+            regKey2.Close()
+            regKey1.Close()
             Exit Try
 
         Catch ex As Exception
@@ -598,6 +615,8 @@ Public Class frmAdrPrintDLG
             regKey3 = regKey2.CreateSubKey("AddPrint")
             regKey3.SetValue("top", Me.txtTop.Text)
             regKey3.Close()
+            regKey2.Close()
+            regKey1.Close()
             Exit Try
 
         Catch ex As Exception
@@ -625,6 +644,8 @@ Public Class frmAdrPrintDLG
             regKey3 = regKey2.CreateSubKey("AddPrint")
             regKey3.SetValue("bottom", Me.txtBottom.Text)
             regKey3.Close()
+            regKey2.Close()
+            regKey1.Close()
             Exit Try
 
         Catch ex As Exception
