@@ -62,7 +62,7 @@ Public Class frmCurrency
     Function loadUserPer(ByVal form_ID As Integer) As Boolean
         Try
             ' Failures are swallowed so the form still opens when no individual permissions exist.
-            Per.loadPermissions(m_UserID, form_ID)
+            Return Per.loadPermissions(m_UserID, form_ID)
         Catch ex As Exception
             'exception is returned if individual permissions are not specified.
         End Try
