@@ -55,7 +55,11 @@ Public Class frmGeneralLedgerIndex
             If (oMy Is Nothing) = False Then
                 ' This runs after setAttributes, so a saved position overrides SelectType. A
                 ' stored index out of range throws and is ignored.
-                cmbType.SelectedIndex = oMy.GetValue("Position", 0)
+                Try
+                    cmbType.SelectedIndex = oMy.GetValue("Position", 0)
+                Finally
+                    oMy.Close()
+                End Try
             End If
         Catch ex As Exception
 
@@ -230,6 +234,7 @@ Public Class frmGeneralLedgerIndex
         Catch ex As Exception
             Dim msg As String
             msg = Me.Text + ",  Error - unable to load index "
+            WriteMsg(msg, ex.Message, True)
             Return False
         End Try
     End Function
@@ -271,6 +276,8 @@ Public Class frmGeneralLedgerIndex
             oMy = oVS.CreateSubKey("AccountsGLChartIndex")
             oMy.SetValue("Position", cmbType.SelectedIndex)
             oMy.Close()
+            oVS.Close()
+            oReg.Close()
         Catch ex As Exception
 
         End Try
@@ -381,6 +388,9 @@ Public Class frmGeneralLedgerIndex
             pc = pc + 1
             e.Graphics.DrawString("Page: " + pc.ToString, sFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " + Now + "  Printed by: " + My.Settings.UserName, sFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            hFont.Dispose()
+            aFont.Dispose()
+            sFont.Dispose()
         Catch ex As Exception
             Dim msg As String
             msg = Me.Text + " , Error  - unable to print transactions  "
