@@ -46,12 +46,14 @@ Public Class frmInvASMgt
         'get last combo setting from reg
         Try
             Dim appKey As Microsoft.Win32.RegistryKey
-            appKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ASM21", True)
+            appKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ASM21", False)
             If Not appKey Is Nothing Then
                 ' The stored value is a list index, not a TransactionTypeID. It overrides the
                 ' default chosen in loadTransactionTypes, and 0 is used when no value was saved.
                 ' An out-of-range index throws and falls through to no selection.
-                Me.cmbTransactionType.SelectedIndex = appKey.GetValue("Position", 0)
+                Dim savedPosition As Integer = appKey.GetValue("Position", 0)
+                appKey.Close()
+                Me.cmbTransactionType.SelectedIndex = savedPosition
             End If
         Catch ex As Exception
             Me.cmbTransactionType.SelectedIndex = -1
@@ -85,8 +87,13 @@ Public Class frmInvASMgt
             'now find index of supply transactions
             Dim x As New DataView(dsValueRangeCache.Tables(5))
             x.Sort = "TransactionType"
+            Dim supplyRow As Integer = x.Find("Production Issue")
             ' Find returns -1 when no row matches, leaving no selection.
-            Me.cmbTransactionType.SelectedIndex = x.Find("Production Issue")
+            If supplyRow < 0 Then
+                Me.cmbTransactionType.SelectedIndex = -1
+            Else
+                Me.cmbTransactionType.SelectedValue = x(supplyRow)("TransactionTypeID")
+            End If
         Catch oExcept As Exception
             Dim strMessage As String = Me.Text & " , Error  - unable to read stock transaction types "
             ErrorMsgWrite.WriteMsg(strMessage, oExcept.Message, True)
@@ -109,7 +116,7 @@ Public Class frmInvASMgt
                 oExtTransData.intEntity = Qtya
 
                 ' put in trans here
-                oRExTran.SADelete(JobNo, ItemNumber, StoreLocation, Qtya, My.Settings.UserID, m_UserS)
+                oRExTran.SADelete(JobNo, ItemNumber, StoreLocation, Qtya, m_UserID, m_UserS)
                 '  1.11.19
                 Me.DialogResult = Windows.Forms.DialogResult.OK
 
@@ -187,6 +194,8 @@ Public Class frmInvASMgt
                 Dim fileTypeKey As Microsoft.Win32.RegistryKey = ASMKey.CreateSubKey("ASM21")
                 fileTypeKey.SetValue("Position", Me.cmbTransactionType.SelectedIndex)
                 fileTypeKey.Close()
+                ASMKey.Close()
+                classesKey.Close()
 
             End If
 
