@@ -123,6 +123,8 @@ Public Class frmInvAltSuppliersDLG
         Catch Ex As Exception
             Dim strEx As String = Me.Text + " , " + "Error  - unable to load Alternate Suppliers.  "
             ErrorMsgWrite.WriteMsg(strEx, Ex.Message, True)
+            bmbContracts = Me.BindingContext(dtIndex)
+            Return False
         End Try
         Return True
     End Function
@@ -273,7 +275,10 @@ Public Class frmInvAltSuppliersDLG
             Exit Sub
         End If
         Dim position As Integer = bmbContracts.Position
-        If position < 0 Then Exit Sub
+        If position < 0 Then
+            Me.DialogResult = Windows.Forms.DialogResult.None
+            Exit Sub
+        End If
         If Me.DialogResult = Windows.Forms.DialogResult.OK Then
             ' Only the local table is changed here and nothing is sent to the server. MinQty below
             ' is read from the row, not from the text box.
