@@ -116,7 +116,7 @@ Public Class frmInvPricesDLG
     Function loadUserPer(ByVal form_ID As Integer) As Boolean
         Try
             ' Any load failure is ignored here.
-            Per.loadPermissions(m_UserID, form_ID)
+            Return Per.loadPermissions(m_UserID, form_ID)
         Catch ex As Exception
         End Try
     End Function 'loadUserPer
@@ -144,6 +144,7 @@ Public Class frmInvPricesDLG
 
 #Region " Navigation/Set Text Positions "
     Private Sub cmdPrevious_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrevious.Click
+        If bmbPrices Is Nothing Then Exit Sub ' prices not loaded
         Dim selectedrowindex As Integer = dgPrices.CurrentRowIndex
         If selectedrowindex >= 0 Then
             ' Clears the old highlight before moving, so only the new current row stays selected.
@@ -155,6 +156,7 @@ Public Class frmInvPricesDLG
         Call setTextPosition()
     End Sub ' cmdPrevious_Click
     Private Sub cmdNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNext.Click
+        If bmbPrices Is Nothing Then Exit Sub ' prices not loaded
         Dim selectedrowindex As Integer = dgPrices.CurrentRowIndex
         If selectedrowindex >= 0 Then
             dgPrices.UnSelect(selectedrowindex)
@@ -204,7 +206,7 @@ Public Class frmInvPricesDLG
             MessageBox.Show("ItemNumber must be selected", "", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             Me.DialogResult = DialogResult.None
         End If
-        If Not Per.verifyPermission("INVISP2") Then Exit Sub
+        If Not Per.verifyPermission("INVISP2") Then Me.DialogResult = DialogResult.None : Exit Sub
         'Data entry error checks
         If cmbPriceType.SelectedIndex < 0 Then
             Me.ErrorProvider1.SetError(cmbPriceType, "Error - price type must be selected.")
@@ -218,11 +220,13 @@ Public Class frmInvPricesDLG
         If txtLeadTime.Text = "" Then txtLeadTime.Text = 5
         If Not SharedFunctions.WholeNumber.valid(txtLeadTime.Text) Then
             Me.ErrorProvider1.SetError(txtLeadTime, "Error - Value must be whole number.")
+            Me.DialogResult = DialogResult.None
             Exit Sub
         End If
         If txtQtyBreak.Text = "" Then txtQtyBreak.Text = 1
         If Not SharedFunctions.WholeNumber.valid(txtQtyBreak.Text) Then
             Me.ErrorProvider1.SetError(txtQtyBreak, "Error - Value must be whole number.")
+            Me.DialogResult = DialogResult.None
             Exit Sub
         End If
         Cursor.Current = Cursors.WaitCursor
@@ -265,7 +269,7 @@ Public Class frmInvPricesDLG
 
 #Region " Update Item-Price Information to Order "
     Private Sub cmdUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdate.Click
-        If bmbPrices.Position < 0 Then Exit Sub ' datasource empty
+        If bmbPrices Is Nothing OrElse bmbPrices.Position < 0 Then Exit Sub ' prices not loaded or datasource empty
         ' Captured before validation so the row being updated is the one that was current when the
         ' button was pressed.
         Dim position As Integer = bmbPrices.Position
@@ -274,7 +278,7 @@ Public Class frmInvPricesDLG
         Me.ErrorProvider1.SetError(cmbPriceType, "")
         Me.ErrorProvider1.SetError(txtLeadTime, "")
         Me.ErrorProvider1.SetError(txtQtyBreak, "")
-        If Not Per.verifyPermission("INVISP2") Then Exit Sub
+        If Not Per.verifyPermission("INVISP2") Then Me.DialogResult = DialogResult.None : Exit Sub
         'Data entry error checks
         If cmbPriceType.SelectedIndex < 0 Then
             Me.ErrorProvider1.SetError(cmbPriceType, "Error - price type must be selected.")
@@ -287,11 +291,13 @@ Public Class frmInvPricesDLG
         If txtLeadTime.Text = "" Then txtLeadTime.Text = 5
         If Not SharedFunctions.WholeNumber.valid(txtLeadTime.Text) Then
             Me.ErrorProvider1.SetError(txtLeadTime, "Error - Value must be whole number.")
+            Me.DialogResult = DialogResult.None
             Exit Sub
         End If
         If txtQtyBreak.Text = "" Then txtQtyBreak.Text = 1
         If Not SharedFunctions.WholeNumber.valid(txtQtyBreak.Text) Then
             Me.ErrorProvider1.SetError(txtQtyBreak, "Error - Value must be whole number.")
+            Me.DialogResult = DialogResult.None
             Exit Sub
         End If
         Cursor.Current = Cursors.WaitCursor
@@ -367,10 +373,11 @@ Public Class frmInvPricesDLG
             If itemSelect.cancel = True Then
                 Exit Sub
             End If
-            ' Only the item number and caption change here; the grid keeps the rows already
-            ' loaded.
+            ' The item number and caption change here, and the grid reloads the prices for the
+            ' new item.
             Me.ItemNumber = itemSelect.ItemNo
             Me.Text = "Item selling prices for " + itemSelect.ItemNo + "  " + itemSelect.ItemDesc
+            Call loadPrices()
         End If
         itemSelect.Dispose()
     End Sub ' lblAddNewItem_Click
