@@ -101,7 +101,7 @@ Public Class frmInvProCostsDLG
 
         ' The cost types are taken by position, so the attributes file and the database fallback
         ' must both place the table with TypeID and Both columns at index 7.
-        Me.cmbCostType.DataSource = dsAttributesCache.Tables(7)
+        If dsAttributesCache.Tables.Count > 7 Then Me.cmbCostType.DataSource = dsAttributesCache.Tables(7)
     End Sub
     Private Sub loadDetails()
 
@@ -131,6 +131,7 @@ Public Class frmInvProCostsDLG
         Catch ex As Exception
             Dim strError As String = Me.Text & " , Error  - unable to load details"
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
+            Me.bmbFixedCost = Me.BindingContext.Item(dtCosts)
 
         End Try
 
@@ -435,6 +436,7 @@ Public Class frmInvProCostsDLG
                 Me.m_ItemDescription = item.ItemDesc
                 Me.Text = "Build cost details: " & item.ItemNo & "  " & item.ItemDesc
             Else
+                item.Dispose()
                 Exit Sub
             End If
 
