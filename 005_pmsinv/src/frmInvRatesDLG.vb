@@ -131,10 +131,11 @@ Public Class frmInvRatesDLG
             Try
                 Dim myServices2 As IBse = CType(Activator.GetObject(GetType(IBse), locationURI), IBse)
                 ' A tax code ID of 0 is what this form sends to clear an item's mapping.
-                myServices2.updateItemTaxCodeMapping(CStr(dtItems.Rows(i).Item("ItemNumber")), 0, m_UserID, m_UserS)
-                ' AcceptChanges after Delete drops the row from Rows, so later row indices still
-                ' match the grid's CurrentRowIndex.
-                dtItems.Rows(i).Delete()
+                Dim delRow As DataRow = dtItems.DefaultView(i).Row
+                myServices2.updateItemTaxCodeMapping(CStr(delRow.Item("ItemNumber")), 0, m_UserID, m_UserS)
+                ' The grid shows DefaultView, so CurrentRowIndex indexes the view, not Rows.
+                ' AcceptChanges after Delete drops the row from the view.
+                delRow.Delete()
                 dtItems.AcceptChanges()
                 captionText()
             Catch ex As Exception
