@@ -68,6 +68,7 @@ Public Class frmInvSAW
             If Not key Is Nothing Then
                 Dim pos As Integer
                 pos = CInt(key.GetValue("pos", 0))
+                key.Close()
                 TabControlStockAdjustments.SelectedIndex = pos
             End If
         Catch ex As Exception
@@ -83,6 +84,7 @@ Public Class frmInvSAW
                 ' Values are written as Boolean and read back with CBool. A missing "ref" value
                 ' unchecks the box; only a missing key leaves it checked.
                 val = CBool(key.GetValue("ref", 0))
+                key.Close()
                 chkSaveRef.Checked = val
             End If
         Catch ex As Exception
@@ -96,6 +98,7 @@ Public Class frmInvSAW
             If Not key Is Nothing Then
                 Dim strref As String
                 strref = CStr(key.GetValue("str", ""))
+                key.Close()
                 txtReference.Text = strref
             End If
         Catch ex As Exception
@@ -109,7 +112,9 @@ Public Class frmInvSAW
             If Not key Is Nothing Then
                 ' A missing "os" value makes CBool("") throw, and the catch leaves the box
                 ' unchecked.
-                chkOS.Checked = CBool(key.GetValue("os", ""))
+                Dim osVal As Object = key.GetValue("os", "")
+                key.Close()
+                chkOS.Checked = CBool(osVal)
             End If
         Catch ex As Exception
             chkOS.Checked = False
@@ -140,9 +145,9 @@ Public Class frmInvSAW
 
     Public Function loadUserPer(ByVal form_ID As Int32) As Boolean
         Try
-            per.loadPermissions(m_UserID, form_ID)
+            Return per.loadPermissions(m_UserID, form_ID)
         Catch ex As Exception
-
+            loadUserPer = False
         End Try
     End Function
 
@@ -207,7 +212,9 @@ Public Class frmInvSAW
 
             ' Find returns -1 when "Stock Adjustment" is absent, which leaves no type selected.
             ' Save then refuses with "No transaction type selected".
-            cmbTransactionType.SelectedIndex = dtv.Find("Stock Adjustment")
+            Dim typePos As Int32 = dtv.Find("Stock Adjustment")
+            If typePos >= 0 Then typePos = dsValueRangeCache.Tables(5).Rows.IndexOf(dtv(typePos).Row)
+            cmbTransactionType.SelectedIndex = typePos
             Me.Text = "Inventory Stock Adjustments for Item: " + m_ItemNumber
         Catch ex As Exception
             Dim ErrorMsg As String
@@ -310,6 +317,7 @@ Public Class frmInvSAW
                 Dim ErrorMsg As String
                 ErrorMsg = Me.Text + " , Error  - unable to verify existing stock for debit transaction  "
                 ErrorMsgWrite.WriteMsg(ErrorMsg, ex.Message, True)
+                Me.DialogResult = DialogResult.None
                 Exit Sub
             End Try
         End If
@@ -406,6 +414,8 @@ Public Class frmInvSAW
                 Dim aSubKey As RegistryKey = subKey2.CreateSubKey("ISAW1")
                 aSubKey.SetValue("pos", TabControlStockAdjustments.SelectedIndex)
                 aSubKey.Close()
+                subKey2.Close()
+                key.Close()
 
             End If
         Catch ex As Exception
@@ -424,6 +434,8 @@ Public Class frmInvSAW
                 Dim aSubKey As RegistryKey = subKey2.CreateSubKey("ISAW1")
                 aSubKey.SetValue("ref", chkSaveRef.Checked)
                 aSubKey.Close()
+                subKey2.Close()
+                key.Close()
 
             End If
         Catch ex As Exception
@@ -448,6 +460,8 @@ Public Class frmInvSAW
                 Dim aSubKey As RegistryKey = subKey2.CreateSubKey("ISAW1")
                 aSubKey.SetValue("str", str)
                 aSubKey.Close()
+                subKey2.Close()
+                key2.Close()
             End If
         Catch ex As Exception
 
@@ -464,6 +478,8 @@ Public Class frmInvSAW
                 Dim aSubKey As RegistryKey = subKey2.CreateSubKey("ISAW1")
                 aSubKey.SetValue("os", chkOS.Checked)
                 aSubKey.Close()
+                subKey2.Close()
+                key2.Close()
             End If
         Catch ex As Exception
 
