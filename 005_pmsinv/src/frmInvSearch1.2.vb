@@ -95,8 +95,9 @@ Partial Public Class frmInvSearch1
                 Else
                     cmbTarget.SelectedIndex = 0
                 End If
-                pKey.Close()
             Catch ex As Exception
+            Finally
+                If Not pKey Is Nothing Then pKey.Close()
             End Try
 
             Try
@@ -108,8 +109,9 @@ Partial Public Class frmInvSearch1
                 Else
                     cmbAttributeValues.SelectedIndex = 0
                 End If
-                pKey.Close()
             Catch ex As Exception
+            Finally
+                If Not pKey Is Nothing Then pKey.Close()
             End Try
 
             readSavedData()
@@ -124,8 +126,9 @@ Partial Public Class frmInvSearch1
                     DataGrid1.CurrentRowIndex = intCurrentRowIndex
                     DataGrid1.Select(intCurrentRowIndex)
                 End If
-                pKey.Close()
             Catch ex As Exception
+            Finally
+                If Not pKey Is Nothing Then pKey.Close()
             End Try
 
             ' The filter text is shown only when the previous search is restored; otherwise the
