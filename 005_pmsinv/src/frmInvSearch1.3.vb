@@ -42,7 +42,7 @@ Partial Public Class frmInvSearch1
         If cmbTarget.SelectedIndex = 0 Then
             Return dsAttributesCache.Tables(0).Rows(cmbAttributeValues.SelectedIndex)("ItemType")
         ElseIf cmbTarget.SelectedIndex = 1 Then
-            Return dsAttributesCache.Tables(2).Rows(cmbAttributeValues.SelectedIndex)("ItemIndex")
+            Return dsAttributesCache.Tables(2).Rows(cmbAttributeValues.SelectedIndex)("ItemMaterial")
         ElseIf cmbTarget.SelectedIndex = 2 Then
             Return dsAttributesCache.Tables(6).Rows(cmbAttributeValues.SelectedIndex)("Levels")
         ElseIf cmbTarget.SelectedIndex = 3 Then
@@ -66,7 +66,7 @@ Partial Public Class frmInvSearch1
         If cmbTarget.SelectedIndex = 0 Then
             Return dsAttributesCache.Tables(0).Rows(cmbAttributeValues.SelectedIndex)("ItemTypeID")
         ElseIf cmbTarget.SelectedIndex = 1 Then
-            Return dsAttributesCache.Tables(2).Rows(cmbAttributeValues.SelectedIndex)("ItemIndexID")
+            Return dsAttributesCache.Tables(2).Rows(cmbAttributeValues.SelectedIndex)("ItemMaterialID")
         ElseIf cmbTarget.SelectedIndex = 2 Then
             Return dsAttributesCache.Tables(6).Rows(cmbAttributeValues.SelectedIndex)("LevelsID")
         ElseIf cmbTarget.SelectedIndex = 3 Then
@@ -274,7 +274,11 @@ Partial Public Class frmInvSearch1
             If Not regKey Is Nothing Then
                 ' Paper size is stored as a list position, not a name, so it depends on
                 ' LoadPaperSizes producing the same order each time.
-                cmbPaperSize.SelectedIndex = regKey.GetValue("PaperSize", 0)
+                Try
+                    cmbPaperSize.SelectedIndex = regKey.GetValue("PaperSize", 0)
+                Finally
+                    regKey.Close()
+                End Try
             End If
             regKey.Close()
 
@@ -439,10 +443,11 @@ Partial Public Class frmInvSearch1
         End If
         objPD.DefaultPageSettings.PrinterSettings.PrinterName = cmbPrinters.SelectedItem
 
-        ' A new PrinterSettings describes the default printer, so the paper names matched below
+        ' The PrinterSettings is pointed at the selected printer, so the paper names matched below
         ' are that printer's. If several match, the last one wins. If none match, the page keeps
         ' its default size.
         Dim objPrinterSettings As New System.Drawing.Printing.PrinterSettings
+        objPrinterSettings.PrinterName = cmbPrinters.SelectedItem
         Dim objPaperSize As New System.Drawing.Printing.PaperSize
 
         For Each objPaperSize In objPrinterSettings.PaperSizes
@@ -490,6 +495,7 @@ Partial Public Class frmInvSearch1
         objPD.DefaultPageSettings.PrinterSettings.PrinterName = cmbPrinters.SelectedItem
 
         Dim objPrinterSettings As New System.Drawing.Printing.PrinterSettings
+        objPrinterSettings.PrinterName = cmbPrinters.SelectedItem
         Dim objPaperSize As New System.Drawing.Printing.PaperSize
 
         For Each objPaperSize In objPrinterSettings.PaperSizes
@@ -502,6 +508,8 @@ Partial Public Class frmInvSearch1
         objPD.DefaultPageSettings.Margins.Top = txtTop.Text
         objPDiag.Document = objPD
         objPDiag.ShowDialog()
+        objPDiag.Dispose()
+        objPD.Dispose()
 
     End Sub
 
