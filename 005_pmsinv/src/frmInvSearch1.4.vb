@@ -15,12 +15,13 @@ Partial Public Class frmInvSearch1
     Private Sub DataGrid1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles DataGrid1.DoubleClick
         Try
 
-            ' The grid's current row index is used directly as a row index into dtIndex; the two
-            ' match only while the grid lists dtIndex rows in table order.
+            ' The grid's current row index is mapped through the grid's binding to the matching
+            ' dtIndex row, so sorting the grid does not change which row is read.
             Dim row As Integer = DataGrid1.CurrentRowIndex
 
         If Me.chkBarcodeMode.Checked = False Then
             If row >= 0 Then
+                row = dtIndex.Rows.IndexOf(CType(Me.BindingContext(DataGrid1.DataSource, DataGrid1.DataMember).Current, DataRowView).Row)
                 ' find is set before the row values are converted, so a conversion error leaves
                 ' find True with only some fields filled and the dialog still open.
                 find = True
@@ -249,6 +250,8 @@ Partial Public Class frmInvSearch1
                     Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("SRCPrint1")
                     subKey2.SetValue("Printer", Me.cmbPrinters.SelectedItem)
                     subKey2.Close()
+                    subKey.Close()
+                    key.Close()
 
                 End If
 
@@ -269,6 +272,8 @@ Partial Public Class frmInvSearch1
                     Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("SRCPrint2")
                     subKey2.SetValue("PaperSize", Me.cmbPaperSize.SelectedIndex)
                     subKey2.Close()
+                    subKey.Close()
+                    key.Close()
 
                 End If
 
@@ -294,6 +299,8 @@ Partial Public Class frmInvSearch1
                     Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("SRCPrint3")
                     subKey2.SetValue("landscape", landscape)
                     subKey2.Close()
+                    subKey.Close()
+                    key.Close()
 
                 End If
 
@@ -314,6 +321,8 @@ Partial Public Class frmInvSearch1
                     Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("SRCPrint4")
                     subKey2.SetValue("left", txtLeft.Text)
                     subKey2.Close()
+                    subKey.Close()
+                    key.Close()
 
                 End If
 
@@ -334,6 +343,8 @@ Partial Public Class frmInvSearch1
                     Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("SRCPrint6")
                     subKey2.SetValue("top", txtTop.Text)
                     subKey2.Close()
+                    subKey.Close()
+                    key.Close()
 
                 End If
 
@@ -353,6 +364,8 @@ Partial Public Class frmInvSearch1
                     Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("CODE128CHARSET")
                     subKey2.SetValue("position", cmbCharSetCode128.SelectedIndex)
                     subKey2.Close()
+                    subKey.Close()
+                    key.Close()
 
                 End If
 
@@ -376,6 +389,8 @@ Partial Public Class frmInvSearch1
                 Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("SRCSave1")
                 subKey2.SetValue("position", chkSave.Checked)
                 subKey2.Close()
+                subKey.Close()
+                key.Close()
 
             End If
 
@@ -396,6 +411,8 @@ Partial Public Class frmInvSearch1
                 Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("SRCSave2")
                 subKey2.SetValue("position", txtFindItem.Text)
                 subKey2.Close()
+                subKey.Close()
+                key.Close()
 
             End If
 
@@ -416,6 +433,8 @@ Partial Public Class frmInvSearch1
                 Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("SRCSave3")
                 subKey2.SetValue("position", cmbTarget.SelectedIndex)
                 subKey2.Close()
+                subKey.Close()
+                key.Close()
 
             End If
 
@@ -435,6 +454,8 @@ Partial Public Class frmInvSearch1
                 Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("SRCSave4")
                 subKey2.SetValue("position", cmbAttributeValues.SelectedIndex)
                 subKey2.Close()
+                subKey.Close()
+                key.Close()
 
             End If
 
@@ -457,6 +478,8 @@ Partial Public Class frmInvSearch1
                 Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("SRCSave5")
                 subKey2.SetValue("position", Me.DataGrid1.CurrentRowIndex)
                 subKey2.Close()
+                subKey.Close()
+                key.Close()
 
             End If
 
@@ -479,6 +502,8 @@ Partial Public Class frmInvSearch1
                 Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("barcode")
                 subKey2.SetValue("height", txtBarHeight.Text)
                 subKey2.Close()
+                subKey.Close()
+                key.Close()
 
             End If
 
@@ -499,6 +524,8 @@ Partial Public Class frmInvSearch1
                 Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("barcode")
                 subKey2.SetValue("width", txtBarWidth.Text)
                 subKey2.Close()
+                subKey.Close()
+                key.Close()
 
             End If
 
@@ -518,6 +545,8 @@ Partial Public Class frmInvSearch1
                 Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("barcode")
                 subKey2.SetValue("QuietZoneLeftRight", txtQuietZoneLeftRight.Text)
                 subKey2.Close()
+                subKey.Close()
+                key.Close()
 
             End If
 
@@ -537,6 +566,8 @@ Partial Public Class frmInvSearch1
                 Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("barcode")
                 subKey2.SetValue("QuietZoneTop", txtQuietZoneTop.Text)
                 subKey2.Close()
+                subKey.Close()
+                key.Close()
 
             End If
 
@@ -556,6 +587,8 @@ Partial Public Class frmInvSearch1
                 Dim subKey2 As Microsoft.Win32.RegistryKey = subKey.CreateSubKey("barcode")
                 subKey2.SetValue("QuietZoneBottom", txtQuietZoneBottom.Text)
                 subKey2.Close()
+                subKey.Close()
+                key.Close()
 
             End If
 
