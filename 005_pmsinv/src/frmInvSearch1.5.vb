@@ -11,11 +11,11 @@ Partial Public Class frmInvSearch1
     Inherits System.Windows.Forms.Form
 
     Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        Dim btf As Font = New Font("Times New Roman", 14, FontStyle.Bold)
+        Dim bf As Font = New Font("Arial", 10)
+        Dim sf As Font = New Font("Arial", 7)
         Try
 
-            Dim btf As Font = New Font("Times New Roman", 14, FontStyle.Bold)
-            Dim bf As Font = New Font("Arial", 10)
-            Dim sf As Font = New Font("Arial", 7)
 
             Dim xPos, yPos As Single
             Dim colWidth As Integer
@@ -103,28 +103,28 @@ Partial Public Class frmInvSearch1
 
                 For i As Integer = 0 To dtIndex.Columns.Count - 1
                     If dtIndex.Columns(i).ColumnName.ToString = "Category" Then
-                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i), sf, Brushes.Black, xPos, yPos)
+                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i).ToString, sf, Brushes.Black, xPos, yPos)
                         xPos += colWidth + 20
                     ElseIf dtIndex.Columns(i).ColumnName.ToString = "ItemNumber" Then
-                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i), sf, Brushes.Black, xPos, yPos)
+                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i).ToString, sf, Brushes.Black, xPos, yPos)
                         xPos += colWidth + 10
                     ElseIf dtIndex.Columns(i).ColumnName.ToString = "Description" Then
-                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i), sf, Brushes.Black, xPos, yPos)
+                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i).ToString, sf, Brushes.Black, xPos, yPos)
                         xPos += colWidth + 60
                     ElseIf dtIndex.Columns(i).ColumnName.ToString = "Description2" Then
-                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i), sf, Brushes.Black, xPos, yPos)
+                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i).ToString, sf, Brushes.Black, xPos, yPos)
                         xPos += colWidth + 10
                     ElseIf dtIndex.Columns(i).ColumnName.ToString = "Material" Then
-                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i), sf, Brushes.Black, xPos, yPos)
+                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i).ToString, sf, Brushes.Black, xPos, yPos)
                         xPos += colWidth
                     ElseIf dtIndex.Columns(i).ColumnName.ToString = "BillofMaterial" Then
-                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i), sf, Brushes.Black, xPos, yPos)
+                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i).ToString, sf, Brushes.Black, xPos, yPos)
                         xPos += colWidth
                     ElseIf dtIndex.Columns(i).ColumnName.ToString = "BuildBuy" Then
-                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i), sf, Brushes.Black, xPos, yPos)
+                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i).ToString, sf, Brushes.Black, xPos, yPos)
                         xPos += 75
                     ElseIf dtIndex.Columns(i).ColumnName.ToString = "Unit" Then
-                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i), sf, Brushes.Black, xPos, yPos)
+                        e.Graphics.DrawString(dtIndex.Rows(lp).Item(i).ToString, sf, Brushes.Black, xPos, yPos)
                         xPos += 50
 
                     End If
@@ -164,6 +164,10 @@ Partial Public Class frmInvSearch1
             ' the job ends after this page.
             Dim msg As String = Me.Text + " , Error  - unable to print assembly status note  "
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
+        Finally
+            btf.Dispose()
+            bf.Dispose()
+            sf.Dispose()
         End Try
     End Sub
 
