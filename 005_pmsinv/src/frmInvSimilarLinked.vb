@@ -67,7 +67,7 @@ Partial Public Class frmInvSimilarLinked
     ''' </summary>
     Public Function loadUserPer(ByVal form_ID As Integer) As Boolean
         Try
-            Per.loadPermissions(Me.m_UserID, form_ID)
+            Return Per.loadPermissions(Me.m_UserID, form_ID)
         Catch myerror As Exception
 
 
