@@ -66,7 +66,7 @@ Public Class frmInvWhereUsed
             ListAssy.BeginUpdate()
             ListAssy.DisplayMember = "QtyItemNo"
             ListAssy.ValueMember = "ItemNumber"
-            itemsDS = msIBOM.loadParentItems(m_ItemNumber, m_LevelsID, My.Settings.UserID, m_UserS)
+            itemsDS = msIBOM.loadParentItems(m_ItemNumber, m_LevelsID, m_UserID, m_UserS)
             ListAssy.DataSource = itemsDS.Copy
             ListAssy.EndUpdate()
             ' Binding selects the first row. Clearing it leaves nothing chosen until the user
