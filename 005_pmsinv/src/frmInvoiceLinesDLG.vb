@@ -322,7 +322,7 @@ Public Class frmInvoiceLinesDLG     'to invoice pending  and to invoice complete
 
     Private Sub InvoicePrintSL()
         ' An invoice with no lines opens no print dialog and prints nothing.
-        If ds.Tables(0).Rows.Count = 0 Then Exit Sub
+        If ds.Tables.Count = 0 OrElse ds.Tables(0).Rows.Count = 0 Then Exit Sub
         Dim pd As New PrintDocument()
         ' A new PrintDocument is built on each click, so the handler is never attached twice.
         AddHandler pd.PrintPage, AddressOf InvoiceSL_PrintPage
@@ -351,10 +351,10 @@ Public Class frmInvoiceLinesDLG     'to invoice pending  and to invoice complete
     ''' rows starting at lp, then the totals and footer.
     ''' </summary>
     Private Sub InvoiceSL_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        Dim fntD As New Font("Times New Roman", 14, FontStyle.Bold)
+        Dim fntC As New Font("Arial", 10)
+        Dim fntCS As New Font("Arial", 7)
         Try
-            Dim fntD As New Font("Times New Roman", 14, FontStyle.Bold)
-            Dim fntC As New Font("Arial", 10)
-            Dim fntCS As New Font("Arial", 7)
             Dim leftMargin As Single = e.MarginBounds.Left
             Dim topMargin As Single = e.MarginBounds.Top
             Dim fntH = fntCS.GetHeight(e.Graphics)
@@ -541,11 +541,15 @@ Public Class frmInvoiceLinesDLG     'to invoice pending  and to invoice complete
             ' If an exception is thrown before HasMorePages is set, it stays False and the job
             ' ends after this page.
             Exit Sub
+        Finally
+            fntD.Dispose()
+            fntC.Dispose()
+            fntCS.Dispose()
         End Try
     End Sub
 
     Private Sub InvoicePrintPL()
-        If ds.Tables(0).Rows.Count = 0 Then Exit Sub
+        If ds.Tables.Count = 0 OrElse ds.Tables(0).Rows.Count = 0 Then Exit Sub
         Dim pd As New PrintDocument()
         AddHandler pd.PrintPage, AddressOf InvoicePL_PrintPage
         pd.PrinterSettings.DefaultPageSettings.Landscape = True
@@ -568,10 +572,10 @@ Public Class frmInvoiceLinesDLG     'to invoice pending  and to invoice complete
     ''' notes dittoed instead of shipping refs.
     ''' </summary>
     Private Sub InvoicePL_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        Dim fntD As New Font("Times New Roman", 14, FontStyle.Bold)
+        Dim fntC As New Font("Arial", 10)
+        Dim fntCS As New Font("Arial", 7)
         Try
-            Dim fntD As New Font("Times New Roman", 14, FontStyle.Bold)
-            Dim fntC As New Font("Arial", 10)
-            Dim fntCS As New Font("Arial", 7)
             Dim leftMargin As Single = e.MarginBounds.Left
             Dim topMargin As Single = e.MarginBounds.Top
             Dim fntH = fntCS.GetHeight(e.Graphics)
@@ -717,6 +721,10 @@ Public Class frmInvoiceLinesDLG     'to invoice pending  and to invoice complete
             Dim strError As String = Me.Text + " , Error  - unable to print invoice details  "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
             Exit Sub
+        Finally
+            fntD.Dispose()
+            fntC.Dispose()
+            fntCS.Dispose()
         End Try
     End Sub
 
