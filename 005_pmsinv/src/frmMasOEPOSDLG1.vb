@@ -141,6 +141,7 @@ Public Class frmMasOEPOSDLG1
 
             If Not regKey Is Nothing Then
                 cmbPrintCopies.SelectedItem = regKey.GetValue("Copies", 1)
+                regKey.Close()
             End If
             If cmbPrintCopies.SelectedIndex < 0 Then cmbPrintCopies.SelectedIndex = 0
         Catch ex As Exception
@@ -149,26 +150,28 @@ Public Class frmMasOEPOSDLG1
 
         Try
             Dim regKey As Microsoft.Win32.RegistryKey
-            regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\OEpos1", True)
+            regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\OEpos1", False)
 
             If Not regKey Is Nothing Then
                 ' An index outside the list throws and is ignored, leaving the placeholder from
                 ' loadIndex selected.
-                cmbBankAccount.SelectedIndex = CType(regKey.GetValue("bankaccount", 0), Integer)
+                Dim bankValue As Object = regKey.GetValue("bankaccount", 0)
+                regKey.Close()
+                cmbBankAccount.SelectedIndex = CType(bankValue, Integer)
             End If
-            regKey.Close()
         Catch ex As Exception
 
         End Try
 
         Try
             Dim regKey As Microsoft.Win32.RegistryKey
-            regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\OEpos1", True)
+            regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\OEpos1", False)
 
             If Not regKey Is Nothing Then
-                cmbCardType.SelectedIndex = CType(regKey.GetValue("cardtype", 0), Integer)
+                Dim cardValue As Object = regKey.GetValue("cardtype", 0)
+                regKey.Close()
+                cmbCardType.SelectedIndex = CType(cardValue, Integer)
             End If
-            regKey.Close()
         Catch ex As Exception
 
         End Try
@@ -338,7 +341,7 @@ Public Class frmMasOEPOSDLG1
                 ' Lines with TaxCodeID 0 are taxed together under the customer default code. Lines
                 ' with their own code are taxed one by one further down.
                 If m_dtLines.Rows(i)("TaxCodeID") = 0 Then
-                    lndiscount = (m_dtLines.Rows(i)("UnitPrice") * m_dtLines.Rows(i)("ItemDiscount")) / 100
+                    lndiscount = (m_dtLines.Rows(i)("UnitPrice") * m_dtLines.Rows(i)("OrderQty") * m_dtLines.Rows(i)("ItemDiscount")) / 100
                     lntot += ((m_dtLines.Rows(i)("UnitPrice") * m_dtLines.Rows(i)("OrderQty")) - lndiscount)
                 End If
             Next
@@ -391,8 +394,9 @@ Public Class frmMasOEPOSDLG1
                     If lTc = -1 Then
                         MessageBox.Show("Item " + m_dtLines.Rows(i)("ItemNumber") + " has an invalid taxcode", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
                         m_dtLines.Rows(i)("TaxCodeID") = 0
+                        Return getTaxes()
                     End If
-                    lndiscount = (m_dtLines.Rows(i)("UnitPrice") * m_dtLines.Rows(i)("ItemDiscount")) / 100
+                    lndiscount = (m_dtLines.Rows(i)("UnitPrice") * m_dtLines.Rows(i)("OrderQty") * m_dtLines.Rows(i)("ItemDiscount")) / 100
                     ntTotalVal = m_dtLines.Rows(i)("UnitPrice") * m_dtLines.Rows(i)("OrderQty") - lndiscount
                     ' Item codes are passed 99, which prefixes "Item" to the row text so they
                     ' stand apart from the customer codes in the combo and on the receipt.
@@ -592,7 +596,7 @@ Public Class frmMasOEPOSDLG1
 
     Private Sub cmbPayment_Click(sender As Object, e As EventArgs) Handles cmbPayment.Click
         If TabControl1.SelectedTab.Name = "TabPageDelivery" Then
-            TabControl1.SelectedTab.Name = "TabPageCash"
+            TabControl1.SelectedTab = TabControl1.TabPages("TabPageCash")
         End If
         enterPayment()
     End Sub
@@ -736,17 +740,17 @@ Public Class frmMasOEPOSDLG1
         ' Each posting returns False on failure and the method stops there; postings already made
         ' are not undone here. The same journal number Jr is used under the BL, P, SL and SJ
         ' prefixes.
-        If Not (dsPost.addJournalPostSJ(AccountID, payref, "BL" & Jr, netValue(), CDec(txtDeliveryCharge.Text), currencyid, totalTax(), taxCodeID, total - paid(), m_UserID, m_UserS)) Then Exit Sub
+        If Not (dsPost.addJournalPostSJ(AccountID, payref, "BL" & Jr, netValue(), CDec(txtDeliveryCharge.Text), currencyid, totalTax(), taxCodeID, total - paid(), m_UserID, m_UserS)) Then Throw New Exception("Journal posting not completed")
 
         ' The ledger gets the full invoice as a debit and the amount paid as a credit, so any
         ' unpaid remainder stays on the account.
-        If Not (dsPost.addLedgerPostSL(AccountID, netValue() + CDec(txtDeliveryCharge.Text) + totalTax, payref, "Debit", "P" + Jr, m_UserID, m_UserS)) Then Exit Sub
-        If Not (dsPost.addLedgerPostSL(AccountID, paid(), payref, "Credit", "P" + Jr, m_UserID, m_UserS)) Then Exit Sub
+        If Not (dsPost.addLedgerPostSL(AccountID, netValue() + CDec(txtDeliveryCharge.Text) + totalTax, payref, "Debit", "P" + Jr, m_UserID, m_UserS)) Then Throw New Exception("Ledger posting not completed")
+        If Not (dsPost.addLedgerPostSL(AccountID, paid(), payref, "Credit", "P" + Jr, m_UserID, m_UserS)) Then Throw New Exception("Ledger posting not completed")
 
         ' The bank posting is in base currency: paid 126.00 at a ConversionRate of 1.20 posts
         ' 105.00. The bank account row is found by the combo index, which lines up with
         ' dtGLBankFilter because loadIndex fills the combo from that table in order.
-        If Not (dsPost.addJournalPostBank(AccountID, Ledger, "SL" & Jr, paid() / ConversionRate, 0, "Debit", currencyid, payref, dtGLBankFilter.Rows(cmbBankAccount.SelectedIndex)("AccountID"), m_UserID, m_UserS)) Then Exit Sub
+        If Not (dsPost.addJournalPostBank(AccountID, Ledger, "SL" & Jr, paid() / ConversionRate, 0, "Debit", currencyid, payref, dtGLBankFilter.Rows(cmbBankAccount.SelectedIndex)("AccountID"), m_UserID, m_UserS)) Then Throw New Exception("Bank posting not completed")
 
         dttx = New DataTable
         dttx = dsPost.dtTransactions.Clone
@@ -767,7 +771,7 @@ Public Class frmMasOEPOSDLG1
             End If
         Next
         dttx.AcceptChanges()
-        If Not (dsPost.postToJournalTax(dttx, m_UserID, m_UserS)) Then Exit Sub
+        If Not (dsPost.postToJournalTax(dttx, m_UserID, m_UserS)) Then Throw New Exception("Tax posting not completed")
 
     End Sub
 
@@ -799,6 +803,7 @@ Public Class frmMasOEPOSDLG1
             MessageBox.Show("Company sales address not defined.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End If
+        csales = dtBadr.Rows.IndexOf(dvCust(csales).Row)
         Return True
     End Function
 
@@ -1024,6 +1029,8 @@ Public Class frmMasOEPOSDLG1
 
         pc += 1
         e.Graphics.DrawString("Page: " & pc.ToString, BodyText, Brushes.Black, e.MarginBounds.Right - 40, e.MarginBounds.Bottom)
+        BodyText.Dispose() : FontCompanyDetails.Dispose() : FontLineDetails.Dispose() : FontAccountDetails.Dispose()
+        pen1.Dispose() : pen2.Dispose() : range.Dispose()
     End Sub
 
 #End Region
@@ -1138,6 +1145,8 @@ Public Class frmMasOEPOSDLG1
                 regKey = sKey.CreateSubKey("OEpos1")
                 regKey.SetValue("hhmm", txtHHMM.Text)
                 regKey.Close()
+                sKey.Close()
+                swKey.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1157,6 +1166,8 @@ Public Class frmMasOEPOSDLG1
                 regKey = sKey.CreateSubKey("OEpos1")
                 regKey.SetValue("Notes", txtNotes.Text)
                 regKey.Close()
+                sKey.Close()
+                swKey.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1177,6 +1188,8 @@ Public Class frmMasOEPOSDLG1
                 Dim eKey As Microsoft.Win32.RegistryKey = sKey.CreateSubKey("OEpos1")
                 eKey.SetValue("Copies", cmbPrintCopies.SelectedItem)
                 eKey.Close()
+                sKey.Close()
+                swKey.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1197,6 +1210,8 @@ Public Class frmMasOEPOSDLG1
                 regKey = sKey.CreateSubKey("OEpos1")
                 regKey.SetValue("bankaccount", cmbBankAccount.SelectedIndex)
                 regKey.Close()
+                sKey.Close()
+                swKey.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1216,6 +1231,8 @@ Public Class frmMasOEPOSDLG1
                 regKey = sKey.CreateSubKey("OEpos1")
                 regKey.SetValue("cardtype", cmbCardType.SelectedIndex)
                 regKey.Close()
+                sKey.Close()
+                swKey.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1269,6 +1286,7 @@ Public Class frmMasOEPOSDLG1
 
         Catch ex As Exception
             Dim ErrorMessage As String = Me.Text + ",  Error - unable to load index "
+            ErrorMsgWrite.WriteMsg(ErrorMessage, ex.Message, True)
             Return False
         End Try
     End Function
