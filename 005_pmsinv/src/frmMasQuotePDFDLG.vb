@@ -87,10 +87,11 @@ Public Class frmMasQuotePDFDLG
             Dim key As RegistryKey
 
             ' A missing key leaves filePath empty, and saving is refused until a folder is chosen.
-            key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\OEQUO2", True)
+            key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\OEQUO2", False)
 
             If Not key Is Nothing Then
                 filePath = CType(key.GetValue("filepath", ""), String)
+                key.Close()
             End If
             lblpdfFilepath.Text = "filepath: " + filePath
             toolTip1.SetToolTip(cmdFilePath, "set PDF Document Storage FilePath: " + filePath)
@@ -143,7 +144,7 @@ Public Class frmMasQuotePDFDLG
             dwv.Sort = "AddressType"
             Dim adrFr = dwv.Find("Purchasing")
             If adrFr >= 0 Then
-                cmbLoc.SelectedIndex = adrFr
+                cmbLoc.SelectedIndex = dtCadr.Rows.IndexOf(dwv(adrFr).Row)
             End If
             ' If no Purchasing address is found, the first address is used. With an empty dtCadr,
             ' setting index 0 throws, and the exception is logged by the Catch below.
@@ -267,6 +268,7 @@ Public Class frmMasQuotePDFDLG
             MessageBox.Show("Company sales address not defined")
             Exit Sub
         End If
+        adrFr = dtBadr.Rows.IndexOf(dwvBad(adrFr).Row)
 
         cpurchasing = cmbLoc.SelectedIndex
 
@@ -298,6 +300,8 @@ Public Class frmMasQuotePDFDLG
                 keyNew = key1.CreateSubKey("OEQUO2")
                 keyNew.SetValue("filepath", filePath)
                 keyNew.Close()
+                key1.Close()
+                key.Close()
             End If
         Catch ex As Exception
 
@@ -343,7 +347,7 @@ Public Class frmMasQuotePDFDLG
         Try
             ' Whitespace is stripped from the customer name before it becomes part of the file
             ' name.
-            cust = StripWhiteSpace.stripped(Me.CustomerName)
+            cust = String.Join("_", StripWhiteSpace.stripped(Me.CustomerName).Split(Path.GetInvalidFileNameChars()))
             filename = "Quotation-" + cust + "-" + QuotationID.ToString
 
             pdf = New Document
@@ -792,8 +796,13 @@ Public Class frmMasQuotePDFDLG
 
             Dim stream As New FileStream(fullPath, FileMode.Create, FileAccess.Write)
 
-            pdf.Generate(stream)
-            stream.Close()
+            Try
+                pdf.Generate(stream)
+            Finally
+                stream.Close()
+            End Try
+            If img IsNot Nothing Then img.Dispose()
+            If mstream IsNot Nothing Then mstream.Dispose()
 
             ' A failure to write the document log is reported, but the save still counts as
             ' successful, because the PDF is already on disk.
@@ -892,6 +901,7 @@ Public Class frmMasQuotePDFDLG
             MsgBox("Company sales address not defined", vbOKOnly, Me.Text)
             Exit Sub
         End If
+        adrFr = dtBadr.Rows.IndexOf(dwvBad(adrFr).Row)
 
         If Not SaveAsPDFN() Then
             Exit Sub
@@ -933,7 +943,7 @@ Public Class frmMasQuotePDFDLG
         Dim st As String
 
         Try
-            filename = "Quotation-" + StripWhiteSpace.stripped(nc_CustName) + "-" + QuotationID.ToString
+            filename = "Quotation-" + String.Join("_", StripWhiteSpace.stripped(nc_CustName).Split(Path.GetInvalidFileNameChars())) + "-" + QuotationID.ToString
 
             pdf = New Document
             pdf.Options.Compress = True
@@ -1327,8 +1337,13 @@ Public Class frmMasQuotePDFDLG
             fullPath = filePath + "\" + filename + ".pdf"
 
             Dim stream As New FileStream(fullPath, FileMode.Create, FileAccess.Write)
-            pdf.Generate(stream)
-            stream.Close()
+            Try
+                pdf.Generate(stream)
+            Finally
+                stream.Close()
+            End Try
+            If img IsNot Nothing Then img.Dispose()
+            If mstream IsNot Nothing Then mstream.Dispose()
 
             Try
                 Dim f As String
@@ -1434,7 +1449,7 @@ Public Class frmMasQuotePDFDLG
     Private Sub eMailInvoice(ByVal MsgFrom As String, ByVal MsgTo As String,
                              ByVal MsgSubject As String, ByVal MsgBody As String)
         Try
-            Dim msgM As New MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
+            Using msgM As New MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
 
             Dim filename As Attachment = New Attachment(fullPath)
             msgM.Attachments.Add(filename)
@@ -1450,10 +1465,11 @@ Public Class frmMasQuotePDFDLG
             sw.WriteLine()
             sw.WriteLine("{0}  {1}  {2}  {3}", Now, lblPDFfilename.Text, MsgFrom, MsgTo)
             sw.Close()
-            ' The message is disposed only after a successful send.
+            ' The message is disposed here, or by End Using if the send fails.
             msgM.Dispose()
+            End Using
         Catch e As System.FormatException
-            ErrorMsgWrite.WriteMsg(Me.Text + " - Unable to email", e.InnerException.Message + "  " + e.Message, True)
+            ErrorMsgWrite.WriteMsg(Me.Text + " - Unable to email", If(e.InnerException IsNot Nothing, e.InnerException.Message + "  ", "") + e.Message, True)
         End Try
 
     End Sub
