@@ -97,9 +97,9 @@ Public Class frmOperationsCentreSubAssyDialog
     Dim lp, pc As Integer
     Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As Drawing.Printing.PrintPageEventArgs)
         Try
-            Dim fontM As New System.Drawing.Font("Times New Roman", 14, FontStyle.Bold)
-            Dim font As New System.Drawing.Font("Arial", 10)
-            Dim sFont As New System.Drawing.Font("Arial", 7)
+            Using fontM As New System.Drawing.Font("Times New Roman", 14, FontStyle.Bold), _
+            font As New System.Drawing.Font("Arial", 10), _
+            sFont As New System.Drawing.Font("Arial", 7)
             Dim leftM As Single = e.MarginBounds.Left
             Dim topM As Single = e.MarginBounds.Top
             Dim lineHeight As Single = sFont.GetHeight(e.Graphics)
@@ -154,7 +154,7 @@ Public Class frmOperationsCentreSubAssyDialog
             ' lineHeight 12, (1000 - 25 - 200) / 24 = 32.3, so 32 rows fit.
             Dim linesPerP As Single = CInt((e.MarginBounds.Bottom - 25 - topM) / (lineHeight + lineHeight))
             Dim lineCnt As Integer = 0
-            Dim strFormat As New StringFormat()
+            Using strFormat As New StringFormat()
             While lineCnt < linesPerP
                 If lp = dt.Rows.Count Then Exit While
                 Dim i As Integer
@@ -199,6 +199,7 @@ Public Class frmOperationsCentreSubAssyDialog
                 lineCnt += 1
                 lp += 1
             End While
+            End Using
             ' Setting HasMorePages makes the print system raise PrintPage again, and that page
             ' resumes at row lp.
             If lp < dt.Rows.Count Then
@@ -215,6 +216,7 @@ Public Class frmOperationsCentreSubAssyDialog
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, sFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " & CStr(Now) & "  Printed by: " & My.Settings.UserName, sFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            End Using
         Catch ex As Exception
             Dim errLog As String = Me.Text & " , Error  - unable to print raw material requirements  "
             ErrorMsgWrite.WriteMsg(errLog, ex.Message, True)
