@@ -50,6 +50,7 @@ Public Class frmPlantSetUp
                     ' count is clamped by the binding manager. A missing key or value leaves
                     ' position 0.
                     bmbPlantIndex.Position = CInt(Rkey.GetValue("Position", 0)) 'sets index
+                    Rkey.Close()
                 End If
             Catch ex As Exception
                 'no registry entry handle
@@ -86,9 +87,9 @@ Public Class frmPlantSetUp
     ''' </summary>
     Public Function loadUserPer(ByVal form_ID As Integer) As Boolean
         Try
-            Per.loadPermissions(m_UserID, form_ID)
+            Return Per.loadPermissions(m_UserID, form_ID)
         Catch ex As Exception
-
+            Return False
         End Try
     End Function
 
@@ -202,8 +203,9 @@ Public Class frmPlantSetUp
         ival = bmbPlantIndex.Position
         ' The search starts from the current position, and ival keeps that position so a failed
         ' search can fall back to it.
-        bmbPlantIndex.Position = IndexSearch.indexSearch(IndexValue, dtpltCache, ival, optSetting)
-        If bmbPlantIndex.Position = -1 Then bmbPlantIndex.Position = ival
+        Dim found As Integer = IndexSearch.indexSearch(IndexValue, dtpltCache, ival, optSetting)
+        If found = -1 Then found = ival
+        bmbPlantIndex.Position = found
 
         indexBind()
         loadpage()
@@ -390,10 +392,16 @@ Public Class frmPlantSetUp
         ' None and stops the save.
         DialogResult = Windows.Forms.DialogResult.OK
         ErrorProvider1.SetError(cmbType, "")
+        ErrorProvider1.SetError(txtPlantName.Control, "")
 
 
         If cmbType.SelectedIndex < 0 Then
             ErrorProvider1.SetError(cmbType, "A type must be selected.")
+            DialogResult = Windows.Forms.DialogResult.None
+        End If
+
+        If txtPlantName.Text = "" Then
+            ErrorProvider1.SetError(txtPlantName.Control, "A Plant name must be entered.")
             DialogResult = Windows.Forms.DialogResult.None
         End If
 
@@ -469,6 +477,8 @@ Public Class frmPlantSetUp
                 Rkey = RKeySSO.CreateSubKey("BasicInvStIn")
                 Rkey.SetValue("Position", bmbPlantIndex.Position)
                 Rkey.Close()
+                RKeySSO.Close()
+                RkeySoft.Close()
 
             End If
         Catch ex As Exception
