@@ -641,6 +641,7 @@ Public Class frmSIJglPostDLG
         Catch ex As Exception
             Dim msg As String = Me.Text & " , Error  - unable to get values for bank gl post preview  "
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
+            btnMakePayment.Enabled = False
         End Try
     End Sub
     Private Function verifyAccountDefaultsCB() As Boolean
@@ -651,40 +652,40 @@ Public Class frmSIJglPostDLG
         ' pair together.
         If discAllowed > 0 Then
 
-            getDiscAllowed("Debit", "Discount allowed")
+            If getDiscAllowed("Debit", "Discount allowed") = False Then Return False
 
         End If
         If discAllowed > 0 Then
-            getDebtor("Credit", "Totals - discount allowed", discAllowed)
+            If getDebtor("Credit", "Totals - discount allowed", discAllowed) = False Then Return False
 
         End If
 
         ' Receipts credit the debtor account and receipt returns debit it.
         If TotalDeposits > 0 Then
-            getDebtor("Credit", "Totals - receipts", TotalDeposits)
+            If getDebtor("Credit", "Totals - receipts", TotalDeposits) = False Then Return False
         End If
         If TotalDepositsReturns > 0 Then
-            getDebtor("Debit", "Totals - returns", TotalDepositsReturns)
+            If getDebtor("Debit", "Totals - returns", TotalDepositsReturns) = False Then Return False
         End If
 
         ' Discount received is credited to its default account and debited to creditors in the
         ' next block.
         If discReceived > 0 Then
-            getDiscReceived("Credit", "Discount received")
+            If getDiscReceived("Credit", "Discount received") = False Then Return False
 
         End If
 
         If discReceived > 0 Then
-            getCreditor("Debit", "Totals - discount received", discReceived)
+            If getCreditor("Debit", "Totals - discount received", discReceived) = False Then Return False
 
         End If
         ' Payments debit creditors and payment returns credit them.
         If TotalPayments > 0 Then
-            getCreditor("Debit", "Totals - payments", TotalPayments)
+            If getCreditor("Debit", "Totals - payments", TotalPayments) = False Then Return False
 
         End If
         If TotalPaymentsReturns > 0 Then
-            getCreditor("Credit", "Totals - returns", TotalPaymentsReturns)
+            If getCreditor("Credit", "Totals - returns", TotalPaymentsReturns) = False Then Return False
         End If
 
         Return True
