@@ -269,6 +269,7 @@ Public Class frmSelectCustGLAccountDialog
     End Sub
 
     Private Sub cmdPrevious_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrevious.Click
+        If bmbIndex Is Nothing Then Exit Sub
         lf = 0
         ' At the first row the previous block is fetched from the server instead of moving.
         If bmbIndex.Position = 0 Then
@@ -281,6 +282,7 @@ Public Class frmSelectCustGLAccountDialog
     End Sub
 
     Private Sub cmdNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNext.Click
+        If bmbIndex Is Nothing Then Exit Sub
         lf = 0
         ' At the last row the next block is fetched from the server instead of moving.
         If bmbIndex.Position = bmbIndex.Count - 1 Then
@@ -375,6 +377,8 @@ Public Class frmSelectCustGLAccountDialog
                 Dim sk3 As RegistryKey = skey2.CreateSubKey("cu_acc_index1")
                 sk3.SetValue("AccID", cmbAccountID.Text)
                 sk3.Close()
+                skey2.Close()
+                sk2.Close()
             End If
         Catch ex As Exception
         End Try
@@ -400,6 +404,7 @@ Public Class frmSelectCustGLAccountDialog
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
+        If bmbIndex Is Nothing Then Exit Sub
         Dim pos As Integer = bmbIndex.Position
         ' No row is loaded, so nothing is returned and the dialog stays open.
         If pos < 0 Then Exit Sub
