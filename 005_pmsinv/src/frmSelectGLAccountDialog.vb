@@ -41,11 +41,15 @@ Public Class frmSelectGLAccountDialog
             If dtIndex.Rows.Count = 0 Then Me.loadAccountIndex()
             bmbIndex = Me.BindingContext.Item(dtIndex)
             Try
-                Dim regKey_bmbIndex As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\AccountsGLIndex", True)
+                Dim regKey_bmbIndex As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\AccountsGLIndex", False)
                 If Not regKey_bmbIndex Is Nothing Then
                     ' Restores the row position saved on close. If the key cannot be read, the
                     ' Catch falls back to the first row.
-                    bmbIndex.Position = regKey_bmbIndex.GetValue("Position", 0)
+                    Try
+                        bmbIndex.Position = regKey_bmbIndex.GetValue("Position", 0)
+                    Finally
+                        regKey_bmbIndex.Close()
+                    End Try
                 End If
             Catch ex As Exception
                 bmbIndex.Position = 0
@@ -258,7 +262,9 @@ Public Class frmSelectGLAccountDialog
                 ' Creates the key path the first time the dialog closes for this user.
                 regKey1 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
                 regKey2 = regKey1.CreateSubKey("Beltevex")
+                regKey1.Close()
                 regKey1 = regKey2.CreateSubKey("AccountsGLIndex")
+                regKey2.Close()
                 regKey1.SetValue("Position", bmbIndex.Position)
                 regKey1.Close()
             End If
