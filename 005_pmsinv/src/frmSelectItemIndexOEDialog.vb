@@ -61,7 +61,7 @@ Public Class frmSelectItemIndexOEDialog
             Try
                 ' A present key without an ItemNumber value yields the default 0, giving "0" as
                 ' the start item number.
-                OERegkey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\InvItemIndexOE", True)  'not within using code block as need the key value to persist after registry if closed
+                OERegkey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\InvItemIndexOE", False)  'not within using code block as need the key value to persist after registry if closed
                 If Not OERegkey Is Nothing Then
                     cmbItemNo.Text = CType(OERegkey.GetValue("ItemNumber", 0), String) 'start item number
                 End If
@@ -73,7 +73,7 @@ Public Class frmSelectItemIndexOEDialog
         Dim OEPositionRegkey As Microsoft.Win32.RegistryKey
         Dim restorePosition As Integer 'view details position
         Try
-            OEPositionRegkey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\InvItemIndexOE", True)  'not within using code block as need the key value to persist after registry if closed
+            OEPositionRegkey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\InvItemIndexOE", False)  'not within using code block as need the key value to persist after registry if closed
             If Not OEPositionRegkey Is Nothing Then
                 restorePosition = CType(OEPositionRegkey.GetValue("Position", 0), Integer) 'Details position
                 CheckAdditionalDetails.Checked = restorePosition
@@ -97,6 +97,7 @@ Public Class frmSelectItemIndexOEDialog
         Else
             findItem(False)
             setInvFocus()
+            If bmbIndex Is Nothing Then bmbIndex = Me.BindingContext(dtIndex)
         End If
         ' Shows the current row, or does nothing when there are no rows.
         indexBindings() 'load item specific details
@@ -208,6 +209,7 @@ Public Class frmSelectItemIndexOEDialog
             Catch ex As Exception
                 Dim MsgTxt As String = Me.Text & " , Error  - Unable to read Item Index Details  "
                 ErrorMsgWrite.WriteMsg(MsgTxt, ex.Message, True)
+                lf = 1
                 Return False
             End Try
             loadpage() 'active tab with additional sub form
@@ -322,17 +324,23 @@ Public Class frmSelectItemIndexOEDialog
     End Sub
     Private Sub findItem(ByVal fromIndex As Boolean)
         Cursor.Current = Cursors.WaitCursor
-        Dim IInventory As rem_gen.IitemIndex = CType(Activator.GetObject(GetType(rem_gen.IitemIndex), locationURI), rem_gen.IitemIndex)
         Dim dtRecord As New DataTable
-        If RadioItemNumber.Checked = True Then
-            ' The mode argument 0, 1 or 2 follows the checked radio, the same order IndexSort
-            ' uses.
-            dtRecord = IInventory.loadItemIndex(My.Settings.UserID, m_UserS, cmbItemNo.Text, "", "", 0, 1, 0, 1).Copy 'find
-        ElseIf RadioDesc.Checked = True Then
-            dtRecord = IInventory.loadItemIndex(My.Settings.UserID, m_UserS, "", txtItemDesc.Text, "", 1, 1, 0, 1).Copy
-        ElseIf RadioSupplier.Checked = True Then
-            dtRecord = IInventory.loadItemIndex(My.Settings.UserID, m_UserS, "", "", txtSupplierDesc.Text, 2, 1, 0, 1).Copy
-        End If
+        Try
+            Dim IInventory As rem_gen.IitemIndex = CType(Activator.GetObject(GetType(rem_gen.IitemIndex), locationURI), rem_gen.IitemIndex)
+            If RadioItemNumber.Checked = True Then
+                ' The mode argument 0, 1 or 2 follows the checked radio, the same order IndexSort
+                ' uses.
+                dtRecord = IInventory.loadItemIndex(My.Settings.UserID, m_UserS, cmbItemNo.Text, "", "", 0, 1, 0, 1).Copy 'find
+            ElseIf RadioDesc.Checked = True Then
+                dtRecord = IInventory.loadItemIndex(My.Settings.UserID, m_UserS, "", txtItemDesc.Text, "", 1, 1, 0, 1).Copy
+            ElseIf RadioSupplier.Checked = True Then
+                dtRecord = IInventory.loadItemIndex(My.Settings.UserID, m_UserS, "", "", txtSupplierDesc.Text, 2, 1, 0, 1).Copy
+            End If
+        Catch ex As Exception
+            Dim MsgTxt As String = Me.Text & " , Error  - Unable to load Item Index Details "
+            ErrorMsgWrite.WriteMsg(MsgTxt, ex.Message, True)
+            Exit Sub
+        End Try
         ' With no rows, the current table and position are left as they were and only a message is
         ' shown.
         If dtRecord.Rows.Count > 0 Then
@@ -392,11 +400,12 @@ Public Class frmSelectItemIndexOEDialog
             Dim IInventory As rem_gen.IitemIndex = CType(Activator.GetObject(GetType(rem_gen.IitemIndex), locationURI), rem_gen.IitemIndex)
             Dim findResults As New DataTable
             If RadioItemNumber.Checked = True Then
-                ' getNext has no branch for Description 2, so in that mode findResults stays empty
-                ' and nothing changes.
+                ' The mode argument 0, 1 or 2 follows the checked radio, as in findItem.
                 findResults = IInventory.loadItemIndex(My.Settings.UserID, m_UserS, cmbItemNo.Text, "", "", 0, dir, 0, 0).Copy 'find
             ElseIf RadioDesc.Checked = True Then
                 findResults = IInventory.loadItemIndex(My.Settings.UserID, m_UserS, "", txtItemDesc.Text, "", 1, dir, 0, 0).Copy
+            ElseIf RadioSupplier.Checked = True Then
+                findResults = IInventory.loadItemIndex(My.Settings.UserID, m_UserS, "", "", txtSupplierDesc.Text, 2, dir, 0, 0).Copy
             End If
             If findResults.Rows.Count > 0 Then
                 dtIndex.Clear()
@@ -450,13 +459,17 @@ Public Class frmSelectItemIndexOEDialog
             ListBoxItems.ValueMember = "Similar"
             ' Table 2 holds similar items and Table 1 child items, while Table 0 only identifies
             ' the cached item.
-            ListBoxItems.DataSource = dsStockAnalysisCache.Tables(2)
+            If dsStockAnalysisCache.Tables.Count > 2 Then
+                ListBoxItems.DataSource = dsStockAnalysisCache.Tables(2)
+            End If
         ElseIf TabControl1.SelectedTab.Name = "TabPageChildItems" Then 'Child items tab is active
             loadStockAnalysis()
             ListBoxItems.BeginUpdate()
-            For rw As Integer = 0 To dsStockAnalysisCache.Tables(1).Rows.Count - 1
-                ListBoxItems.Items.Add(dsStockAnalysisCache.Tables(1).Rows(rw)("ChildItem") + "    " + dsStockAnalysisCache.Tables(1).Rows(rw)("Description") + " :  " + dsStockAnalysisCache.Tables(1).Rows(rw)("Qty").ToString)
-            Next
+            If dsStockAnalysisCache.Tables.Count > 1 Then
+                For rw As Integer = 0 To dsStockAnalysisCache.Tables(1).Rows.Count - 1
+                    ListBoxItems.Items.Add(dsStockAnalysisCache.Tables(1).Rows(rw)("ChildItem") + "    " + dsStockAnalysisCache.Tables(1).Rows(rw)("Description") + " :  " + dsStockAnalysisCache.Tables(1).Rows(rw)("Qty").ToString)
+                Next
+            End If
             ListBoxItems.EndUpdate()
             If ListBoxItems.Items.Count > 0 Then
                 ListBoxItems.SelectedIndex = 0
@@ -588,6 +601,8 @@ Public Class frmSelectItemIndexOEDialog
                 OERegkey = newKey.CreateSubKey("InvItemIndexOE")
                 OERegkey.SetValue("ItemNumber", cmbItemNo.Text)
                 OERegkey.Close()
+                newKey.Close()
+                newReg.Close()
             End If
         Catch ex As Exception
         End Try
@@ -610,6 +625,8 @@ Public Class frmSelectItemIndexOEDialog
                 OEPositionRegkey = newPositionKey.CreateSubKey("InvItemIndexOE")
                 OEPositionRegkey.SetValue("Position", saveValue)
                 OEPositionRegkey.Close()
+                newPositionKey.Close()
+                newPositionReg.Close()
             End If
             ' The file is overwritten, not appended, and only when the list has entries. Empty
             ' entries are skipped by the string comparison below.
