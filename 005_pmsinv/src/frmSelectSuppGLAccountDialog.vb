@@ -95,6 +95,7 @@ Public Class frmSelectSuppGLAccountDialog
     End Function
 
     Private Sub initialiseIndexBindings()
+        If bmbIndex Is Nothing Then Exit Sub
         Dim i As Integer = bmbIndex.Position
         ' Position is -1 while dtIndex has no rows, and then the boxes are left as they are.
         If i < 0 Then Exit Sub
@@ -259,6 +260,7 @@ Public Class frmSelectSuppGLAccountDialog
 
     Private Sub IndexSort()
         'this is not sorting rather reordering to current item has same point in array
+        If bmbIndex Is Nothing Then Exit Sub
         Dim i As Integer = bmbIndex.Position
         If i < 0 Then Exit Sub
 
@@ -309,6 +311,7 @@ Public Class frmSelectSuppGLAccountDialog
 
 #Region " Form Closing "
     Private Sub cmdPrevious_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrevious.Click
+        If bmbIndex Is Nothing Then Exit Sub
         Me.lf = 0
         ' The binding manager keeps Position inside the row range, so at the first or last row the
         ' same record is shown again.
@@ -317,6 +320,7 @@ Public Class frmSelectSuppGLAccountDialog
         Me.lf = 1
     End Sub
     Private Sub cmdNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNext.Click
+        If bmbIndex Is Nothing Then Exit Sub
         Me.lf = 0
         bmbIndex.Position += 1
         Call initialiseIndexBindings()
@@ -359,6 +363,8 @@ Public Class frmSelectSuppGLAccountDialog
 
                 objSubKey.SetValue("AccID", cmbAccountID.Text)
                 objSubKey.Close()
+                objApplication.Close()
+                objSettings.Close()
             End If
         Catch ex As Exception
 
@@ -387,6 +393,7 @@ Public Class frmSelectSuppGLAccountDialog
             ' The returned fields are filled only from the current index row, which must have the
             ' columns AccountID, AccountName, CurrencyID, CurrencySymbol, TaxCodeID, ShipMethodID
             ' and ConversionRate.
+            If bmbIndex Is Nothing Then Exit Sub
             Me.DialogResult = Windows.Forms.DialogResult.OK
 
             Dim i As Integer = bmbIndex.Position
@@ -425,6 +432,7 @@ Public Class frmSelectSuppGLAccountDialog
         If Not RadioNumber.Checked Then
             RadioNumber.Checked = True
             IndexSort()
+            setFc()
         End If
 
         findIndex(True)
