@@ -384,9 +384,10 @@ Partial Public Class acc_sales_invoices_page
         Dim idx As Integer = 0
 
         Dim currIndex As Integer = bindingIndex.Position
-        bindingIndex.Position = SharedFunctions.IndexSearch.indexSearch(itemNo, dtShippingIndex, bindingIndex.Position, idx)
+        Dim found As Integer = SharedFunctions.IndexSearch.indexSearch(itemNo, dtShippingIndex, bindingIndex.Position, idx)
         ' A negative search result leaves the account that was already showing.
-        If bindingIndex.Position < 0 Then bindingIndex.Position = currIndex
+        If found < 0 Then found = currIndex
+        bindingIndex.Position = found
 
         If Not indexBinding() Then Exit Sub
         ShippingRefIndexFocus()
