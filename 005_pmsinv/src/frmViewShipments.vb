@@ -52,8 +52,9 @@ Public Class frmViewShipments
         ' Any failure loading permissions is swallowed and not reported.
         Try
             ''loads permissions for this user for this form
-            Per.loadPermissions(m_UserID, form_ID)
+            Return Per.loadPermissions(m_UserID, form_ID)
         Catch ex As Exception
+            Return False
 
         End Try
     End Function
@@ -315,6 +316,7 @@ Public Class frmViewShipments
                 If liUnID < 0 Then
                     Exit Sub
                 End If
+                liUnID = dtDailySales.Rows.IndexOf(CType(Me.BindingContext(dgDailySales.DataSource, dgDailySales.DataMember).Current, DataRowView).Row)
                 Dim laddy As New Addresses
                 ' AddressID is hidden in the grid but still read from the table here. An address
                 ' lookup with no rows throws on Rows(0), and the catch reports it.
@@ -623,6 +625,9 @@ Public Class frmViewShipments
             ' pc counts pages of the current job only.
             e.Graphics.DrawString("Page: " & pc.ToString, SmallFont, Brushes.Black, CType(e.MarginBounds.Right - 50, Single), e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " & Now.ToString & "    Printed By:  " & My.Settings.UserName, SmallFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            printFont_1.Dispose()
+            printFont.Dispose()
+            SmallFont.Dispose()
         Catch ex As Exception
             Dim strError As String = Me.Text + " , Error  - unable to print details   "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
