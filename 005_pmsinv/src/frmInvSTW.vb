@@ -61,7 +61,9 @@ Public Class frmInvSTW
             If Not regKey Is Nothing Then
                 ' "pos" is written back from a Boolean, which the registry stores as the text
                 ' "True" or "False", and CBool reads that text back.
-                chkSaveRef.Checked = CBool(regKey.GetValue("pos", 0))
+                Dim savedPos As Object = regKey.GetValue("pos", 0)
+                regKey.Close()
+                chkSaveRef.Checked = CBool(savedPos)
             End If
         Catch ex As Exception
             chkSaveRef.Checked = False
@@ -73,7 +75,9 @@ Public Class frmInvSTW
         Try
             regKey1 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ISTW1", True)
             If Not regKey1 Is Nothing Then
-                txtReference.Text = CStr(regKey1.GetValue("str", ""))
+                Dim savedRef As String = CStr(regKey1.GetValue("str", ""))
+                regKey1.Close()
+                txtReference.Text = savedRef
             End If
         Catch ex As Exception
             txtReference.Text = ""
@@ -122,8 +126,9 @@ Public Class frmInvSTW
 
     Function loadUserPer(ByVal form_ID As Integer) As Boolean
         Try
-            per.loadPermissions(m_UserID, form_ID)
+            Return per.loadPermissions(m_UserID, form_ID)
         Catch ex As Exception
+            Return False
         End Try
     End Function
 
@@ -355,6 +360,8 @@ Public Class frmInvSTW
                 regKeyAdd = regKeyBeltevex.CreateSubKey("ISTW1")
                 regKeyAdd.SetValue("pos", chkSaveRef.Checked)
                 regKeyAdd.Close()
+                regKeyBeltevex.Close()
+                regKeyTop.Close()
             End If
         Catch ex As Exception
 
@@ -385,6 +392,8 @@ Public Class frmInvSTW
                 regKeyAdd1 = regKeyBeltevex1.CreateSubKey("ISTW1")
                 regKeyAdd1.SetValue("str", finalString)
                 regKeyAdd1.Close()
+                regKeyBeltevex1.Close()
+                regKeyTop1.Close()
             End If
         Catch ex1 As Exception
 
