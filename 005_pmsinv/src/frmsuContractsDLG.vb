@@ -256,8 +256,9 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
     End Sub
     Public Function loadUserPer(ByVal form_ID As Integer) As Boolean
         Try
-            Per.loadPermissions(m_UserID, form_ID)
+            Return Per.loadPermissions(m_UserID, form_ID)
         Catch ex As Exception
+            Return False
         End Try
     End Function
 
@@ -968,6 +969,7 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
 
                     If Regex.Matches(strFileContents, regexPattern, RegexOptions.Multiline).Count = 0 Then
                         MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        dtRecords.EndLoadData()
                         Exit Sub
                     End If
                     For Each mtch As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(strFileContents, regexPattern, RegexOptions.Multiline)
@@ -1012,6 +1014,7 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
 
                     If Regex.Matches(strFileContents, regexPattern, RegexOptions.Multiline).Count = 0 Then
                         MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        dtRecords.EndLoadData()
                         Exit Sub
                     End If
                     For Each mtch As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(strFileContents, regexPattern, RegexOptions.Multiline)
