@@ -260,8 +260,9 @@ Public Class frmcuContractsDLG
     End Sub
     Function loadUserPer(ByVal form_ID As Integer) As Boolean
         Try
-            Me.Per.loadPermissions(Me.m_UserID, form_ID)
+            Return Me.Per.loadPermissions(Me.m_UserID, form_ID)
         Catch ex As Exception
+            Return False
 
         End Try
     End Function
@@ -821,6 +822,7 @@ Public Class frmcuContractsDLG
                         Dim dataPacketElement As System.Text.RegularExpressions.Match
                         If System.Text.RegularExpressions.Regex.Matches(data, pattern, System.Text.RegularExpressions.RegexOptions.Multiline).Count = 0 Then
                             MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            Me.dtRecords.EndLoadData()
                             Exit Sub
                         End If
                         For Each dataPacketElement In System.Text.RegularExpressions.Regex.Matches(data, pattern, System.Text.RegularExpressions.RegexOptions.Multiline)
