@@ -234,7 +234,7 @@ Partial Public Class acc_bank_main_page
                         End If
                         ' Date cells are reprinted as short dates from their formatted text; all
                         ' other cells print their formatted text unchanged.
-                        If dgvJournal.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgvJournal.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvJournal.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvJournal.Rows(lp).Cells(i).FormattedValue.ToString).ToShortDateString, font7, System.Drawing.Brushes.Black, rect, myStringFormat)
                         Else
                             e.Graphics.DrawString(dgvJournal.Rows(lp).Cells(i).FormattedValue.ToString, font7, System.Drawing.Brushes.Black, rect, myStringFormat)
@@ -266,6 +266,10 @@ Partial Public Class acc_bank_main_page
             e.Graphics.DrawString("Page: " & pc.ToString, font7, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
 
             e.Graphics.DrawString("Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, font7, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            font.Dispose()
+            font10.Dispose()
+            font7.Dispose()
+            myStringFormat.Dispose()
 
         Catch ex As Exception
             Dim myTitle As String = Title & " , Error  - unable to print transactions  "
@@ -587,8 +591,8 @@ Partial Public Class acc_bank_main_page
         Dim dlg As New frmbcjrFromToDLG
         ' The dialog opens on the current custom range. The range is applied only on OK when the
         ' dialog's cancel flag is not set.
-        dlg.DateTimePicker1.Value = fromDate
-        dlg.DateTimePicker2.Value = tillDate
+        If fromDate >= dlg.DateTimePicker1.MinDate Then dlg.DateTimePicker1.Value = fromDate
+        If tillDate >= dlg.DateTimePicker2.MinDate Then dlg.DateTimePicker2.Value = tillDate
         dlg.ShowDialog()
         If dlg.DialogResult = System.Windows.Forms.DialogResult.OK Then
             If dlg.cancel Then
@@ -791,6 +795,8 @@ Partial Public Class acc_bank_main_page
                 key3 = key2.CreateSubKey("BCJ")
                 key3.SetValue("bankaccount", cmbBankAccount.SelectedIndex.ToString)
                 key3.Close()
+                key2.Close()
+                key1.Close()
             End If
         Catch ex As Exception
 
@@ -810,6 +816,8 @@ Partial Public Class acc_bank_main_page
                 key3 = key2.CreateSubKey("BCJ")
                 key3.SetValue("bankaccountID", dtGLBankFilter.Rows(cmbBankAccount.SelectedIndex)("AccountID").ToString)
                 key3.Close()
+                key2.Close()
+                key1.Close()
             End If
         Catch ex As Exception
 
