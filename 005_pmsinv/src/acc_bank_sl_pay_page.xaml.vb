@@ -268,7 +268,7 @@ Public Class acc_bank_sl_pay_page
                         End If
                         ' Date cells are re-parsed and printed as short dates. The last column
                         ' is printed untrimmed.
-                        If dgvPreview.Rows(lp).Cells(c).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(c).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(c).FormattedValue) <> "" Then
 
                             e.Graphics.DrawString(DateTime.Parse(dgvPreview.Rows(lp).Cells(c).FormattedValue.ToString).ToShortDateString, printFontS, System.Drawing.Brushes.Black, rect, printFormat)
                         Else
@@ -535,7 +535,7 @@ Public Class acc_bank_sl_pay_page
                 ' the chosen account.
                 lf = 0
                 dtIndex.Clear()
-                dtIndex = dtSearch.Copy
+                dtIndex = dtSearch.Clone
                 cmbAccountIDs.Items.Clear()
                 Dim k As Integer = 0
                 For Each rowP As DataRow In dtSearch.Rows
@@ -616,7 +616,8 @@ Public Class acc_bank_sl_pay_page
             If chkSearchBy.IsChecked = True Then
                 dt = glObject.indexFind(1, FindString, 1, My.Settings.UserID, m_UserS).Copy
             ElseIf chkSearchBy.IsChecked = False Then
-                If IsNumeric(FindString) = False Then
+                Dim idValue As Long
+                If Not Long.TryParse(FindString, idValue) Then
                     System.Windows.Forms.MessageBox.Show("Value must be a whole number", "Index Search", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk)
                     Exit Sub
                 End If
@@ -730,6 +731,7 @@ Public Class acc_bank_sl_pay_page
             txtCaptionText.Text = "Preview"
         End If
         getBalance()
+        setInvoicesBind()
     End Sub
 
     Private Sub RadioODaysMore_Click(sender As Object, e As System.EventArgs)
@@ -979,7 +981,7 @@ Public Class acc_bank_sl_pay_page
 
     Private Sub payInvoice()
         If dgvPreview.Rows.Count = 0 Then Exit Sub
-        If txtCaptionText.Text = "Transaction_Type" Then
+        If txtCaptionText.Text = "Preview" Then
             System.Windows.Forms.MessageBox.Show("Payment Method not selected", "Customer Payments", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             Exit Sub
         End If
@@ -987,7 +989,7 @@ Public Class acc_bank_sl_pay_page
             System.Windows.Forms.MessageBox.Show("Invoices cannot be reverse paid", "Customer Payments", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             Exit Sub
         End If
-        If txtCaptionText.Text = "Saved" Then
+        If txtCaptionText.Text = "Payment Saved" Then
             Exit Sub
         End If
         If CDec(txtTotalPayment.Text) < 0.0 Then
@@ -1301,10 +1303,11 @@ Public Class acc_bank_sl_pay_page
             Else
                 payCustomerInvoicesCreditBalanceDB("SL", JnO, Paid, discount)
             End If
-            ' Setting "Payment Saved" blocks a second Post of the same allocation until
-            ' clearPayments puts the page back to "Preview".
-            txtCaptionText.Text = "Payment Saved"
             getBalance()
+            ' Setting "Payment Saved" blocks a second Post of the same allocation until
+            ' clearPayments puts the page back to "Preview". It is set after getBalance, which
+            ' may set UseBalance.
+            txtCaptionText.Text = "Payment Saved"
             ledgerBal()
         End If
     End Sub
@@ -1396,11 +1399,12 @@ Public Class acc_bank_sl_pay_page
         setInvoicesBind()
     End Sub
     ''' <summary>
-    ''' Puts every Paid amount back into Remaining and zeroes Paid. This includes amounts moved
-    ''' there by the bad debt dialog. For example, Remaining 40 with Paid 60 becomes Remaining
-    ''' 100 with Paid 0.
+    ''' Unless the payment was posted, puts every Paid amount back into Remaining; Paid is then
+    ''' zeroed. This includes amounts moved there by the bad debt dialog. For example, Remaining 40
+    ''' with Paid 60 becomes Remaining 100 with Paid 0.
     ''' </summary>
     Private Sub clearPayments()
+        Dim posted As Boolean = (txtCaptionText.Text = "Payment Saved")
         txtInvoicePaidValue.Text = ""
         txtDiscount.Text = ""
         txtTotalPayment.Text = ""
@@ -1417,7 +1421,7 @@ Public Class acc_bank_sl_pay_page
         If dgvPreview.Rows.Count > 0 Then
             Dim i As Integer
             For i = 0 To dgvPreview.Rows.Count - 1
-                dgvPreview.Rows(i).Cells("Remaining").Value = dgvPreview.Rows(i).Cells("Remaining").Value + dgvPreview.Rows(i).Cells("Paid").Value
+                If Not posted Then dgvPreview.Rows(i).Cells("Remaining").Value = dgvPreview.Rows(i).Cells("Remaining").Value + dgvPreview.Rows(i).Cells("Paid").Value
                 dgvPreview.Rows(i).Cells("Paid").Value = 0
             Next
             dsInvoices.AcceptChanges()
@@ -1439,8 +1443,8 @@ Public Class acc_bank_sl_pay_page
         MydlgS.Remaining = dgvPreview.SelectedRows(0).Cells("Remaining").Value
         MydlgS.ConversionRate = dgvPreview.SelectedRows(0).Cells("ConversionRate").Value
         MydlgS.txtValue.Text = Format(dgvPreview.SelectedRows(0).Cells("Remaining").Value, "####.0000")
-        MydlgS.ShowDialog()
         MydlgS.lblRemaining.Text = "Values: " + dtIndex.Rows(rowx).Item("CurrencySymbol")
+        MydlgS.ShowDialog()
         If MydlgS.DialogResult = System.Windows.Forms.DialogResult.OK Then
             If MydlgS.Cancel = True Then
                 Exit Sub
@@ -1551,6 +1555,8 @@ Public Class acc_bank_sl_pay_page
             Dim sskey As Microsoft.Win32.RegistryKey = sKey.CreateSubKey(Name)
             sskey.SetValue("filter", value.ToString)
             sskey.Close()
+            sKey.Close()
+            key.Close()
         Catch ex As Exception
         End Try
     End Sub
