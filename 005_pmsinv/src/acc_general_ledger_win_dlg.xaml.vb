@@ -210,7 +210,7 @@ Partial Public Class GeneralLedgerWindow
                         ' Date cells are parsed back from their grid text so only the short date
                         ' prints. This needs the grid's formatted text to parse under the current
                         ' culture.
-                        If dgvJournal.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgvJournal.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvJournal.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvJournal.Rows(lp).Cells(i).FormattedValue.ToString).ToShortDateString, tableFont, System.Drawing.Brushes.Black, rect, numberFormatDesc)
                         Else
                             e.Graphics.DrawString(dgvJournal.Rows(lp).Cells(i).FormattedValue.ToString, tableFont, System.Drawing.Brushes.Black, rect, numberFormatDesc)
@@ -238,6 +238,10 @@ Partial Public Class GeneralLedgerWindow
             'print footer text
             e.Graphics.DrawString("Page: " + pc.ToString, tableFont, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " + Now() + "  Printed by: " + My.Settings.UserName, tableFont, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            font.Dispose()
+            printFont.Dispose()
+            tableFont.Dispose()
+            numberFormatDesc.Dispose()
         Catch ex As Exception
             Dim msg As String = Title + " , Error  - unable to print transactions  "
             Call ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
@@ -325,8 +329,8 @@ Partial Public Class GeneralLedgerWindow
     Private Sub btnSelectNewDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim dlg As New frmbcjrFromToDLG
         ' The dialog opens on the range currently in use.
-        dlg.DateTimePicker1.Value = fromDate
-        dlg.DateTimePicker2.Value = tillDate
+        If fromDate >= dlg.DateTimePicker1.MinDate Then dlg.DateTimePicker1.Value = fromDate
+        If tillDate >= dlg.DateTimePicker2.MinDate Then dlg.DateTimePicker2.Value = tillDate
         dlg.ShowDialog()
         If dlg.DialogResult = System.Windows.Forms.DialogResult.OK Then
             ' Even after OK, a set cancel flag leaves the dates and the mode unchanged.
