@@ -59,9 +59,10 @@ Public Class acc_gl_trial_bal_page
                 ' The PDF folder is kept per page in the current user's registry, keyed by the
                 ' page Name, and saveIndex writes it back on unload. A missing key or a read
                 ' failure leaves the folder empty, and PDF creation then asks for one.
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, False)
                 If Not regKey Is Nothing Then
                     filepath = regKey.GetValue("filepath", "")
+                    regKey.Close()
                 End If
             Catch ex As Exception
                 filepath = ""
@@ -321,7 +322,7 @@ Public Class acc_gl_trial_bal_page
                         End If
                         ' Date cells are printed as short dates, not with the grid's date and time
                         ' format.
-                        If dgvPreview.Rows(lp).Cells(c).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(c).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(c).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvPreview.Rows(lp).Cells(c).FormattedValue.ToString).ToShortDateString, prtFontSmall, System.Drawing.Brushes.Black, rect, stringCell)
                         Else
                             e.Graphics.DrawString(dgvPreview.Rows(lp).Cells(c).FormattedValue.ToString, prtFontSmall, System.Drawing.Brushes.Black, rect, stringCell)
@@ -350,6 +351,10 @@ Public Class acc_gl_trial_bal_page
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, prtFontSmall, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, prtFontSmall, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            prtfont.Dispose()
+            regfont.Dispose()
+            prtFontSmall.Dispose()
+            stringCell.Dispose()
 
         Catch ex As Exception
             Dim strError As String = Me.Title & " , Error  - unable to print transactions  "
@@ -641,8 +646,11 @@ Public Class acc_gl_trial_bal_page
             ' fullpath has just been set to this file, and btnPDFOpen opens whichever path was set
             ' last.
             fs = New System.IO.FileStream(fullpath, System.IO.FileMode.Create, System.IO.FileAccess.Write)
-            pdf.Generate(fs)           'create the file from the pdf object. file not created to this point.
-            fs.Close()
+            Try
+                pdf.Generate(fs)           'create the file from the pdf object. file not created to this point.
+            Finally
+                fs.Close()
+            End Try
             lblPDFfilename.Text = "file: " & SharedFunctions.StripWhiteSpace.stripped(fname) & ".pdf"
 
         Catch ex As Exception
@@ -882,8 +890,11 @@ Public Class acc_gl_trial_bal_page
             ' Save PDF
             fullpath = filepath & "\" & fname & ".pdf"
             fs = New System.IO.FileStream(fullpath, System.IO.FileMode.Create, System.IO.FileAccess.Write)
-            pdf.Generate(fs)           'create the file from the pdf object. file not created to this point.
-            fs.Close()
+            Try
+                pdf.Generate(fs)           'create the file from the pdf object. file not created to this point.
+            Finally
+                fs.Close()
+            End Try
             lblPDFfilename.Text = "file: " & SharedFunctions.StripWhiteSpace.stripped(fname) & ".pdf"
 
         Catch ex As Exception
@@ -1123,8 +1134,11 @@ Public Class acc_gl_trial_bal_page
             ' Save PDF
             fullpath = filepath & "\" & fname & ".pdf"
             fs = New System.IO.FileStream(fullpath, System.IO.FileMode.Create, System.IO.FileAccess.Write)
-            pdf.Generate(fs)           'create the file from the pdf object. file not created to this point.
-            fs.Close()
+            Try
+                pdf.Generate(fs)           'create the file from the pdf object. file not created to this point.
+            Finally
+                fs.Close()
+            End Try
             lblPDFfilename.Text = "file: " & SharedFunctions.StripWhiteSpace.stripped(fname) & ".pdf"
         Catch ex As Exception
             Dim strError As String = Me.Title & " , Error  - unable to generate pdf  "
@@ -1807,6 +1821,8 @@ Public Class acc_gl_trial_bal_page
             regKey = regSubKey.CreateSubKey(Name)
             regKey.SetValue("filepath", filepath)
             regKey.Close()
+            regSubKey.Close()
+            ParentKey.Close()
         Catch ex As Exception
         End Try
     End Sub
