@@ -252,7 +252,7 @@ Partial Public Class cmp_usermgt_page
 
                         ' Date cells are re-parsed from their formatted text and printed as short
                         ' dates only.
-                        If dgv1.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgv1.Rows(lp).Cells(i).FormattedValue.ToString).ToShortDateString, _
                                 tFont, System.Drawing.Brushes.Black, rectF, stringFormat)
 
@@ -291,6 +291,10 @@ Partial Public Class cmp_usermgt_page
 
             e.Graphics.DrawString("Page: " & pc.ToString, tFont, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, tFont, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            printFontH.Dispose()
+            printFont.Dispose()
+            tFont.Dispose()
+            stringFormat.Dispose()
 
         Catch ex As Exception
             Dim ErrorString As String = Me.Title & " , Error  - unable to print transactions  "
