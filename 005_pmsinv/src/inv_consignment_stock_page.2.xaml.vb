@@ -135,6 +135,10 @@ Partial Public Class inv_consignment_stock_page
                                   sfontcourier7, System.Drawing.Brushes.Black, _
                                   e.MarginBounds.Left _
                                   , e.MarginBounds.Bottom)
+            strFormat.Dispose()
+            pagetitlefont.Dispose()
+            pagetextfont.Dispose()
+            sfontcourier7.Dispose()
         Catch ex As Exception
             Dim msg As String
             msg = Me.Title & " , Error  - unable to print transactions  "
@@ -259,7 +263,7 @@ Partial Public Class inv_consignment_stock_page
                         ' Date cells are parsed back from their formatted text and printed as a
                         ' short date, so any time part is dropped. Text that does not parse throws
                         ' and ends the page in the Catch.
-                        If dgvHistory.Rows(lp).Cells(nCount).ValueType.ToString = "System.DateTime" Then
+                        If dgvHistory.Rows(lp).Cells(nCount).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvHistory.Rows(lp).Cells(nCount).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvHistory.Rows(lp).Cells(nCount).FormattedValue.ToString).ToShortDateString, sfontcourier7, System.Drawing.Brushes.Black, rectf, strFormat)
                         Else
                             e.Graphics.DrawString(dgvHistory.Rows(lp).Cells(nCount).FormattedValue.ToString, sfontcourier7, System.Drawing.Brushes.Black, rectf, strFormat)
@@ -298,6 +302,10 @@ Partial Public Class inv_consignment_stock_page
                                   sfontcourier7, System.Drawing.Brushes.Black, _
                                   e.MarginBounds.Left _
                                   , e.MarginBounds.Bottom)
+            strFormat.Dispose()
+            pagetitlefont.Dispose()
+            pagetextfont.Dispose()
+            sfontcourier7.Dispose()
 
         Catch ex As Exception
             Dim msg As String
