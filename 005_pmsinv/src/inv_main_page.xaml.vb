@@ -211,7 +211,7 @@ Public Class inv_main_page
                         Else
                             myDrawFormat.Trimming = StringTrimming.None
                         End If
-                        If dgv1.Rows(lp).Cells(y).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(y).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(y).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgv1.Rows(lp).Cells(y).FormattedValue.ToString).ToShortDateString, font10, Brushes.Black, myRect, myDrawFormat)
                         Else
                             e.Graphics.DrawString(dgv1.Rows(lp).Cells(y).FormattedValue.ToString, font10, Brushes.Black, myRect, myDrawFormat)
@@ -239,6 +239,10 @@ Public Class inv_main_page
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, font10, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, font10, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            myDrawFormat.Dispose()
+            font16.Dispose()
+            font12.Dispose()
+            font10.Dispose()
         Catch ex As Exception
             Dim m_erstr As String = Me.Title + " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(m_erstr, ex.Message, True)
