@@ -51,9 +51,11 @@ Partial Public Class inv_receiving_page
 
             'get the user settings
             Try
-                Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If regKey IsNot Nothing Then
-                    Dim intValue As Integer = CInt(regKey.GetValue("filter", 0))
+                    Dim filterValue As Object = regKey.GetValue("filter", 0)
+                    regKey.Close()
+                    Dim intValue As Integer = CInt(filterValue)
                     ' The registry holds the value as text. Any non-zero value reads back as
                     ' checked: saveIndexes stores "-1" for checked and "0" for unchecked.
                     chkSearchBy.IsChecked = intValue
@@ -61,9 +63,11 @@ Partial Public Class inv_receiving_page
             Catch ex As Exception
             End Try
             Try
-                Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If regKey IsNot Nothing Then
-                    Dim intValue As Integer = CInt(regKey.GetValue("print", 0))
+                    Dim printValue As Object = regKey.GetValue("print", 0)
+                    regKey.Close()
+                    Dim intValue As Integer = CInt(printValue)
                     chkAlwaysPrint.IsChecked = intValue
                 End If
             Catch ex As Exception
@@ -273,7 +277,7 @@ Partial Public Class inv_receiving_page
                         ' Date cells are read back from their displayed text and reprinted as
                         ' short dates. The displayed text must therefore parse as a date in the
                         ' current culture.
-                        If dgvOutstanding.Rows(lp).Cells(cell).ValueType.ToString = "System.DateTime" Then
+                        If dgvOutstanding.Rows(lp).Cells(cell).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvOutstanding.Rows(lp).Cells(cell).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvOutstanding.Rows(lp).Cells(cell).FormattedValue.ToString).ToShortDateString, printFont, Brushes.Black, rect, printFormat)
                         Else
                             e.Graphics.DrawString(dgvOutstanding.Rows(lp).Cells(cell).FormattedValue.ToString, printFont, Brushes.Black, rect, printFormat) 'print the string
@@ -300,6 +304,10 @@ Partial Public Class inv_receiving_page
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, printFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, printFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            printFormat.Dispose()
+            printFontHead.Dispose()
+            printFontSubHead.Dispose()
+            printFont.Dispose()
         Catch ex As Exception
             Dim strError As String = Me.Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
@@ -404,7 +412,7 @@ Partial Public Class inv_receiving_page
                     Dim rect As New RectangleF(XStartPos, YStartPos, colWidth, LineHeight)  'create the cell of required width
                     If cell < dgvPreview.ColumnCount - 1 Then printFormat.Trimming = StringTrimming.EllipsisCharacter _
                     Else printFormat.Trimming = StringTrimming.None   'remove triling '...' from last string
-                    If dgvPreview.Rows(lp).Cells(cell).ValueType.ToString = "System.DateTime" Then
+                    If dgvPreview.Rows(lp).Cells(cell).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(cell).FormattedValue) <> "" Then
                         e.Graphics.DrawString(Date.Parse(dgvPreview.Rows(lp).Cells(cell).FormattedValue.ToString).ToShortDateString, printFont, Brushes.Black, rect, printFormat)
                     Else
                         e.Graphics.DrawString(dgvPreview.Rows(lp).Cells(cell).FormattedValue.ToString, printFont, Brushes.Black, rect, printFormat) 'print the string
@@ -430,6 +438,10 @@ Partial Public Class inv_receiving_page
         pc += 1
         e.Graphics.DrawString("Page: " & pc.ToString, printFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
         e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, printFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+        printFormat.Dispose()
+        printFontHead.Dispose()
+        printFontSubHead.Dispose()
+        printFont.Dispose()
     End Sub
     Private Sub dgvHistoryPrint()
         Dim pd As New Printing.PrintDocument()
@@ -522,7 +534,7 @@ Partial Public Class inv_receiving_page
                         Dim rect As New RectangleF(XStartPos, YStartPos, colWidth, LineHeight)  'create the cell of required width
                         If cell < dgvHistory.ColumnCount - 1 Then printFormat.Trimming = StringTrimming.EllipsisCharacter _
                         Else printFormat.Trimming = StringTrimming.None   'remove triling '...' from last string
-                        If dgvHistory.Rows(lp).Cells(cell).ValueType.ToString = "System.DateTime" Then
+                        If dgvHistory.Rows(lp).Cells(cell).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvHistory.Rows(lp).Cells(cell).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvHistory.Rows(lp).Cells(cell).FormattedValue.ToString).ToShortDateString, printFont, Brushes.Black, rect, printFormat)
                         Else
                             e.Graphics.DrawString(dgvHistory.Rows(lp).Cells(cell).FormattedValue.ToString, printFont, Brushes.Black, rect, printFormat) 'print the string
@@ -548,6 +560,10 @@ Partial Public Class inv_receiving_page
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, printFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, printFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            printFormat.Dispose()
+            printFontHead.Dispose()
+            printFontSubHead.Dispose()
+            printFont.Dispose()
         Catch ex As Exception
             Dim strError As String = Me.Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
@@ -637,7 +653,7 @@ Partial Public Class inv_receiving_page
                         Dim rect As New RectangleF(XStartPos, YStartPos, colWidth, LineHeight)  'create the cell of required width
                         If cell < dgvReturnPreview.ColumnCount - 1 Then printFormat.Trimming = StringTrimming.EllipsisCharacter _
                         Else printFormat.Trimming = StringTrimming.None   'remove triling '...' from last string
-                        If dgvReturnPreview.Rows(lp).Cells(cell).ValueType.ToString = "System.DateTime" Then
+                        If dgvReturnPreview.Rows(lp).Cells(cell).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvReturnPreview.Rows(lp).Cells(cell).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvReturnPreview.Rows(lp).Cells(cell).FormattedValue.ToString).ToShortDateString, printFont, Brushes.Black, rect, printFormat)
                         Else
                             e.Graphics.DrawString(dgvReturnPreview.Rows(lp).Cells(cell).FormattedValue.ToString, printFont, Brushes.Black, rect, printFormat) 'print the string
@@ -663,6 +679,10 @@ Partial Public Class inv_receiving_page
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, printFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, printFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            printFormat.Dispose()
+            printFontHead.Dispose()
+            printFontSubHead.Dispose()
+            printFont.Dispose()
         Catch ex As Exception
             Dim strError As String = Me.Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
@@ -1099,7 +1119,7 @@ Partial Public Class inv_receiving_page
             If dt.Rows.Count > 0 Then
                 lf = 0    'form is loading
                 dtIndex.Clear()
-                dtIndex = dt.Copy
+                dtIndex = dt.Clone
                 cmbAccountIDs.Items.Clear()
                 For Each row As DataRow In dt.Rows          'load new directory values in 
                     dtIndex.ImportRow(row)
@@ -1174,8 +1194,9 @@ Partial Public Class inv_receiving_page
                 ' account ID.
                 dt = mypms.indexFind(1, FindString, 1, My.Settings.UserID, m_UserS).Copy
             ElseIf chkSearchBy.IsChecked = False Then
-                ' In ID mode the search text has to be numeric. In name mode any text is sent.
-                If Not IsNumeric(FindString) Then
+                ' In ID mode the search text has to be a whole number. In name mode any text is sent.
+                Dim idValue As Long
+                If Not Long.TryParse(FindString, idValue) Then
                     MessageBox.Show("Value must be a whole number", "Index Search", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
@@ -1920,6 +1941,8 @@ Partial Public Class inv_receiving_page
                 regKey = appKey.CreateSubKey(Me.Name)
                 regKey.SetValue("filter", intValue.ToString)
                 regKey.Close()
+                appKey.Close()
+                SoftString.Close()
             End If
         Catch
         End Try
@@ -1938,6 +1961,8 @@ Partial Public Class inv_receiving_page
                 regKey = appKey.CreateSubKey(Me.Name)
                 regKey.SetValue("print", intPrintValue.ToString)
                 regKey.Close()
+                appKey.Close()
+                SoftString.Close()
             End If
         Catch
         End Try
