@@ -196,7 +196,7 @@ Partial Public Class inv_ship_page   ' procedures continued
                         End If
                         ' DateTime cells are parsed back from their formatted text so they print
                         ' as a short date without the time.
-                        If dgvDailySales.Rows(lp).Cells(x).ValueType.ToString = "System.DateTime" Then ' check for date type
+                        If dgvDailySales.Rows(lp).Cells(x).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvDailySales.Rows(lp).Cells(x).FormattedValue) <> "" Then ' check for date type
                             e.Graphics.DrawString(Date.Parse(dgvDailySales.Rows(lp).Cells(x).FormattedValue.ToString).ToShortDateString, font10, Brushes.Black, cellRectangle, stringAlignment)
                         Else
                             ' The current cell value is used to create the 
@@ -233,6 +233,10 @@ Partial Public Class inv_ship_page   ' procedures continued
             pc = pc + 1
             e.Graphics.DrawString("Page: " + pc.ToString(), font10, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " + Now.ToString & "    Printed By:  " & My.Settings.UserName, font10, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            stringAlignment.Dispose()
+            font1.Dispose()
+            font12.Dispose()
+            font10.Dispose()
         Catch ex As Exception
             Dim strError As String = Me.Title + " , Error  - unable to print details   "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
@@ -377,6 +381,8 @@ Partial Public Class inv_ship_page   ' procedures continued
                 subKey = key.CreateSubKey(Me.Name)
                 subKey.SetValue("filter", filter.ToString)
                 subKey.Close()
+                key.Close()
+                key1.Close()
             End If
         Catch
         End Try
@@ -397,6 +403,8 @@ Partial Public Class inv_ship_page   ' procedures continued
                 subKey1 = key3.CreateSubKey(Me.Name)
                 subKey1.SetValue("view", cmbNumericShippingView.SelectedIndex.ToString)
                 subKey1.Close()
+                key3.Close()
+                key2.Close()
             End If
         Catch
         End Try
@@ -418,6 +426,8 @@ Partial Public Class inv_ship_page   ' procedures continued
                 subKey = key.CreateSubKey(Me.Name)
                 subKey.SetValue("allwo", filter.ToString)
                 subKey.Close()
+                key.Close()
+                key1.Close()
             End If
         Catch
         End Try
@@ -439,6 +449,8 @@ Partial Public Class inv_ship_page   ' procedures continued
                 subKey = key.CreateSubKey(Me.Name)
                 subKey.SetValue("allcust", filter.ToString)
                 subKey.Close()
+                key.Close()
+                key1.Close()
             End If
         Catch
         End Try
