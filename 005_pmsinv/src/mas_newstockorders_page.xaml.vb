@@ -55,7 +55,7 @@ Partial Public Class mas_newstockorders_page
             txtTimeComponent.Text = "1700"
             Dim key As RegistryKey
             Dim sTrend As String
-            key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\mas_dailyprodsched", True)
+            key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\mas_dailyprodsched", False)
             If key IsNot Nothing Then
                 sTrend = key.GetValue("TimeReq", "1700")
                 txtTimeComponent.Text = sTrend
@@ -225,7 +225,7 @@ Partial Public Class mas_newstockorders_page
                         End If
                         ' Date cells are reduced to the short date so the time part does not crowd
                         ' the column.
-                        If dgv1.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgv1.Rows(lp).Cells(i).FormattedValue.ToString).ToShortDateString, fieldFont, Brushes.Black, layoutRectangle, sformat)
                         Else
                             e.Graphics.DrawString(dgv1.Rows(lp).Cells(i).FormattedValue.ToString, fieldFont, Brushes.Black, layoutRectangle, sformat)
@@ -250,6 +250,10 @@ Partial Public Class mas_newstockorders_page
             pc = pc + 1
             e.Graphics.DrawString("Page: " & pc.ToString, fieldFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, fieldFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            sformat.Dispose()
+            headerFont.Dispose()
+            titleFont.Dispose()
+            fieldFont.Dispose()
 
         Catch ex As Exception
             Dim errorMsg As String = Me.Title & " , Error  - unable to print transactions  "
@@ -760,6 +764,7 @@ Partial Public Class mas_newstockorders_page
 
                         If mc.Count = 0 Then
                             MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            dtRecords.EndLoadData()
                             Exit Sub
                         End If
 
@@ -953,6 +958,8 @@ Partial Public Class mas_newstockorders_page
                 Dim key3 As RegistryKey = key2.CreateSubKey("mas_dailyprodsched")
                 key3.SetValue("TimeReq", txtTimeComponent.Text)
                 key3.Close()
+                key2.Close()
+                key1.Close()
             End If
         Catch ex As Exception
             ' ignore error
