@@ -290,7 +290,7 @@ Partial Public Class mas_rpt_deliveries
 
                             Case "System.DateTime"
 
-                                e.Graphics.DrawString(DateTime.Parse(dgv1.Rows(lp).Cells(C).FormattedValue.ToString).ToShortDateString, font7, Brushes.Black, consRect, fmt)
+                                If Convert.ToString(dgv1.Rows(lp).Cells(C).FormattedValue) <> "" Then e.Graphics.DrawString(DateTime.Parse(dgv1.Rows(lp).Cells(C).FormattedValue.ToString).ToShortDateString, font7, Brushes.Black, consRect, fmt)
                             Case Else
                                 e.Graphics.DrawString(dgv1.Rows(lp).Cells(C).FormattedValue.ToString, font7, Brushes.Black, consRect, fmt)
 
@@ -333,6 +333,10 @@ Partial Public Class mas_rpt_deliveries
             ' The page number and printer line sit in the bottom margin, below the rule drawn at
             ' Bottom - 15.
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, font7, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            fmt.Dispose()
+            font34.Dispose()
+            font10.Dispose()
+            font7.Dispose()
 
         Catch ex As Exception
             Dim strLogMsg As String = Title & " , Error  - unable to print transactions  "
