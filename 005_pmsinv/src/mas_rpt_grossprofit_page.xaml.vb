@@ -223,7 +223,7 @@ Partial Public Class mas_rpt_grossprofit_page
                         End If
                         ' Date cells are reparsed from their formatted text and printed as short
                         ' dates.
-                        If dgv1.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgv1.Rows(lp).Cells(i).FormattedValue.ToString()).ToShortDateString, bodyf, Brushes.Black, rectangleF, St)
                         Else
                             e.Graphics.DrawString(dgv1.Rows(lp).Cells(i).FormattedValue.ToString, bodyf, Brushes.Black, rectangleF, St)
@@ -253,6 +253,10 @@ Partial Public Class mas_rpt_grossprofit_page
             pc += 1
             e.Graphics.DrawString("Page: " + pc.ToString(), bodyf, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " & Now & "  Printed by: " & My.Settings.userName, bodyf, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            St.Dispose()
+            headf.Dispose()
+            reportf.Dispose()
+            bodyf.Dispose()
         Catch ex As Exception
             Dim msg As String
             msg = Me.Title & " , Error  - unable to print transactions  "
