@@ -239,7 +239,7 @@ Partial Public Class mas_rpt_orders_comp
                             End If
                             ' DateTime cells are parsed back from their displayed text and printed
                             ' as a short date, so the time part is left off.
-                            If dgv1.Rows(lp).Cells(I).ValueType.ToString = "System.DateTime" Then
+                            If dgv1.Rows(lp).Cells(I).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(I).FormattedValue) <> "" Then
                                 e.Graphics.DrawString(Date.Parse(dgv1.Rows(lp).Cells(I).FormattedValue.ToString).ToShortDateString, printFontP, Brushes.Black, CellArea, PrintFormat)
                             Else
                                 e.Graphics.DrawString(dgv1.Rows(lp).Cells(I).FormattedValue.ToString, printFontP, Brushes.Black, CellArea, PrintFormat)
@@ -275,6 +275,10 @@ Partial Public Class mas_rpt_orders_comp
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, printFontP, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, printFontP, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            PrintFormat.Dispose()
+            printFontH1.Dispose()
+            printFontH2.Dispose()
+            printFontP.Dispose()
 
 
         Catch ex As Exception
