@@ -292,7 +292,7 @@ Public Class mas_rpt_soe_received
                         End If
 
                         ' Dates print as short dates, without the time part.
-                        If dgv1.Rows(lp).Cells(columns).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(columns).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(columns).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgv1.Rows(lp).Cells(columns).FormattedValue.ToString).ToShortDateString, font3, System.Drawing.Brushes.Black, otrArea, format)
                         Else
                             e.Graphics.DrawString(dgv1.Rows(lp).Cells(columns).FormattedValue.ToString, font3, System.Drawing.Brushes.Black, otrArea, format)
@@ -323,6 +323,10 @@ Public Class mas_rpt_soe_received
             e.Graphics.DrawString("Page: " & pc.ToString, font3, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
 
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, font3, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            format.Dispose()
+            font.Dispose()
+            font2.Dispose()
+            font3.Dispose()
 
         Catch ex As Exception
             Dim strError As String = Title + " , Error  - unable to print transactions  "
