@@ -268,7 +268,7 @@ Partial Public Class mas_rpt_soe_shipped
 
                         ' Date cells are reparsed from their displayed text and printed as short
                         ' dates.
-                        If dgv1.Rows(lp).Cells(column).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(column).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(column).FormattedValue) <> "" Then
 
                             e.Graphics.DrawString(DateTime.Parse(dgv1.Rows(lp).Cells(column).FormattedValue.ToString).ToShortDateString, _
                                     font, Drawing.Brushes.Black, printArea, Trimming0)
@@ -309,6 +309,10 @@ Partial Public Class mas_rpt_soe_shipped
 
             e.Graphics.DrawString(" Date Printed: " + Now() + "  Printed by: " & My.Settings.UserName, _
                                  font, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            Trimming0.Dispose()
+            headerfnt.Dispose()
+            contentfnt.Dispose()
+            font.Dispose()
         Catch ex As Exception
             Dim strError As String = Me.Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
