@@ -235,7 +235,7 @@ Partial Public Class plant_assets_admin_page
                         End If
                         ' Date cells are parsed again from their shown text and printed as short
                         ' dates.
-                        If dgv1.Rows(lp).Cells(cCount).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(cCount).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(cCount).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgv1.Rows(lp).Cells(cCount).FormattedValue.ToString).ToShortDateString, f10Font, Brushes.Black, myRecF, SF)
                         Else
                             e.Graphics.DrawString(dgv1.Rows(lp).Cells(cCount).FormattedValue.ToString, f10Font, Brushes.Black, myRecF, SF)
@@ -264,6 +264,10 @@ Partial Public Class plant_assets_admin_page
             ' The footer text is drawn at the bottom margin, below the line at Bottom - 15.
             e.Graphics.DrawString("Page: " + (pc).ToString, f10Font, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " + Now() + "  Printed by: " + My.Settings.UserName, f10Font, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            SF.Dispose()
+            titleFont.Dispose()
+            font8.Dispose()
+            f10Font.Dispose()
         Catch ex As Exception
             Dim msg As String = Me.Title + " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
