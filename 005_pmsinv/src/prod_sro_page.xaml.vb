@@ -45,12 +45,13 @@ Public Class prod_sro_page
             txtDeliveryTime.Text = "1000"
             Try
                 Dim objreg As RegistryKey
-                objreg = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, True)
+                objreg = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, False)
                 If Not objreg Is Nothing Then
                     ' The saved value replaces the "1000" default. If the key exists without the
                     ' value, "0800" is used. If the key is missing, "1000" stays. Any failure
                     ' gives "0800".
                     txtDeliveryTime.Text = objreg.GetValue("DeliveryTime", "0800")
+                    objreg.Close()
                 End If
             Catch ex As Exception
                 txtDeliveryTime.Text = "0800"
@@ -321,7 +322,7 @@ Public Class prod_sro_page
                         ' Date cells are parsed back from their formatted text and printed as a
                         ' short date, so any time part is dropped. Parsing and formatting both use
                         ' the current culture.
-                        If Me.dgvPrint.Rows(lp).Cells(counter).ValueType.ToString = "System.DateTime" _
+                        If Me.dgvPrint.Rows(lp).Cells(counter).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(Me.dgvPrint.Rows(lp).Cells(counter).FormattedValue) <> "" _
                         Then
                             e.Graphics.DrawString(DateTime.Parse(Me.dgvPrint.Rows(lp).Cells(counter).FormattedValue.ToString).ToShortDateString, printFont, Brushes.Black, rec, str)
                         Else
@@ -364,6 +365,10 @@ Public Class prod_sro_page
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & _
             My.Settings.UserName, printFont, Brushes.Black, e.MarginBounds.Left, _
                 e.MarginBounds.Bottom)
+            str.Dispose()
+            headerFont.Dispose()
+            rowFont.Dispose()
+            printFont.Dispose()
 
         Catch ex As Exception
             Dim strf As String = Title & " , Error  - unable to print transactions  "
@@ -490,7 +495,7 @@ Public Class prod_sro_page
                         Else
                             str.Trimming = StringTrimming.None
                         End If
-                        If Me.dgvPreview.Rows(lp).Cells(counter).ValueType.ToString = "System.DateTime" _
+                        If Me.dgvPreview.Rows(lp).Cells(counter).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(Me.dgvPreview.Rows(lp).Cells(counter).FormattedValue) <> "" _
                         Then
                             e.Graphics.DrawString(DateTime.Parse(Me.dgvPreview.Rows(lp).Cells(counter).FormattedValue.ToString).ToShortDateString, printFont, Brushes.Black, rec, str)
                         Else
@@ -530,6 +535,10 @@ Public Class prod_sro_page
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & _
             My.Settings.UserName, printFont, Brushes.Black, e.MarginBounds.Left, _
                 e.MarginBounds.Bottom)
+            str.Dispose()
+            headerFont.Dispose()
+            rowFont.Dispose()
+            printFont.Dispose()
 
         Catch ex As Exception
             Dim strf As String = Title & " , Error  - unable to print transactions  "
@@ -1175,6 +1184,8 @@ Public Class prod_sro_page
                 regSubKey = regSubKey2.CreateSubKey(Me.Name)
                 regSubKey.SetValue("DeliveryTime", Me.txtDeliveryTime.Text)
                 regSubKey.Close()
+                regSubKey2.Close()
+                regKey.Close()
             End If
         Catch ex As Exception
 
