@@ -69,9 +69,10 @@ Partial Public Class pur_backorders_print_page
                 Dim regKey As Microsoft.Win32.RegistryKey
                 ' Settings live under a current-user key named after Me.Name, so renaming the page
                 ' stops earlier saved values from being found.
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, False)
                 If Not (regKey Is Nothing) Then
                     Dim fValue As Integer = CType(regKey.GetValue("filter", 0), Integer)
+                    regKey.Close()
                     ' A stored nonzero integer checks the box and 0 clears it.
                     chkSearchBy.IsChecked = fValue
                 End If
@@ -81,9 +82,10 @@ Partial Public Class pur_backorders_print_page
 
             Try
                 Dim regKey As Microsoft.Win32.RegistryKey
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, False)
                 If Not (regKey Is Nothing) Then
                     filepath = CType(regKey.GetValue("filepath", ""), String)
+                    regKey.Close()
                 End If
             Catch ex As Exception
                 filepath = ""
@@ -98,9 +100,10 @@ Partial Public Class pur_backorders_print_page
 
             Try
                 Dim regKey As Microsoft.Win32.RegistryKey
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, False)
                 If Not (regKey Is Nothing) Then
                     txtDeliveryTime.Text = CType(regKey.GetValue("DeliveryTime", "0800"), String)
+                    regKey.Close()
                 End If
             Catch ex As Exception
                 txtDeliveryTime.Text = "0800"
@@ -108,9 +111,10 @@ Partial Public Class pur_backorders_print_page
 
             Try
                 Dim regKey As Microsoft.Win32.RegistryKey
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, False)
                 If Not (regKey Is Nothing) Then
                     txtNotes.Text = CType(regKey.GetValue("Notes", ""), String)
+                    regKey.Close()
                 End If
             Catch ex As Exception
                 txtNotes.Text = ""
@@ -119,9 +123,11 @@ Partial Public Class pur_backorders_print_page
 
             Try
                 Dim regKey As Microsoft.Win32.RegistryKey
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, False)
                 If Not (regKey Is Nothing) Then
-                    cmbPrintAcrobat.SelectedIndex = CType(regKey.GetValue("position", 0), Integer)
+                    Dim posValue As Object = regKey.GetValue("position", 0)
+                    regKey.Close()
+                    cmbPrintAcrobat.SelectedIndex = CType(posValue, Integer)
                 End If
             Catch ex As Exception
                 'do nothing
@@ -132,9 +138,10 @@ Partial Public Class pur_backorders_print_page
             NumericPrintCopies.Text = 1  ' default if blank from registry
             Try
                 Dim regKey As Microsoft.Win32.RegistryKey
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, False)
                 If Not (regKey Is Nothing) Then
                     NumericPrintCopies.Text = CType(regKey.GetValue("copies", 1), String)
+                    regKey.Close()
                 End If
             Catch ex As Exception
                 NumericPrintCopies.Text = 1 ' default if blank from registry
@@ -363,7 +370,7 @@ Partial Public Class pur_backorders_print_page
 
                         'write out cell.value ensure format not underlying value formatting
                         ' ugly structures to fit type
-                        If dgvPrint.Rows(lp).Cells(col).ValueType.ToString = "System.DateTime" Then
+                        If dgvPrint.Rows(lp).Cells(col).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPrint.Rows(lp).Cells(col).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgvPrint.Rows(lp).Cells(col).FormattedValue.ToString).ToShortDateString, fontHeader, System.Drawing.Brushes.Black, NewRect, stringFormat)
                         Else
                             e.Graphics.DrawString(dgvPrint.Rows(lp).Cells(col).FormattedValue.ToString, fontHeader, System.Drawing.Brushes.Black, NewRect, stringFormat)
@@ -399,6 +406,10 @@ Partial Public Class pur_backorders_print_page
             ' Page number and date are drawn at the bottom margin edge, below the footer line.
             e.Graphics.DrawString("Page: " + pc.ToString, fontHeader, System.Drawing.Brushes.Black, (e.MarginBounds.Right - 50), (e.MarginBounds.Bottom))
             e.Graphics.DrawString(" Date Printed: " + Now + "  Printed by: " + My.Settings.UserName, fontHeader, System.Drawing.Brushes.Black, e.MarginBounds.Left, (e.MarginBounds.Bottom))
+            stringFormat.Dispose()
+            font.Dispose()
+            fontValue.Dispose()
+            fontHeader.Dispose()
 
         Catch ex As Exception
             Dim sFormName As String = Me.Title + " , Error  - unable to print transactions  "
