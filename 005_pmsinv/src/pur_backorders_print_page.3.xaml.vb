@@ -113,7 +113,7 @@ Partial Public Class pur_backorders_print_page
                         ' Date cells are parsed back from their displayed text and printed as a
                         ' short date, so the printout drops any time part whatever format the grid
                         ' uses.
-                        If dgvPreview.Rows(lp).Cells(a).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(a).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(a).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvPreview.Rows(lp).Cells(a).FormattedValue.ToString).ToShortDateString, fItemFont, Brushes.Black, rec, sf)
                         Else
                             e.Graphics.DrawString(dgvPreview.Rows(lp).Cells(a).FormattedValue.ToString, fItemFont, Brushes.Black, rec, sf)
@@ -146,6 +146,10 @@ Partial Public Class pur_backorders_print_page
             pc = pc + 1
             e.Graphics.DrawString("Page: " & pc.ToString, fItemFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, fItemFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            sf.Dispose()
+            fNormalFont.Dispose()
+            fAddressFont.Dispose()
+            fItemFont.Dispose()
         Catch ex As Exception
 
             Dim msg As String
@@ -263,7 +267,7 @@ Partial Public Class pur_backorders_print_page
                         Else
                             sf.Trimming = StringTrimming.None
                         End If
-                        If Me.dgvCurrent.Rows(lp).Cells(a).ValueType.ToString = "System.DateTime" Then
+                        If Me.dgvCurrent.Rows(lp).Cells(a).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(Me.dgvCurrent.Rows(lp).Cells(a).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgvCurrent.Rows(lp).Cells(a).FormattedValue.ToString).ToShortDateString, fItemFont, Brushes.Black, rec, sf)
                         Else
                             e.Graphics.DrawString(dgvCurrent.Rows(lp).Cells(a).FormattedValue.ToString, fItemFont, Brushes.Black, rec, sf)
@@ -293,6 +297,10 @@ Partial Public Class pur_backorders_print_page
             e.Graphics.DrawString("Page: " & pc.ToString, fItemFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
 
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, fItemFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            sf.Dispose()
+            fNormalFont.Dispose()
+            fAddressFont.Dispose()
+            fItemFont.Dispose()
         Catch ex As Exception
 
             Dim msg As String
@@ -695,7 +703,7 @@ Partial Public Class pur_backorders_print_page
                 Me.lf = 0
 
                 Me.dtIndex.Clear()
-                Me.dtIndex = dt.Copy
+                Me.dtIndex = dt.Clone
                 Me.cmbAccountIDs.Items.Clear()
                 'load combobox
                 For Each Dr As DataRow In dt.Rows
