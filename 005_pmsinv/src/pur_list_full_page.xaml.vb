@@ -237,7 +237,7 @@ Class pur_list_full_page
                         End If
                         ' Date cells are parsed back from their displayed text, so they always
                         ' print as a short date whatever the column format.
-                        If dgv1.Rows(lp).Cells(iCol).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(iCol).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(iCol).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgv1.Rows(lp).Cells(iCol).FormattedValue.ToString).ToShortDateString, Font, Brushes.Black, rectProduct, myStringformat)
                         Else
                             e.Graphics.DrawString(dgv1.Rows(lp).Cells(iCol).FormattedValue.ToString, Font, Brushes.Black, rectProduct, myStringformat)
@@ -267,6 +267,10 @@ Class pur_list_full_page
             pc += 1
             e.Graphics.DrawString("Page: " + pc.ToString(), Font, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " + Now + "  Printed by: " + My.Settings.UserName, Font, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            fHead.Dispose()
+            fHead1.Dispose()
+            Font.Dispose()
+            myStringformat.Dispose()
 
         Catch ex As Exception
             Dim strError As String = Me.Title + " , Error  - unable to print transactions  "
@@ -341,16 +345,15 @@ Class pur_list_full_page
             If dsDetails.Tables.Count = 0 Then
                 Dim tran As rem_gen.Iadministration = CType(Activator.GetObject(GetType(rem_gen.Iadministration), locationURI), rem_gen.Iadministration)
                 dsDetails = tran.loadSuppAttributes(My.Settings.UserID, m_UserS).Copy
-            End If
 
-            ' Appends an "All Status" entry with ID 0 as the last row. Because it is appended on
-            ' every call, a second call would add a duplicate.
-            Dim drNew As DataRow = dsDetails.Tables(1).NewRow
-            drNew("SupplierStatus") = "All Status"
-            drNew("SupplierStatusID") = 0
-            dsDetails.Tables(1).Rows.Add(drNew)
-            ' Commits the added row so the table holds no pending change.
-            dsDetails.AcceptChanges()
+                ' Appends an "All Status" entry with ID 0 as the last row, once with the fetch.
+                Dim drNew As DataRow = dsDetails.Tables(1).NewRow
+                drNew("SupplierStatus") = "All Status"
+                drNew("SupplierStatusID") = 0
+                dsDetails.Tables(1).Rows.Add(drNew)
+                ' Commits the added row so the table holds no pending change.
+                dsDetails.AcceptChanges()
+            End If
 
             cmbStatusList.DisplayMemberPath = "SupplierStatus"
             cmbStatusList.SelectedValuePath = "SupplierStatusID"
