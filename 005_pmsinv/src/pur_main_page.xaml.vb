@@ -227,7 +227,7 @@ Partial Public Class pur_main_page
                         Else
                             sf.Trimming = StringTrimming.None
                         End If
-                        If dgv1.Rows(lp).Cells(column).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(column).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(column).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgv1.Rows(lp).Cells(column).FormattedValue.ToString).ToShortDateString, _
                                     printsmlFont, Brushes.Black, rectSize, sf)
                         Else
@@ -259,6 +259,10 @@ Partial Public Class pur_main_page
             e.Graphics.DrawString(" Date Printed: " & Now & _
                                 "  Printed by: " & My.Settings.UserName, _
                                     printsmlFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            sf.Dispose()
+            printFont.Dispose()
+            printrptTitleFont.Dispose()
+            printsmlFont.Dispose()
         Catch ex As Exception
 
             Dim strError As String = Me.Title + " , Error  - unable to print transactions  "
