@@ -61,11 +61,12 @@ Partial Public Class pur_released_update_page
                 Dim rKey As Microsoft.Win32.RegistryKey
                 ' Per-page settings key under the current user; if it is missing or unreadable,
                 ' the checkbox keeps its default.
-                rKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, True)
+                rKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, False)
                 If rKey IsNot Nothing Then
                     ' The value is saved as the string "0" or "1"; any non-zero value checks the
                     ' box.
                     Dim i As Integer = rKey.GetValue("filter", 0)
+                    rKey.Close()
                     chkSearchBy.IsChecked = i
                 End If
             Catch ex As Exception
@@ -257,7 +258,7 @@ Partial Public Class pur_released_update_page
                             str.Trimming = StringTrimming.None
                         End If
                         ' Dates are reprinted as short dates whatever their grid format.
-                        If dgv1.Rows(lp).Cells(col).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(col).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(col).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgv1.Rows(lp).Cells(col).FormattedValue.ToString).ToShortDateString, fontSmall, Brushes.Black, rectf, str)
                         Else
                             e.Graphics.DrawString(dgv1.Rows(lp).Cells(col).FormattedValue.ToString, fontSmall, Brushes.Black, rectf, str)
@@ -288,6 +289,10 @@ Partial Public Class pur_released_update_page
 
             e.Graphics.DrawString("Page: " & pc.ToString, fontSmall, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, fontSmall, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            str.Dispose()
+            fontTitle.Dispose()
+            fontBody.Dispose()
+            fontSmall.Dispose()
 
         Catch ex As Exception
             Dim errorDetail As String = Me.Title & " , Error  - unable to print transactions  "
@@ -497,7 +502,7 @@ Partial Public Class pur_released_update_page
                 Dim row As DataRow, j As Integer
                 lf = 0
                 dtIndex.Clear()
-                dtIndex = dt.Copy   'this updates the dtIndex used to read index values
+                dtIndex = dt.Clone   'this updates the dtIndex used to read index values
                 cmbAccountIDs.Items.Clear()
                 For Each row In dt.Rows 'populate cmbAccountIDs
                     dtIndex.ImportRow(row)
@@ -974,6 +979,8 @@ Partial Public Class pur_released_update_page
                 NewKey = rKeyM.CreateSubKey(Name)
                 NewKey.SetValue("filter", intBoundChkSearchBy.ToString)
                 NewKey.Close()
+                rKeyM.Close()
+                SofKey.Close()
             End If
 
         Catch ex As Exception
