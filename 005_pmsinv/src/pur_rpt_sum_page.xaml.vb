@@ -204,7 +204,7 @@ Partial Public Class pur_rpt_sum_page
                         End If
                         ' Date cells are parsed again from their formatted text so the report
                         ' shows only the short date.
-                        If dgv1.Rows(lp).Cells(j).ValueType.ToString() = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(j).ValueType.ToString() = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(j).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgv1.Rows(lp).Cells(j).FormattedValue.ToString).ToShortDateString, line, Brushes.Black, rectangle, string_format)
                         Else
                             e.Graphics.DrawString(dgv1.Rows(lp).Cells(j).FormattedValue.ToString, line, Brushes.Black, rectangle, string_format)
@@ -236,6 +236,10 @@ Partial Public Class pur_rpt_sum_page
             pc = pc + 1
             e.Graphics.DrawString("Page: " + pc.ToString, line, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " + Now() + "  Printed by: " + My.Settings.UserName, line, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            string_format.Dispose()
+            font.Dispose()
+            td.Dispose()
+            line.Dispose()
         Catch ex As Exception
             ErrorMsgWrite.WriteMsg(Me.Title + " , Error  - unable to print transactions  ", ex.Message, True)
         End Try
