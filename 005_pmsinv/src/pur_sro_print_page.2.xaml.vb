@@ -109,7 +109,7 @@ Partial Public Class pur_sro_print_page
 
                         ' dates must be given a different format otherwise they will display a specific time that looks out of place
 
-                        If dgvPreview.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(i).FormattedValue) <> "" Then
 
                             ' The formatted text must parse back as a date in the current culture.
                             ' If it does not, Parse throws and the Catch abandons the page.
@@ -156,6 +156,10 @@ Partial Public Class pur_sro_print_page
             ' and inside the bottom margin.
             e.Graphics.DrawString("Page: " & pc.ToString, printFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, printFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            strFormat.Dispose()
+            myFont.Dispose()
+            printFont2.Dispose()
+            printFont.Dispose()
 
 
         Catch ex As Exception
@@ -293,7 +297,7 @@ Partial Public Class pur_sro_print_page
 
                         ' dates must be given a different format otherwise they will display a specific time that looks out of place
 
-                        If dgvCurrent.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgvCurrent.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvCurrent.Rows(lp).Cells(i).FormattedValue) <> "" Then
 
                             ' The formatted text must parse back as a date in the current culture.
                             ' If it does not, Parse throws and the Catch abandons the page.
@@ -338,6 +342,10 @@ Partial Public Class pur_sro_print_page
 
             e.Graphics.DrawString("Page: " & pc.ToString, printFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, printFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            strFormat.Dispose()
+            myFont.Dispose()
+            printFont2.Dispose()
+            printFont.Dispose()
 
 
         Catch ex As Exception
