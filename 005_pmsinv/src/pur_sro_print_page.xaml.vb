@@ -55,13 +55,14 @@ Partial Public Class pur_sro_print_page
                 ' The key path includes Me.Name, which InitializeComponent sets to
                 ' "pur_sro_print_pg". If that name changes, the saved preferences are no longer
                 ' found.
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 Dim filter As Integer
                 ' OpenSubKey returns Nothing when the key has never been saved, so the control
                 ' defaults stay in place. Each preference is read in its own Try, so one failed
                 ' read does not block the others.
                 If regKey IsNot Nothing Then
                     filter = regKey.GetValue("filter", 0)
+                    regKey.Close()
                     ' Any nonzero stored value checks the box.
                     If filter = 0 Then
                         chkSearchBy.IsChecked = False
@@ -75,9 +76,10 @@ Partial Public Class pur_sro_print_page
             ' filepath registry
             Try
                 Dim regKey As Microsoft.Win32.RegistryKey
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If regKey IsNot Nothing Then
                     filepath = regKey.GetValue("filepath", "")
+                    regKey.Close()
                 End If
             Catch ex As Exception
                 filepath = ""
@@ -92,9 +94,10 @@ Partial Public Class pur_sro_print_page
             ' does not exist, the "1000" set above is kept.
             Try
                 Dim regKey As Microsoft.Win32.RegistryKey
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If regKey IsNot Nothing Then
                     txtDeliveryTime.Text = regKey.GetValue("DeliveryTime", "0800")
+                    regKey.Close()
                 End If
             Catch ex As Exception
                 txtDeliveryTime.Text = "0800"
@@ -103,9 +106,10 @@ Partial Public Class pur_sro_print_page
             ' notes registry
             Try
                 Dim regKey As Microsoft.Win32.RegistryKey
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If regKey IsNot Nothing Then
                     txtNotes.Text = regKey.GetValue("Notes", "")
+                    regKey.Close()
                 End If
             Catch ex As Exception
                 txtNotes.Text = ""
@@ -115,10 +119,11 @@ Partial Public Class pur_sro_print_page
             'printer position
             Try
                 Dim regKey As Microsoft.Win32.RegistryKey
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 Dim position As Integer
                 If regKey IsNot Nothing Then
                     position = regKey.GetValue("position", 0)
+                    regKey.Close()
                     ' Any failure here, including a bad stored position, is swallowed and the
                     ' current selection is kept.
                     Me.cmbPrintAcrobat.SelectedIndex = position
@@ -129,9 +134,10 @@ Partial Public Class pur_sro_print_page
             NumericPrintCopies.Text = 1
             Try
                 Dim regKey As Microsoft.Win32.RegistryKey
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If regKey IsNot Nothing Then
                     NumericPrintCopies.Text = regKey.GetValue("copies", 1)
+                    regKey.Close()
                 End If
             Catch ex As Exception
                 NumericPrintCopies.Text = 1
@@ -373,7 +379,7 @@ Partial Public Class pur_sro_print_page
                         End If
                         ' Date cells are parsed back from their formatted text using the current
                         ' culture, then shortened to the short date form.
-                        If dgvPrint.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgvPrint.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPrint.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString( _
                                Date.Parse(dgvPrint.Rows(lp).Cells(i).FormattedValue.ToString).ToShortDateString, newFont2, Brushes.Black, ColHeadR, DA)
                         Else
@@ -408,6 +414,10 @@ Partial Public Class pur_sro_print_page
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, newFont2, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, newFont2, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            DA.Dispose()
+            newFont.Dispose()
+            newFont3.Dispose()
+            newFont2.Dispose()
 
         Catch ex As Exception
             Dim msg As String = Me.Title & " , Error  - unable to print transactions  "
