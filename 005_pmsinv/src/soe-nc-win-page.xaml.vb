@@ -262,7 +262,7 @@ Public Class soe_nc_main_page
                             sf.Trimming = System.Drawing.StringTrimming.None
                         End If
                         'alter text alignment and style
-                        If dgv1.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgv1.Rows(lp).Cells(i).FormattedValue.ToString).ToShortDateString, pFont12, System.Drawing.Brushes.Black, r1, sf)
 
                         Else
@@ -294,6 +294,10 @@ Public Class soe_nc_main_page
             pc = pc + 1
             e.Graphics.DrawString("Page: " & pc.ToString, pFont12, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, pFont12, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            sf.Dispose()
+            pFont.Dispose()
+            pFontCourier.Dispose()
+            pFont12.Dispose()
 
         Catch ex As Exception
             Dim strSource As String = Me.Title & " , Error  - unable to print transactions  "
