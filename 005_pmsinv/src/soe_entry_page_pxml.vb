@@ -201,12 +201,15 @@ Partial Public Class soe_entry_page
             trxIndex = cmbAccountIDs.SelectedIndex
             ' Without a selected account the footer line and page number are drawn but the account
             ' and date text is not.
-            If trxIndex < 0 Then Exit Sub
-            e.Graphics.DrawString(dtIndex.Rows(trxIndex).Item("AccountID").ToString & _
+            If trxIndex >= 0 Then e.Graphics.DrawString(dtIndex.Rows(trxIndex).Item("AccountID").ToString & _
                                   "     Date Printed: " & Now & _
                                   "  Printed by: " & My.Settings.UserName, smallfont, System.Drawing.Brushes.Black, _
                                   e.MarginBounds.Left, e.MarginBounds.Bottom)
             ''*************************************************************************
+            format.Dispose()
+            headerfont.Dispose()
+            regularfont.Dispose()
+            smallfont.Dispose()
         Catch ex As Exception
             ' Errors are logged, not rethrown. If one occurs before HasMorePages is set, it stays
             ' False and the job stops on this page.
@@ -352,7 +355,7 @@ Partial Public Class soe_entry_page
                         End If
                         ' Date cells are re-parsed from their formatted text and printed as short
                         ' dates. The grid's display format must parse in the current culture.
-                        If dgvOrderHistory.Rows(lp).Cells(j).ValueType.ToString = "System.DateTime" Then
+                        If dgvOrderHistory.Rows(lp).Cells(j).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvOrderHistory.Rows(lp).Cells(j).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgvOrderHistory.Rows(lp).Cells(j).FormattedValue.ToString).ToShortDateString, smallfont, System.Drawing.Brushes.Black, rec, format)
 
                         Else
@@ -391,11 +394,14 @@ Partial Public Class soe_entry_page
             e.Graphics.DrawString("Page: " + pc.ToString, smallfont, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             Dim trxIndex As Integer
             trxIndex = cmbAccountIDs.SelectedIndex
-            If trxIndex < 0 Then Exit Sub
-            e.Graphics.DrawString(dtIndex.Rows(trxIndex).Item("AccountID").ToString & _
+            If trxIndex >= 0 Then e.Graphics.DrawString(dtIndex.Rows(trxIndex).Item("AccountID").ToString & _
                                   "     Date Printed: " & Now & _
                                   "  Printed by: " & My.Settings.UserName, smallfont, System.Drawing.Brushes.Black, _
                                   e.MarginBounds.Left, e.MarginBounds.Bottom)
+            format.Dispose()
+            headerfont.Dispose()
+            regularfont.Dispose()
+            smallfont.Dispose()
         Catch ex As Exception
             Dim errmsg As String
             errmsg = Me.Title + " , Error  - unable to print transactions  "
