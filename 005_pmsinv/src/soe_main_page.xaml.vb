@@ -294,7 +294,7 @@ Public Class soe_main_page
                             stringFormat.Trimming = System.Drawing.StringTrimming.None
                         End If
 
-                        If dgv1.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgv1.Rows(lp).Cells(i).FormattedValue.ToString).ToShortDateString, font, System.Drawing.Brushes.Black, rect, stringFormat)
                         Else
                             e.Graphics.DrawString(dgv1.Rows(lp).Cells(i).FormattedValue.ToString, font, System.Drawing.Brushes.Black, rect, stringFormat)
@@ -332,6 +332,10 @@ Public Class soe_main_page
             'Print system details in footer
             '-------------------------------------------------------------------------
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, font, System.Drawing.Brushes.Black, System.Convert.ToSingle(e.MarginBounds.Left), System.Convert.ToSingle(e.MarginBounds.Bottom))
+            stringFormat.Dispose()
+            FontH.Dispose()
+            FontT.Dispose()
+            font.Dispose()
 
         Catch ex As Exception
             Dim strErrMsg As String = Title & " , Error  - unable to print transactions  "
