@@ -41,9 +41,10 @@ Public Class soe_nc_quote_entry_page
             Try
                 txtDiscount.Text = "0.00"
                 ' Restores the last discount typed. If the key is missing, "0.00" stays.
-                key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, True)
+                key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, False)
                 If Not key Is Nothing Then
                     txtDiscount.Text = key.GetValue("discount", "0")
+                    key.Close()
                 End If
             Catch ex As Exception
             End Try
@@ -209,11 +210,12 @@ Public Class soe_nc_quote_entry_page
             cmbDefaultShipMethod.ItemsSource = dsoeAttributesCache.Tables(1).DefaultView
             Try
                 Dim key As RegistryKey
-                key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, True)
+                key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Me.Name, False)
                 If Not key Is Nothing Then
                     ' SelectedValue is matched against ShipMethodID. "0" is used when the value is
                     ' missing.
                     cmbDefaultShipMethod.SelectedValue = key.GetValue("sm", "0")
+                    key.Close()
                 End If
 
             Catch ex As Exception
@@ -515,7 +517,7 @@ Public Class soe_nc_quote_entry_page
                         Else
                             fmt.Trimming = StringTrimming.None
                         End If
-                        If dgvPreview.Rows(lp).Cells(y).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(y).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(y).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgvPreview.Rows(lp).Cells(y).FormattedValue.ToString).ToShortDateString, fontT, Brushes.Black, rectf1, fmt)
                         Else
                             e.Graphics.DrawString(dgvPreview.Rows(lp).Cells(y).FormattedValue.ToString, fontT, Brushes.Black, rectf1, fmt)
@@ -548,6 +550,10 @@ Public Class soe_nc_quote_entry_page
             pc += 1
             e.Graphics.DrawString("Page: " + pc.ToString, fontT, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " + CStr(Now) + "  Printed by: " + My.Settings.UserName, fontT, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            fmt.Dispose()
+            font.Dispose()
+            font10.Dispose()
+            fontT.Dispose()
         Catch ex As Exception
             Dim strS As String = Me.Title + " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(strS, ex.Message, True)
@@ -1527,6 +1533,8 @@ Public Class soe_nc_quote_entry_page
                 Dim key3 As RegistryKey = key2.CreateSubKey(Me.Name)
                 key3.SetValue("sm", cmbDefaultShipMethod.SelectedValue)
                 key3.Close()
+                key2.Close()
+                key1.Close()
             End If
         Catch ex As Exception
 
@@ -1545,6 +1553,8 @@ Public Class soe_nc_quote_entry_page
                 Dim key3 As RegistryKey = key2.CreateSubKey(Me.Name)
                 key3.SetValue("discount", txtDiscount.Text)
                 key3.Close()
+                key2.Close()
+                key1.Close()
             End If
         Catch ex As Exception
 
