@@ -237,7 +237,7 @@ Partial Public Class soe_quo_nc_edit_win_dlg
                             sf.Trimming = StringTrimming.None
                         End If
                         ' Date cells are printed as short dates whatever format the grid applies.
-                        If dgvPreview.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" Then
+                        If dgvPreview.Rows(lp).Cells(i).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvPreview.Rows(lp).Cells(i).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgvPreview.Rows(lp).Cells(i).FormattedValue.ToString()).ToShortDateString, fontColHdr, Brushes.Black, rectstring, sf)
                         Else
                             e.Graphics.DrawString(dgvPreview.Rows(lp).Cells(i).FormattedValue.ToString(), fontColHdr, Brushes.Black, rectstring, sf)
@@ -284,6 +284,10 @@ Partial Public Class soe_quo_nc_edit_win_dlg
 
             e.Graphics.DrawString(" Date Printed: " + Now() + "  Printed by: " + My.Settings.UserName, fontColHdr, Brushes.Black, _
                                         e.MarginBounds.Left, e.MarginBounds.Bottom)
+            sf.Dispose()
+            fontTitle.Dispose()
+            fontSubTitle.Dispose()
+            fontColHdr.Dispose()
 
         Catch Exp As Exception
             Dim strMessage As String = Me.Title + " , Error  - unable to print transactions  "
