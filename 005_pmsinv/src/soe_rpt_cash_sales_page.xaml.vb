@@ -257,7 +257,7 @@ Public Class soe_rpt_cash_sales_page
 
                         ' Date cells are re-parsed from their formatted text so that only the
                         ' short date prints, without the time.
-                        If dgv1.Rows(lp).Cells(I).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(I).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(I).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgv1.Rows(lp).Cells(I).FormattedValue.ToString).ToShortDateString, det2Font, System.Drawing.Brushes.Black, rectF, stringFormat)
 
                         Else
@@ -292,6 +292,10 @@ Public Class soe_rpt_cash_sales_page
 
             e.Graphics.DrawString("Page: " & pc.ToString, det2Font, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, det2Font, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            stringFormat.Dispose()
+            stdFont.Dispose()
+            det1Font.Dispose()
+            det2Font.Dispose()
 
 
         Catch ex As Exception
