@@ -231,7 +231,7 @@ Partial Public Class soe_rpt_shipmethods
                         End If
                         ' Date cells are reparsed and printed as a short date, so any time part is
                         ' dropped on paper.
-                        If dgv1.Rows.Item(lp).Cells(j2).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows.Item(lp).Cells(j2).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows.Item(lp).Cells(j2).FormattedValue) <> "" Then
                             e.Graphics.DrawString(Date.Parse(dgv1.Rows.Item(lp).Cells(j2).FormattedValue.ToString).ToShortDateString, smallFont, System.Drawing.Brushes.Black, drawrect, drawformat)
                         Else
 
@@ -262,6 +262,10 @@ Partial Public Class soe_rpt_shipmethods
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, smallFont, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, smallFont, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            drawformat.Dispose()
+            titleFont.Dispose()
+            comFont.Dispose()
+            smallFont.Dispose()
         Catch ex As Exception
             ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to print transactions  ", ex.Message, True)
         End Try
