@@ -282,7 +282,7 @@ Public Partial Class soe_rpt_sum_page
                         End If
                         ' Date cells are reparsed from their formatted text and printed as short
                         ' dates.
-                        If dgv1.Rows(lp).Cells(xind).ValueType.ToString = "System.DateTime" Then
+                        If dgv1.Rows(lp).Cells(xind).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(xind).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgv1.Rows(lp).Cells(xind).FormattedValue.ToString).ToShortDateString, prnfontsm, Brushes.Black, rectan, format2)
                         Else
                             e.Graphics.DrawString(dgv1.Rows(lp).Cells(xind).FormattedValue.ToString, prnfontsm, Brushes.Black, rectan, format2)
@@ -320,6 +320,10 @@ Public Partial Class soe_rpt_sum_page
             e.Graphics.DrawString("Page: " & pc.ToString, prnfontsm, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
 
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, prnfontsm, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            format2.Dispose()
+            hdrfnt.Dispose()
+            prnfont.Dispose()
+            prnfontsm.Dispose()
 
 
         Catch ex As Exception
