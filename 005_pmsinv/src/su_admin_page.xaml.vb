@@ -77,10 +77,11 @@ Partial Public Class su_admin_page
             ' by name or by id as last used. Registry errors are ignored and the checkbox keeps
             ' its default.
             Try
-                Dim usk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                Dim usk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If Not usk Is Nothing Then
                     Dim i As Integer = usk.GetValue("filter", 0)
                     chkSearchBy.IsChecked = CBool(i)
+                    usk.Close()
                 End If
             Catch exp As Exception
                 Dim exp1 As Exception = exp
@@ -566,8 +567,7 @@ Partial Public Class su_admin_page
                 drv("TaxRate") = dsDetails.Tables(3).Rows(dr)("TaxRate")
                 ' The account's own tax code is always row 0 of dtAddCodes, followed by the
                 ' additional codes. cmbTaxCode items are built in the same order, so an item index
-                ' is also a row index in dtAddCodes. Adding, deleting and updateIndex all rely on
-                ' this.
+                ' is also a row index in dtAddCodes. Adding and deleting rely on this.
                 dtAddCodes.Rows.InsertAt(drv, 0)
                 dtAddCodes.AcceptChanges()
 
@@ -760,7 +760,7 @@ Partial Public Class su_admin_page
                         End If
 
                         'date
-                        If dgvAddresses.Rows(lp).Cells(cnt).ValueType.ToString = "System.DateTime" Then
+                        If dgvAddresses.Rows(lp).Cells(cnt).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvAddresses.Rows(lp).Cells(cnt).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgvAddresses.Rows(lp).Cells(cnt).FormattedValue.ToString).ToShortDateString, fntDetail, Brushes.Black, rect, sf)
                         Else 'else other
 
@@ -798,6 +798,10 @@ Partial Public Class su_admin_page
             pc = pc + 1
             e.Graphics.DrawString("Page: " & pc.ToString, fntDetail, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(dtIndex.Rows(idxLine)("AccountID").ToString + "     Date Printed: " + Now + "  Printed by: " & My.Settings.UserName, fntDetail, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            sf.Dispose()
+            fntHeader.Dispose()
+            fntSubHeader.Dispose()
+            fntDetail.Dispose()
 
         Catch ex As Exception
             ErrorMsgWrite.WriteMsg(Title & " , Error  - unable to print transactions  ", ex.Message, True)
@@ -912,7 +916,7 @@ Partial Public Class su_admin_page
                         End If
 
                         'date
-                        If dgvContracts.Rows(lp).Cells(cnt).ValueType.ToString = "System.DateTime" Then
+                        If dgvContracts.Rows(lp).Cells(cnt).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvContracts.Rows(lp).Cells(cnt).FormattedValue) <> "" Then
                             e.Graphics.DrawString(DateTime.Parse(dgvContracts.Rows(lp).Cells(cnt).FormattedValue.ToString).ToShortDateString, fntDetail, Brushes.Black, rect, sf)
                         Else 'else other
 
@@ -948,6 +952,10 @@ Partial Public Class su_admin_page
             pc = pc + 1
             e.Graphics.DrawString("Page: " & pc.ToString, fntDetail, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(dtIndex.Rows(idxLine)("AccountID").ToString + "     Date Printed: " + Now.ToString + "  Printed by: " & My.Settings.UserName, fntDetail, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            sf.Dispose()
+            fntHeader.Dispose()
+            fntSubHeader.Dispose()
+            fntDetail.Dispose()
 
         Catch ex As Exception
             ErrorMsgWrite.WriteMsg(Title & " , Error  - unable to print transactions  ", ex.Message, True)
@@ -984,12 +992,12 @@ Partial Public Class su_admin_page
 
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
 
-            If dlg.Cancel = True Then Exit Sub
+            If dlg.Cancel = True Then dlg.Dispose() : Exit Sub
 
             Dim idxAccountID As Integer = cmbAccountIDs.SelectedIndex
-            If idxAccountID < 0 Then Exit Sub
+            If idxAccountID < 0 Then dlg.Dispose() : Exit Sub
             ' A TaxCodeID of 0 from the dialog adds nothing.
-            If dlg.TaxCodeID = 0 Then Exit Sub
+            If dlg.TaxCodeID = 0 Then dlg.Dispose() : Exit Sub
 
             Dim drv As DataRow = dtAddCodes.NewRow
 
@@ -1006,7 +1014,10 @@ Partial Public Class su_admin_page
             ' updateDetails. With more items it is stored as an additional code, where the last
             ' argument 0 adds.
             If cmbTaxCode.Items.Count > 1 Then
-                addTaxes(dtIndex.Rows(idxAccountID)("AccountID"), dlg.TaxCodeID)
+                If Not addTaxes(dtIndex.Rows(idxAccountID)("AccountID"), dlg.TaxCodeID) Then
+                    dtAddCodes.Rows.RemoveAt(dtAddCodes.Rows.Count - 1)
+                    cmbTaxCode.Items.RemoveAt(cmbTaxCode.Items.Count - 1)
+                End If
             ElseIf cmbTaxCode.Items.Count = 1 Then
                 dtIndex.Rows(idxAccountID)("TaxCodeID") = dlg.TaxCodeID
                 updateDetails()
@@ -1060,7 +1071,6 @@ Partial Public Class su_admin_page
                 cmbTaxCode.Items.RemoveAt(cmbTaxCode.SelectedIndex)
                 cmbTaxCode.SelectedIndex = 0
             ElseIf cmbTaxCode.SelectedIndex = 0 Then
-                cmbTaxCode.Text = ""
                 dtIndex.Rows(idxAccountID)("TaxCodeID") = 0
                 updateDetails()
                 BalanceCache = 0
@@ -1089,7 +1099,12 @@ Partial Public Class su_admin_page
 
         Dim adm As IadminSupplier = CType(Activator.GetObject(GetType(IadminSupplier), locationURI), IadminSupplier)
         ' The server delete runs before the local index is touched.
-        adm.deleteRecord(dtIndex.Rows(accindex)("AccountID"), My.Settings.UserID, m_UserS)
+        Try
+            adm.deleteRecord(dtIndex.Rows(accindex)("AccountID"), My.Settings.UserID, m_UserS)
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Title & " , Error  - unable to delete account ", ex.Message, True)
+            Exit Sub
+        End Try
 
         'remove from index
         dtIndex.Rows(accindex)("AccountID") = 0
@@ -1148,11 +1163,13 @@ Partial Public Class su_admin_page
         If cmbStatus.SelectedIndex < 0 Then
             cmbStatus.ToolTip = "Status must be selected."
             cmbStatus.Background = System.Windows.Media.Brushes.Yellow
+            validvalue = False
         End If
 
         If cmbRegion.SelectedIndex < 0 Then
             cmbRegion.ToolTip = "Region must be selected."
             cmbRegion.Background = System.Windows.Media.Brushes.Yellow
+            validvalue = False
         End If
 
         If cmbDefaultShipMethod.SelectedIndex < 0 Then
@@ -1251,10 +1268,6 @@ Partial Public Class su_admin_page
         dtIndex.Rows(k)("TaxNo") = txtTaxNo.Text
 
         Dim dr As Integer = cmbTaxCode.SelectedIndex
-
-        ' Row 0 of dtAddCodes is the account's own tax code, so the index keeps the primary code
-        ' whichever item is selected in cmbTaxCode.
-        dtIndex.Rows(k)("TaxCodeID") = dtAddCodes.Rows(0)("TaxCodeID")
 
         ' lf = 0 keeps the replaced item and the reselection from firing a second bind and tab
         ' reload; updateDetails calls indexBinding itself next.
@@ -1681,6 +1694,8 @@ Partial Public Class su_admin_page
                 usk = appkey.CreateSubKey(Me.Name)
                 usk.SetValue("filter", i.ToString)
                 usk.Close()
+                appkey.Close()
+                usk1.Close()
             End If
         Catch exp As Exception
             Dim exp1 As Exception = exp
