@@ -19,7 +19,7 @@ Public Class FormattingConverter
             End If
         End If
         ' Without a usable format, the plain ToString of the value is shown.
-        Return value.ToString()
+        Return If(value Is Nothing, String.Empty, value.ToString())
     End Function
 
     Public Function ConvertBack(ByVal value As Object, ByVal targetType As System.Type, ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.ConvertBack
@@ -28,7 +28,7 @@ Public Class FormattingConverter
         returnValue = Nothing
         ' Returns Nothing when the target type's converter cannot accept the value's runtime type.
         If converter.CanConvertFrom(value.GetType) Then
-            returnValue = converter.ConvertFrom(value)
+            returnValue = converter.ConvertFrom(Nothing, culture, value)
         End If
         Return returnValue
     End Function
