@@ -167,9 +167,10 @@ Partial Public Class su_admin_import_page
                 ' This restores the index saved by saveIndexes, under a key named after the page's
                 ' Name. A missing value falls back to 0, the first item. Any failure is ignored,
                 ' so loading goes on.
-                Dim rkApp As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, True)
+                Dim rkApp As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, False)
                 If rkApp IsNot Nothing Then
                     cmbType.SelectedIndex = CInt(rkApp.GetValue("type", 0))
+                    rkApp.Close()
                 End If
             Catch ex As Exception
             End Try
@@ -177,9 +178,10 @@ Partial Public Class su_admin_import_page
             cmbStatus.SelectedValuePath = "SupplierStatusID"
             cmbStatus.ItemsSource = dsDetails.Tables(1).DefaultView
             Try
-                Dim rkApp As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, True)
+                Dim rkApp As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, False)
                 If rkApp IsNot Nothing Then
                     cmbStatus.SelectedIndex = CInt(rkApp.GetValue("status", 0))
+                    rkApp.Close()
                 End If
             Catch ex As Exception
             End Try
@@ -187,9 +189,10 @@ Partial Public Class su_admin_import_page
             cmbRegion.DisplayMemberPath = "Region"
             cmbRegion.ItemsSource = dsDetails.Tables(4).DefaultView
             Try
-                Dim rkApp As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, True)
+                Dim rkApp As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, False)
                 If rkApp IsNot Nothing Then
                     cmbRegion.SelectedIndex = CInt(rkApp.GetValue("region", 0))
+                    rkApp.Close()
                 End If
             Catch ex As Exception
             End Try
@@ -202,9 +205,10 @@ Partial Public Class su_admin_import_page
                 cmbCurrency.SelectedValue = My.Settings.CurrencyID
             End If
             Try
-                Dim rkApp As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, True)
+                Dim rkApp As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, False)
                 If rkApp IsNot Nothing Then
                     cmbCurrency.SelectedIndex = CInt(rkApp.GetValue("currency", 0))
+                    rkApp.Close()
                 End If
             Catch ex As Exception
             End Try
@@ -218,9 +222,10 @@ Partial Public Class su_admin_import_page
             Next
 
             Try
-                Dim rkApp As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, True)
+                Dim rkApp As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, False)
                 If rkApp IsNot Nothing Then
                     cmbTaxCode.SelectedIndex = CInt(rkApp.GetValue("tax", 0))
+                    rkApp.Close()
                 End If
             Catch ex As Exception
             End Try
@@ -248,9 +253,10 @@ Partial Public Class su_admin_import_page
             cmbDefaultShipMethod.DisplayMemberPath = "ShipMethod"
             cmbDefaultShipMethod.ItemsSource = dsoeAttributesCache.Tables(1).DefaultView
             Try
-                Dim rkApp As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, True)
+                Dim rkApp As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, False)
                 If rkApp IsNot Nothing Then
                     cmbDefaultShipMethod.SelectedIndex = CInt(rkApp.GetValue("ship", 0))
+                    rkApp.Close()
                 End If
             Catch ex As Exception
             End Try
@@ -405,14 +411,14 @@ Partial Public Class su_admin_import_page
     End Sub
 
     Private Sub btnNextImport_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        If dgvImport.SelectedRows(0).Index < dgvImport.Rows.Count - 1 Then
+        If dgvImport.SelectedRows.Count > 0 AndAlso dgvImport.SelectedRows(0).Index < dgvImport.Rows.Count - 1 Then
             dgvImport.CurrentCell = dgvImport.Rows(dgvImport.CurrentCell.RowIndex + 1).Cells(0)
             setErrorStatus()
         End If
     End Sub
 
     Private Sub btnPreviousImport_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        If dgvImport.SelectedRows(0).Index > 0 Then
+        If dgvImport.SelectedRows.Count > 0 AndAlso dgvImport.SelectedRows(0).Index > 0 Then
             dgvImport.CurrentCell = dgvImport.Rows(dgvImport.CurrentCell.RowIndex - 1).Cells(0)
             setErrorStatus()
         End If
@@ -508,10 +514,11 @@ Partial Public Class su_admin_import_page
                     ' the first 18 columns made in tableSchema. There is no quoting, so a field
                     ' cannot hold a comma. Fields may be empty; validate later turns blanks into
                     ' defaults.
-                    Dim myRegEx As String = "^([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*)$"
+                    Dim myRegEx As String = "^([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*)\r?$"
                     Dim mc As MatchCollection = Regex.Matches(strImport, myRegEx, RegexOptions.Multiline)
                     If mc.Count = 0 Then
                         MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        dtImport.EndLoadData()
                         Exit Sub
                     End If
                     ' Every element is overwritten on each match, so this one array serves all
@@ -568,8 +575,11 @@ Partial Public Class su_admin_import_page
                     Dim strSheet As String = txtWorkSheetName.Text.Replace("]", "")
                     Dim myDataAdapter As New OleDb.OleDbDataAdapter("Select * from [" & strSheet & "$]", strXlsConnect)
                     xlconnect.Open()
-                    myDataAdapter.Fill(dtImport)
-                    xlconnect.Close()
+                    Try
+                        myDataAdapter.Fill(dtImport)
+                    Finally
+                        xlconnect.Close()
+                    End Try
                 End If
             End If
 
@@ -754,6 +764,9 @@ Partial Public Class su_admin_import_page
                 ' specified" when both apply.
                 If Not verifyAccNameNewDB(CStr(rw("AccountName"))) Then
                     rw.SetColumnError("AccountName", "Account name exists")
+                End If
+                If rw("AccountName") <> "" AndAlso dtImport.Select("AccountName = '" & CStr(rw("AccountName")).Replace("'", "''") & "'").Length > 1 Then
+                    rw.SetColumnError("AccountName", "Account name repeated in import")
                 End If
 
                 'suppType mandatory
@@ -999,6 +1012,8 @@ Partial Public Class su_admin_import_page
                 Dim rkapp2 As Microsoft.Win32.RegistryKey = rksch.CreateSubKey(Name)
                 rkapp2.SetValue("type", cmbType.SelectedIndex.ToString)
                 rkapp2.Close()
+                rksch.Close()
+                rkSft.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1014,6 +1029,8 @@ Partial Public Class su_admin_import_page
                 Dim rkapp2 As Microsoft.Win32.RegistryKey = rksch.CreateSubKey(Name)
                 rkapp2.SetValue("status", cmbStatus.SelectedIndex.ToString)
                 rkapp2.Close()
+                rksch.Close()
+                rkSft.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1029,6 +1046,8 @@ Partial Public Class su_admin_import_page
                 Dim rkapp2 As Microsoft.Win32.RegistryKey = rksch.CreateSubKey(Name)
                 rkapp2.SetValue("region", cmbRegion.SelectedIndex.ToString)
                 rkapp2.Close()
+                rksch.Close()
+                rkSft.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1044,6 +1063,8 @@ Partial Public Class su_admin_import_page
                 Dim rkapp2 As Microsoft.Win32.RegistryKey = rksch.CreateSubKey(Name)
                 rkapp2.SetValue("currency", cmbCurrency.SelectedIndex.ToString)
                 rkapp2.Close()
+                rksch.Close()
+                rkSft.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1059,6 +1080,8 @@ Partial Public Class su_admin_import_page
                 Dim rkapp2 As Microsoft.Win32.RegistryKey = rksch.CreateSubKey(Name)
                 rkapp2.SetValue("tax", cmbTaxCode.SelectedIndex.ToString)
                 rkapp2.Close()
+                rksch.Close()
+                rkSft.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1074,6 +1097,8 @@ Partial Public Class su_admin_import_page
                 Dim rkapp2 As Microsoft.Win32.RegistryKey = rksch.CreateSubKey(Name)
                 rkapp2.SetValue("ship", cmbDefaultShipMethod.SelectedIndex.ToString)
                 rkapp2.Close()
+                rksch.Close()
+                rkSft.Close()
             End If
         Catch ex As Exception
         End Try
