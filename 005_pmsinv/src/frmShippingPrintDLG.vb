@@ -67,7 +67,9 @@ Public Class frmShippingPrintDLG
             ("SOFTWARE\Beltevex\ShipPrint1", True)
             If Not rk Is Nothing Then
                 ' A saved index beyond the list throws, and the Catch leaves index 0 selected.
-                cmbPaperSize.SelectedIndex = rk.GetValue("PaperSize", 0)
+                Dim paperIndex As Object = rk.GetValue("PaperSize", 0)
+                rk.Close()
+                cmbPaperSize.SelectedIndex = paperIndex
             End If
             rk.Close()
 
@@ -312,6 +314,13 @@ Public Class frmShippingPrintDLG
         e.Graphics.DrawString(CStr(dtBadr.Rows(shippingadr).Item(3) + "   " + dtBadr.Rows(shippingadr).Item(4)), badrfont, Brushes.Black, leftMargin + 175, topMargin)
         topMargin = topMargin + smallHeight
         e.Graphics.DrawString(CStr(dtBadr.Rows(shippingadr).Item(5)), badrfont, Brushes.Black, leftMargin + 175, topMargin)
+        normfont.Dispose()
+        numfont.Dispose()
+        debtfont.Dispose()
+        badrfont.Dispose()
+        smallfont.Dispose()
+        myPen.Dispose()
+        Pen3.Dispose()
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
@@ -378,6 +387,8 @@ Public Class frmShippingPrintDLG
                 Dim key As Microsoft.Win32.RegistryKey = title.CreateSubKey("ShipPrint1")
                 key.SetValue("Printer", cmbPrinters.SelectedItem)
                 key.Close()
+                title.Close()
+                resultRoot.Close()
             End If
         Catch ex As Exception
             Exit Sub
@@ -395,6 +406,8 @@ Public Class frmShippingPrintDLG
                 Dim key As Microsoft.Win32.RegistryKey = title.CreateSubKey("ShipPrint1")
                 key.SetValue("PaperSize", cmbPaperSize.SelectedIndex)
                 key.Close()
+                title.Close()
+                resultRoot.Close()
             End If
         Catch ex As Exception
             Exit Sub
@@ -416,6 +429,8 @@ Public Class frmShippingPrintDLG
                 Dim key As Microsoft.Win32.RegistryKey = title.CreateSubKey("ShipPrint1")
                 key.SetValue("landscape", landscape)
                 key.Close()
+                title.Close()
+                resultRoot.Close()
             End If
         Catch ex As Exception
             Exit Sub
@@ -433,6 +448,8 @@ Public Class frmShippingPrintDLG
                 Dim key As Microsoft.Win32.RegistryKey = title.CreateSubKey("ShipPrint1")
                 key.SetValue("left", txtLeft.Text)
                 key.Close()
+                title.Close()
+                resultRoot.Close()
             End If
         Catch ex As Exception
             Exit Sub
@@ -450,6 +467,8 @@ Public Class frmShippingPrintDLG
                 Dim key As Microsoft.Win32.RegistryKey = title.CreateSubKey("ShipPrint1")
                 key.SetValue("right", txtRight.Text)
                 key.Close()
+                title.Close()
+                resultRoot.Close()
             End If
         Catch ex As Exception
             Exit Sub
@@ -466,6 +485,8 @@ Public Class frmShippingPrintDLG
                 Dim key As Microsoft.Win32.RegistryKey = title.CreateSubKey("ShipPrint1")
                 key.SetValue("top", txtTop.Text)
                 key.Close()
+                title.Close()
+                resultRoot.Close()
             End If
         Catch ex As Exception
             Exit Sub
@@ -483,6 +504,8 @@ Public Class frmShippingPrintDLG
                 Dim key As Microsoft.Win32.RegistryKey = title.CreateSubKey("ShipPrint1")
                 key.SetValue("bottom", txtBottom.Text)
                 key.Close()
+                title.Close()
+                resultRoot.Close()
             End If
         Catch ex As Exception
             Exit Sub
