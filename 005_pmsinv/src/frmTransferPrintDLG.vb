@@ -60,7 +60,7 @@ Public Class frmTransferPrintDLG
         ' if none then set default
         Try
             cmbPrinters.SelectedIndex = 0
-            Dim key1 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint1", True)
+            Dim key1 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint1", False)
             If Not key1 Is Nothing Then
                 cmbPrinters.SelectedItem = (key1.GetValue("Printer", 0))
             End If
@@ -71,18 +71,20 @@ Public Class frmTransferPrintDLG
         End Try
         Try
             cmbPaperSize.SelectedIndex = 0
-            Dim key2 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint2", True)
+            Dim key2 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint2", False)
             If Not key2 Is Nothing Then
                 ' A stored index past the end of the list throws. The empty Catch then keeps index
                 ' 0 from the line above.
-                cmbPaperSize.SelectedIndex = key2.GetValue("PaperSize", 0)
+                Dim paperIndex As Object = key2.GetValue("PaperSize", 0)
+                key2.Close()
+                cmbPaperSize.SelectedIndex = paperIndex
             End If
             key2.Close()
         Catch ex As Exception
         End Try
         '******** default orientation printing ***********
         Try
-            Dim key3 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint3", True)
+            Dim key3 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint3", False)
             If Not key3 Is Nothing Then
                 ' Any stored value other than 1 or 0 leaves the designer default, Portrait,
                 ' checked.
@@ -103,7 +105,7 @@ Public Class frmTransferPrintDLG
             ' Margins are hundredths of an inch, so 25 is a quarter inch. These defaults apply
             ' when the key or value is missing.
             txtLeft.Text = 25
-            Dim key4 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint4", True)
+            Dim key4 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint4", False)
             If Not key4 Is Nothing Then
                 txtLeft.Text = key4.GetValue("left", 25)
             End If
@@ -113,7 +115,7 @@ Public Class frmTransferPrintDLG
         '******** default margin right printing ***********
         Try
             txtRight.Text = 10
-            Dim key5 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint5", True)
+            Dim key5 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint5", False)
             If Not key5 Is Nothing Then
                 txtRight.Text = key5.GetValue("right", 10)
             End If
@@ -123,7 +125,7 @@ Public Class frmTransferPrintDLG
         '******** default margin top printing ***********
         Try
             txtTop.Text = 25
-            Dim key6 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint6", True)
+            Dim key6 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint6", False)
             If Not key6 Is Nothing Then
                 txtTop.Text = key6.GetValue("top", 25)
             End If
@@ -133,7 +135,7 @@ Public Class frmTransferPrintDLG
         '******** default margin bottom printing ***********
         Try
             txtBottom.Text = 10
-            Dim key7 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint7", True)
+            Dim key7 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint7", False)
             If Not key7 Is Nothing Then
                 txtBottom.Text = key7.GetValue("bottom", 10)
             End If
@@ -312,6 +314,14 @@ Public Class frmTransferPrintDLG
         yPos += txtHeight
         e.Graphics.DrawString(dtBadr.Rows(shippingadr).Item(5), rfont, Brushes.Black, xPos + 175, yPos)
 
+        cfont.Dispose()
+        hfont.Dispose()
+        mFont.Dispose()
+        rfont.Dispose()
+        ifont.Dispose()
+        sp.Dispose()
+        sp1.Dispose()
+
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
@@ -366,6 +376,8 @@ Public Class frmTransferPrintDLG
                 Dim app1a As RegistryKey = software1a.CreateSubKey("TrsPrint1")
                 app1a.SetValue("Printer", cmbPrinters.SelectedItem)
                 app1a.Close()
+                software1a.Close()
+                rootKey1a.Close()
             End If
         Catch ex As Exception
             ' Each Catch exits the whole save, so one failing section skips every later one. With
@@ -387,6 +399,8 @@ Public Class frmTransferPrintDLG
                 Dim app1 As RegistryKey = software1.CreateSubKey("TrsPrint2")
                 app1.SetValue("PaperSize", cmbPaperSize.SelectedIndex)
                 app1.Close()
+                software1.Close()
+                rootKey1.Close()
             End If
         Catch ex As Exception
             Exit Sub
@@ -408,6 +422,8 @@ Public Class frmTransferPrintDLG
                 Dim app2a As RegistryKey = software2a.CreateSubKey("TrsPrint3")
                 app2a.SetValue("landscape", landscape)
                 app2a.Close()
+                software2a.Close()
+                rootKey2a.Close()
             End If
         Catch ex As Exception
             Exit Sub
@@ -426,6 +442,8 @@ Public Class frmTransferPrintDLG
                 Dim app4 As RegistryKey = software4.CreateSubKey("TrsPrint4")
                 app4.SetValue("left", txtLeft.Text)
                 app4.Close()
+                software4.Close()
+                rootKey4.Close()
             End If
         Catch ex As Exception
             Exit Sub
@@ -442,6 +460,8 @@ Public Class frmTransferPrintDLG
                 Dim app5 As RegistryKey = software5.CreateSubKey("TrsPrint5")
                 app5.SetValue("right", txtRight.Text)
                 app5.Close()
+                software5.Close()
+                rootKey5.Close()
             End If
         Catch ex As Exception
             Exit Sub
@@ -458,6 +478,8 @@ Public Class frmTransferPrintDLG
                 Dim app6 As RegistryKey = software6.CreateSubKey("TrsPrint6")
                 app6.SetValue("top", txtTop.Text)
                 app6.Close()
+                software6.Close()
+                rootKey6.Close()
             End If
         Catch ex As Exception
             Exit Sub
@@ -474,6 +496,8 @@ Public Class frmTransferPrintDLG
                 Dim app7 As RegistryKey = software7.CreateSubKey("TrsPrint7")
                 app7.SetValue("bottom", txtBottom.Text)
                 app7.Close()
+                software7.Close()
+                rootKey7.Close()
             End If
         Catch ex As Exception
 
