@@ -82,7 +82,9 @@ Public Class frmStoresLocPrintDLG
                 ' The stored value is an index into the list from LoadPaperSizes, which comes from
                 ' the default printer. If that printer's paper list changes, the same index
                 ' selects a different size.
-                cmbPaperSize.SelectedIndex = registrykey2.GetValue("PaperSize", 0)
+                Dim paperIndex As Object = registrykey2.GetValue("PaperSize", 0)
+                registrykey2.Close()
+                cmbPaperSize.SelectedIndex = paperIndex
             End If
             registrykey2.Close()
 
@@ -183,6 +185,7 @@ Public Class frmStoresLocPrintDLG
         top += lineheight
         e.Graphics.DrawString(locItemNumber & "  " & locDescription, _
                              font2, Brushes.Black, left, top)
+        font2.Dispose()
 
     End Sub
 
@@ -347,6 +350,8 @@ Public Class frmStoresLocPrintDLG
                 Dim registrykey5 As RegistryKey = registrykey4.CreateSubKey("StorePrint1")
                 registrykey5.SetValue("Printer", cmbPrinters.SelectedItem)
                 registrykey5.Close()
+                registrykey4.Close()
+                registrykey3.Close()
             End If
         Catch ex As Exception
             Return
@@ -364,6 +369,8 @@ Public Class frmStoresLocPrintDLG
                 Dim registrykey5 As RegistryKey = registrykey4.CreateSubKey("StorePrint1")
                 registrykey5.SetValue("PaperSize", cmbPaperSize.SelectedIndex)
                 registrykey5.Close()
+                registrykey4.Close()
+                registrykey3.Close()
             End If
         Catch ex As Exception
             Return
@@ -387,6 +394,8 @@ Public Class frmStoresLocPrintDLG
                 Dim registrykey5 As RegistryKey = registrykey4.CreateSubKey("StorePrint1")
                 registrykey5.SetValue("landscape", landscape)
                 registrykey5.Close()
+                registrykey4.Close()
+                registrykey3.Close()
             End If
         Catch ex As Exception
             Return
@@ -403,6 +412,8 @@ Public Class frmStoresLocPrintDLG
                 Dim registrykey5 As RegistryKey = registrykey4.CreateSubKey("StorePrint1")
                 registrykey5.SetValue("left", txtLeft.Text)
                 registrykey5.Close()
+                registrykey4.Close()
+                registrykey3.Close()
             End If
         Catch ex As Exception
             Return
@@ -419,6 +430,8 @@ Public Class frmStoresLocPrintDLG
                 Dim registrykey5 As RegistryKey = registrykey4.CreateSubKey("StorePrint1")
                 registrykey5.SetValue("right", txtRight.Text)
                 registrykey5.Close()
+                registrykey4.Close()
+                registrykey3.Close()
             End If
         Catch ex As Exception
             Return
@@ -435,6 +448,8 @@ Public Class frmStoresLocPrintDLG
                 Dim registrykey5 As RegistryKey = registrykey4.CreateSubKey("StorePrint1")
                 registrykey5.SetValue("top", txtTop.Text)
                 registrykey5.Close()
+                registrykey4.Close()
+                registrykey3.Close()
             End If
         Catch ex As Exception
             Return
@@ -452,6 +467,8 @@ Public Class frmStoresLocPrintDLG
                 Dim registrykey5 As RegistryKey = registrykey4.CreateSubKey("StorePrint1")
                 registrykey5.SetValue("bottom", txtBottom.Text)
                 registrykey5.Close()
+                registrykey4.Close()
+                registrykey3.Close()
             End If
         Catch ex As Exception
 
