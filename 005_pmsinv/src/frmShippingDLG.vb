@@ -130,12 +130,14 @@ Public Class frmShippingDLG
             ' PDF (index 1) is the default if the settings key is missing or holds an index
             ' outside the three items.
             cmbPrintAcrobat.SelectedIndex = 1
-            reg0 = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", True)
+            reg0 = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", False)
             If Not reg0 Is Nothing Then
                 ' Settings are stored under the ShipNote1 key in HKEY_CURRENT_USER. Each value is
                 ' read in its own Try block, so one bad value does not stop the others from
                 ' loading.
-                cmbPrintAcrobat.SelectedIndex = reg0.GetValue("Position", 1)
+                Dim savedPosition As Object = reg0.GetValue("Position", 1)
+                reg0.Close()
+                cmbPrintAcrobat.SelectedIndex = savedPosition
             End If
         Catch ex As Exception
             cmbPrintAcrobat.SelectedIndex = 1
@@ -143,9 +145,10 @@ Public Class frmShippingDLG
 
         Dim reg As Microsoft.Win32.RegistryKey
         Try
-            reg = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", True)
+            reg = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", False)
             If Not reg Is Nothing Then
                 filepath = reg.GetValue("filepath", "")
+                reg.Close()
             End If
         Catch ex As Exception
             filepath = ""
@@ -157,9 +160,11 @@ Public Class frmShippingDLG
         NumericPrintCopies.Value = 2
         Dim reg1 As Microsoft.Win32.RegistryKey
         Try
-            reg1 = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", True)
+            reg1 = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", False)
             If Not reg1 Is Nothing Then
-                NumericPrintCopies.Value = reg1.GetValue("Copies", 2)
+                Dim savedCopies As Object = reg1.GetValue("Copies", 2)
+                reg1.Close()
+                NumericPrintCopies.Value = savedCopies
             End If
         Catch ex As Exception
             NumericPrintCopies.Value = 2
@@ -167,11 +172,13 @@ Public Class frmShippingDLG
 
         Dim reg2 As Microsoft.Win32.RegistryKey
         Try
-            reg2 = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", True)
+            reg2 = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", False)
             If Not reg2 Is Nothing Then
                 ' The checkboxes are saved with SetValue on a Boolean, so they are stored as the
                 ' strings "True" and "False" and converted back on read.
-                chkIncludeAddressLabels.Checked = reg2.GetValue("Labels", 0)
+                Dim savedLabels As Object = reg2.GetValue("Labels", 0)
+                reg2.Close()
+                chkIncludeAddressLabels.Checked = savedLabels
             End If
         Catch ex As Exception
             ' do nothing
@@ -179,9 +186,11 @@ Public Class frmShippingDLG
 
         Dim reg3 As Microsoft.Win32.RegistryKey
         Try
-            reg3 = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", True)
+            reg3 = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", False)
             If Not reg3 Is Nothing Then
-                chkLogo.Checked = reg3.GetValue("logo", 0)
+                Dim savedLogo As Object = reg3.GetValue("logo", 0)
+                reg3.Close()
+                chkLogo.Checked = savedLogo
             End If
         Catch ex As Exception
             ' do nothing
@@ -189,9 +198,10 @@ Public Class frmShippingDLG
 
         Dim reg4 As Microsoft.Win32.RegistryKey
         Try
-            reg4 = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", True)
+            reg4 = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", False)
             If Not reg4 Is Nothing Then
                 txtShippingNotes.Text = reg4.GetValue("Notes", 1)
+                reg4.Close()
             End If
         Catch ex As Exception
             txtShippingNotes.Text = 1
@@ -200,9 +210,10 @@ Public Class frmShippingDLG
         Dim reg5 As Microsoft.Win32.RegistryKey
         Try
             txtDocName.Text = "Shipping Note"
-            reg5 = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", True)
+            reg5 = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\ShipNote1", False)
             If Not reg5 Is Nothing Then
                 txtDocName.Text = reg5.GetValue("docName", "Shipping Note")
+                reg5.Close()
             End If
         Catch ex As Exception
             txtDocName.Text = "Shipping Note"
@@ -1081,6 +1092,13 @@ Public Class frmShippingDLG
         End If
         pc = pc + 1
         e.Graphics.DrawString("Page: " & pc.ToString, fontFoot, Brushes.Black, e.MarginBounds.Right - 40, e.MarginBounds.Bottom) ' page number
+        fontHead.Dispose()
+        fontDefault.Dispose()
+        fontFoot.Dispose()
+        fontTitle.Dispose()
+        fontAddress.Dispose()
+        pen1.Dispose()
+        pen2.Dispose()
     End Sub
     Private Function balanceCheck() As Boolean
 
@@ -1738,14 +1756,15 @@ Public Class frmShippingDLG
             Dim stream As FileStream = New FileStream(fullPath, FileMode.Create, FileAccess.Write)
 
             ' Write document to output stream
-            doc.Generate(stream)
+            Try
+                doc.Generate(stream)
+            Finally
+                stream.Close()
+            End Try
 
             ' The file name shown here is used afterwards by the document log, the email check,
             ' and as the email's attachment name.
             lblPDFfilename.Text = filename & ".pdf"
-
-            ' Close stream
-            stream.Close()
 
         Catch ex As Exception
             Dim msg As String = Me.Text & " , Error  - unable to generate pdf  "
@@ -1782,17 +1801,19 @@ Public Class frmShippingDLG
     End Sub
     Private Sub eMailInvoice(ByVal MsgFrom As String, ByVal MsgTo As String, ByVal MsgSubject As String, ByVal MsgBody As String)
         ' generates  email
+        Dim msg As MailMessage = Nothing
         Try
             Dim attachment As Attachment
-            Dim msg As New MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
+            msg = New MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
 
             ' The attachment is the file last saved by SaveAsPDF in this dialog.
             attachment = New Attachment(fullPath)
             msg.Attachments.Add(attachment)
 
-            Dim emailClient As New SmtpClient(My.Settings.MailServer)
+            Using emailClient As New SmtpClient(My.Settings.MailServer)
             emailClient.UseDefaultCredentials = True
             emailClient.Send(msg)
+            End Using
 
             ToolStripStatusLabel2.Text = "Shipping notification emailed"
 
@@ -1802,11 +1823,12 @@ Public Class frmShippingDLG
             'write a line to the file
             writer.WriteLine("{0} {1} {2} {3}", Now(), lblPDFfilename.Text, MsgFrom, MsgTo)
             writer.Close()
-            msg.Dispose()
 
         Catch ex As System.FormatException
             ' badly formatted eMail
-            ErrorMsgWrite.WriteMsg(Me.Text & " - Unable to email", ex.InnerException.Message & "  " & ex.Message, True)
+            ErrorMsgWrite.WriteMsg(Me.Text & " - Unable to email", If(ex.InnerException IsNot Nothing, ex.InnerException.Message, "") & "  " & ex.Message, True)
+        Finally
+            If msg IsNot Nothing Then msg.Dispose()
         End Try
 
     End Sub
@@ -1950,6 +1972,8 @@ Public Class frmShippingDLG
                 Dim schh As RegistryKey = sch.CreateSubKey("ShipNote1")
                 schh.SetValue("Position", cmbPrintAcrobat.SelectedIndex)
                 schh.Close()
+                sch.Close()
+                soft.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1967,6 +1991,8 @@ Public Class frmShippingDLG
                 Dim schh As RegistryKey = sch.CreateSubKey("ShipNote1")
                 schh.SetValue("filepath", filepath)
                 schh.Close()
+                sch.Close()
+                soft.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1983,6 +2009,8 @@ Public Class frmShippingDLG
                 Dim schh As RegistryKey = sch.CreateSubKey("ShipNote1")
                 schh.SetValue("Copies", NumericPrintCopies.Value)
                 schh.Close()
+                sch.Close()
+                soft.Close()
             End If
         Catch ex As Exception
             ' If saving Copies fails, the method returns here, so Labels, logo, Notes and docName
@@ -2002,6 +2030,8 @@ Public Class frmShippingDLG
                 Dim schh As RegistryKey = sch.CreateSubKey("ShipNote1")
                 schh.SetValue("Labels", chkIncludeAddressLabels.Checked)
                 schh.Close()
+                sch.Close()
+                soft.Close()
             End If
         Catch ex As Exception
         End Try
@@ -2018,6 +2048,8 @@ Public Class frmShippingDLG
                 Dim schh As RegistryKey = sch.CreateSubKey("ShipNote1")
                 schh.SetValue("logo", chkLogo.Checked)
                 schh.Close()
+                sch.Close()
+                soft.Close()
             End If
         Catch ex As Exception
         End Try
@@ -2034,6 +2066,8 @@ Public Class frmShippingDLG
                 Dim schh As RegistryKey = sch.CreateSubKey("ShipNote1")
                 schh.SetValue("Notes", txtShippingNotes.Text)
                 schh.Close()
+                sch.Close()
+                soft.Close()
             End If
         Catch ex As Exception
         End Try
@@ -2053,6 +2087,8 @@ Public Class frmShippingDLG
                     Dim schh As RegistryKey = sch.CreateSubKey("ShipNote1")
                     schh.SetValue("docName", txtDocName.Text)
                     schh.Close()
+                    sch.Close()
+                    soft.Close()
                 End If
             Catch ex As Exception
             End Try
