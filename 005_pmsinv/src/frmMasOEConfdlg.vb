@@ -124,9 +124,10 @@ Public Class frmMasOEConfdlg
 
         Try
             Dim key As RegistryKey
-            key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\OE8", True)
+            key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\OE8", False)
             If key IsNot Nothing Then
                 filepath = key.GetValue("filepath", "")
+                key.Close()
             End If
         Catch exErr As Exception
             filepath = ""
@@ -135,10 +136,11 @@ Public Class frmMasOEConfdlg
 
         Try
             Dim key As RegistryKey
-            key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\OE9", True)
+            key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\OE9", False)
             If key IsNot Nothing Then
                 ' saveIndexes stores this as 0 or 1. Any non-zero value ticks "Always Create".
                 intAck = key.GetValue("ack", "0")
+                key.Close()
             End If
         Catch exErr As Exception
             intAck = 0
@@ -184,7 +186,7 @@ Public Class frmMasOEConfdlg
             dv.Sort = "AddressType"
             Dim intx As Integer = dv.Find("Purchasing")
             If intx >= 0 Then
-                cmbAddressType.SelectedIndex = intx
+                cmbAddressType.SelectedIndex = dtAddresses.Rows.IndexOf(dv(intx).Row)
             Else
                 For intx = 0 To dtAddresses.Rows.Count - 1
                     If dtAddresses.Rows(intx)("AddressID") = m_addressID Then Exit For
@@ -412,6 +414,7 @@ Public Class frmMasOEConfdlg
             MessageBox.Show("Company sales address not defined.", "Document create", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
+        adrFr = dtBadr.Rows.IndexOf(dv(adrFr).Row)
 
         ' The combo index is used directly as a row index into dtCadr, so dtCadr must hold its
         ' rows in the same order as the combo's items.
@@ -951,11 +954,14 @@ Public Class frmMasOEConfdlg
             ' acknowledgement for the same order when the PDF is produced again.
             fullPath = filepath + "\" + inNumber + ".pdf"
             Dim fileStream As New FileStream(fullPath, FileMode.Create, FileAccess.Write)
-            pdfDocument.Generate(fileStream)
+            Try
+                pdfDocument.Generate(fileStream)
+            Finally
+                fileStream.Close()
+            End Try
             ' fullPath and this label are what the open and email buttons check to decide that a
             ' PDF exists.
             lblPDFfilename.Text = inNumber + ".pdf"
-            fileStream.Close()
 
 
         Catch exErr As Exception
@@ -1046,24 +1052,27 @@ Public Class frmMasOEConfdlg
     ''' than FormatException reach the Catch in cmdEmail_Click.
     ''' </summary>
     Private Sub eMailInvoice(ByVal MsgFrom As String, ByVal MsgTo As String, ByVal MsgSubject As String, ByVal MsgBody As String)
+        Dim msg As System.Net.Mail.MailMessage = Nothing
         Try
-            Dim msg As New System.Net.Mail.MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
+            msg = New System.Net.Mail.MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
             Dim attachment As New System.Net.Mail.Attachment(fullPath)
             msg.Attachments.Add(attachment)
 
-            Dim smtp As New System.Net.Mail.SmtpClient(My.Settings.MailServer)
+            Using smtp As New System.Net.Mail.SmtpClient(My.Settings.MailServer)
 
             smtp.UseDefaultCredentials = True
             smtp.Send(msg)
+            End Using
             lblEmailStatus.Text = "Acknowledgement emailed"
             Dim objWriter As New System.IO.StreamWriter(filepath & "\emailLog-SalesOrderAck.txt", True)
             objWriter.WriteLine()
             objWriter.WriteLine("{0}  {1}  {2}  {3}", Now, lblPDFfilename.Text, MsgFrom, MsgTo)
             objWriter.Close()
 
-            msg.Dispose()
         Catch ex As FormatException
-            ErrorMsgWrite.WriteMsg(Me.Text & " - Unable to email", ex.InnerException.Message & "  " & ex.Message, True)
+            ErrorMsgWrite.WriteMsg(Me.Text & " - Unable to email", If(ex.InnerException IsNot Nothing, ex.InnerException.Message, "") & "  " & ex.Message, True)
+        Finally
+            If msg IsNot Nothing Then msg.Dispose()
         End Try
     End Sub
     Private Sub cmdOpenPDF_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOpenPDF.Click
@@ -1118,6 +1127,8 @@ Public Class frmMasOEConfdlg
                 regSubKey = regBeltevex.CreateSubKey("OE5")
                 regSubKey.SetValue("TimeReq", txtTimeRequired.Text)
                 regSubKey.Close()
+                regBeltevex.Close()
+                regKey.Close()
             End If
         Catch exErr As Exception
         End Try
@@ -1139,6 +1150,8 @@ Public Class frmMasOEConfdlg
                 regSubKey = regBeltevex.CreateSubKey("OE6")
                 regSubKey.SetValue("Notes", txtNotes.Text)
                 regSubKey.Close()
+                regBeltevex.Close()
+                regKey.Close()
             End If
         Catch exErr As Exception
         End Try
@@ -1160,6 +1173,8 @@ Public Class frmMasOEConfdlg
                 regSubKey = regBeltevex.CreateSubKey("OE8")
                 regSubKey.SetValue("filepath", filepath)
                 regSubKey.Close()
+                regBeltevex.Close()
+                regKey.Close()
             End If
         Catch exErr As Exception
             Exit Sub
@@ -1187,6 +1202,8 @@ Public Class frmMasOEConfdlg
                 regSubKey = regBeltevex.CreateSubKey("OE9")
                 regSubKey.SetValue("ack", ack)
                 regSubKey.Close()
+                regBeltevex.Close()
+                regKey.Close()
             End If
         Catch exErr As Exception
             Exit Sub
