@@ -206,6 +206,10 @@ Partial Public Class soe_entry_page
                               "  Printed by: " + My.Settings.UserName, font12cn, Brushes.Black,
                                       e.MarginBounds.Left, (e.MarginBounds.Bottom))
             End If
+            stringFormat.Dispose()
+            fontHead.Dispose()
+            printFont.Dispose()
+            font12cn.Dispose()
 
         Catch ex As Exception
             Dim strS = Me.Title + " , Error  - unable to print order status  "
@@ -302,25 +306,28 @@ Partial Public Class soe_entry_page
 
     End Sub
     Private Sub eMailInvoice(ByVal MsgFrom As String, ByVal MsgTo As String, ByVal MsgSubject As String, ByVal MsgBody As String)
+        Dim msg As System.Net.Mail.MailMessage = Nothing
         Try
 
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-            Dim msg As New System.Net.Mail.MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
+            msg = New System.Net.Mail.MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
             Dim attach As System.Net.Mail.Attachment
             attach = New System.Net.Mail.Attachment(fullPath)
             msg.Attachments.Add(attach)
 
 
-            Dim client As New System.Net.Mail.SmtpClient(My.Settings.MailServer)
+            Using client As New System.Net.Mail.SmtpClient(My.Settings.MailServer)
             ' Mail is sent with the credentials of the logged-on Windows user.
             client.UseDefaultCredentials = True
             client.Send(msg)
+            End Using
             Me.lblStatus.Text = "Document emailed"
-            ' Disposing the message also releases the attachment's hold on the PDF file.
-            msg.Dispose()
 
         Catch ex As System.FormatException
-            ErrorMsgWrite.WriteMsg(Me.Title + " - Unable to email", ex.InnerException.Message + "  " + ex.Message, True)
+            ErrorMsgWrite.WriteMsg(Me.Title + " - Unable to email", If(ex.InnerException IsNot Nothing, ex.InnerException.Message, "") + "  " + ex.Message, True)
+        Finally
+            ' Disposing the message also releases the attachment's hold on the PDF file.
+            If msg IsNot Nothing Then msg.Dispose()
         End Try
 
 
@@ -357,6 +364,7 @@ Partial Public Class soe_entry_page
             MessageBox.Show("Company sales address not defined.", "Document create", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End If
+        adrFr = dtBadr.Rows.IndexOf(dvW(adrFr).Row)
         If Me.chkAllCust.IsChecked = False Then
             ' adrTo is the index of the selected address type. It is later used as a row index
             ' into dtLocations, so the combo items must be in the same order as those rows.
