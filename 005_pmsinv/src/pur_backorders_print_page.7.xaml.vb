@@ -71,22 +71,23 @@ Partial Public Class pur_backorders_print_page
     End Sub
 
     Private Sub eMailInvoice(ByVal MsgFrom As String, ByVal MsgTo As String, ByVal MsgSubject As String, ByVal MsgBody As String)
+        Dim msg As System.Net.Mail.MailMessage = Nothing
         Try
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             Dim attachment As System.Net.Mail.Attachment
-            Dim client As System.Net.Mail.SmtpClient
             ' Create Mail Message
-            Dim msg As New System.Net.Mail.MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
+            msg = New System.Net.Mail.MailMessage(MsgFrom, MsgTo, MsgSubject, MsgBody)
             ' Add attachment
             attachment = New System.Net.Mail.Attachment(fullPath) ' Add to Message.Attachments Collection
             msg.Attachments.Add(attachment)
 
             ' Construct a SmtpClient using App.config defined mail server
-            client = New System.Net.Mail.SmtpClient(My.Settings.MailServer)
+            Using client As New System.Net.Mail.SmtpClient(My.Settings.MailServer)
             ' Authenticates with the Windows account of the current user.
             client.UseDefaultCredentials = True
             client.Send(msg) ' Send the Email
+            End Using
 
             txtCaptionText.Text = "Purchase order emailed"
 
@@ -96,12 +97,13 @@ Partial Public Class pur_backorders_print_page
             ' Each entry is a blank line, then the time, PDF file name, sender and recipient.
             oWrite.WriteLine("{0} {1} {2} {3}", Now(), Me.lblPDFfilename.Text, MsgFrom, MsgTo)
             oWrite.Close()
-            msg.Dispose()
         Catch e As FormatException
             Dim innerMsg As String = ""
             If e.InnerException IsNot Nothing Then innerMsg = e.InnerException.Message
             ErrorMsgWrite.WriteMsg(Me.Title & " - Unable to email", innerMsg & "  " & e.Message, True)
             Return
+        Finally
+            If msg IsNot Nothing Then msg.Dispose()
         End Try
     End Sub
 
