@@ -84,9 +84,8 @@ Partial Public Class pur_sro_print_page
 
     Private Sub eMailInvoice(MsgFrom As String, MsgTo As String, MsgSubject As String, MsgBody As String)
         ' send email 
-        Dim MailMsg As MailMessage
+        Dim MailMsg As MailMessage = Nothing
         Dim MailAttach As Attachment
-        Dim sClient As SmtpClient
 
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
@@ -94,11 +93,12 @@ Partial Public Class pur_sro_print_page
             MailAttach = New Attachment(fullPath)
             MailMsg.Attachments.Add(MailAttach)
 
-            sClient = New SmtpClient(My.Settings.MailServer)
+            Using sClient As New SmtpClient(My.Settings.MailServer)
             ' The mail server is authenticated with the Windows account running the application,
             ' so no user name or password is stored here.
             sClient.UseDefaultCredentials = True
             sClient.Send(MailMsg)
+            End Using
 
             txtCaptionText.Text = "Purchase order emailed"
 
@@ -110,10 +110,6 @@ Partial Public Class pur_sro_print_page
             MyFile.WriteLine("{0} {1} {2} {3}", Now, lblPDFfilename.Text, MsgFrom, MsgTo)
             MyFile.Close()
 
-            ' Disposing the message also disposes its attachment, which releases the open handle
-            ' on the PDF file.
-            MailMsg.Dispose()
-
         Catch exp As System.FormatException
             ' Only address format errors are logged here; server or attachment failures pass up to
             ' btneMail_Click, which logs them.
@@ -122,6 +118,10 @@ Partial Public Class pur_sro_print_page
                 innerMsg = exp.InnerException.Message
             End If
             ErrorMsgWrite.WriteMsg(Me.Title & " - Unable to email", innerMsg & "  " & exp.Message, True)
+        Finally
+            ' Disposing the message also disposes its attachment, which releases the open handle
+            ' on the PDF file.
+            If MailMsg IsNot Nothing Then MailMsg.Dispose()
         End Try
 
 
