@@ -376,10 +376,11 @@ Partial Public Class inv_consignment_stock_page
                 t.DropLayout()
                 t.Width = 570
                 t.Measure(pg.Graphics)
-                ' The row just added would end within 60 points of the 700 limit. Stepping the
-                ' counter back makes the loop revisit the same status row, so it starts the next
-                ' page under a fresh header instead of being lost.
-                If t.Top + t.Height + 60 > boxY Then
+                ' The row just added would end within 60 points of the 700 limit, and the table
+                ' already holds other status rows or starts below the first page's address.
+                ' Stepping the counter back makes the loop revisit the same status row, so it starts
+                ' the next page under a fresh header instead of being lost.
+                If t.Top + t.Height + 60 > boxY AndAlso (t.Rows.Size > 2 OrElse t.Top > 45) Then
                     ctr1 = ctr1 - 1
                     ' Drops the row that did not fit, which is always the last one. The table is
                     ' measured again so it is drawn at its shortened height.
@@ -433,9 +434,12 @@ Partial Public Class inv_consignment_stock_page
             fullPath = filePath & "\" & reportTmSt & ".pdf"
             ' Save the document.  
             f = New System.IO.FileStream(fullPath, FileMode.Create, FileAccess.Write)
-            doc.Generate(f)
-            lblPDFfilename.Text = reportTmSt & ".pdf"
-            f.Close()
+            Try
+                doc.Generate(f)
+                lblPDFfilename.Text = reportTmSt & ".pdf"
+            Finally
+                f.Close()
+            End Try
         Catch ex As Exception
             Dim Title As String = Me.Title + " , Error  - unable to generate pdf  "
             ErrorMsgWrite.WriteMsg(Title, ex.Message, True)
