@@ -63,9 +63,10 @@ Partial Public Class inv_saleprice_page
 
         Try
             Dim dkey As Microsoft.Win32.RegistryKey
-            dkey = CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Name, True)
+            dkey = CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Name, False)
             If dkey IsNot Nothing Then
                 filepath = dkey.GetValue("filepath", "")
+                dkey.Close()
             End If
 
         Catch ex As Exception
@@ -80,9 +81,10 @@ Partial Public Class inv_saleprice_page
         txtNote.Text = "Prices are Net Values"
         Try
             Dim dkey As Microsoft.Win32.RegistryKey
-            dkey = CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Name, True)
+            dkey = CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Name, False)
             If dkey IsNot Nothing Then
                 txtNote.Text = dkey.GetValue("plText", "")
+                dkey.Close()
             End If
 
         Catch ex As Exception
@@ -91,11 +93,13 @@ Partial Public Class inv_saleprice_page
 
         Try
             Dim dkey As Microsoft.Win32.RegistryKey
-            dkey = CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Name, True)
+            dkey = CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Name, False)
             If dkey IsNot Nothing Then
                 ' The index is stored as a string by saveIndexes and converted back to Integer on
                 ' assignment. Any failure leaves the selection at 0.
-                cmbFilter.SelectedIndex = dkey.GetValue("cat", "0")
+                Dim catValue As Object = dkey.GetValue("cat", "0")
+                dkey.Close()
+                cmbFilter.SelectedIndex = catValue
             End If
         Catch ex As Exception
 
@@ -103,9 +107,11 @@ Partial Public Class inv_saleprice_page
 
         Try
             Dim dkey As Microsoft.Win32.RegistryKey
-            dkey = CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Name, True)
+            dkey = CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Name, False)
             If dkey IsNot Nothing Then
-                cmbPriceType.SelectedIndex = dkey.GetValue("price", "0")
+                Dim priceValue As Object = dkey.GetValue("price", "0")
+                dkey.Close()
+                cmbPriceType.SelectedIndex = priceValue
             End If
         Catch ex As Exception
 
@@ -343,6 +349,10 @@ Partial Public Class inv_saleprice_page
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, font3, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, font3, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            drawRowFormat.Dispose()
+            font1.Dispose()
+            font2.Dispose()
+            font3.Dispose()
 
         Catch ex As Exception
             Dim strM As String = Title & " , Error  - unable to print transactions  "
@@ -915,6 +925,7 @@ Partial Public Class inv_saleprice_page
                 MsgBox("Company sales address not defined.")
                 Return False
             End If
+            csales = dtBadr.Rows.IndexOf(dv(csales).Row)
 
             ' Labels are added only to non-empty tel, fax, email and contact values. dtBadr is
             ' reloaded on every call, so the prefixes do not stack.
@@ -1327,9 +1338,11 @@ Partial Public Class inv_saleprice_page
 
             Dim stream As New FileStream(fullpath, FileMode.Create, FileAccess.Write)
 
-            doc.Generate(stream)
-
-            stream.Close()
+            Try
+                doc.Generate(stream)
+            Finally
+                stream.Close()
+            End Try
 
             lblPDFfilename.Text = "file: " & inFile & ".pdf"
 
@@ -1388,6 +1401,8 @@ Partial Public Class inv_saleprice_page
                 Dim newSubkey = newKey.CreateSubKey(Name)
                 newSubkey.SetValue("filepath", filepath)
                 newSubkey.Close()
+                newKey.Close()
+                parentKey.Close()
             End If
         Catch ex As Exception
 
@@ -1405,6 +1420,8 @@ Partial Public Class inv_saleprice_page
                 Dim newSubkey = newKey.CreateSubKey(Name)
                 newSubkey.SetValue("plText", txtNote.Text)
                 newSubkey.Close()
+                newKey.Close()
+                parentKey.Close()
             End If
         Catch ex As Exception
 
@@ -1422,6 +1439,8 @@ Partial Public Class inv_saleprice_page
                 Dim newSubkey = newKey.CreateSubKey(Name)
                 newSubkey.SetValue("cat", cmbFilter.SelectedIndex.ToString)
                 newSubkey.Close()
+                newKey.Close()
+                parentKey.Close()
             End If
         Catch ex As Exception
 
@@ -1439,6 +1458,8 @@ Partial Public Class inv_saleprice_page
                 Dim newSubkey = newKey.CreateSubKey(Name)
                 newSubkey.SetValue("price", cmbPriceType.SelectedIndex.ToString)
                 newSubkey.Close()
+                newKey.Close()
+                parentKey.Close()
             End If
         Catch ex As Exception
 
