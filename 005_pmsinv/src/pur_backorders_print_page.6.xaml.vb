@@ -585,8 +585,11 @@ Partial Public Class pur_backorders_print_page
             ' FileMode.Create replaces any existing file with the same name, so printing the same
             ' order again overwrites it.
             fileStream = New System.IO.FileStream(fullPath, System.IO.FileMode.Create, FileAccess.Write)
-            doc.Generate(fileStream)
-            fileStream.Close()
+            Try
+                doc.Generate(fileStream)
+            Finally
+                fileStream.Close()
+            End Try
         Catch ex As Exception
             ' Any failure, from reading the data to writing the file, is logged and reported as
             ' False.
