@@ -504,10 +504,12 @@ Partial Public Class pur_sro_print_page
             fullPath = filepath + "\" + txtFileName + ".pdf"
             lblPDFfilename.Text = txtFileName + ".pdf"
             Dim fstream As New sio.FileStream(fullPath, sio.FileMode.Create, sio.FileAccess.Write)
-            document.Generate(fstream)
-
-            ' The file is complete only after Generate has finished writing to the stream.
-            fstream.Close()
+            Try
+                document.Generate(fstream)
+            Finally
+                ' The file is complete only after Generate has finished writing to the stream.
+                fstream.Close()
+            End Try
 
 
         Catch ex As Exception
