@@ -545,8 +545,11 @@ Partial Public Class soe_entry_page
             ' FileMode.Create replaces any existing file with the same name.
             Dim outputstream As New IO.FileStream(fullPath, System.IO.FileMode.Create, System.IO.FileAccess.Write)
 
-            doc.Generate(outputstream)
-            outputstream.Close()
+            Try
+                doc.Generate(outputstream)
+            Finally
+                outputstream.Close()
+            End Try
             ' The label shows the filename with leading and trailing whitespace stripped.
             lblPDFfilename.Text = "file: " + SharedFunctions.StripWhiteSpace.stripped(fileName) + ".pdf"
 
