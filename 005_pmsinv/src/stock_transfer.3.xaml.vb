@@ -505,9 +505,12 @@ Partial Public Class stock_transfer_page
             fullPath = filepath & "\" & n & ".pdf"
             ' FileMode.Create replaces any file that already has this name.
             Dim fileStream As New System.IO.FileStream(fullPath, System.IO.FileMode.Create, System.IO.FileAccess.Write)
-            doc.Generate(fileStream)
-            lblPDFfilename.Text = n & ".pdf"
-            fileStream.Close()
+            Try
+                doc.Generate(fileStream)
+                lblPDFfilename.Text = n & ".pdf"
+            Finally
+                fileStream.Close()
+            End Try
         Catch ex As Exception
             ' Any error while building or saving is logged, and the method returns False. True is
             ' returned only after the file has been written.
