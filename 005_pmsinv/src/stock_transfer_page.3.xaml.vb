@@ -385,11 +385,14 @@ Partial Public Class stock_transfer_page
             ' filepath is joined with a backslash, so it must not already end in one.
             fullPath = filepath & "\" & docName & ".pdf"
             Dim fs As New FileStream(fullPath, FileMode.Create, System.IO.FileAccess.Write)
-            document.Generate(fs)
-            ' The label is set only after Generate succeeds. The save handler uses it as the
-            ' document name for the log entry.
-            lblPDFfilename.Text = docName & ".pdf"
-            fs.Close()
+            Try
+                document.Generate(fs)
+                ' The label is set only after Generate succeeds. The save handler uses it as the
+                ' document name for the log entry.
+                lblPDFfilename.Text = docName & ".pdf"
+            Finally
+                fs.Close()
+            End Try
         Catch ex As Exception
             Dim errorMessage As String = Title & " , Error  - unable to generate pdf  "
             ErrorMsgWrite.WriteMsg(errorMessage, ex.Message, True)
@@ -531,6 +534,11 @@ Partial Public Class stock_transfer_page
         ' Bottom - 15.
         e.Graphics.DrawString("Page: " & pc.ToString, printFontSmall, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
         e.Graphics.DrawString("Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, printFontSmall, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+        pn.Dispose()
+        printFontHead.Dispose()
+        printFont.Dispose()
+        printFontSmall.Dispose()
+        printFontHeading.Dispose()
 
     End Sub
     Private Sub btnGoDebits_Click(ByVal sender As Object, ByVal e As EventArgs)
