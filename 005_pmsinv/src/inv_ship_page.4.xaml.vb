@@ -31,12 +31,17 @@ Partial Public Class inv_ship_page   ' page start, customer index, sales order s
         lf = 0
         loadShip99()
         Try
-            Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If regKey IsNot Nothing Then
-                chkSearchBy.IsChecked = (CInt(regKey.GetValue("filter", 0)) <> 0)
-                chkBoxShowAllWorkOrders.IsChecked = (CInt(regKey.GetValue("allwo", 0)) <> 0)
-                chkAllCustomers.IsChecked = (CInt(regKey.GetValue("allcust", 0)) <> 0)
-                cmbNumericShippingView.SelectedIndex = CInt(regKey.GetValue("view", 1))
+                Dim filterValue As Object = regKey.GetValue("filter", 0)
+                Dim allwoValue As Object = regKey.GetValue("allwo", 0)
+                Dim allcustValue As Object = regKey.GetValue("allcust", 0)
+                Dim viewValue As Object = regKey.GetValue("view", 1)
+                regKey.Close()
+                chkSearchBy.IsChecked = (CInt(filterValue) <> 0)
+                chkBoxShowAllWorkOrders.IsChecked = (CInt(allwoValue) <> 0)
+                chkAllCustomers.IsChecked = (CInt(allcustValue) <> 0)
+                cmbNumericShippingView.SelectedIndex = CInt(viewValue)
             End If
         Catch ex As Exception
         End Try
@@ -239,7 +244,8 @@ Partial Public Class inv_ship_page   ' page start, customer index, sales order s
             If chkSearchBy.IsChecked = True Then
                 dtOE = mg.indexFind(1, FindString, 1, My.Settings.UserID, m_UserS).Copy
             Else
-                If IsNumeric(FindString) = False Then
+                Dim idValue As Long
+                If Not Long.TryParse(FindString, idValue) Then
                     MessageBox.Show("Value must be a whole number", "Index Search", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
