@@ -41,6 +41,7 @@ Partial Public Class inv_consignment_stock_page
             System.Windows.Forms.MessageBox.Show("Company sales address not defined.", Title, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
             Return False
         End If
+        cmpSales = Me.dtcmpAdr.Rows.IndexOf(dv(cmpSales).Row)
 
         If Me.dtcmpAdr.Rows(cmpSales)(6) > "" Then Me.dtcmpAdr.Rows(cmpSales)(6) = "tel: " + Me.dtcmpAdr.Rows(cmpSales)(6)
         If Me.dtcmpAdr.Rows(cmpSales)(8) > "" Then Me.dtcmpAdr.Rows(cmpSales)(8) = "fax: " + Me.dtcmpAdr.Rows(cmpSales)(8)
@@ -393,6 +394,13 @@ Partial Public Class inv_consignment_stock_page
         pc = pc + 1
 
         e.Graphics.DrawString("Page: " + pc.ToString, f8, Brushes.Black, e.MarginBounds.Right - 40, e.MarginBounds.Bottom)
+        fmt.Dispose()
+        penPr.Dispose()
+        pen.Dispose()
+        f10B.Dispose()
+        f10.Dispose()
+        f8.Dispose()
+        f7.Dispose()
 
     End Sub
 End Class
