@@ -34,18 +34,21 @@ Public Class purchaseEmail
                 MsgBox(sMsg)
                 Return False
             End If
+            cpurchase = dtBadr.Rows.IndexOf(dv(cpurchase).Row)
             cinvoice = dv.Find("Accounts")
             If cinvoice = -1 Then
                 Dim sMsg As String = "Company Accounts address not defined."
                 MsgBox(sMsg)
                 Return False
             End If
+            cinvoice = dtBadr.Rows.IndexOf(dv(cinvoice).Row)
             cdelivery = dv.Find("Receiving")
             If cdelivery = -1 Then
                 Dim sMsg As String = "Company Receiving address not defined."
                 MsgBox(sMsg)
                 Return False
             End If
+            cdelivery = dtBadr.Rows.IndexOf(dv(cdelivery).Row)
 
             'load supplier address
             dtSadr.Clear()
@@ -58,6 +61,7 @@ Public Class purchaseEmail
                 MsgBox(sMsg)
                 Return False
             End If
+            Me.ssales = dtSadr.Rows.IndexOf(dv2(Me.ssales).Row)
         Catch ex As Exception
             Dim sMsg As String = "PurchaseOrderEmail , Error  - unable to load address details "
             ErrorMsgWrite.WriteMsg(sMsg, ex.Message, True)
