@@ -122,6 +122,7 @@ Partial Public Class stock_transfer_page
                     ' The file is rejected only when no line at all matches.
                     If Regex.Matches(data, itemrejex, RegexOptions.Multiline).Count = 0 Then
                         Windows.Forms.MessageBox.Show("Data loaded but not selected - verify import file matches template columns", "Import CSV", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
+                        Me.dtDebits.EndLoadData()
                         Return
                     End If
 
@@ -167,6 +168,7 @@ Partial Public Class stock_transfer_page
                     Dim itemrejex As String = "^([^,]*),([^,]*),([^,]*)$"
                     If Regex.Matches(data, itemrejex, RegexOptions.Multiline).Count = 0 Then
                         Windows.Forms.MessageBox.Show("Data loaded but not selected - verify import file matches template columns", "Import CSV", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
+                        Me.dtDebits.EndLoadData()
                         Return
                     End If
 
@@ -333,7 +335,7 @@ Partial Public Class stock_transfer_page
                     drDr.SetColumnError("Warehouse", "Invalid Warehouse ")
                 Else
                     Dim intPlantId As Integer
-                    intPlantId = dtWh.Rows(intRowWh).Item("PlantID")
+                    intPlantId = dvWh(intRowWh).Row.Item("PlantID")
                     'Check if warehouse corresponds to location
                     If dtItem.Rows.Count > 0 Then
                         ' The warehouse must have the same PlantID as the first item-location row.
@@ -464,6 +466,7 @@ Partial Public Class stock_transfer_page
     Private Sub btnPrevDebit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         ' Navigation stops at the first row.
+        If dgvDebit.SelectedRows.Count = 0 Then Return
         If dgvDebit.SelectedRows(0).Index <= 0 Then Return
         dgvDebit.CurrentCell = dgvDebit.Rows(dgvDebit.CurrentCell.RowIndex - 1).Cells(0)
         Call setTextPosition()
@@ -472,6 +475,7 @@ Partial Public Class stock_transfer_page
 
     Private Sub btnNextDebit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' Navigation stops at the last row.
+        If dgvDebit.SelectedRows.Count = 0 Then Return
         If dgvDebit.SelectedRows(0).Index >= dgvDebit.Rows.Count - 1 Then Return
         dgvDebit.CurrentCell = dgvDebit.Rows(dgvDebit.CurrentCell.RowIndex + 1).Cells(0)
         Call setTextPosition()
