@@ -545,6 +545,7 @@ Partial Public Class import_item_locs_page
                     Dim strRegex As String = "^([^,]*),([^,]*),([^,]*),([^,]*),([^,]*),([^,]*)$"
                     If Regex.Matches(data, strRegex, RegexOptions.Multiline).Count = 0 Then
                         MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                        dtRecords.EndLoadData()
                         Exit Sub
                     End If
                     For Each we As Match In Regex.Matches(data, strRegex, RegexOptions.Multiline)
@@ -584,6 +585,7 @@ Partial Public Class import_item_locs_page
                     Dim strRegex As String = "^([^,]*),([^,]*),([^,]*),([^,]*),([^,]*)$"
                     If Regex.Matches(data, strRegex, RegexOptions.Multiline).Count = 0 Then
                         MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                        dtRecords.EndLoadData()
                         Exit Sub
                     End If
                     For Each we As Match In Regex.Matches(data, strRegex, RegexOptions.Multiline)
@@ -615,6 +617,7 @@ Partial Public Class import_item_locs_page
                     Dim strRegex As String = "^([^,]*),([^,]*),([^,]*),([^,]*)$"
                     If Regex.Matches(data, strRegex, RegexOptions.Multiline).Count = 0 Then
                         MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                        dtRecords.EndLoadData()
                         Exit Sub
                     End If
                     For Each we As Match In Regex.Matches(data, strRegex, RegexOptions.Multiline)
