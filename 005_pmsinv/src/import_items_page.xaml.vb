@@ -278,6 +278,10 @@ Partial Public Class import_items_page
             'footer line 1 page left
             e.Graphics.DrawString(" Date Printed: " + Now() + "  Printed by: " + My.Settings.UserName, font3, System.Drawing.Brushes.Black, _
                                    e.MarginBounds.Left, e.MarginBounds.Bottom)
+            font.Dispose()
+            font2.Dispose()
+            font3.Dispose()
+            sf.Dispose()
         Catch myError As Exception
             Dim myMsgHeader As String = Me.Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(myMsgHeader, myError.Message, True)
@@ -528,9 +532,11 @@ Partial Public Class import_items_page
             ' ty and mat hold combo indexes written by saveIndexes, so they point to the right
             ' entries only while the cached lists keep the same order. A negative selection falls
             ' back to the first entry.
-            categoryDefault = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            categoryDefault = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not categoryDefault Is Nothing Then
-                cmbCat.SelectedIndex = categoryDefault.GetValue("ty", 0)
+                Dim savedType As Object = categoryDefault.GetValue("ty", 0)
+                categoryDefault.Close()
+                cmbCat.SelectedIndex = savedType
             End If
             If cmbCat.SelectedIndex < 0 Then
                 cmbCat.SelectedIndex = 0
@@ -546,9 +552,11 @@ Partial Public Class import_items_page
         Next z
 
         Try
-            materialDefault = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            materialDefault = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not materialDefault Is Nothing Then
-                cmbMaterial.SelectedIndex = materialDefault.GetValue("mat", 0)
+                Dim savedMaterial As Object = materialDefault.GetValue("mat", 0)
+                materialDefault.Close()
+                cmbMaterial.SelectedIndex = savedMaterial
             End If
             If cmbMaterial.SelectedIndex < 0 Then
                 cmbMaterial.SelectedIndex = 0
@@ -808,6 +816,7 @@ Partial Public Class import_items_page
                     ' Find matches - must not be blank lines.
                     If Regex.Matches(s, content, RegexOptions.Multiline).Count = 0 Then
                         System.Windows.Forms.MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", System.Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
+                        .EndLoadData()
                         Exit Sub
                     End If
 
@@ -867,6 +876,7 @@ Partial Public Class import_items_page
                     ' Find matches - must not be blank lines.
                     If Regex.Matches(s, content, RegexOptions.Multiline).Count = 0 Then
                         System.Windows.Forms.MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", System.Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
+                        .EndLoadData()
                         Exit Sub
                     End If
 
@@ -917,6 +927,7 @@ Partial Public Class import_items_page
                     ' Find matches - must not be blank lines.
                     If Regex.Matches(s, content, RegexOptions.Multiline).Count = 0 Then
                         System.Windows.Forms.MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", System.Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
+                        .EndLoadData()
                         Exit Sub
                     End If
 
@@ -977,6 +988,7 @@ Partial Public Class import_items_page
                     'imports data only if top line = list format
                     If Regex.Matches(s, content, RegexOptions.Multiline).Count = 0 Then
                         System.Windows.Forms.MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", System.Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
+                        .EndLoadData()
                         Exit Sub
                     End If
 
@@ -1677,6 +1689,8 @@ Partial Public Class import_items_page
                 itemMainKey = itemBeltevexKey.CreateSubKey(Me.Name)
                 itemMainKey.SetValue("ty", cmbCat.SelectedIndex.ToString) 'saves most selected item type
                 itemMainKey.Close()
+                itemBeltevexKey.Close()
+                selTypeKey.Close()
             End If
 
         Catch
@@ -1702,6 +1716,8 @@ Partial Public Class import_items_page
                 itemMainKey2 = itemBeltevexKey2.CreateSubKey(Me.Name)
                 itemMainKey2.SetValue("mat", cmbMaterial.SelectedIndex.ToString) 'saves most selected material
                 itemMainKey2.Close()
+                itemBeltevexKey2.Close()
+                selTypeKey2.Close()
             End If
 
         Catch
