@@ -656,6 +656,7 @@ Partial Public Class import_items_saleprices_page
                     Dim matches As MatchCollection = Regex.Matches(content, pattern, RegexOptions.Multiline)
                     If matches.Count = 0 Then
                         System.Windows.Forms.MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                        dtRecords.EndLoadData()
                         Exit Sub
                     End If
                     ' The six values fill PriceType, ItemNumber, Description, UnitPrice, QtyBreak
@@ -701,6 +702,7 @@ Partial Public Class import_items_saleprices_page
                     Dim matches As MatchCollection = Regex.Matches(content, pattern, RegexOptions.Multiline)
                     If matches.Count = 0 Then
                         System.Windows.Forms.MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                        dtRecords.EndLoadData()
                         Exit Sub
                     End If
                     For Each match As Match In matches
@@ -739,6 +741,7 @@ Partial Public Class import_items_saleprices_page
                     Dim matches As MatchCollection = Regex.Matches(content, pattern, RegexOptions.Multiline)
                     If matches.Count = 0 Then
                         System.Windows.Forms.MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                        dtRecords.EndLoadData()
                         Exit Sub
                     End If
                     For Each match As Match In matches
