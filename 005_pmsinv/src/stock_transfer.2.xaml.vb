@@ -171,6 +171,7 @@ Partial Public Class stock_transfer_page
                     mc = Regex.Matches(readfile, strpattern, RegexOptions.Multiline)
                     If mc.Count = 0 Then
                         MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        dtCredits.EndLoadData()
                         Exit Sub
                     End If
                     For Each m In Regex.Matches(readfile, strpattern, RegexOptions.Multiline)
@@ -227,6 +228,7 @@ Partial Public Class stock_transfer_page
                     mc = Regex.Matches(readfile, strpattern, RegexOptions.Multiline)
                     If mc.Count = 0 Then
                         MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        dtCredits.EndLoadData()
                         Exit Sub
                     End If
 
@@ -277,6 +279,7 @@ Partial Public Class stock_transfer_page
                     mc = Regex.Matches(readfile, strpattern, RegexOptions.Multiline)
                     If mc.Count = 0 Then
                         MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        dtCredits.EndLoadData()
                         Exit Sub
                     End If
 
