@@ -79,7 +79,7 @@ Partial Public Class pur_sro_print_page
             If dtSource.Rows.Count > 0 Then
                 lf = 0
                 dtIndex.Clear()
-                dtIndex = dtSource.Copy
+                dtIndex = dtSource.Clone
 
                 Dim I As Integer
                 Me.cmbAccountIDs.Items.Clear()
