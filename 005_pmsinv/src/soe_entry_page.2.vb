@@ -436,7 +436,7 @@ Partial Public Class soe_entry_page
             If dtAccountIDs.Rows.Count > 0 Then
                 lf = 0 ' block loadpage etc
                 dtIndex.Clear()
-                dtIndex = dtAccountIDs.Copy
+                dtIndex = dtAccountIDs.Clone
                 cmbAccountIDs.Items.Clear()
                 Dim row As DataRow
                 Dim I As Integer
