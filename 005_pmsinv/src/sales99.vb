@@ -19,7 +19,7 @@ Public Class sales99
                 System.Windows.MessageBox.Show("Company accounts address not defined.")
                 Return -1
             End If
-            Return cinvoice
+            Return Me.dtBadr.Rows.IndexOf(dv(cinvoice).Row)
         End Get
     End Property
     Public Function loadCmpAddr(ByVal UserID As Integer, ByVal UserS As String) As Boolean
@@ -48,7 +48,7 @@ Public Class sales99
                 System.Windows.MessageBox.Show("Customer accounts address not defined.")
                 Return -1
             End If
-            Return cinvoice
+            Return Me.dtCadr.Rows.IndexOf(dv(cinvoice).Row)
         End Get
     End Property
     Public ReadOnly Property slPurchasing() As Integer
@@ -62,7 +62,7 @@ Public Class sales99
                 MsgBox("Customer purchasing address not defined.")
                 Return -1
             End If
-            Return suppPurchasing
+            Return Me.dtCadr.Rows.IndexOf(dv(suppPurchasing).Row)
         End Get
     End Property
     Default Public ReadOnly Property slDel(ByVal AddressID As Integer) As Integer
@@ -74,6 +74,10 @@ Public Class sales99
                     Exit For
                 End If
             Next
+            If i = dtCadr.Rows.Count Then
+                System.Windows.MessageBox.Show("Customer delivery address not defined.")
+                Return -1
+            End If
             Return i
         End Get
     End Property
