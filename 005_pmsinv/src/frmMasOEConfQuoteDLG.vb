@@ -206,6 +206,8 @@ Public Class frmMasOEConfQuoteDLG
                 Dim OEQUO1 As RegistryKey = Beltevex.CreateSubKey("OEQUO1")
                 OEQUO1.SetValue("TimeReq", txtTimeRequired.Text)
                 OEQUO1.Close()
+                Beltevex.Close()
+                software.Close()
             End If
 
         Catch ex As Exception
