@@ -415,6 +415,10 @@ Public Class cmp_tax_admin_page
             ' The footer is drawn at the bottom margin, below the rule drawn 15 units above it.
             e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, prntfont8, Brushes.Black, _
                         e.MarginBounds.Left, e.MarginBounds.Bottom)
+            fontHead.Dispose()
+            printFont.Dispose()
+            prntfont8.Dispose()
+            frmat.Dispose()
 
 
         Catch ex As Exception
