@@ -515,6 +515,9 @@ Public Class frmViewDeliveries
                     System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " & Now.ToString & "    Printed By:  " & My.Settings.UserName, detailssTxFont, _
                    System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            TitleTxFont.Dispose()
+            detailsTxFont.Dispose()
+            detailssTxFont.Dispose()
         Catch ex As Exception
             Dim StrProcName As String = Me.Text + " , " + "Error  - unable to print details   "
             ErrorMsgWrite.WriteMsg(StrProcName, ex.Message, True)
