@@ -101,7 +101,7 @@ Public Class frmproCompletedDLG
                 Try
                     txtNewAckTimeRequired.Text = "1700"
                     Dim regkey As Microsoft.Win32.RegistryKey
-                    regkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\PRO25", True)
+                    regkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\PRO25", False)
                     If Not regkey Is Nothing Then txtNewAckTimeRequired.Text = regkey.GetValue("TimeReq", "1700")
                     regkey.Close()
                 Catch ex As Exception
@@ -754,6 +754,8 @@ Public Class frmproCompletedDLG
 
                 regkey0.SetValue("TimeReq", txtNewAckTimeRequired.Text)
                 regkey0.Close()
+                regkey1.Close()
+                regkey2.Close()
             End If
         Catch ex As Exception
 
