@@ -213,6 +213,10 @@ Public Partial Class in_rpt_assy
             pc = pc + 1
             e.Graphics.DrawString("Page: " + pc.ToString(), printfont, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " + Now() + "  Printed by: " + My.Settings.UserName, printfont, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            titlefont.Dispose()
+            subtitlefont.Dispose()
+            printfont.Dispose()
+            strFormat.Dispose()
 
         Catch ex As Exception
             Dim msg As String = Me.Title + " , Error  - unable to print transactions  "
@@ -727,6 +731,9 @@ Public Partial Class in_rpt_assy
             pc = pc + 1
             e.Graphics.DrawString("Page: " + pc.ToString(), printfont, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " + Now() + "  Printed by: " + My.Settings.UserName, printfont, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            titlefont.Dispose()
+            subtitlefont.Dispose()
+            printfont.Dispose()
 
         Catch ex As Exception
             Dim msg As String = Me.Title + " , Error  - unable to print transactions  "
