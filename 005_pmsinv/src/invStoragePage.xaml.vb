@@ -487,6 +487,10 @@ Partial Public Class inv_item_status_page
 
             e.Graphics.DrawString("Page: " + pc.ToString, smallfont, System.Drawing.Brushes.Black, CSng(e.MarginBounds.Right - 50), CSng(e.MarginBounds.Bottom))
             e.Graphics.DrawString(" Date Printed: " + CStr(Now()) + "  Printed by: " + My.Settings.UserName, smallfont, System.Drawing.Brushes.Black, CSng(e.MarginBounds.Left), CSng(e.MarginBounds.Bottom))
+            myfont.Dispose()
+            colfont.Dispose()
+            smallfont.Dispose()
+            cellFormat.Dispose()
 
         Catch ex As Exception
             Dim strError As String
