@@ -60,18 +60,21 @@ Partial Public Class inv_consignment_stock_page
                 Dim registryKey As Microsoft.Win32.RegistryKey
                 ' OpenSubKey returns Nothing when the per-page key does not exist yet, and the
                 ' defaults then stay in place.
-                registryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                registryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If registryKey IsNot Nothing Then
-                    cmbSearchIndex.SelectedIndex = registryKey.GetValue("pos", 0)
+                    Dim posValue As Object = registryKey.GetValue("pos", 0)
+                    registryKey.Close()
+                    cmbSearchIndex.SelectedIndex = posValue
                 End If
             Catch ex As Exception
 
             End Try
             Try
                 Dim registryKey As Microsoft.Win32.RegistryKey
-                registryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                registryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If registryKey IsNot Nothing Then
                     Me.NumericPrintCopies.Text = registryKey.GetValue("copies", 1)
+                    registryKey.Close()
                 End If
             Catch ex As Exception
 
@@ -79,18 +82,21 @@ Partial Public Class inv_consignment_stock_page
 
             Try
                 Dim registryKey As Microsoft.Win32.RegistryKey
-                registryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                registryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If registryKey IsNot Nothing Then
                     filePath = registryKey.GetValue("filepath", "")
+                    registryKey.Close()
                 End If
             Catch ex As Exception
                 filePath = ""
             End Try
             Try
                 Dim registryKey As Microsoft.Win32.RegistryKey
-                registryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+                registryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
                 If registryKey IsNot Nothing Then
-                    cmbPrintAcrobat.SelectedIndex = registryKey.GetValue("acrobat", 0)
+                    Dim acrobatValue As Object = registryKey.GetValue("acrobat", 0)
+                    registryKey.Close()
+                    cmbPrintAcrobat.SelectedIndex = acrobatValue
                 End If
             Catch ex As Exception
 
