@@ -159,6 +159,8 @@ Partial Public Class inv_consignment_stock_page
                 Dim IndexSubKey As RegistryKey = IndexKey.CreateSubKey(Me.Name)
                 IndexSubKey.SetValue("pos", Me.cmbSearchIndex.SelectedIndex.ToString())
                 IndexSubKey.Close()
+                IndexKey.Close()
+                ruk.Close()
             End If
 
 
@@ -180,6 +182,8 @@ Partial Public Class inv_consignment_stock_page
                 Dim IndexSubKey As RegistryKey = IndexKey.CreateSubKey(Me.Name)
                 IndexSubKey.SetValue("copies", Me.NumericPrintCopies.Text)
                 IndexSubKey.Close()
+                IndexKey.Close()
+                ruk.Close()
             End If
 
 
@@ -201,6 +205,8 @@ Partial Public Class inv_consignment_stock_page
                 Dim IndexSubKey As RegistryKey = IndexKey.CreateSubKey(Me.Name)
                 IndexSubKey.SetValue("filepath", Me.filePath)
                 IndexSubKey.Close()
+                IndexKey.Close()
+                ruk.Close()
             End If
 
 
@@ -222,6 +228,8 @@ Partial Public Class inv_consignment_stock_page
                 Dim IndexSubKey As RegistryKey = IndexKey.CreateSubKey(Me.Name)
                 IndexSubKey.SetValue("acrobat", Me.cmbPrintAcrobat.SelectedIndex.ToString())
                 IndexSubKey.Close()
+                IndexKey.Close()
+                ruk.Close()
             End If
 
 
