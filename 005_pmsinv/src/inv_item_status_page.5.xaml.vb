@@ -165,6 +165,10 @@ Partial Public Class inv_item_status_page
             pc += 1
             e.Graphics.DrawString("Page: " + pc.ToString(), f, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " + Now + "  Printed by: " + My.Settings.UserName, f, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            strFormat.Dispose()
+            linefont.Dispose()
+            mainfont.Dispose()
+            f.Dispose()
 
         Catch ex As Exception
             Dim sError As String = Title + " , Error  - unable to print item log   "
