@@ -378,6 +378,8 @@ Partial Public Class inv_item_status_page
                 regSubKey = regKey.CreateSubKey("InvStatus")
                 regSubKey.SetValue("searchBM", chkStopSearch.IsChecked)
                 regSubKey.Close()
+                regKey.Close()
+                regSoftware.Close()
             End If
         Catch ex As Exception
         End Try
