@@ -49,9 +49,11 @@ Partial Public Class inv_item_status_page
             Dim regKey99 As Microsoft.Win32.RegistryKey
             ' A missing key leaves the checkbox as designed. A missing value defaults to 1
             ' (checked). Registry errors are ignored.
-            regKey99 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\InvStatus", True)
+            regKey99 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\InvStatus", False)
             If Not regKey99 Is Nothing Then
-                chkStopSearch.IsChecked = regKey99.GetValue("searchBM", 1)
+                Dim searchBM As Object = regKey99.GetValue("searchBM", 1)
+                regKey99.Close()
+                chkStopSearch.IsChecked = searchBM
             End If
         Catch ex As Exception
 
