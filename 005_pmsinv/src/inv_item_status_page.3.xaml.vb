@@ -616,6 +616,9 @@ Partial Public Class inv_item_status_page
             pc = pc + 1
             e.Graphics.DrawString("Page: " & pc.ToString, f2, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " + Now() + "  " + "Printed by: " + My.Settings.UserName, f2, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            f0.Dispose()
+            f1.Dispose()
+            f2.Dispose()
 
         Catch ex As Exception
             strTitle = Title & " , Error  - unable to print transactions  "
