@@ -458,6 +458,10 @@ Partial Public Class inv_ship_page
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, printFontSmall, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, printFontSmall, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            sf.Dispose()
+            printFontTitle.Dispose()
+            printFontRow.Dispose()
+            printFontSmall.Dispose()
         Catch ex As Exception
             Dim msg As String = Me.Title + " , Error  - unable to print pick note  "
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
