@@ -256,6 +256,10 @@ Partial Public Class inv_ship_page
 
             e.Graphics.DrawString("Page: " + pc.ToString, HFont, Brushes.Black, CSng(e.MarginBounds.Right - 50), e.MarginBounds.Bottom)
             e.Graphics.DrawString(dgvShipCustomers.SelectedRows(0).Cells("AccountID").Value.ToString + "   Date Printed: " + Now + "  Printed by: " + My.Settings.UserName, HFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            drawFormat.Dispose()
+            drawFont.Dispose()
+            ReportFont.Dispose()
+            HFont.Dispose()
         Catch ex As Exception
             h1 = Title + " , Error  - unable to print shipping ref details  "
             ErrorMsgWrite.WriteMsg(h1, ex.Message, True)
