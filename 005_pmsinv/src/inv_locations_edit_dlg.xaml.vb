@@ -330,6 +330,10 @@ Public Class inv_locations_edit_dlg
             ' 15.
             e.Graphics.DrawString("Page: " + pc.ToString, font, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " + CStr(Now) + "  Printed by: " & My.Settings.UserName, font, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            strFormat.Dispose()
+            namefont.Dispose()
+            generalFont.Dispose()
+            font.Dispose()
         Catch ex As Exception
             Dim Msg As String = Me.Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(Msg, ex.Message, True)
@@ -912,12 +916,14 @@ Public Class inv_locations_edit_dlg
 
                 Try
                     'read registry for setting  warehouse index
-                    Dim filelocationMRP As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\InvLoc1", True)
+                    Dim filelocationMRP As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\InvLoc1", False)
                     If Not filelocationMRP Is Nothing Then
                         ' A missing value reads as 0. Any exception from opening the key or
                         ' applying the stored index is ignored, and the combo keeps its current
                         ' selection.
-                        cmbWarehouseIndex.SelectedIndex = CInt(filelocationMRP.GetValue("Position", 0))
+                        Dim positionValue As Object = filelocationMRP.GetValue("Position", 0)
+                        filelocationMRP.Close()
+                        cmbWarehouseIndex.SelectedIndex = CInt(positionValue)
                     End If
                 Catch ex As Exception
                 End Try
@@ -1111,6 +1117,8 @@ Public Class inv_locations_edit_dlg
                 key = key2.CreateSubKey("InvLoc1")
                 key.SetValue("Position", cmbWarehouseIndex.SelectedIndex)
                 key.Close()
+                key2.Close()
+                key1.Close()
             End If
         Catch ex As Exception
         End Try
