@@ -73,24 +73,26 @@ Partial Public Class inv_order_stat_page
             ' Settings are kept per page under HKEY_CURRENT_USER, keyed by Me.Name. Any exception
             ' here, including a missing key, is swallowed, so the page still loads with the XAML
             ' defaults.
-            Dim pkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            Dim pkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not pkey Is Nothing Then
-                cmbCat.SelectedIndex = CInt(pkey.GetValue("cat", 0))
+                Dim catValue As Object = pkey.GetValue("cat", 0)
+                pkey.Close()
+                cmbCat.SelectedIndex = CInt(catValue)
 
             End If
 
-            pkey.Close()
         Catch ex As Exception
         End Try
 
         Try
-            Dim pkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            Dim pkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not pkey Is Nothing Then
-                cmbType.SelectedIndex = CInt(pkey.GetValue("bb", 0))
+                Dim bbValue As Object = pkey.GetValue("bb", 0)
+                pkey.Close()
+                cmbType.SelectedIndex = CInt(bbValue)
 
             End If
 
-            pkey.Close()
         Catch ex As Exception
         End Try
 
@@ -99,7 +101,7 @@ Partial Public Class inv_order_stat_page
         filterByBuildBuy()
 
         Try
-            Dim pkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            Dim pkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If Not pkey Is Nothing Then
                 txtCurrentRow.Text = CStr(pkey.GetValue("row", 0))
             End If
@@ -490,6 +492,10 @@ Partial Public Class inv_order_stat_page
                                 font, System.Drawing.Brushes.Black, _
                                 CInt(e.MarginBounds.Left), _
                                 CInt(e.MarginBounds.Bottom))
+            format.Dispose()
+            printTitleFont.Dispose()
+            headerFont.Dispose()
+            font.Dispose()
 
 
             '-------------------------------------------------------------------------------------------------
@@ -1441,6 +1447,8 @@ Partial Public Class inv_order_stat_page
                 Dim nkey1 As Microsoft.Win32.RegistryKey = nkey.CreateSubKey(Me.Name)
                 nkey1.SetValue("cat", cmbCat.SelectedIndex.ToString)
                 nkey1.Close()
+                nkey.Close()
+                parentKey.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1456,6 +1464,8 @@ Partial Public Class inv_order_stat_page
                 Dim nkey1 As Microsoft.Win32.RegistryKey = nkey.CreateSubKey(Me.Name)
                 nkey1.SetValue("bb", cmbType.SelectedIndex.ToString)
                 nkey1.Close()
+                nkey.Close()
+                parentKey.Close()
             End If
         Catch ex As Exception
         End Try
@@ -1475,6 +1485,8 @@ Partial Public Class inv_order_stat_page
                     Dim nkey1 As Microsoft.Win32.RegistryKey = nkey.CreateSubKey(Me.Name)
                     nkey1.SetValue("row", mInt)
                     nkey1.Close()
+                    nkey.Close()
+                    parentKey.Close()
                 End If
             Catch ex As Exception
 
