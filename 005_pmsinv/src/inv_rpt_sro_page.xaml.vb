@@ -276,6 +276,10 @@ Partial Public Class inv_rpt_sro_page
             '
             e.Graphics.DrawString("Page: " & pc.ToString, courFont7, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, courFont7, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            Fmt.Dispose()
+            fnt.Dispose()
+            courFont.Dispose()
+            courFont7.Dispose()
             '  
         Catch ex As Exception
             Dim strMessage As String = Title & " , Error  - unable to print transactions  "
