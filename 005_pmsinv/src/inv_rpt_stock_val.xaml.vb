@@ -279,6 +279,10 @@ Partial Public Class inv_rpt_stock_val
 
             e.Graphics.DrawString("Page: " & pc.ToString, prnSmFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, prnSmFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            sfmt.Dispose()
+            myFont.Dispose()
+            prnFont.Dispose()
+            prnSmFont.Dispose()
 
         Catch ex As Exception
             Dim msg As String = Me.Title & " , Error  - unable to print transactions  "
