@@ -331,6 +331,10 @@ Partial Public Class inv_rpt_stocktake
             'footer
             e.Graphics.DrawString("Page: " + pc.ToString, DetFont, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " + Now + "  Printed by: " + My.Settings.UserName, DetFont, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            format.Dispose()
+            myFont.Dispose()
+            TabFont.Dispose()
+            DetFont.Dispose()
 
 
         Catch ex As Exception
