@@ -312,6 +312,10 @@ Inherits Page
             e.Graphics.DrawString("Page: " & pc.ToString, f10, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
 
             e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, f10, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            myformat.Dispose()
+            fT.Dispose()
+            f14.Dispose()
+            f10.Dispose()
 
         Catch ex As Exception
             Dim myErrorString As String = Me.Title & " , Error  - unable to print transactions  "
