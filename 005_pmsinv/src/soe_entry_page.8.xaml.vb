@@ -87,6 +87,8 @@ Partial Public Class soe_entry_page
                 regKey = vendor_key.CreateSubKey(Me.Name)
                 regKey.SetValue("filter", searchByValue.ToString)
                 regKey.Close()
+                vendor_key.Close()
+                software_key.Close()
             End If
         Catch ex As Exception
             ' do nothing
@@ -105,6 +107,8 @@ Partial Public Class soe_entry_page
                 regKey = vendor_key.CreateSubKey(Me.Name)
                 regKey.SetValue("filepath", filePath)
                 regKey.Close()
+                vendor_key.Close()
+                software_key.Close()
             End If
         Catch ex As Exception
             ' do nothing
