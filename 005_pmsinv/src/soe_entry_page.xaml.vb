@@ -78,11 +78,12 @@ Partial Public Class soe_entry_page
                 Dim dd As Integer
                 ' Settings are stored per page under a key named after this page. A missing key
                 ' returns Nothing, so the checkbox keeps its default state.
-                reg = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, True)
+                reg = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, False)
                 If reg IsNot Nothing Then
                     ' A missing value reads as 0 (unchecked). A non-numeric value makes CInt
                     ' throw, and the empty catch ignores it.
                     dd = CInt(reg.GetValue("filter", 0))
+                    reg.Close()
 
                     chkSearchBy.IsChecked = dd <> 0
                 End If
@@ -91,11 +92,12 @@ Partial Public Class soe_entry_page
 
             Try
                 Dim reg As RegistryKey
-                reg = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, True)
+                reg = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, False)
                 If reg IsNot Nothing Then
                     ' A missing value gives an empty path, which is what the labels below then
                     ' display.
                     filePath = CStr(reg.GetValue("filepath", ""))
+                    reg.Close()
                 End If
             Catch ex As Exception
                 ' Any registry failure falls back to an empty path so that the labels below still
