@@ -140,6 +140,10 @@ Partial Public Class stock_transfer_page
             pc = pc + 1
             e.Graphics.DrawString("Page: " & pc.ToString, sfont, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & CStr(Now) & "  Printed by: " & My.Settings.UserName, sfont, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            format1.Dispose()
+            bFont.Dispose()
+            mfont.Dispose()
+            sfont.Dispose()
         Catch ex As Exception
             Dim MsgString As String
             MsgString = Me.Title & " , Error  - unable to print transactions  "
