@@ -473,6 +473,12 @@ Partial Public Class stock_transfer_page
         ' pc counts the pages printed in this run, giving the number shown on each page.
         pc = pc + 1
         e.Graphics.DrawString("Page: " & pc.ToString, addText, System.Drawing.Brushes.Black, e.MarginBounds.Right - 40, e.MarginBounds.Bottom)
+        t.Dispose()
+        u.Dispose()
+        bFont.Dispose()
+        vFont.Dispose()
+        addText.Dispose()
+        addText2.Dispose()
 
     End Sub
 
