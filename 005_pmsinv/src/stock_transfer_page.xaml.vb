@@ -53,11 +53,12 @@ Partial Public Class stock_transfer_page
         ' OpenSubKey returns Nothing when the subkey is absent, so each setting below then keeps
         ' its default. The same key is reopened in each block so that a failure in one block does
         ' not stop the others.
-        key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\Trs", True)
+        key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\Trs", False)
         If key IsNot Nothing Then
           ' If the key exists but has no "value" entry, this replaces the default "1" with an
           ' empty string.
           txtNotes.Text = key.GetValue("value", "")
+          key.Close()
         End If
 
       Catch ex As Exception
@@ -67,9 +68,10 @@ Partial Public Class stock_transfer_page
 
       Try
         Dim key As Microsoft.Win32.RegistryKey
-        key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\Trs", True)
+        key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\Trs", False)
         If key IsNot Nothing Then
           filepath = key.GetValue("filepath", "")
+          key.Close()
         End If
 
       Catch ex As Exception
@@ -85,11 +87,12 @@ Partial Public Class stock_transfer_page
       ''sets up within the registry the printer facility for debit notes
       Try
         Dim key As Microsoft.Win32.RegistryKey
-        key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\Trs", True)
+        key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\Trs", False)
         If key IsNot Nothing Then
           ' The index defaults to 1 when the "position" entry is missing. Any exception is
           ' swallowed, so the combo box keeps its current selection.
           cmbPrintAcrobatDebit.SelectedIndex = key.GetValue("position", 1)
+          key.Close()
 
         End If
 
@@ -99,9 +102,10 @@ Partial Public Class stock_transfer_page
       ''sets up within the registry the printer facility for credit notes
       Try
         Dim key As Microsoft.Win32.RegistryKey
-        key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\Trs", True)
+        key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\Trs", False)
         If key IsNot Nothing Then
           cmbPrintAcrobatCredit.SelectedIndex = key.GetValue("positionimport", 1)
+          key.Close()
         End If
 
       Catch ex As Exception
@@ -110,12 +114,13 @@ Partial Public Class stock_transfer_page
 
       Try
         Dim key As Microsoft.Win32.RegistryKey
-        key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\Trs", True)
+        key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\Trs", False)
         If key IsNot Nothing Then
           ' CBool turns a stored 0 into False and any other number into True. A missing entry
           ' counts as 1, so costs are shown by default. A value CBool cannot convert throws, and
           ' the checkbox is left as it was.
           chkShowCosts.IsChecked = CBool(key.GetValue("showcosts", 1))
+          key.Close()
         End If
 
       Catch ex As Exception
