@@ -331,6 +331,8 @@ Partial Public Class stock_transfer_page
                 Dim reg3 As RegistryKey = reg2.CreateSubKey("Trs")
                 reg3.SetValue("value", txtNotes.Text)
                 reg3.Close()
+                reg2.Close()
+                reg1.Close()
             End If
 
         Catch ex As Exception
@@ -347,6 +349,8 @@ Partial Public Class stock_transfer_page
                 Dim reg3 As RegistryKey = reg2.CreateSubKey("Trs")
                 reg3.SetValue("filepath", filepath)
                 reg3.Close()
+                reg2.Close()
+                reg1.Close()
             End If
         Catch ex As Exception
 
@@ -363,6 +367,8 @@ Partial Public Class stock_transfer_page
                 Dim reg3 As RegistryKey = reg2.CreateSubKey("Trs")
                 reg3.SetValue("Position", cmbPrintAcrobatDebit.SelectedIndex)
                 reg3.Close()
+                reg2.Close()
+                reg1.Close()
             End If
         Catch ex As Exception
 
@@ -378,6 +384,8 @@ Partial Public Class stock_transfer_page
                 Dim reg3 As RegistryKey = reg2.CreateSubKey("Trs")
                 reg3.SetValue("positionimport", cmbPrintAcrobatCredit.SelectedIndex)
                 reg3.Close()
+                reg2.Close()
+                reg1.Close()
             End If
         Catch ex As Exception
 
@@ -395,6 +403,8 @@ Partial Public Class stock_transfer_page
                 Dim reg3 As RegistryKey = reg2.CreateSubKey("Trs")
                 reg3.SetValue("showcosts", chkShowCosts.IsChecked)
                 reg3.Close()
+                reg2.Close()
+                reg1.Close()
             End If
         Catch ex As Exception
 
