@@ -47,7 +47,7 @@ Public Class Window1
                 ' overwrite flag is read from, so renaming the window in XAML orphans the saved
                 ' values. A missing key or a stored position outside the list ends in the empty
                 ' catch, and loadDB then falls back to the first entry.
-                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, True)
+                regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Name, False)
                 If Not regKey Is Nothing Then
                     Me.cmbDBfile.SelectedIndex = regKey.GetValue("position", 0)
                 End If
@@ -93,10 +93,11 @@ Public Class Window1
             Dim regKey As RegistryKey
 
             ' The backup folder is kept under one shared key, not under the window's own key.
-            regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\PMSsrvbkfile", True)
+            regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\PMSsrvbkfile", False)
 
             If Not regKey Is Nothing Then
                 filepathbk = regKey.GetValue("filepathbk", "")
+                regKey.Close()
             End If
 
         Catch ex As Exception
@@ -113,12 +114,13 @@ Public Class Window1
         Try
             Dim regKey As RegistryKey
 
-            regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\PMSsrvbkfileoverwrite", True)
+            regKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\PMSsrvbkfileoverwrite", False)
 
             If Not regKey Is Nothing Then
                 ' frmBackup stores the Boolean as text, and CBool reads it back. A missing value
                 ' falls back to False.
                 chkOverWriteFile = CBool(regKey.GetValue("value", False))
+                regKey.Close()
             End If
 
         Catch ex As Exception
@@ -481,6 +483,8 @@ Public Class Window1
                         bkFile = schKey.CreateSubKey("PMSsrvbkfile")
                         bkFile.SetValue("filepathbk", filepathbk)
                         bkFile.Close()
+                        schKey.Close()
+                        sftkey.Close()
 
                     End If
 
@@ -526,6 +530,8 @@ Public Class Window1
                 subKey1 = schKey.CreateSubKey(Me.Name)
                 subKey1.SetValue("position", cmbDBfile.SelectedIndex.ToString)
                 subKey1.Close()
+                schKey.Close()
+                sftkey.Close()
                 Exit Sub
             End If
 
