@@ -8,11 +8,14 @@ Public Class WindowPositionHelper
         ' RestoreBounds keeps the normal bounds, so a maximized or minimized window still saves a
         ' restorable position and size.
         key.SetValue("Bounds", win.RestoreBounds.ToString())
+        key.Close()
     End Sub
     Public Sub SetSize(ByVal win As Window)
         Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey(RegPath & win.Name)
         If (key IsNot Nothing) Then
-            Dim rect As Rect = Rect.Parse(key.GetValue("Bounds").ToString())
+            Dim bounds As Object = key.GetValue("Bounds")
+            key.Close()
+            Dim rect As Rect = Rect.Parse(bounds.ToString())
             win.Top = rect.Top
             win.Left = rect.Left
             If win.SizeToContent = Windows.SizeToContent.Manual Then
