@@ -44,10 +44,11 @@ Public Class frmBackup
 
         Try
             rkBK = Registry.CurrentUser.OpenSubKey _
-          ("SOFTWARE\Beltevex\PMSsrvbkfile", True)
+          ("SOFTWARE\Beltevex\PMSsrvbkfile", False)
             If (rkBK IsNot Nothing) Then
                 ' GetValue returns Object; Option Strict Off lets it go straight into a String.
                 filepathbk = rkBK.GetValue("filepathbk", "")
+                rkBK.Close()
             End If
         Catch ex As Exception
             filepathbk = ""
@@ -56,11 +57,12 @@ Public Class frmBackup
         Dim rkCheck As RegistryKey
         Try
             rkCheck = Registry.CurrentUser.OpenSubKey _
-           ("SOFTWARE\Beltevex\PMSsrvbkfileoverwrite", True)
+           ("SOFTWARE\Beltevex\PMSsrvbkfileoverwrite", False)
             If (rkCheck IsNot Nothing) Then
                 ' SetValue stores the Boolean as text, and CBool reads it back. A missing value
                 ' falls back to False.
                 chkOverWriteFile.Checked = CBool(rkCheck.GetValue("value", False))
+                rkCheck.Close()
 
             End If
         Catch ex As Exception
@@ -414,6 +416,8 @@ Public Class frmBackup
                 Dim newkey As RegistryKey = newSchk.CreateSubKey("PMSsrvbkfile")
                 newkey.SetValue("filepathbk", filepathbk)
                 newkey.Close()
+                newSchk.Close()
+                rootRegistryKey.Close()
             End If
         Catch ex As Exception
 
@@ -433,6 +437,8 @@ Public Class frmBackup
                 Dim newkey As RegistryKey = newSchk.CreateSubKey("PMSsrvbkfileoverwrite")
                 newkey.SetValue("value", chkOverWriteFile.Checked)
                 newkey.Close()
+                newSchk.Close()
+                rootRegistryKey.Close()
             End If
         Catch ex As Exception
 
