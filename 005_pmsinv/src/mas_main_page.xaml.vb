@@ -382,6 +382,10 @@ Public Class mas_main_page
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, smallFont, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, smallFont, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            sf.Dispose()
+            headFont.Dispose()
+            titleFont.Dispose()
+            smallFont.Dispose()
         Catch ex As Exception
             Dim strError As String = Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
