@@ -392,6 +392,10 @@ Class prod_main_page
             e.Graphics.DrawString("Page: " + pc.ToString, font2, System.Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
 
             e.Graphics.DrawString(" Date Printed: " + Now() + "  Printed by: " + My.Settings.UserName, font2, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            FMT.Dispose()
+            font1.Dispose()
+            fontH2.Dispose()
+            font2.Dispose()
         Catch ex As Exception
             Dim strError As String = Me.Title + " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
