@@ -281,6 +281,10 @@ Partial Public Class prod_rpt_assy_incomplete_page
 
             e.Graphics.DrawString(" Date Printed: " & CStr(Now()) & "  Printed by: " & _
                          My.Settings.UserName, fontSmall, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            s.Dispose()
+            fontTitle.Dispose()
+            fontRegular.Dispose()
+            fontSmall.Dispose()
         Catch ex As Exception
             Dim title As String = Me.Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(title, ex.Message, True)
