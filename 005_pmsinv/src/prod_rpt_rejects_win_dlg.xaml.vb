@@ -176,6 +176,10 @@ Partial Public Class prod_rpt_rejects_win_dlg
             e.Graphics.DrawString("Page: " + pc.ToString, prnFontEnc, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             'PRINT DATE HOR 
             e.Graphics.DrawString(" Date Printed: " + CStr(Now()) + "  Printed by: " + My.Settings.UserName, prnFontEnc, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            format.Dispose()
+            mFont.Dispose()
+            prnttFontEnc.Dispose()
+            prnFontEnc.Dispose()
 
 
         Catch ex As Exception
