@@ -51,6 +51,8 @@ Partial Public Class pur_backorders_print_page
                 ms.Position = 0
                 Dim logoIM1 As Image = Image.FromStream(ms)
                 e.Graphics.DrawImage(logoIM1, iend, ypos, logoIM1.Width, logoIM1.Height)
+                logoIM1.Dispose()
+                ms.Dispose()
             End If
         End If
         ypos += LineHEIT
@@ -396,6 +398,14 @@ Partial Public Class pur_backorders_print_page
         pc += 1
         ' The page number counts pages drawn so far. No total page count is shown.
         e.Graphics.DrawString("Page: " + pc.ToString, fontA7, Brushes.Black, e.MarginBounds.Right - 50, ypos)
+        printFont.Dispose()
+        fontIT.Dispose()
+        fontTR.Dispose()
+        fontA7.Dispose()
+        fontTR7B.Dispose()
+        fontF7.Dispose()
+        myPn.Dispose()
+        myPn2.Dispose()
 
     End Sub
 End Class
