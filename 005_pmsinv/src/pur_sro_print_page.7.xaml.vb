@@ -47,6 +47,8 @@ Partial Public Class pur_sro_print_page
                 ' Create Image from memory stream
                 Dim imgx As Image = System.Drawing.Image.FromStream(ms)
                 e.Graphics.DrawImage(imgx, ix4, Ty, imgx.Width, imgx.Height)
+                imgx.Dispose()
+                ms.Dispose()
             End If
         End If
         Ty = Ty + nHe2
@@ -361,6 +363,14 @@ Partial Public Class pur_sro_print_page
         pc = pc + 1
 
         e.Graphics.DrawString("Page: " + pc.ToString, fnItem, Brushes.Black, e.MarginBounds.Right - 50, Ty)
+        fnt.Dispose()
+        fnHeader.Dispose()
+        fnDetail.Dispose()
+        fnItem.Dispose()
+        fnItemB.Dispose()
+        fnLegal.Dispose()
+        pn1.Dispose()
+        pn2.Dispose()
     End Sub
 
 End Class
