@@ -284,6 +284,8 @@ Partial Public Class pur_sro_print_page
                 regKey = reg.CreateSubKey(Me.Name)
                 regKey.SetValue("filter", filter.ToString)
                 regKey.Close()
+                reg.Close()
+                bKey.Close()
             End If
         Catch ex As Exception
         End Try
@@ -303,6 +305,8 @@ Partial Public Class pur_sro_print_page
                 regKey = reg.CreateSubKey(Me.Name)
                 regKey.SetValue("filepath", filepath)
                 regKey.Close()
+                reg.Close()
+                bKey.Close()
             End If
         Catch
 
@@ -321,6 +325,8 @@ Partial Public Class pur_sro_print_page
                 regKey = reg.CreateSubKey(Me.Name)
                 regKey.SetValue("DeliveryTime", txtDeliveryTime.Text)
                 regKey.Close()
+                reg.Close()
+                bKey.Close()
             End If
         Catch
         End Try
@@ -338,6 +344,8 @@ Partial Public Class pur_sro_print_page
                 regKey = reg.CreateSubKey(Me.Name)
                 regKey.SetValue("Notes", txtNotes.Text)
                 regKey.Close()
+                reg.Close()
+                bKey.Close()
             End If
         Catch
         End Try
@@ -357,6 +365,8 @@ Partial Public Class pur_sro_print_page
                 regKey = reg.CreateSubKey(Me.Name)
                 regKey.SetValue("position", cmbPrintAcrobat.SelectedIndex)
                 regKey.Close()
+                reg.Close()
+                bKey.Close()
             End If
         Catch
         End Try
@@ -375,6 +385,8 @@ Partial Public Class pur_sro_print_page
                 regKey = reg.CreateSubKey(Me.Name)
                 regKey.SetValue("copies", NumericPrintCopies.Text)
                 regKey.Close()
+                reg.Close()
+                bKey.Close()
             End If
         Catch
         End Try
