@@ -418,6 +418,9 @@ Public Class ClientDialogRulesTests
             Assert.Equal("", drv.ErrorOf(dlg, "cmbPriceType"))
             Assert.StartsWith("Item Selling Prices , Error  - unable to insert new item price data  , ", drv.Messages(1))
             Assert.Equal(DialogResult.None, dlg.DialogResult)
+            drv.Find(dlg, "txtQtyBreak").Text = "2.5"
+            drv.Click(dlg, "btnSave")
+            Assert.Equal(DialogResult.None, dlg.DialogResult)
         End Using
     End Sub
 
@@ -472,6 +475,9 @@ Public Class ClientDialogRulesTests
             Assert.Equal("Price must be entered in a ##.00 format.", drv.ErrorOf(dlg, "txtUnitPricePurch"))
             Assert.Equal(DialogResult.None, dlg.DialogResult)
             Assert.Equal(loadErrors, drv.Messages.Count)
+            drv.Find(dlg, "txtUnitPricePurch").Text = "1.50"
+            drv.Click(dlg, "cmdSetAsCurrent")
+            Assert.Equal(DialogResult.None, dlg.DialogResult)
         End Using
     End Sub
 
@@ -507,6 +513,11 @@ Public Class ClientDialogRulesTests
             Assert.Equal("Petty cash", dlg.AccountName)
             Assert.Empty(drv.Messages)
         End Using
+        Using drv As New WinFormsDriver, dlg As New frmGeneralLedgerIndex
+            dlg.dtTypes = table("AccountRange,TypeID:Int32", New Object() {"Bank", 9})
+            drv.Show(dlg)
+            Assert.Contains(drv.Messages, Function(m) m.Contains("Error - unable to load index"))
+        End Using
     End Sub
 
     <Fact>
@@ -530,6 +541,17 @@ Public Class ClientDialogRulesTests
             drv.Click(dlg, "cmdClose")
             Assert.Equal(DialogResult.OK, dlg.DialogResult)
             Assert.True(dlg.cancel)
+        End Using
+        Using drv As New WinFormsDriver, dlg As New frmSIJglPostDLG
+            dlg.UserS = "user"
+            dlg.Ledger = "cb"
+            dlg.dtTransactions = table("Posted:Boolean,Dr,Cr,Ledger:Int32,Discount:Decimal", New Object() {False, "100.00", "", 3, 0D})
+            Try
+                drv.Show(dlg)
+            Catch ex As IndexOutOfRangeException
+            End Try
+            Assert.StartsWith("Unable to verify GL  default.", Assert.Single(drv.Messages))
+            Assert.False(member(Of ToolStripButton)(dlg, "btnMakePayment").Enabled)
         End Using
     End Sub
 
@@ -652,6 +674,21 @@ Public Class ClientDialogRulesTests
             drv.Click(dlg, "cmbPayment")
             Assert.Equal("Card    20.00   No: 4111  ", payments.Items(0))
             Assert.Equal("37.60", value.Text)
+        End Using
+        Using drv As New WinFormsDriver, dlg As New frmMasOEPOSDLG1
+            dlg.Lines = table("ItemNumber,UnitPrice:Decimal,OrderQty:Int32,ItemDiscount:Decimal,TaxCodeID:Int32", New Object() {"BOLT-6", 10D, 3, 10D, 0})
+            dlg.UserID = 1
+            dlg.UserS = "user"
+            dlg.CurrencySymbol = "£"
+            dlg.dtCodes = table("TaxCodeID:Int32,TaxCode,TaxRate:Decimal,TaxShipping:Boolean,Accum:Boolean", New Object() {3, "VAT", 20D, False, False})
+            dlg.taxCodeID = 3
+            dlg.ConversionRate = 1D
+            dlg.dsoeAttributesCache = cache(1, shipMethods())
+            dlg.ShipMethodID = 1
+            dlg.AccountID = 12
+            drv.Show(dlg)
+            Assert.Equal("Net: 27.00", drv.Find(dlg, "lblNetValue").Text)
+            Assert.Equal("Tax: 5.40", drv.Find(dlg, "lbltotalTax").Text)
         End Using
     End Sub
 
@@ -976,6 +1013,54 @@ Public Class ClientDialogRulesTests
             Assert.Equal(0, dlg.OrderQty)
             Assert.Equal(DialogResult.OK, dlg.DialogResult)
             Assert.False(dlg.cancel)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The item search by material (the second target), then a plain search sorted as a click on a
+    ''' column header sorts it, with attributes as the server's attributes read gives them, for a
+    ''' user who keeps no search: the file the search keeps of them is removed so the server's are
+    ''' read.
+    ''' </summary>
+    <Fact>
+    Public Sub ItemSearchByMaterialListsItsItemsAndHandsBackTheItemDoubleClickedInTheSortedGrid()
+        IO.File.Delete(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(frmInvSearch1).Assembly.Location), "inv_attributes.xml"))
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Beltevex\SRCSave1").SetValue("position", False)
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, f As New frmInvSearch1
+            Dim attributes As New DataSet
+            For Each t As DataTable In {table("ItemType,ItemTypeID:Int32", New Object() {"Fastener", 1}), table("ItemClass,ItemClassID:Int32"),
+                                        table("ItemMaterial,ItemMaterialID:Int32", New Object() {"Steel", 7})}
+                t.TableName &= attributes.Tables.Count.ToString
+                attributes.Tables.Add(t)
+            Next
+            ServerDoor.Answers("rem_gen.Iadministration.loadItemTypeClass") = attributes
+            ServerDoor.Answers("rem_gen.IInventoryForm.searchIndex") = table("ItemNumber,Description,Material,Discontinued:Boolean", New Object() {"BOLT-6", "Bolt 6mm", "Steel", False})
+            f.UserS = "user"
+            drv.Show(f)
+            member(Of ToolStripComboBox)(f, "cmbTarget").SelectedIndex = 1
+            drv.Click(f, "cmdFindItem")
+            Assert.Empty(drv.Messages)
+            Assert.EndsWith("Filter: Steel    Records found: 1", member(Of DataGrid)(f, "DataGrid1").CaptionText)
+        End Using
+        IO.File.Delete(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(frmInvSearch1).Assembly.Location), "inv_attributes.xml"))
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Beltevex\SRCSave1").SetValue("position", False)
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, f As New frmInvSearch1
+            Dim attributes As New DataSet
+            attributes.Tables.Add(table("ItemType,ItemTypeID:Int32", New Object() {"Fastener", 1}))
+            ServerDoor.Answers("rem_gen.Iadministration.loadItemTypeClass") = attributes
+            ServerDoor.Answers("rem_gen.IInventoryForm.searchIndex") = table("ItemNumber,Description,BuildBuy,NonStock:Boolean,Unit:Int32,Discontinued:Boolean",
+                New Object() {"BOLT-6", "Bolt 6mm", "Buy", False, 1, False}, New Object() {"NUT-6", "Nut 6mm", "Buy", False, 1, False})
+            f.UserS = "user"
+            drv.Show(f)
+            drv.Click(f, "cmdFindItem")
+            ' As a click on the ItemNumber header does: NUT-6 comes first.
+            Dim grid As DataGrid = member(Of DataGrid)(f, "DataGrid1")
+            CType(CType(f.BindingContext(grid.DataSource, grid.DataMember), CurrencyManager).List, DataView).Sort = "ItemNumber DESC"
+            grid.CurrentRowIndex = 0
+            raise(grid, "OnDoubleClick")
+            Assert.Equal("NUT-6", f.findItem)
+            Assert.Equal("Nut 6mm", f.ItemDesc)
+            Assert.Empty(drv.Messages)
         End Using
     End Sub
 

@@ -26,4 +26,20 @@ Public Class ExcelPrintDataTests
         Assert.Equal(7, sheet.Cells(8, 2))
     End Sub
 
+    <Fact>
+    Public Sub SaveDataTableWritesEveryRowWithANullNumberAsADash()
+        Dim dt As New DataTable
+        dt.Columns.Add("ItemNumber")
+        dt.Columns.Add("Qty", GetType(Integer))
+        dt.Rows.Add("A100", DBNull.Value)
+        dt.Rows.Add("B200", 7)
+        Dim file As String = IO.Path.GetTempFileName()
+        Using driver As New WinFormsDriver
+            Call New SaveDataTable().DataTableSave(dt, file)
+            Assert.Empty(driver.Messages)
+        End Using
+        Assert.Equal({"ItemNumber, Qty", "A100, -", "B200, 7"}, IO.File.ReadAllLines(file))
+        IO.File.Delete(file)
+    End Sub
+
 End Class

@@ -21,6 +21,7 @@ Public Class SharedFunctionsTests
         Assert.False(verifyDecimalPercentage.valid("100.01"))
         Assert.False(verifyDecimalPercentage.valid("-5"))
         Assert.False(verifyDecimalPercentage.valid(""))
+        Assert.False(verifyDecimalPercentage.valid("."))
     End Sub
 
     <Fact>
