@@ -706,7 +706,7 @@ Public Class acc_bank_dep_page
 
     Private Sub dgvPreview_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvPreview.CellEndEdit
         If dgvPreview.Columns(e.ColumnIndex).Name = "Value" Then
-            dgvPreview.Rows(e.RowIndex).Cells("Tax").Value = Decimal.Round(((dgvPreview.Rows(e.RowIndex).Cells("Value").Value * dgvPreview.Rows(e.RowIndex).Cells("TaxRate").Value) / (100.0 + dgvPreview.Rows(e.RowIndex).Cells("TaxRate").Value)), 4)
+            setRowTax(dgvPreview.Rows(e.RowIndex))
         End If
         setCaptionText()
         dgvPreview.Rows(e.RowIndex).ErrorText = String.Empty
@@ -733,14 +733,20 @@ Public Class acc_bank_dep_page
         ' need to write the values back first
 
         dgvPreview.SelectedRows.Item(0).Cells("Value").Value = txtBankEntryValue.Text
-        ' Tax is taken out of a tax-inclusive gross value, rounded to 4 places: Value × Rate /
-        ' (100 + Rate). For example, 120.00 at 20% gives 120 × 20 / 120 = 20.0000 tax and 100.00
-        ' net, and 100.00 at 20% gives 16.6667. Editing Value in the grid recalculates Tax the
-        ' same way.
-        dgvPreview.SelectedRows(0).Cells("Tax").Value = Decimal.Round(((dgvPreview.SelectedRows(0).Cells("Value").Value * dgvPreview.SelectedRows(0).Cells("TaxRate").Value) / (100.0 + dgvPreview.SelectedRows(0).Cells("TaxRate").Value)), 4)
+        setRowTax(dgvPreview.SelectedRows(0))
         dtPreview.AcceptChanges()
 
         setCaptionText()
+    End Sub
+
+    ''' <summary>
+    ''' Tax is taken out of a tax-inclusive gross value, rounded to 4 places: Value × Rate /
+    ''' (100 + Rate). For example, 120.00 at 20% gives 120 × 20 / 120 = 20.0000 tax and 100.00
+    ''' net, and 100.00 at 20% gives 16.6667. Used when Value is set from the value box and when it
+    ''' is edited in the grid.
+    ''' </summary>
+    Private Sub setRowTax(ByVal row As System.Windows.Forms.DataGridViewRow)
+        row.Cells("Tax").Value = Decimal.Round(((row.Cells("Value").Value * row.Cells("TaxRate").Value) / (100.0 + row.Cells("TaxRate").Value)), 4)
     End Sub
 
     Private Sub setCaptionText()

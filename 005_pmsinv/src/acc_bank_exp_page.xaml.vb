@@ -573,7 +573,7 @@ Partial Public Class acc_bank_exp_page
 
     Private Sub dgvPreview_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles dgvPreview.CellEndEdit
         If dgvPreview.Columns(e.ColumnIndex).Name = "Value" Then
-            dgvPreview.Rows(e.RowIndex).Cells("Tax").Value = Decimal.Round(((dgvPreview.Rows(e.RowIndex).Cells("Value").Value * dgvPreview.Rows(e.RowIndex).Cells("TaxRate").Value) / (100.0 + dgvPreview.Rows(e.RowIndex).Cells("TaxRate").Value)), 4)
+            setRowTax(dgvPreview.Rows(e.RowIndex))
         End If
         setCaptionText()
         dgvPreview.Rows(e.RowIndex).ErrorText = String.Empty
@@ -595,14 +595,19 @@ Partial Public Class acc_bank_exp_page
             Exit Sub
         End If
         dgvPreview.SelectedRows(0).Cells("Value").Value = txtBankEntryValue.Text
-        ' The stored value includes tax, so this takes the tax portion out of it: Value × Rate ÷
-        ' (100 + Rate), rounded to 4 places. For example, 115.00 at 15% gives 115 × 15 ÷ 115 =
-        ' 15.0000 tax. Tax is also recalculated when a template loads and when the Value cell is
-        ' edited in the grid.
-        dgvPreview.SelectedRows(0).Cells("Tax").Value = Decimal.Round(((dgvPreview.SelectedRows(0).Cells("Value").Value * dgvPreview.SelectedRows(0).Cells("TaxRate").Value) / (100.0 + dgvPreview.SelectedRows(0).Cells("TaxRate").Value)), 4)
+        setRowTax(dgvPreview.SelectedRows(0))
 
         dtPreview.AcceptChanges()
         setCaptionText()
+    End Sub
+    ''' <summary>
+    ''' The stored value includes tax, so this takes the tax portion out of it: Value × Rate ÷
+    ''' (100 + Rate), rounded to 4 places. For example, 115.00 at 15% gives 115 × 15 ÷ 115 =
+    ''' 15.0000 tax. Used when Value is set from the value box and when it is edited in the grid;
+    ''' a template load also recalculates Tax.
+    ''' </summary>
+    Private Sub setRowTax(ByVal row As DataGridViewRow)
+        row.Cells("Tax").Value = Decimal.Round(((row.Cells("Value").Value * row.Cells("TaxRate").Value) / (100.0 + row.Cells("TaxRate").Value)), 4)
     End Sub
     Private Sub setCaptionText()
         Try

@@ -640,10 +640,7 @@ Partial Public Class acc_general_ledger_page
     Private Sub cmbAccountIDs_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Input.KeyEventArgs)
 
         If e.Key = System.Windows.Input.Key.Escape Or e.Key = System.Windows.Input.Key.Escape Or e.Key = System.Windows.Input.Key.Return Then
-            lf = 0
-            cmbSearchIndex.Text = cmbAccountIDs.Text
-            lf = 1
-            findIndex(False)
+            btnGo_Click(sender, e)
             e.Handled = True
         End If
     End Sub

@@ -1465,8 +1465,7 @@ Public Class frmMasQuotePDFDLG
             sw.WriteLine()
             sw.WriteLine("{0}  {1}  {2}  {3}", Now, lblPDFfilename.Text, MsgFrom, MsgTo)
             sw.Close()
-            ' The message is disposed here, or by End Using if the send fails.
-            msgM.Dispose()
+            ' End Using disposes the message, whether or not the send succeeds.
             End Using
         Catch e As System.FormatException
             ErrorMsgWrite.WriteMsg(Me.Text + " - Unable to email", If(e.InnerException IsNot Nothing, e.InnerException.Message + "  ", "") + e.Message, True)
