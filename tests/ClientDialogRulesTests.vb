@@ -74,6 +74,24 @@ Public Class ClientDialogRulesTests
     End Function
 
     ''' <summary>
+    ''' A cash sale of the lines for account 12, shipped by Courier, under the 20% tax code 3.
+    ''' </summary>
+    Private Shared Function cashSale(ByVal lines As DataTable, ByVal taxShipping As Boolean, ByVal conversionRate As Decimal) As frmMasOEPOSDLG1
+        Dim dlg As New frmMasOEPOSDLG1
+        dlg.Lines = lines
+        dlg.UserID = 1
+        dlg.UserS = "user"
+        dlg.CurrencySymbol = "£"
+        dlg.dtCodes = table("TaxCodeID:Int32,TaxCode,TaxRate:Decimal,TaxShipping:Boolean,Accum:Boolean", New Object() {3, "VAT", 20D, taxShipping, False})
+        dlg.taxCodeID = 3
+        dlg.ConversionRate = conversionRate
+        dlg.dsoeAttributesCache = cache(1, shipMethods())
+        dlg.ShipMethodID = 1
+        dlg.AccountID = 12
+        Return dlg
+    End Function
+
+    ''' <summary>
     ''' One account's contracts as cu_admin_page1 hands them on.
     ''' </summary>
     Private Shared Function contracts() As DataTable
@@ -625,18 +643,8 @@ Public Class ClientDialogRulesTests
     ''' </summary>
     <Fact>
     Public Sub CashSaleTotalsTaxDeliveryAndTakesCashWithChangeButNoCardOverpayment()
-        Using drv As New WinFormsDriver, dlg As New frmMasOEPOSDLG1
-            dlg.Lines = table("ItemNumber,UnitPrice:Decimal,OrderQty:Int32,ItemDiscount:Decimal,TaxCodeID:Int32",
-                              New Object() {"BOLT-6", 9.999D, 3, 0D, 0}, New Object() {"NUT-6", 20D, 1, 10D, 0})
-            dlg.UserID = 1
-            dlg.UserS = "user"
-            dlg.CurrencySymbol = "£"
-            dlg.dtCodes = table("TaxCodeID:Int32,TaxCode,TaxRate:Decimal,TaxShipping:Boolean,Accum:Boolean", New Object() {3, "VAT", 20D, True, False})
-            dlg.taxCodeID = 3
-            dlg.ConversionRate = 1.2D
-            dlg.dsoeAttributesCache = cache(1, shipMethods())
-            dlg.ShipMethodID = 1
-            dlg.AccountID = 12
+        Using drv As New WinFormsDriver, dlg As frmMasOEPOSDLG1 = cashSale(table("ItemNumber,UnitPrice:Decimal,OrderQty:Int32,ItemDiscount:Decimal,TaxCodeID:Int32",
+                              New Object() {"BOLT-6", 9.999D, 3, 0D, 0}, New Object() {"NUT-6", 20D, 1, 10D, 0}), True, 1.2D)
             drv.Show(dlg)
             Assert.Equal("5.40", drv.Find(dlg, "txtDeliveryCharge").Text)
             Assert.Equal("Net: 48.00", drv.Find(dlg, "lblNetValue").Text)
@@ -675,17 +683,7 @@ Public Class ClientDialogRulesTests
             Assert.Equal("Card    20.00   No: 4111  ", payments.Items(0))
             Assert.Equal("37.60", value.Text)
         End Using
-        Using drv As New WinFormsDriver, dlg As New frmMasOEPOSDLG1
-            dlg.Lines = table("ItemNumber,UnitPrice:Decimal,OrderQty:Int32,ItemDiscount:Decimal,TaxCodeID:Int32", New Object() {"BOLT-6", 10D, 3, 10D, 0})
-            dlg.UserID = 1
-            dlg.UserS = "user"
-            dlg.CurrencySymbol = "£"
-            dlg.dtCodes = table("TaxCodeID:Int32,TaxCode,TaxRate:Decimal,TaxShipping:Boolean,Accum:Boolean", New Object() {3, "VAT", 20D, False, False})
-            dlg.taxCodeID = 3
-            dlg.ConversionRate = 1D
-            dlg.dsoeAttributesCache = cache(1, shipMethods())
-            dlg.ShipMethodID = 1
-            dlg.AccountID = 12
+        Using drv As New WinFormsDriver, dlg As frmMasOEPOSDLG1 = cashSale(table("ItemNumber,UnitPrice:Decimal,OrderQty:Int32,ItemDiscount:Decimal,TaxCodeID:Int32", New Object() {"BOLT-6", 10D, 3, 10D, 0}), False, 1D)
             drv.Show(dlg)
             Assert.Equal("Net: 27.00", drv.Find(dlg, "lblNetValue").Text)
             Assert.Equal("Tax: 5.40", drv.Find(dlg, "lbltotalTax").Text)
