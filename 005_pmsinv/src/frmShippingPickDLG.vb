@@ -14,6 +14,8 @@ Public Class frmShippingPickDLG
 
     Private Sub lblPicked_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblPicked.Click
         optionSel = 1
+        txtQty_MouseLeave(sender, e)
+        If optionSel = 4 Then Return
         DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
