@@ -126,11 +126,9 @@ Public Class frmStockCreditWindow
             ' Tables(5) is looked up by position; the caller must fill dsAttributesCache before
             ' Load, with TransactionTypeID and TransactionType columns in that table.
             Me.cmbTransactionTypeCredit.DataSource = dsAttributesCache.Tables(5)
-            Dim dv As New DataView(dsAttributesCache.Tables(5))
-            dv.Sort = "TransactionType"
-            ' Find returns -1 when no "Production Complete" row exists, leaving nothing selected,
+            ' FindStringExact returns -1 when no "Production Complete" row exists, leaving nothing selected,
             ' so the user must pick a type before crediting.
-            Me.cmbTransactionTypeCredit.SelectedIndex = dv.Find("Production Complete")  ' default.
+            Me.cmbTransactionTypeCredit.SelectedIndex = Me.cmbTransactionTypeCredit.FindStringExact("Production Complete")  ' default.
         Catch ex As Exception
             Dim strError As String
             strError = Me.Text + " , Error  - unable to read transaction types "
