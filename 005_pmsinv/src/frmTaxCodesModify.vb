@@ -50,9 +50,10 @@ Public Class frmTaxCodesModify
             ' Clear empties the table the field points at, including one the caller passed in,
             ' before the field is replaced by a fresh copy. Rebinding the grid and bmb afterwards
             ' is required because the old table is no longer the data source.
+            Dim dtNewTaxCode As DataTable = myServer.loadTxCodes(My.Settings.UserID, m_UserS).Copy
             dtTaxCode.Clear()
 
-            dtTaxCode = myServer.loadTxCodes(My.Settings.UserID, m_UserS).Copy
+            dtTaxCode = dtNewTaxCode
             dtTaxCode.Columns("TaxCodeID").ColumnMapping = MappingType.Hidden
 
             dtTaxCode.Columns("TaxType").ColumnMapping = MappingType.Hidden
@@ -137,6 +138,7 @@ Public Class frmTaxCodesModify
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
 
         End If
+        dlg.Dispose()
     End Sub
 
     Private Sub btnOK_Click_1(sender As Object, e As System.EventArgs) Handles btnOK.Click
@@ -190,6 +192,7 @@ Public Class frmTaxCodesModify
             ' grid order equals table order.
             Dim pos As Integer = dgTaxCodes.CurrentRowIndex
             If pos < 0 Then
+                DialogResult = Windows.Forms.DialogResult.None
                 Exit Sub
             End If
 
