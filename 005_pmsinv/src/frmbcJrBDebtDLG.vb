@@ -106,9 +106,10 @@ Public Class frmbcJrBDebtDLG
                     addicjglPost.addPurchaseInvoiceWriteDown(TransactionID, Me.txtNotes.Text, CDec(Me.txtValue.Text), AccountID, InvoiceNo, My.Settings.UserID, m_UserS)
                 End If
 
-                addicjglPost.postToJournal(My.Settings.UserID, m_UserS)
+                If Not addicjglPost.postToJournal(My.Settings.UserID, m_UserS) Then Cancel = True
 
             Catch ex As Exception
+                Cancel = True
                 Dim errmsg As String = Me.Text + " , Error  - unable to write down invoice  "
                 WriteMsg(errmsg, ex.Message, True)
             End Try
