@@ -38,6 +38,7 @@ Public Class frmbcModeDLG
         If Me.DialogResult = Windows.Forms.DialogResult.None Then
             Exit Sub
         End If
+        Me.Value = CDec(Me.txtReceipt.Text)
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
