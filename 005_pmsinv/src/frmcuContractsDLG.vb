@@ -376,7 +376,7 @@ Public Class frmcuContractsDLG
             Me.ErrorProvider1.SetError(Me.txtUnitPrice, "A unit price must be assigned, in a ##.00 format.")
             Me.DialogResult = Windows.Forms.DialogResult.None
         End If
-        If Me.txtNotes.Text.Length > 249 Then
+        If Me.txtNotes.Text.Length > 250 Then
             Me.ErrorProvider1.SetError(Me.txtNotes, "Notes cannot exceed 250 characters")
             Me.DialogResult = Windows.Forms.DialogResult.None
         End If
@@ -528,13 +528,13 @@ Public Class frmcuContractsDLG
         ' because grid sorting is disabled and every delete is followed by AcceptChanges, so no
         ' deleted rows stay in the collection.
         Dim rowNumber As Integer = Me.bmbSelectContract.Position
-        If rowNumber < 0 Then Exit Sub
+        If rowNumber < 0 Then Me.DialogResult = Windows.Forms.DialogResult.None : Exit Sub
 
         If Not SharedFunctions.verifyDecimal.valid(Me.txtUnitPrice.Text) Then
             Me.ErrorProvider1.SetError(Me.txtUnitPrice, "A unit price must be assigned, in a ##.00 format.")
             Me.DialogResult = Windows.Forms.DialogResult.None
         End If
-        If Me.txtNotes.Text.Length > 249 Then
+        If Me.txtNotes.Text.Length > 250 Then
             Me.ErrorProvider1.SetError(Me.txtNotes, "Notes cannot exceed 250 characters")
             Me.DialogResult = Windows.Forms.DialogResult.None
         End If
@@ -592,7 +592,7 @@ Public Class frmcuContractsDLG
                 ' grid showing the old values.
                 objServerObject.updateContract(record, My.Settings.UserID, Me.m_UserS)
 
-                Me.dtRecords.Rows(rowNumber).Item("ContractNo") = Me.txtSelectedContractNo.Text
+                Me.dtRecords.Rows(rowNumber).Item("ContractNo") = Me.dtRecords.Rows(rowNumber).Item("ContractNo")
                 Me.dtRecords.Rows(rowNumber).Item("ItemNumber") = Me.dtRecords.Rows(rowNumber).Item("ItemNumber")
                 Me.dtRecords.Rows(rowNumber).Item("MinQty") = Me.txtMinQty.Text
                 Me.dtRecords.Rows(rowNumber).Item("EffectiveFrom") = Me.txtEffectiveFrom.Text
@@ -865,12 +865,15 @@ Public Class frmcuContractsDLG
                     ' early. The appended "$" addresses the whole worksheet.
                     Dim komm As New System.Data.OleDb.OleDbDataAdapter("Select * from [" + Me.txtWorkSheetName.Text.Replace("]", "") + "$]", ConnectionString)
                     objConn.Open()
-                    ' Fill matches sheet columns to dtRecords columns by header name. Headers must
-                    ' therefore read ContractNo, ItemNumber, Description, UnitPrice, MinQty to
-                    ' land in the existing columns. Any other header is added to the table as a
-                    ' new column.
-                    komm.Fill(Me.dtRecords)
-                    objConn.Close()
+                    Try
+                        ' Fill matches sheet columns to dtRecords columns by header name. Headers must
+                        ' therefore read ContractNo, ItemNumber, Description, UnitPrice, MinQty to
+                        ' land in the existing columns. Any other header is added to the table as a
+                        ' new column.
+                        komm.Fill(Me.dtRecords)
+                    Finally
+                        objConn.Close()
+                    End Try
                 End If
 
 
@@ -950,10 +953,10 @@ Public Class frmcuContractsDLG
                     Me.DialogResult = Windows.Forms.DialogResult.None
                     Dim message As String = Me.Text + " , Error  - unable to verify new contract "
                     SharedFunctions.ErrorMsgWrite.WriteMsg(message, ex.Message, True)
-                    ' A lookup failure ends the pass at this row. Later rows get no column errors,
-                    ' and setErrorStatus is not reached, so lblImportStatus keeps its previous
-                    ' text.
-                    Exit Sub
+                    ' A lookup failure marks this row's ContractNo as unverified, and the pass
+                    ' continues with the next row.
+                    y1.SetColumnError("ContractNo", "Contract no could not be verified")
+                    Continue For
                 End Try
                 If dtContract.Rows.Count > 0 Then
                     y1.SetColumnError("ContractNo", "Contract no exists")
@@ -967,6 +970,9 @@ Public Class frmcuContractsDLG
         Catch ex As Exception
             Dim message As String = "Unable to read file. Check if used by another application. "
             SharedFunctions.ErrorMsgWrite.WriteMsg(message, ex.Message, True)
+            ' The rows were not all checked, so the preview is not kept for editing or saving.
+            Me.dtRecords.Clear()
+            dgContractCaptionText()
             Exit Sub
         End Try
         Me.bmbSelectContract = Me.BindingContext(Me.dtRecords)
