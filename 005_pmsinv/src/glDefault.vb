@@ -131,12 +131,13 @@ Public Class glDefault
             If dt_Account.Rows.Count = 1 Then
                 ' Assigned from Object by implicit conversion. A DBNull or non-numeric value
                 ' throws, and the Catch turns that into False.
+                Dim newName As String = dt_Account.Rows(0)("AccountName")
                 AccountID = dt_Account.Rows(0)("AccountID")
-                AccountName = dt_Account.Rows(0)("AccountName")
+                AccountName = newName
                 Return True
             End If
         Catch ex As Exception
-            MsgBox("Unable to verify GL " & AccountName & " default." & ex.Message)
+            MsgBox("Unable to verify GL " & glDefault & " default." & ex.Message)
             Return False
         End Try
         Return True
