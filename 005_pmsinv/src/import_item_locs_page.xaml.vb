@@ -30,7 +30,7 @@ Partial Public Class import_item_locs_page
 
     Private Sub Page_Loaded(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Order matters: tableSchema adds the columns that readData loads into, loadAttributes
-        ' fills cmbLocationType before createPlantIndex selects in it, and the warehouse combo is
+        ' fills and selects in cmbLocationType, and the warehouse combo is
         ' filled before the saved index is applied below.
         statBarSettings()
         tableSchema()
@@ -44,7 +44,9 @@ Partial Public Class import_item_locs_page
             If key IsNot Nothing Then
                 ' The value is stored as a string and converted implicitly; it only points at the
                 ' same warehouse while the warehouse list keeps its order.
-                cmbWarehouses.SelectedIndex = key.GetValue("warehouse", 0)
+                Dim warehouseIndex As Object = key.GetValue("warehouse", 0)
+                key.Close()
+                cmbWarehouses.SelectedIndex = warehouseIndex
             End If
         Catch ex As Exception
         End Try
@@ -103,8 +105,8 @@ Partial Public Class import_item_locs_page
             If NavigationService.CanGoBack Then
                 NavigationService.GoBack()
             Else
-                Dim ns As New NavigationWindow
-                ns.Navigate("HomePage.xaml")
+                Dim ns As NavigationService = NavigationService.GetNavigationService(Me)
+                ns.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
             Dim strMsg As String = Title & " , Error  - unable to close"
@@ -345,7 +347,7 @@ Partial Public Class import_item_locs_page
             For i As Integer = 0 To dtWareHouse.Rows.Count - 1
                 cmbWarehouses.Items.Add(dtWareHouse.Rows(i)("PlantName"))
             Next
-            If cmbLocationType.Items.Count > 0 Then cmbLocationType.SelectedIndex = 0
+            If cmbWarehouses.Items.Count > 0 Then cmbWarehouses.SelectedIndex = 0
         Catch ex As Exception
             MsgBox("Database error - unable to load warehouse index")
             Return False
@@ -463,7 +465,7 @@ Partial Public Class import_item_locs_page
         If WholeNumber.valid(txtCurrentRow.Text) = False Then Exit Sub
         Dim nr As Integer = txtCurrentRow.Text
         ' The blank new row is counted, so one number past the last data row is accepted.
-        If nr <= dgv1.Rows.Count Then
+        If nr > 0 AndAlso nr <= dgv1.Rows.Count Then
             dgv1.FirstDisplayedScrollingRowIndex = nr - 1
             dgv1.CurrentCell = dgv1.Rows(nr - 1).Cells(0)
             setCaptionttext()
@@ -647,8 +649,11 @@ Partial Public Class import_item_locs_page
                     ' "$" suffix addresses the whole worksheet.
                     Dim DataA As New System.Data.OleDb.OleDbDataAdapter("Select * from [" & txtWorkSheetName.Text.Replace("]", "") & "$]", strConnection)
                     Conn.Open()
-                    DataA.Fill(dtRecords)
-                    Conn.Close()
+                    Try
+                        DataA.Fill(dtRecords)
+                    Finally
+                        Conn.Close()
+                    End Try
                 End If
 
             End If
@@ -826,6 +831,7 @@ Partial Public Class import_item_locs_page
         If dgv1.SelectedRows.Count = 0 Then Exit Sub
         ' Removing the bound grid row deletes its DataRow; AcceptChanges then drops it from the
         ' table.
+        If dgv1.SelectedRows.Item(0).IsNewRow Then Exit Sub
         dgv1.Rows.RemoveAt(dgv1.SelectedRows.Item(0).Index)
         dtRecords.AcceptChanges()
         setCaptionttext()
@@ -900,13 +906,13 @@ Partial Public Class import_item_locs_page
         frm.UserS = m_UserS
         frm.ShowDialog()
         If frm.DialogResult = System.Windows.Forms.DialogResult.OK Then
-            If frm.cancel = True Then Exit Sub
+            If frm.cancel = True Then frm.Dispose() : Exit Sub
             Try
                 NewItemEntry(frm.ItemNo, frm.ItemDesc)
             Catch ex As Exception
                 Dim strMsg As String = Title & " , Error  - unable to add item "
                 WriteMsg(strMsg, ex.Message, True)
-                Exit Sub
+                frm.Dispose() : Exit Sub
             End Try
         End If
         frm.Dispose()
@@ -1063,6 +1069,8 @@ Partial Public Class import_item_locs_page
                 appKey = check2.CreateSubKey(Me.Name)
                 appKey.SetValue("warehouse", cmbWarehouses.SelectedIndex.ToString)
                 appKey.Close()
+                check2.Close()
+                rkey.Close()
             End If
         Catch ex As Exception
         End Try
