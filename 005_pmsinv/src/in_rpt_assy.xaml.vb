@@ -248,6 +248,7 @@ Public Partial Class in_rpt_assy
             getItemValueRangesDB()
         End Try
         Dim row As DataRow
+        If dsAttributesCache.Tables.Count = 0 Then Exit Sub
         For Each row In dsAttributesCache.Tables(0).Rows
             cmbCategory.Items.Add(row("ItemType"))
         Next
@@ -305,9 +306,13 @@ Public Partial Class in_rpt_assy
             ' The combo box position indexes straight into Tables(0).Rows. The combo items must
             ' stay in the same order as those rows, which is the order loadAttributes adds them
             ' in.
-            Dim iCat As Integer = dsAttributesCache.Tables(0).Rows(cmbCategory.SelectedIndex)("ItemTypeID")
-            ' Show All replaces the selected category's ID with 0 in the assyIndex call; the row
-            ' lookup above still runs first.
+            Dim iCat As Integer = 0
+            If chkShowAll.IsChecked <> True Then
+                If cmbCategory.SelectedIndex < 0 Then Exit Sub
+                iCat = dsAttributesCache.Tables(0).Rows(cmbCategory.SelectedIndex)("ItemTypeID")
+            End If
+            ' Show All sends 0 in place of a category ID in the assyIndex call; the row lookup
+            ' above is skipped then.
             If chkShowAll.IsChecked = True Then iCat = 0
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             Dim pmsRemoting As IinvReports = Activator.GetObject(GetType(IinvReports), locationURI)
@@ -444,7 +449,7 @@ Public Partial Class in_rpt_assy
                     ' Looked up by name in CellValidating and in the quantity update, so this Name
                     ' must not change.
                     Column5.Name = "Qty"
-                    Column1.ReadOnly = False
+                    Column5.ReadOnly = False
                     .Columns.Add(Column5)
 
                     Dim Column7 As New DataGridViewTextBoxColumn
