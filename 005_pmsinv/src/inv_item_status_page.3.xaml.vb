@@ -262,11 +262,12 @@ Partial Public Class inv_item_status_page
         itemSlect.ShowDialog()
 
         If itemSlect.DialogResult = Forms.DialogResult.OK Then
-            If itemSlect.cancel Then Exit Sub
+            If itemSlect.cancel Then itemSlect.Dispose() : Exit Sub
             ' The child is linked to the item selected in the main grid. The dialog's cancel
             ' flag can still stop the add after OK.
             loadChild(itemSlect.ItemNo, itemSlect.ItemDesc, 0, DataGridView1.SelectedRows(0).Cells("ItemNumber").Value, itemSlect.ProcessID)
         End If
+        itemSlect.Dispose()
 
         Forms.Cursor.Current = Forms.Cursors.Default
 
@@ -348,6 +349,8 @@ Partial Public Class inv_item_status_page
             findItem(cmbSearchIndex.Text)
 
         Catch ex As Exception
+            lf = 1
+            ErrorMsgWrite.WriteMsg(Title & " , Error - unable to find the child item ", ex.Message, True)
         End Try
     End Sub
 
@@ -417,6 +420,7 @@ Partial Public Class inv_item_status_page
         If (dsAssy.Tables(1).Rows.Count = 0) Then Exit Sub
         If (DataGridView1.SelectedRows.Count = 0) Then Exit Sub
 
+        If (dgvChildItems.SelectedRows.Count = 0) Then Exit Sub
         dgRow = dgvChildItems.SelectedRows(0)
 
         'check that the qty is a whole number 
@@ -652,7 +656,7 @@ Partial Public Class inv_item_status_page
 
         If dd.DialogResult = Forms.DialogResult.OK Then
 
-            If dd.Cancel Then Exit Sub
+            If dd.Cancel Then dd.Dispose() : Exit Sub
             ' The labels and cached supplier row change only when the dialog returns a real
             ' account (AccountID above 0).
             If dd.AccountID > 0 Then
