@@ -39,6 +39,7 @@ Partial Public Class inv_item_status_page
                 dsProdCache.Tables(0).Rows(0)("BuildDetailsLastUpdated") = Now()
                 dsProdCache.Tables(0).Rows(0)("ProcessID") = txtBuildProcessID.Text
                 dsProdCache.Tables(0).Rows(0)("LeadTimeB") = txtBuildLeadTime.Text
+                dsProdCache.Tables(0).Rows(0)("ReSetCostsOnOrderComp") = chkUpdateWhenOrderComplete.IsChecked.GetValueOrDefault()
                 dsProdCache.Tables(0).AcceptChanges()
                 ' Setting ErrorText to "-" and then back to "" makes the final assignment a real
                 ' change even when the text was already empty, and it leaves no error text on the
@@ -407,11 +408,11 @@ Partial Public Class inv_item_status_page
             ' afterwards.
             .dtStocklog = dgvItemLog.DataSource
             ' If store locations cannot be loaded, the dialog is not shown.
-            If .LoadStoreLocations() = False Then Exit Sub
+            If .LoadStoreLocations() = False Then .Dispose() : Exit Sub
             .ShowDialog()
             If .DialogResult = System.Windows.Forms.DialogResult.OK Then
                 ' An OK result with cancel set leaves the log and caption unchanged.
-                If .cancel = True Then Exit Sub
+                If .cancel = True Then .Dispose() : Exit Sub
                 dgvItemLog.DataSource = .dtStocklog
                 Dim cre As Integer = 0
                 Dim deb As Integer = 0
@@ -441,11 +442,11 @@ Partial Public Class inv_item_status_page
 
             ' The store locations are loaded before the log table is passed in. If they fail, the
             ' dialog is not shown.
-            If .LoadStoreLocations() = False Then Exit Sub
+            If .LoadStoreLocations() = False Then .Dispose() : Exit Sub
             .dtStocklog = dgvItemLog.DataSource
             .ShowDialog()
             If .DialogResult = System.Windows.Forms.DialogResult.OK Then
-                If .cancel = True Then Exit Sub
+                If .cancel = True Then .Dispose() : Exit Sub
                 dgvItemLog.DataSource = .dtStocklog
                 Dim cre As Integer = 0
                 Dim deb As Integer = 0
