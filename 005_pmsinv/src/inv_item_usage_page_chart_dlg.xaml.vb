@@ -346,7 +346,7 @@ Partial Public Class inv_item_usage_page_chart_dlg
 
             ' Moves the start back to the first day of the picked month, so a day anywhere in
             ' March starts the range on March 1.
-            glExtData.fromDate = New Date(Me.wfdateTimeFromPicker.Value.Year, Me.wfdateTimeFromPicker.Value.Month, 1, 0, 1, 1)
+            glExtData.fromDate = New Date(Me.wfdateTimeFromPicker.Value.Year, Me.wfdateTimeFromPicker.Value.Month, 1, 0, 0, 0)
             ' Moves the end to the last day of the till month. DaysInMonth gives 28, 29, 30 or 31,
             ' so February in a leap year ends on the 29th.
             glExtData.tillDate = New Date(Me.wfdateTimeTillPicker.Value.Year, Me.wfdateTimeTillPicker.Value.Month, Date.DaysInMonth(Me.wfdateTimeTillPicker.Value.Year, Me.wfdateTimeTillPicker.Value.Month), 23, 59, 59, 997)
