@@ -82,6 +82,7 @@ Partial Public Class inv_rpt_sro_page
         Else
             '
         End If
+        frm.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
@@ -466,17 +467,21 @@ Partial Public Class inv_rpt_sro_page
         lf = 0
         cmbFilter.Items.Clear()
         If tabname = "TabPageCat" Then
-            For i As Integer = 0 To dsAttributesCache.Tables(0).Rows.Count - 1
-                cmbFilter.Items.Add(dsAttributesCache.Tables(0).Rows(i).Item("ItemType"))
-            Next
+            If dsAttributesCache.Tables.Count > 0 Then
+                For i As Integer = 0 To dsAttributesCache.Tables(0).Rows.Count - 1
+                    cmbFilter.Items.Add(dsAttributesCache.Tables(0).Rows(i).Item("ItemType"))
+                Next
+            End If
             cmbFilter.ToolTip = "filter by selected item category"
         ElseIf tabname = "TabPageBOM" Then
             ' Tables(6) must hold the "Levels" and "LevelsID" columns, and Tables(0) must hold
             ' "ItemType" and "ItemTypeID". This applies whether the dataset came from the server
             ' or from the cached XML file.
-            For i As Integer = 0 To dsAttributesCache.Tables(6).Rows.Count - 1
-                cmbFilter.Items.Add(dsAttributesCache.Tables(6).Rows(i).Item("Levels"))
-            Next
+            If dsAttributesCache.Tables.Count > 6 Then
+                For i As Integer = 0 To dsAttributesCache.Tables(6).Rows.Count - 1
+                    cmbFilter.Items.Add(dsAttributesCache.Tables(6).Rows(i).Item("Levels"))
+                Next
+            End If
             cmbFilter.ToolTip = "filter by selected bill of material level"
         End If
         If cmbFilter.Items.Count > 0 Then
