@@ -70,6 +70,7 @@ Partial Public Class inv_rpt_stock_val
         If adminLog.ShowDialog = System.Windows.Forms.DialogResult.OK Then
 
         End If
+        adminLog.Dispose()
 
     End Sub
 
