@@ -103,6 +103,7 @@ Partial Public Class inv_rpt_stocktake
         Dim myConnectPage As New frmAdmin
         If myConnectPage.ShowDialog = Forms.DialogResult.OK Then
         End If
+        myConnectPage.Dispose()
 
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -390,7 +391,12 @@ Partial Public Class inv_rpt_stocktake
             dv.Sort = "TransactionType"
             ' Find returns -1 when no "Stock Adjustment" row exists. That leaves no type selected,
             ' and both save handlers then refuse to post.
-            cmbTransactionType.SelectedIndex = dv.Find("Stock Adjustment")
+            Dim idxType As Integer = dv.Find("Stock Adjustment")
+            If idxType >= 0 Then
+                cmbTransactionType.SelectedValue = dv(idxType)("TransactionTypeID")
+            Else
+                cmbTransactionType.SelectedIndex = -1
+            End If
 
         Catch ex As Exception
             Dim sMsg As String = Me.Title + " , Error  - unable to load attributes"
@@ -762,6 +768,7 @@ Partial Public Class inv_rpt_stocktake
             ' The row stays marked until Save Selected posts it; only the on-screen +/- and
             ' LastUpdated cells change here. With full-row selection, the selected row is the row
             ' being edited.
+            If Not dgv1.IsCurrentCellDirty Then Exit Sub
             dgv1.CurrentCell.ErrorText = "not saved"
             setAdjustment(dgv1.SelectedRows(0).Index, e.FormattedValue.ToString)
 
@@ -974,7 +981,7 @@ Partial Public Class inv_rpt_stocktake
     End Function
     Private Sub txtItemNo_Keydown(sender As Object, e As System.Windows.Input.KeyEventArgs)
         ' Escape or Return starts the lookup. Only a number with no exact match goes to the search
-        ' dialog, and locations are then loaded for the item picked there.
+        ' dialog; locations are loaded for the matched item or the item picked there.
         If e.Key = Key.Escape Or e.Key = Key.Escape Or e.Key = Key.Return Then
             'verify itemnumber exists exit
 
@@ -995,6 +1002,8 @@ Partial Public Class inv_rpt_stocktake
 
                 getLocations(txtItemNo.Text, "")
                 txtItemNo.Focus()
+            Else
+                getLocations(txtItemNo.Text, "")
             End If
 
         End If
@@ -1019,7 +1028,7 @@ Partial Public Class inv_rpt_stocktake
                 ' display a list of matching items
 
 
-                Dim myItemsPage As New frmFindItem
+                Using myItemsPage As New frmFindItem
                 myItemsPage.DataGrid1.DataSource = dtIndex
 
                 If myItemsPage.ShowDialog = Forms.DialogResult.OK Then
@@ -1034,6 +1043,7 @@ Partial Public Class inv_rpt_stocktake
 
                     End If
                 End If
+                End Using
 
             Else
                 System.Windows.Forms.MessageBox.Show("Item not found.", "Inventory Search", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
