@@ -65,6 +65,7 @@ Partial Public Class mas_rpt_deliveries
         If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 
         End If
+        dlg.Dispose()
     End Sub
 
 
@@ -395,7 +396,7 @@ Partial Public Class mas_rpt_deliveries
 
 
     Private Sub RadioSelectSupplier_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Dim newdlg As New frmSelectSuppGLAccountDialog
+        Using newdlg As New frmSelectSuppGLAccountDialog
 
         newdlg.UserID = My.Settings.UserID
         newdlg.UserS = m_UserS
@@ -415,6 +416,7 @@ Partial Public Class mas_rpt_deliveries
             loadPage(ti.Name.ToString)
 
         End If
+        End Using
 
     End Sub
 
@@ -466,6 +468,7 @@ Partial Public Class mas_rpt_deliveries
             wfdateTimeDayPicker.Format = Windows.Forms.DateTimePickerFormat.Custom
             wfdateTimeDayPicker.CustomFormat = "MMMM  yyyy"
             wfPicker2.Visibility = Windows.Visibility.Visible
+            wfdateTimeTillPeriodPicker.Visible = True
             wfdateTimeTillPeriodPicker.Format = Windows.Forms.DateTimePickerFormat.Custom
             wfdateTimeTillPeriodPicker.CustomFormat = "MMMM  yyyy"
 
