@@ -72,6 +72,7 @@ Public Class mas_rpt_soe_received
         If frmAdmin.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             'empty for now
         End If
+        frmAdmin.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -406,7 +407,7 @@ Public Class mas_rpt_soe_received
     End Sub
     Private Sub RadioSelectCustomer_click(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        Dim dlgSelectAcct As New frmSelectCustGLAccountDialog
+        Using dlgSelectAcct As New frmSelectCustGLAccountDialog
         dlgSelectAcct.UserID = My.Settings.UserID
         dlgSelectAcct.UserS = m_UserS
 
@@ -420,6 +421,7 @@ Public Class mas_rpt_soe_received
             Dim selectedTabItem As TabItem = CType(TabControl1.SelectedItem, TabItem)
             loadPage(selectedTabItem.Name.ToString)
         End If
+        End Using
     End Sub
     Private Sub TabControl1_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         If lf = 0 Then Exit Sub
@@ -461,6 +463,7 @@ Public Class mas_rpt_soe_received
             wfdateTimeDayPicker.Format = DateTimePickerFormat.Custom
             wfdateTimeDayPicker.CustomFormat = "MMMM  yyyy"
             wfPicker2.Visibility = Windows.Visibility.Visible
+            wfdateTimeTillPeriodPicker.Visible = True
             wfdateTimeTillPeriodPicker.Format = DateTimePickerFormat.Custom
             wfdateTimeTillPeriodPicker.CustomFormat = "MMMM  yyyy"
         End If
