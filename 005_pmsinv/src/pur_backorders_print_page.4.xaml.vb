@@ -166,7 +166,7 @@ Partial Public Class pur_backorders_print_page
         If frm.ShowDialog() = Forms.DialogResult.OK Then
             If doubleclick = True Then
                 Try
-                    If dgvPrint.SelectedRows.Count = 0 Then Exit Sub
+                    If dgvPrint.SelectedRows.Count = 0 Then Exit Try
                     ' The grid row is changed only if the dialog ended on the same item the line
                     ' holds.
                     If frm.currentItem = dgvPrint.SelectedRows(0).Cells("ItemNumber").Value Then
@@ -398,7 +398,7 @@ Partial Public Class pur_backorders_print_page
     Private Sub btnAlternateSuppliers_Click(sender As Object, e As EventArgs)
         Try
             If dgvPrint.SelectedRows.Count = 0 Then Exit Sub
-            Dim frm As New frmInvAltSuppliersDLG
+            Using frm As New frmInvAltSuppliersDLG
             Forms.Cursor.Current = Forms.Cursors.WaitCursor
             frm.UserID = My.Settings.UserID
             frm.ItemNumber = dgvPrint.SelectedRows(0).Cells("ItemNumber").Value
@@ -433,6 +433,7 @@ Partial Public Class pur_backorders_print_page
                 End If
                 setTextPositionsLoading()
             End If
+            End Using
         Catch ex As Exception
             Dim strerr As String = Title + " , Error  - unable to update supplier"
             ErrorMsgWrite.WriteMsg(strerr, ex.Message, True)
@@ -442,6 +443,7 @@ Partial Public Class pur_backorders_print_page
         If dgvPrint.SelectedRows.Count = 0 Then Exit Sub
         Forms.Cursor.Current = Forms.Cursors.WaitCursor
         Dim frm As New frmStockOrdersAllocationDLG
+        Try
         frm.UserID = My.Settings.UserID
         frm.UserS = m_UserS
         ' Source ID 1 marks a stock order, which cannot be reallocated from here.
@@ -464,7 +466,10 @@ Partial Public Class pur_backorders_print_page
                 dgvPrint.SelectedRows(0).Cells("OrderQty").ErrorText = "Qty is zero"
             End If
         End If
-        Forms.Cursor.Current = Forms.Cursors.Default
+        Finally
+            Forms.Cursor.Current = Forms.Cursors.Default
+            frm.Dispose()
+        End Try
     End Sub
     Private Sub btnLoadOrderLine_Click(sender As Object, e As EventArgs)
         If dgvPrint.Rows.Count = 0 Then Exit Sub
@@ -495,9 +500,9 @@ Partial Public Class pur_backorders_print_page
             ' Exit Function returns the default False, so callers stop as if the line were
             ' rejected.
             If rowIndex < 0 Then Exit Function
-            ' Lines are checked in this order: any row error text, then supplier match, then zero
+            ' Lines are checked in this order: any row or cell error text, then supplier match, then zero
             ' quantity. Each failure leaves the line in the print grid.
-            If dgvPrint.SelectedRows(0).ErrorText > "" Then
+            If dgvPrint.SelectedRows(0).ErrorText > "" OrElse dgvPrint.SelectedRows(0).Cells.Cast(Of Forms.DataGridViewCell)().Any(Function(c) c.ErrorText > "") Then
                 Forms.MessageBox.Show("Error must be cleared before loading into preview.", Title, Forms.MessageBoxButtons.OK, Forms.MessageBoxIcon.Asterisk)
                 Return False
             End If
