@@ -78,7 +78,7 @@ Partial Public Class pur_backorders_print_page
             lblPreviewRow.Text = "Row " & (selectedRow + 1).ToString & " of " & dgvPreview.Rows.Count.ToString
 
             If selectedRow < 0 Then Exit Sub
-            lblPreviewRow.ToolTip = "Selected item: " + dtPreview.Rows(selectedRow).Item("ItemNumber")
+            lblPreviewRow.ToolTip = "Selected item: " + CType(dgvPreview.Rows(selectedRow).DataBoundItem, System.Data.DataRowView).Row.Item("ItemNumber")
 
         Catch ex As Exception
             Dim msg As String
