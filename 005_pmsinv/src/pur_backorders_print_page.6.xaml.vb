@@ -46,6 +46,9 @@ Partial Public Class pur_backorders_print_page
                 Exit Function
             End If
             strAccountSName = SharedFunctions.StripWhiteSpace.stripped(dtIndex.Rows(j).Item("AccountName"))
+            For Each c As Char In System.IO.Path.GetInvalidFileNameChars()
+                strAccountSName = strAccountSName.Replace(c, "_"c)
+            Next
             ' The supplier name is cut to 30 characters so the file name stays bounded. A
             ' 42-character name keeps its first 30.
             If strAccountSName.Length > 30 Then
@@ -167,7 +170,7 @@ Partial Public Class pur_backorders_print_page
             ' The required date is placed after a blank line, below the invoice address.
             txt.AddContent(semail.DateRequired, style3)
             txt.Alignment = TextAlignment.Left
-            txt.Width = 570
+            txt.Width = 260
             txt.Spacings.Bottom = 10
             ' The text is measured against the page graphics before it is positioned and drawn.
             txt.Measure(invPage.Graphics)
@@ -527,7 +530,7 @@ Partial Public Class pur_backorders_print_page
             startPoint = CType((Pack.Top + Pack.Height + 5.0F), Integer)
             invPage.Graphics.Font = New Font("Arial", 7)
             invPage.Graphics.Brush = New SolidBrush(Color.Black)
-            invPage.Graphics.DrawString(25, startPoint, "Date Printed: " + Now.ToShortDateString)
+            invPage.Graphics.DrawString(25, startPoint + 40, "Date Printed: " + Now.ToShortDateString)
             invPage.Graphics.DrawString(invPage.Width - 130, startPoint, "Net Total   " + dtIndex.Rows(j).Item("CurrencySymbol") + " " + semail.GrandTotal.ToString("N2"))
 
             invPage.Graphics.Font = New Font("Arial", 7)
