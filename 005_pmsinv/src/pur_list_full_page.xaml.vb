@@ -76,6 +76,7 @@ Class pur_list_full_page
         If myOp.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
         End If
+        myOp.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(sender As Object, e As EventArgs)
@@ -283,7 +284,7 @@ Class pur_list_full_page
         ' The text is a 1-based row number. Rows beyond the count are ignored.
         If SharedFunctions.WholeNumber.valid(txtCurrentRow.Text) Then
             Dim intRow As Integer = CType(txtCurrentRow.Text, Integer)
-            If intRow <= dgv1.Rows.Count Then
+            If intRow > 0 AndAlso intRow <= dgv1.Rows.Count Then
                 dgv1.FirstDisplayedScrollingRowIndex = intRow - 1
                 dgv1.CurrentCell = dgv1.Rows(intRow - 1).Cells(0)
                 Call setCaptionttext()
@@ -750,6 +751,7 @@ Class pur_list_full_page
         adrdlg.ShowDialog()
         If adrdlg.DialogResult = Windows.Forms.DialogResult.OK Then
         End If
+        adrdlg.Dispose()
 
     End Sub
 
