@@ -9,14 +9,16 @@ Partial Public Class soe_entry_page
     ''' gives False.
     ''' </summary>
     Private Function PriceListPDF() As Boolean
+        Dim ms As System.IO.MemoryStream = Nothing
+        Dim img As System.Drawing.Image = Nothing
         Try
 
             Dim AcctName As String = "" 'used to generate the filename
 
             Dim acctRow As Integer = cmbAccountIDs.SelectedIndex ' row index into dtIndex
             ' With no account selected, Exit Function returns False and no file is made. This
-            ' check runs even when all customers is ticked.
-            If acctRow < 0 Then Exit Function
+            ' check is skipped when all customers is ticked.
+            If acctRow < 0 AndAlso Not chkAllCust.IsChecked Then Exit Function
 
             If Not chkAllCust.IsChecked Then
                 AcctName = SharedFunctions.StripWhiteSpace.stripped(dtIndex.Rows(acctRow).Item("AccountName")) 'strip out leading and trailing spaces to get just the 'core' supplier name
@@ -31,7 +33,7 @@ Partial Public Class soe_entry_page
             Dim fileName As String
             ' The filename takes the form OrderStatus-name-year-short month-day. The day is not
             ' zero-padded, and a second run on the same day overwrites the same file.
-            fileName = "OrderStatus" & "-" & AcctName & "-" & Now.Year.ToString & "-" & SharedFunctions.glPeriods.returnMonthNameShort(Now.Month).ToString() & "-" & Now.Day.ToString
+            fileName = "OrderStatus" & "-" & String.Join("_", AcctName.Split(IO.Path.GetInvalidFileNameChars())) & "-" & Now.Year.ToString & "-" & SharedFunctions.glPeriods.returnMonthNameShort(Now.Month).ToString() & "-" & Now.Day.ToString
 
             Dim doc As New Siberix.PDF.Document()
 
@@ -89,9 +91,9 @@ Partial Public Class soe_entry_page
             If myLogoData.Rows.Count > 0 Then
                 If Not IsDBNull(myLogoData.Rows(0).Item("Logo")) Then
                     Dim imageBytes As Byte() = CType(myLogoData.Rows(0).Item("Logo"), Byte())
-                    Dim ms As New System.IO.MemoryStream(imageBytes)
+                    ms = New System.IO.MemoryStream(imageBytes)
                     ms.Position = 0
-                    Dim img As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
+                    img = System.Drawing.Image.FromStream(ms)
                     page.Graphics.DrawImage(img, 75, 385, 45, img.Width, img.Height)
                 End If
             End If
@@ -238,6 +240,7 @@ Partial Public Class soe_entry_page
             Dim Cref1 As String = ""
 
             For r = 0 To dgvAcknowledgedOrders.Rows.Count - 1
+                Dim prevCref As String = Cref1
                 If newpage Then
 
                     table = New Siberix.Drawing.Layout.Table.Table()
@@ -478,6 +481,7 @@ Partial Public Class soe_entry_page
                     ' Stepping r back makes the For increment return to the same grid row, so the
                     ' row just removed is rebuilt as the first data row on the new page.
                     r -= 1
+                    Cref1 = prevCref
                     'delete the last row put back on
                     table.Rows.Remove(table.Rows.Size - 1)
 
@@ -558,6 +562,9 @@ Partial Public Class soe_entry_page
             msg = Me.Title + " , Error  - unable to generate pdf  "
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
             Return False
+        Finally
+            If img IsNot Nothing Then img.Dispose()
+            If ms IsNot Nothing Then ms.Dispose()
         End Try
 
         Return True
