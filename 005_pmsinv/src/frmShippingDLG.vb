@@ -90,6 +90,7 @@ Public Class frmShippingDLG
     Private sldelivery As Integer
     Private slmain As Integer
     Private shippingadr As Integer
+    Private addressesFormatted As Boolean = False
 
     Private toolTip1 As New ToolTip
 
@@ -361,7 +362,8 @@ Public Class frmShippingDLG
             ddmain.Sort = "TransactionType"
             ' Find returns -1 when there is no "Ship" row, which leaves nothing selected. The save
             ' then stops at the transaction type check.
-            cmbTransactionType.SelectedIndex = ddmain.Find("Ship")
+            Dim shipIdx As Integer = ddmain.Find("Ship")
+            cmbTransactionType.SelectedIndex = If(shipIdx < 0, -1, dsAttributesCache.Tables(5).Rows.IndexOf(ddmain(shipIdx).Row))
 
             ' display local cache
             cmbShipMethod.DisplayMember = "ShipMethod"
@@ -545,25 +547,28 @@ Public Class frmShippingDLG
             dtLines.AcceptChanges()
 
             ' format addresses fields
-            If Me.semail.dtBadr.Rows(shippingadr).Item(6) > "" Then Me.semail.dtBadr.Rows(shippingadr).Item(6) = "tel: " & Me.semail.dtBadr.Rows(shippingadr).Item(6)
-            If Me.semail.dtBadr.Rows(shippingadr).Item(8) > "" Then Me.semail.dtBadr.Rows(shippingadr).Item(8) = "fax: " & Me.semail.dtBadr.Rows(shippingadr).Item(8)
-            If Me.semail.dtBadr.Rows(shippingadr).Item(7) > "" Then Me.semail.dtBadr.Rows(shippingadr).Item(7) = "email: " & Me.semail.dtBadr.Rows(shippingadr).Item(7)
-            If Me.semail.dtBadr.Rows(shippingadr).Item(9) > "" Then Me.semail.dtBadr.Rows(shippingadr).Item(9) = "contact: " & Me.semail.dtBadr.Rows(shippingadr).Item(9)
+            If Not addressesFormatted Then
+                If Me.semail.dtBadr.Rows(shippingadr).Item(6) > "" Then Me.semail.dtBadr.Rows(shippingadr).Item(6) = "tel: " & Me.semail.dtBadr.Rows(shippingadr).Item(6)
+                If Me.semail.dtBadr.Rows(shippingadr).Item(8) > "" Then Me.semail.dtBadr.Rows(shippingadr).Item(8) = "fax: " & Me.semail.dtBadr.Rows(shippingadr).Item(8)
+                If Me.semail.dtBadr.Rows(shippingadr).Item(7) > "" Then Me.semail.dtBadr.Rows(shippingadr).Item(7) = "email: " & Me.semail.dtBadr.Rows(shippingadr).Item(7)
+                If Me.semail.dtBadr.Rows(shippingadr).Item(9) > "" Then Me.semail.dtBadr.Rows(shippingadr).Item(9) = "contact: " & Me.semail.dtBadr.Rows(shippingadr).Item(9)
 
-            If Me.semail.dtCadr.Rows(slmain).Item(6) > "" Then Me.semail.dtCadr.Rows(slmain).Item(6) = "tel: " & Me.semail.dtCadr.Rows(slmain).Item(6)
-            If Me.semail.dtCadr.Rows(slmain).Item(8) > "" Then Me.semail.dtCadr.Rows(slmain).Item(8) = "fax: " & Me.semail.dtCadr.Rows(slmain).Item(8)
-            If Me.semail.dtCadr.Rows(slmain).Item(7) > "" Then Me.semail.dtCadr.Rows(slmain).Item(7) = "email: " & Me.semail.dtCadr.Rows(slmain).Item(7)
-            If Me.semail.dtCadr.Rows(slmain).Item(9) > "" Then Me.semail.dtCadr.Rows(slmain).Item(9) = "contact: " & Me.semail.dtCadr.Rows(slmain).Item(9)
+                If Me.semail.dtCadr.Rows(slmain).Item(6) > "" Then Me.semail.dtCadr.Rows(slmain).Item(6) = "tel: " & Me.semail.dtCadr.Rows(slmain).Item(6)
+                If Me.semail.dtCadr.Rows(slmain).Item(8) > "" Then Me.semail.dtCadr.Rows(slmain).Item(8) = "fax: " & Me.semail.dtCadr.Rows(slmain).Item(8)
+                If Me.semail.dtCadr.Rows(slmain).Item(7) > "" Then Me.semail.dtCadr.Rows(slmain).Item(7) = "email: " & Me.semail.dtCadr.Rows(slmain).Item(7)
+                If Me.semail.dtCadr.Rows(slmain).Item(9) > "" Then Me.semail.dtCadr.Rows(slmain).Item(9) = "contact: " & Me.semail.dtCadr.Rows(slmain).Item(9)
 
-            ' When the account and delivery addresses are the same row, prefixing them again here
-            ' would double the labels ("tel: tel: ").
-            If slmain <> sldelivery Then
-                ' delivery address different from account address
+                ' When the account and delivery addresses are the same row, prefixing them again here
+                ' would double the labels ("tel: tel: ").
+                If slmain <> sldelivery Then
+                    ' delivery address different from account address
 
-                If Me.semail.dtCadr.Rows(sldelivery).Item(6) > "" Then Me.semail.dtCadr.Rows(sldelivery).Item(6) = "tel: " & Me.semail.dtCadr.Rows(sldelivery).Item(6)
-                If Me.semail.dtCadr.Rows(sldelivery).Item(8) > "" Then Me.semail.dtCadr.Rows(sldelivery).Item(8) = "fax: " & Me.semail.dtCadr.Rows(sldelivery).Item(8)
-                If Me.semail.dtCadr.Rows(sldelivery).Item(7) > "" Then Me.semail.dtCadr.Rows(sldelivery).Item(7) = "email: " & Me.semail.dtCadr.Rows(sldelivery).Item(7)
-                If Me.semail.dtCadr.Rows(sldelivery).Item(9) > "" Then Me.semail.dtCadr.Rows(sldelivery).Item(9) = "contact: " & Me.semail.dtCadr.Rows(sldelivery).Item(9)
+                    If Me.semail.dtCadr.Rows(sldelivery).Item(6) > "" Then Me.semail.dtCadr.Rows(sldelivery).Item(6) = "tel: " & Me.semail.dtCadr.Rows(sldelivery).Item(6)
+                    If Me.semail.dtCadr.Rows(sldelivery).Item(8) > "" Then Me.semail.dtCadr.Rows(sldelivery).Item(8) = "fax: " & Me.semail.dtCadr.Rows(sldelivery).Item(8)
+                    If Me.semail.dtCadr.Rows(sldelivery).Item(7) > "" Then Me.semail.dtCadr.Rows(sldelivery).Item(7) = "email: " & Me.semail.dtCadr.Rows(sldelivery).Item(7)
+                    If Me.semail.dtCadr.Rows(sldelivery).Item(9) > "" Then Me.semail.dtCadr.Rows(sldelivery).Item(9) = "contact: " & Me.semail.dtCadr.Rows(sldelivery).Item(9)
+                End If
+                addressesFormatted = True
             End If
 
             Try
@@ -576,7 +581,7 @@ Public Class frmShippingDLG
                 dtDsP.strEntity = txtShippingCharges.Text
                 dtDsP.strEntity2 = ShippingRefNo
                 dtDsP.AccountID = AccountID
-                dtDsP.intEntity2 = Me.ShipMethodID
+                dtDsP.intEntity2 = Me.cmbShipMethod.SelectedValue
                 dtDsP.userID = m_UserID
 
                 obj1.updateShipping(dtDsP, My.Settings.UserID, m_UserS)
@@ -671,7 +676,7 @@ Public Class frmShippingDLG
             ' A log entry is written on every click that gets this far, including repeat clicks
             ' that only produce the documents again. If the log call fails, the dialog stays open
             ' with the error reported.
-            obj4.documentLogInsert(doctitle, filepath, "shipping", My.Settings.UserID, My.Computer.Name, docType)
+            obj4.documentLogInsert(doctitle, docLocation, "shipping", My.Settings.UserID, My.Computer.Name, docType)
 
         Catch ex As Exception
             DialogResult = Windows.Forms.DialogResult.None
