@@ -201,6 +201,7 @@ Public Class frmShippingPrintDLG
             If ErrorProvider1.GetError(txtBottom) > "" Then
                 Exit Function
             End If
+            RemoveHandler lbl.PrintPage, AddressOf LBL_PrintPage
             AddHandler lbl.PrintPage, AddressOf LBL_PrintPage
             Dim dlg As New PrintDialog
             lbl.PrinterSettings.Copies = PrintCopies
@@ -516,6 +517,7 @@ Public Class frmShippingPrintDLG
         Try
             If System.Drawing.Printing.PrinterSettings.InstalledPrinters.Count <= 0 Then
                 MsgBox("No installed printers found", MsgBoxStyle.OkOnly, Me.Text)
+                Exit Sub
             End If
             ' done get printer selection
             If ErrorProvider1.GetError(txtTop) > "" Then
@@ -532,6 +534,7 @@ Public Class frmShippingPrintDLG
             End If
             ' Preview uses the same lbl document and the same settings as printing, so the preview
             ' shows the same page layout.
+            RemoveHandler lbl.PrintPage, AddressOf LBL_PrintPage
             AddHandler lbl.PrintPage, AddressOf LBL_PrintPage
             Dim dlg As New PrintPreviewDialog
             lbl.PrinterSettings.Copies = PrintCopies
