@@ -239,6 +239,7 @@ Public Class frmStoresLocPrintDLG
             End If
 
 
+            RemoveHandler lbl.PrintPage, AddressOf LBL_PrintPage
             AddHandler lbl.PrintPage, AddressOf LBL_PrintPage
 
             Dim pd As New PrintDialog
@@ -481,6 +482,7 @@ Public Class frmStoresLocPrintDLG
         Try
             If PrinterSettings.InstalledPrinters.Count <= 0 Then
                 MsgBox("No installed printers found", MsgBoxStyle.OkOnly, Text)
+                Exit Sub
             End If
             ' Preview is refused while any margin box shows an error. GetError returns an empty
             ' string when there is none.
@@ -488,9 +490,10 @@ Public Class frmStoresLocPrintDLG
             If ErrorProvider1.GetError(txtLeft) > "" Then Exit Sub
             If ErrorProvider1.GetError(txtRight) > "" Then Exit Sub
             If ErrorProvider1.GetError(txtBottom) > "" Then Exit Sub
+            RemoveHandler lbl.PrintPage, AddressOf LBL_PrintPage
             AddHandler lbl.PrintPage, AddressOf LBL_PrintPage
 
-            Dim pdv As New PrintPreviewDialog
+            Using pdv As New PrintPreviewDialog
             lbl.DefaultPageSettings.PrinterSettings.PrinterName = cmbPrinters.SelectedItem
 
             lbl.DefaultPageSettings.PaperSize = cmbPaperSize.SelectedItem
@@ -506,6 +509,7 @@ Public Class frmStoresLocPrintDLG
             If (dr = System.Windows.Forms.DialogResult.OK) Then 'If the user clicked OK
 
             End If
+            End Using
 
 
         Catch ex As Exception
