@@ -189,6 +189,7 @@ Public Class frmTransferPrintDLG
                 MsgBox("No installed printers found", MsgBoxStyle.OkOnly, Me.Text)
                 Return False
             End If
+            RemoveHandler lbl.PrintPage, AddressOf LBL_PrintPage
             AddHandler lbl.PrintPage, AddressOf LBL_PrintPage
 
             ' set up print dialog and get settings
@@ -512,7 +513,7 @@ Public Class frmTransferPrintDLG
             If PrinterSettings.InstalledPrinters.Count <= 0 Then
 
                 MsgBox("No installed printers found", MsgBoxStyle.OkOnly, Me.Text)
-
+                Exit Sub
             End If
 
             ' A set error text means the margin is not a whole number. Preview stops quietly
@@ -529,8 +530,9 @@ Public Class frmTransferPrintDLG
             If ErrorProvider1.GetError(txtBottom) > "" Then
                 Exit Sub
             End If
+            RemoveHandler lbl.PrintPage, AddressOf LBL_PrintPage
             AddHandler lbl.PrintPage, AddressOf LBL_PrintPage
-            Dim prvw As New PrintPreviewDialog
+            Using prvw As New PrintPreviewDialog
             lbl.DefaultPageSettings.PrinterSettings.PrinterName = cmbPrinters.SelectedItem
             lbl.DefaultPageSettings.PaperSize = cmbPaperSize.SelectedItem
             lbl.DefaultPageSettings.Landscape = RadioLandscape.Checked
@@ -543,6 +545,7 @@ Public Class frmTransferPrintDLG
             dlgResult = prvw.ShowDialog()
             If dlgResult = Windows.Forms.DialogResult.OK Then
             End If
+            End Using
 
         Catch ex As Exception
             rtnString = Me.Text + " , Error  - unable to preview "
