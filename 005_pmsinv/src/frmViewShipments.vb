@@ -30,10 +30,10 @@ Public Class frmViewShipments
         ' Left = (1280 - 936) / 2 = 172.
         Me.Left = CType((Screen.PrimaryScreen.Bounds.Width - Width) / 2, Integer)
         Me.Top = CType((Screen.PrimaryScreen.Bounds.Height - Height) / 2, Integer)
-        loadPage()
         ' Until this is 1, loadPage and both loaders return at once, so ValueChanged and Click
         ' events raised while the form is being built never reach the server.
         firstload = 1
+        loadPage()
         tooltips()
     End Sub
     Private Sub tooltips()
@@ -79,6 +79,7 @@ Public Class frmViewShipments
             SelectedCustomerID = Assy_details.AccountID
             loadPage()
         End If
+        Assy_details.Dispose()
     End Sub
 
     Private Sub DateTimeDailySales_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DateTimeDailySales.ValueChanged
@@ -472,9 +473,9 @@ Public Class frmViewShipments
             XpointStart = XpointStart + PrintHeight
             XpointStart = XpointStart + SmallHeight
             If Me.SelectedCustomerID = 0 Then
-                e.Graphics.DrawString("Shipments On Day:  " & Now.ToLongDateString, printFont, Brushes.Black, Xpointlimit, XpointStart)
+                e.Graphics.DrawString("Shipments On Day:  " & DateTimeDailySales.Value.ToLongDateString, printFont, Brushes.Black, Xpointlimit, XpointStart)
             Else
-                e.Graphics.DrawString("Shipments on Day: " & Now.ToLongDateString & "      Customer: " & CStr(Me.lblselectedCustomerName.Text), printFont, Brushes.Black, Xpointlimit, XpointStart)
+                e.Graphics.DrawString("Shipments on Day: " & DateTimeDailySales.Value.ToLongDateString & "      Customer: " & CStr(Me.lblselectedCustomerName.Text), printFont, Brushes.Black, Xpointlimit, XpointStart)
             End If
 
 
