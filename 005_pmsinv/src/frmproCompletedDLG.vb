@@ -174,6 +174,7 @@ Public Class frmproCompletedDLG
         Catch ex As Exception
 
             Dim errorMsg As String = Me.Text & " , Error - unable to load inventory attributes"
+            ErrorMsgWrite.WriteMsg(errorMsg, ex.Message, True)
         Finally
 
         End Try
@@ -398,6 +399,9 @@ Public Class frmproCompletedDLG
                             SKU = frm.StoreLocation
                             TransactionTypeID = frm.TransactionTypeID
                         End If
+                    Else
+                        DialogResult = Windows.Forms.DialogResult.None
+                        Exit Sub
                     End If
                 End If
             End If
