@@ -330,8 +330,8 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
         If txtLeadTimeBuy.Text = "" Then
             txtLeadTimeBuy.Text = 1
         End If
-        ' Rejects notes of 250 characters or longer.
-        If txtNotes.Text.Length > 249 Then
+        ' Rejects notes longer than 250 characters.
+        If txtNotes.Text.Length > 250 Then
             ErrorProvider1.SetError(txtNotes, "Notes cannot exceed 250 characters")
             DialogResult = DialogResult.None
         End If
@@ -373,6 +373,7 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
         Dim index As Integer = bmbSelectContract.Position()
 
         If index < 0 Then
+            DialogResult = DialogResult.None
             Exit Sub
         End If
         If DialogResult = DialogResult.OK Then
@@ -490,6 +491,7 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
 
         ' An Integer compared to Nothing tests for 0, so this stops when no account was passed in.
         If m_AccountID = Nothing Then
+            DialogResult = DialogResult.None
             Exit Sub
 
         End If
@@ -508,7 +510,7 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
             ErrorProvider1.SetError(txtUnitPricePurch, "A unit price must be assigned, in a ##.## format.")
             DialogResult = DialogResult.None
         End If
-        If txtNotes.Text.Length > 249 Then
+        If txtNotes.Text.Length > 250 Then
             ErrorProvider1.SetError(txtNotes, "Notes cannot exceed 250 characters")
             DialogResult = DialogResult.None
         End If
@@ -1048,12 +1050,15 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
                     conStr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + openFileDialog1.FileName + ";Extended Properties=""Excel 8.0;HDR=YES;MAXSCANROWS=16;"";"
                     excelConn = New System.Data.OleDb.OleDbConnection(conStr)
                     ' Excel sheet names cannot contain brackets; strip them so the name stays inside the identifier
-                    excelAdapt = New System.Data.OleDb.OleDbDataAdapter("Select * from [" + txtWorkSheetName.Text.Replace("]", "") + "$]", conStr)
+                    excelAdapt = New System.Data.OleDb.OleDbDataAdapter("Select * from [" + txtWorkSheetName.Text.Replace("]", "") + "$]", excelConn)
                     excelConn.Open()
                     ' Fill matches sheet columns to table columns by name; unmatched sheet columns
                     ' are added to dtRecords as new columns.
-                    excelAdapt.Fill(dtRecords)
-                    excelConn.Close()
+                    Try
+                        excelAdapt.Fill(dtRecords)
+                    Finally
+                        excelConn.Close()
+                    End Try
                 End If
             End If
 
@@ -1122,6 +1127,9 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
         Catch e As Exception
             Dim exErr As String = "Unable to read file. Check if used by another application. "
             ErrorMsgWrite.WriteMsg(exErr, e.Message, True)
+            ' The rows were not all checked, so the preview is not kept for editing or saving.
+            dtRecords.Clear()
+            dgContractCaptionText()
             Exit Sub
         End Try
 
