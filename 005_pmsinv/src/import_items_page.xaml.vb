@@ -127,9 +127,9 @@ Partial Public Class import_items_page
             If Me.NavigationService.CanGoBack Then
                 Me.NavigationService.GoBack()
             Else
-                Dim nav As System.Windows.Navigation.NavigationWindow
-                nav = New System.Windows.Navigation.NavigationWindow
-                nav.Navigate("HomePage.xaml")
+                Dim nav As System.Windows.Navigation.NavigationService
+                nav = System.Windows.Navigation.NavigationService.GetNavigationService(Me)
+                nav.Navigate(New System.Uri("HomePage.xaml", System.UriKind.Relative))
             End If
         Catch myError As Exception
             ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", myError.Message, True)
@@ -298,8 +298,9 @@ Partial Public Class import_items_page
 
         ' The column order is relied on elsewhere. The CSV imports pass LoadDataRow an array of 11
         ' values that fill ItemNumber, Description, Description2, StockUnit, UnitDescription,
-        ' Category, Material, Level, BuildBuy, ReOrderLevel and ReOrderQty by position. Print and
-        ' template export follow the same order. Inserting or moving a column shifts every
+        ' Category, Material, Level, BuildBuy, ReOrderLevel and ReOrderQty by position, and the
+        ' full template adds ParentItem and ChildQty. Print and template export follow the same
+        ' order. Inserting or moving a column shifts every
         ' imported field. ItemNumber is unique, so adding a second row with the same number throws
         ' unless BeginLoadData has suspended constraints.
         Try
@@ -841,7 +842,7 @@ Partial Public Class import_items_page
 
                     ' EndLoadData turns constraints back on and throws if the loaded rows break
                     ' them, for example with a repeated ItemNumber. That exception is discarded
-                    ' here and the import carries on.
+                    ' here and the import carries on; validate marks the repeated numbers.
                     Try
                         dtRecords.EndLoadData()
                     Catch
@@ -973,9 +974,8 @@ Partial Public Class import_items_page
                 With dtRecords
 
                     ' The pattern below needs exactly 13 fields per line with a non-empty first
-                    ' field, matching the 13 non-hidden columns the Excel template exports. Only
-                    ' groups 1 to 11 are copied into the row; groups 12 and 13 must be present for
-                    ' a match.
+                    ' field, matching the 13 non-hidden columns the Excel template exports. All
+                    ' 13 groups are copied into the row, including ParentItem and ChildQty.
                     .BeginLoadData()
 
                     ' Escape sequence describing the match condition.
@@ -998,7 +998,7 @@ Partial Public Class import_items_page
                         ' The full template's header is detected by its second field, Description.
                         If Not strEx.Groups(2).Value.ToString = "Description" Then
 
-                            rows = New Object() {strEx.Groups(1).Value.ToString, strEx.Groups(2).Value.ToString.TrimEnd, strEx.Groups(3).Value.TrimEnd, strEx.Groups(4).Value.TrimEnd, strEx.Groups(5).Value.TrimEnd, strEx.Groups(6).Value.TrimEnd, strEx.Groups(7).Value.TrimEnd, strEx.Groups(8).Value.TrimEnd, strEx.Groups(9).Value.TrimEnd, strEx.Groups(10).Value.TrimEnd, strEx.Groups(11).Value.TrimEnd}
+                            rows = New Object() {strEx.Groups(1).Value.ToString, strEx.Groups(2).Value.ToString.TrimEnd, strEx.Groups(3).Value.TrimEnd, strEx.Groups(4).Value.TrimEnd, strEx.Groups(5).Value.TrimEnd, strEx.Groups(6).Value.TrimEnd, strEx.Groups(7).Value.TrimEnd, strEx.Groups(8).Value.TrimEnd, strEx.Groups(9).Value.TrimEnd, strEx.Groups(10).Value.TrimEnd, strEx.Groups(11).Value.TrimEnd, strEx.Groups(12).Value.TrimEnd, strEx.Groups(13).Value.TrimEnd}
 
                             dtRecords.LoadDataRow(rows, False)
                         End If
@@ -1217,8 +1217,8 @@ Partial Public Class import_items_page
                     dr.Item("StockUnit") = "1"
                 End If
 
-                ' ChildQty defaults to "1" only when null; an empty string is kept.
-                If IsDBNull(dr.Item("ChildQty")) Then
+                ' A null or blank ChildQty (a blank full-template CSV field) defaults to "1".
+                If IsDBNull(dr.Item("ChildQty")) OrElse dr.Item("ChildQty") = "" Then
                     dr.Item("ChildQty") = "1"
                 End If
 
@@ -1234,7 +1234,7 @@ Partial Public Class import_items_page
                         dr.SetColumnError("Category", "Category not defined")
                         categoryError += 1
                     Else
-                        dr.Item("ItemTypeID") = dsAttributesCache.Tables(0).Rows(currentID).Item("ItemTypeID")
+                        dr.Item("ItemTypeID") = dvCategory(currentID).Item("ItemTypeID")
                     End If
                 End If
 
@@ -1249,7 +1249,7 @@ Partial Public Class import_items_page
                         dr.Item("ItemMaterialID") = 0
                         MatError += 1
                     Else
-                        dr.Item("ItemMaterialID") = dsAttributesCache.Tables(2).Rows(currentID).Item("ItemMaterialID")
+                        dr.Item("ItemMaterialID") = dvMaterial(currentID).Item("ItemMaterialID")
                     End If
                 End If
 
@@ -1323,6 +1323,10 @@ Partial Public Class import_items_page
                         dr.SetColumnError("ItemNumber", "Duplicate Number") 'Item exists add error message to current datarow
                     End If
 
+                    If dtRecords.Select("ItemNumber = '" & dr.Item("ItemNumber").ToString.Replace("'", "''") & "'").Length > 1 Then
+                        dr.SetColumnError("ItemNumber", "Duplicate Number")
+                    End If
+
                     ' A column holds a single error text, so for a number that both exists and
                     ' contains white space this message replaces Duplicate Number.
                     If Not hasNoWhiteSpace(dr.Item("ItemNumber")) Then
@@ -1331,7 +1335,7 @@ Partial Public Class import_items_page
 
                 End If
 
-                If dr.Item("ReOrderQty") > "0" AndAlso Not WholeNumber.valid(dr.Item("ReOrderQty")) Then
+                If dr.Item("ReOrderQty") <> "0" AndAlso Not WholeNumber.valid(dr.Item("ReOrderQty")) Then
                     dr.SetColumnError("ReOrderQty", "ReOrder Qty must be >=0 ")
                 End If
 
@@ -1339,7 +1343,7 @@ Partial Public Class import_items_page
                     dr.SetColumnError("ReOrderQty", "ReOrder Qty must be >=0 ")
                 End If
 
-                If dr.Item("ReOrderLevel") > "0" AndAlso Not WholeNumber.valid(dr.Item("ReOrderLevel")) Then
+                If dr.Item("ReOrderLevel") <> "0" AndAlso Not WholeNumber.valid(dr.Item("ReOrderLevel")) Then
                     dr.SetColumnError("ReOrderLevel", "ReOrder Level must be >=0 ")
                 End If
 
@@ -1577,9 +1581,11 @@ Partial Public Class import_items_page
     Private Sub dgv1_DataError(sender As System.Object, e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgv1.DataError
         ' Raised when a cell value cannot be shown or stored, for example an imported Category,
         ' Material, Level or BuildBuy text that is not in its combo column's item list. The grid's
-        ' default error dialog is replaced by this message.
-        dgv1.CurrentCell.ErrorText = "Input Error"
-        System.Windows.Forms.MessageBox.Show("Data entry error ", Title, System.Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
+        ' default error dialog is replaced by this message, not shown while the grid paints.
+        dgv1.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Input Error"
+        If (e.Context And System.Windows.Forms.DataGridViewDataErrorContexts.Display) = 0 Then
+            System.Windows.Forms.MessageBox.Show("Data entry error ", Title, System.Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
+        End If
     End Sub
 
     Private Sub dgv1_CellValidating(sender As System.Object, e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgv1.CellValidating
