@@ -59,7 +59,9 @@ Partial Public Class import_items_saleprices_page
             If Not rkSubKey Is Nothing Then
                 ' saveIndexes stores the index as a string, and it is converted here. A missing
                 ' value gives 0, and a stored -1 leaves nothing selected.
-                cmbPriceType.SelectedIndex = rkSubKey.GetValue("ty", 0)
+                Dim savedType As Object = rkSubKey.GetValue("ty", 0)
+                rkSubKey.Close()
+                cmbPriceType.SelectedIndex = savedType
             End If
 
         Catch sEx As Exception
@@ -148,8 +150,7 @@ Partial Public Class import_items_saleprices_page
             If Me.NavigationService.CanGoBack Then
                 Me.NavigationService.GoBack()
             Else
-                Dim sFrame As New Navigation.NavigationWindow
-                sFrame.Navigate("HomePage.xaml")
+                Me.NavigationService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
             Dim strMsg As String = Me.Title & " , Error  - unable to close"
@@ -292,6 +293,10 @@ Partial Public Class import_items_saleprices_page
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, cFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString(" Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, cFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            format.Dispose()
+            xFont.Dispose()
+            sFont.Dispose()
+            cFont.Dispose()
         Catch ex As Exception
             Dim strMsg As String = Me.Title & " , Error  - unable to print transactions  "
             WriteMsg(strMsg, ex.Message, True)
@@ -532,7 +537,7 @@ Partial Public Class import_items_saleprices_page
             Dim selrow As Integer = CInt(txtCurrentRow.Text)
             ' Row numbers are 1-based. dgv1.Rows.Count includes the new-row line, so the highest
             ' number accepted is one more than the table's row count.
-            If selrow <= dgv1.Rows.Count Then
+            If selrow > 0 AndAlso selrow <= dgv1.Rows.Count Then
                 dgv1.FirstDisplayedScrollingRowIndex = selrow - 1
                 dgv1.CurrentCell = dgv1.Rows(selrow - 1).Cells(0)
                 setCaptionttext()
@@ -778,11 +783,14 @@ Partial Public Class import_items_saleprices_page
                     ' the name sits inside bracket delimiters.
                     Dim objCmd As New OleDbDataAdapter("Select * from [" & sheetName & "$]", pStr)
                     objConn.Open()
-                    ' Fill matches worksheet headings to columns by name. A heading with no
-                    ' matching column is added to dtRecords as a new column, and columns with no
-                    ' heading stay null for validate to fill.
-                    objCmd.Fill(dtRecords)
-                    objConn.Close()
+                    Try
+                        ' Fill matches worksheet headings to columns by name. A heading with no
+                        ' matching column is added to dtRecords as a new column, and columns with no
+                        ' heading stay null for validate to fill.
+                        objCmd.Fill(dtRecords)
+                    Finally
+                        objConn.Close()
+                    End Try
                 End If
             End If
 
@@ -886,7 +894,7 @@ Partial Public Class import_items_saleprices_page
                         drHeader.SetColumnError("PriceType", "Price Type not defined")
                         itemError = CInt(itemError = 1) ' was outparams(15)
                     Else
-                        drHeader("PriceTypeID") = dsAttributesCache.Tables(4).Rows(priceRow).Item("PriceTypeID")
+                        drHeader("PriceTypeID") = dvPriceTypes(priceRow).Item("PriceTypeID")
                     End If ' error check
                 End If ' item attribute check
 
@@ -971,7 +979,7 @@ Partial Public Class import_items_saleprices_page
     End Sub
 
     Private Sub btnRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If dgv1.SelectedRows.Count = 0 Then Exit Sub ' need to select a row
+        If dgv1.SelectedRows.Count = 0 OrElse dgv1.SelectedRows(0).IsNewRow Then Exit Sub ' need to select a row
         'remove row from datatable - ignoring FFU and linecount
         dgv1.Rows.RemoveAt(dgv1.SelectedRows(0).Index)
         ' Removing the grid row removed its bound DataRow, and AcceptChanges then drops it from
@@ -995,7 +1003,13 @@ Partial Public Class import_items_saleprices_page
 
             itemOut = DirectCast(Activator.GetObject(GetType(rem_gen.IitemIndex), locationURI), rem_gen.IitemIndex)
             Dim tbl As New DataTable
-            tbl = itemOut.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
+            Try
+                tbl = itemOut.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
+            Catch ex As Exception
+                Dim strMsg As String = Me.Title & " , Error  - unable to verify item "
+                WriteMsg(strMsg, ex.Message, True)
+                Exit Sub
+            End Try
 
             If tbl.Rows.Count = 0 Then
                 txtNewItem.Text = findItem(txtNewItem.Text)
@@ -1014,7 +1028,13 @@ Partial Public Class import_items_saleprices_page
 
         itemOut = DirectCast(Activator.GetObject(GetType(rem_gen.IitemIndex), locationURI), rem_gen.IitemIndex)
         Dim tbl As New DataTable
-        tbl = itemOut.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
+        Try
+            tbl = itemOut.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
+        Catch ex As Exception
+            Dim strMsg As String = Me.Title & " , Error  - unable to verify item "
+            WriteMsg(strMsg, ex.Message, True)
+            Exit Sub
+        End Try
 
         If tbl.Rows.Count = 0 Then
             txtNewItem.Text = findItem(txtNewItem.Text)
@@ -1032,6 +1052,7 @@ Partial Public Class import_items_saleprices_page
     Function findItem(ByVal findString As String) As String
         ' returns new item for adding to grid - uses search control
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+        Dim frmFindItem As frmFindItem = Nothing
         Try
 
             Dim obj As rem_gen.IitemIndex
@@ -1043,7 +1064,7 @@ Partial Public Class import_items_saleprices_page
 
             If tbl.Rows.Count > 0 Then ' remcat table empty for no stock out data on error
                 ' bring up search page
-                Dim frmFindItem As New frmFindItem
+                frmFindItem = New frmFindItem
                 frmFindItem.DataGrid1.DataSource = tbl
                 If frmFindItem.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Try
                 Dim rowindex As Integer = frmFindItem.DataGrid1.CurrentRowIndex
@@ -1058,6 +1079,8 @@ Partial Public Class import_items_saleprices_page
             Dim strMsg As String = Me.Title & " , Error  - unable to find item "
             WriteMsg(strMsg, ex.Message, True)
             Return ""
+        Finally
+            If frmFindItem IsNot Nothing Then frmFindItem.Dispose()
         End Try
         Return ""
     End Function
@@ -1072,12 +1095,16 @@ Partial Public Class import_items_saleprices_page
         frmSel.UserS = m_UserS
         frmSel.ShowDialog()
         If frmSel.DialogResult = System.Windows.Forms.DialogResult.OK Then
-            If frmSel.cancel = True Then Exit Sub
+            If frmSel.cancel = True Then
+                frmSel.Dispose()
+                Exit Sub
+            End If
             Try
                 NewItemEntry(frmSel.ItemNo, frmSel.ItemDesc)
             Catch ex As Exception
                 Dim strMsg As String = Me.Title & " , Error  - unable to add item "
                 WriteMsg(strMsg, ex.Message, True)
+                frmSel.Dispose()
                 Exit Sub
             End Try
         End If
@@ -1097,7 +1124,10 @@ Partial Public Class import_items_saleprices_page
         frmCatSearch.UserS = m_UserS
         frmCatSearch.ShowDialog()
         If frmCatSearch.DialogResult = System.Windows.Forms.DialogResult.OK Then
-            If frmCatSearch.Cancel = True Then Exit Sub
+            If frmCatSearch.Cancel = True Then
+                frmCatSearch.Dispose()
+                Exit Sub
+            End If
             Try
                 NewItemEntry(frmCatSearch.findItem, frmCatSearch.ItemDesc)
             Catch ex As Exception
@@ -1105,6 +1135,7 @@ Partial Public Class import_items_saleprices_page
                 WriteMsg(strMsg, ex.Message, True)
             End Try
         End If
+        frmCatSearch.Dispose()
     End Sub
 
     Private Sub NewItemEntry(ByVal itemno As String, ByVal itemdesc As String)
@@ -1166,13 +1197,15 @@ Partial Public Class import_items_saleprices_page
     End Sub
 
     ''' <summary>
-    ''' Handling DataError stops the grid's default error dialog. This shows a short message and
-    ''' marks the current cell instead.
+    ''' Handling DataError stops the grid's default error dialog. This marks the failing cell and,
+    ''' outside painting, shows a short message instead.
     ''' </summary>
     Private Sub dgv1_DataError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgv1.DataError
         ' display invalid data errors in red
-        dgv1.CurrentCell.ErrorText = "Input Error"
-        System.Windows.Forms.MessageBox.Show("Data entry error ", Me.Title, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+        If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then dgv1.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Input Error"
+        If (e.Context And System.Windows.Forms.DataGridViewDataErrorContexts.Display) = 0 Then
+            System.Windows.Forms.MessageBox.Show("Data entry error ", Me.Title, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+        End If
         Exit Sub
     End Sub
 
