@@ -299,7 +299,11 @@ Partial Public Class inv_item_status_page
     Private Sub stdprint()
 
 
-        dtPrint.Clear()
+        If dtPrint Is dgStoreLocations.DataSource OrElse dtPrint Is dgvOnOrder.DataSource Then
+            dtPrint = New DataTable
+        Else
+            dtPrint.Clear()
+        End If
 
         Dim selectedTab As TabItem = CType(TabControl1.SelectedItem, TabItem)
 
