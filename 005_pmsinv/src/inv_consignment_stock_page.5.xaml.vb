@@ -163,13 +163,15 @@ Partial Public Class inv_consignment_stock_page
             If IsDBNull(dtLogo.Rows(0).Item("Logo")) = False Then
 
                 ' Image.FromStream needs the stream to stay open for the image's lifetime, so
-                ' the stream is not disposed here.
+                ' the stream is disposed only after the image.
                 Dim ImageData As Byte() = CType(dtLogo.Rows(0).Item("Logo"), Byte())
                 Dim aStream As New System.IO.MemoryStream(ImageData)
                 aStream.Position = 0
                 img = System.Drawing.Image.FromStream(aStream)
 
                 e.Graphics.DrawImage(img, wdt + 50, tm, img.Width, img.Height)
+                img.Dispose()
+                aStream.Dispose()
 
             End If
         End If
