@@ -297,7 +297,10 @@ Partial Public Class inv_consignment_stock_page
             ' DataView.Find needs the view sorted on the searched column. It returns -1 when no
             ' row has AddressType "Sales".
             xView.Sort = "AddressType"
-            Me.cmbAddressType.SelectedIndex = xView.Find("Sales")
+            Dim salesPos As Integer = xView.Find("Sales")
+            If salesPos >= 0 Then
+                Me.cmbAddressType.SelectedValue = xView(salesPos).Item("AddressID")
+            End If
             ' Falls back to the first address when there is no "Sales" entry, and leaves nothing
             ' selected when the list is empty.
             If Me.cmbAddressType.SelectedIndex < 0 And Me.cmbAddressType.Items.Count > 0 Then
@@ -521,6 +524,7 @@ Partial Public Class inv_consignment_stock_page
 
             xCol.HeaderText = "Invoice No"
             xCol.FillWeight = 100
+            .Columns.Add(xCol)
 
         End With
     End Sub
@@ -558,7 +562,9 @@ Partial Public Class inv_consignment_stock_page
             Dim s = New ProcessStartInfo(fullPath)
             p.StartInfo = s
             p.Start()
-        Catch
+            p.Dispose()
+        Catch ex As Exception
+            MessageBox.Show("Unable to open " & fullPath & ": " & ex.Message, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
 
     End Sub
