@@ -175,12 +175,12 @@ Partial Public Class inv_item_status_page
                 If My.Computer.FileSystem.FileExists(My.Application.Info.DirectoryPath & "\inv_attributes.xml") Then
                     dsAttributesCache.ReadXml(My.Application.Info.DirectoryPath & "\inv_attributes.xml")
                 Else
-                    getItemValueRangesDB()
+                    If getItemValueRangesDB() = False Then Return False
                 End If
             Catch ex As Exception
                 Dim strError As String = Title & " , Error  - unable to read attributes file  "
                 ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
-                getItemValueRangesDB()
+                If getItemValueRangesDB() = False Then Return False
             End Try
         Catch ex As Exception
             Dim strError As String = Title & " , Error  - unable to load attributes"
@@ -288,6 +288,7 @@ Partial Public Class inv_item_status_page
         If f2.DialogResult = System.Windows.Forms.DialogResult.OK Then
             ' Cancel is checked even after OK, and then no search is run.
             If f2.Cancel = True Then
+                f2.Dispose()
                 Exit Sub
             End If
             If f2.find = True Then
