@@ -111,7 +111,11 @@ Public Class inv_locations_edit_dlg
         Try
             'Service.urls can be added directly but store here for quick access
             Dim nav As NavigationService = NavigationService.GetNavigationService(Me)
-            nav.Navigate(New Uri(My.Settings.manualURL), UriKind.Absolute, True)
+            If nav Is Nothing Then
+                System.Diagnostics.Process.Start(My.Settings.manualURL)
+            Else
+                nav.Navigate(New Uri(My.Settings.manualURL), UriKind.Absolute, True)
+            End If
         Catch ex As Exception
             Dim ErrMsg As String = Me.Title & " , Error  - unable to load help file url "
             ErrorMsgWrite.WriteMsg(ErrMsg, ex.Message, True)
@@ -464,7 +468,12 @@ Public Class inv_locations_edit_dlg
             ' is then loaded with an empty item.
             Dim itemIndex As IitemIndex = DirectCast(Activator.GetObject(GetType(IitemIndex), locationURI), IitemIndex)
             Dim isVerified As New DataTable
-            isVerified = itemIndex.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
+            Try
+                isVerified = itemIndex.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
+            Catch ex As Exception
+                ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to verify item ", ex.Message, True)
+                Exit Sub
+            End Try
             If isVerified.Rows.Count = 0 Then 'item number is not verified and could be partial on search on the itemIndex
                 txtNewItem.Text = findItem(txtNewItem.Text)
             End If
@@ -477,7 +486,12 @@ Public Class inv_locations_edit_dlg
 
         Dim itemIndex As IitemIndex = DirectCast(Activator.GetObject(GetType(IitemIndex), locationURI), IitemIndex)
         Dim isVerified As New DataTable
-        isVerified = itemIndex.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
+        Try
+            isVerified = itemIndex.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to verify item ", ex.Message, True)
+            Exit Sub
+        End Try
         If isVerified.Rows.Count = 0 Then 'item number is not verified and could be partial on search on the itemIndex
             txtNewItem.Text = findItem(txtNewItem.Text)
         End If
@@ -494,13 +508,14 @@ Public Class inv_locations_edit_dlg
         ' ** Returns the itemnumber
         ' ******************************************************
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+        Dim frm As frmFindItem = Nothing
         Try
             Dim itemIndex As IitemIndex = DirectCast(Activator.GetObject(GetType(IitemIndex), locationURI), IitemIndex)
             Dim tItemSearch As New DataTable
             tItemSearch = itemIndex.loadItemIndex(My.Settings.UserID, m_UserS, findString, "", "", 0, 1, 0, 1).Copy
             If tItemSearch.Rows.Count > 0 Then
 
-                Dim frm As New frmFindItem
+                frm = New frmFindItem
                 frm.DataGrid1.DataSource = tItemSearch
 
                 Dim drs As System.Windows.Forms.DialogResult = frm.ShowDialog()
@@ -522,6 +537,8 @@ Public Class inv_locations_edit_dlg
             Dim ErrMsg As String = Me.Title & " , Error  - unable to find item "
             ErrorMsgWrite.WriteMsg(ErrMsg, ex.Message, True)
             Return ""
+        Finally
+            If frm IsNot Nothing Then frm.Dispose()
         End Try
         Return ""
 
@@ -538,6 +555,7 @@ Public Class inv_locations_edit_dlg
         dlg.ShowDialog()
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
             If dlg.cancel Then
+                dlg.Dispose()
                 Return
             End If
             Try
@@ -546,6 +564,7 @@ Public Class inv_locations_edit_dlg
             Catch ex As Exception
                 Dim ErrMsg As String = Me.Title & " , Error  - unable to add item "
                 ErrorMsgWrite.WriteMsg(ErrMsg, ex.Message, True)
+                dlg.Dispose()
                 Exit Sub
             End Try
 
@@ -566,6 +585,7 @@ Public Class inv_locations_edit_dlg
         dlg.ShowDialog()
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
             If dlg.Cancel Then
+                dlg.Dispose()
                 Return
             End If
             Try
@@ -577,6 +597,7 @@ Public Class inv_locations_edit_dlg
             End Try
 
         End If
+        dlg.Dispose()
 
     End Sub
 
@@ -770,6 +791,7 @@ Public Class inv_locations_edit_dlg
 
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
         End If
+        dlg.Dispose()
     End Sub
 
     Private Sub txtLocationFind_Keydown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs)
@@ -836,6 +858,7 @@ Public Class inv_locations_edit_dlg
         dlg.ShowDialog()
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
             If dlg.cancel Then
+                dlg.Dispose()
                 Return
             End If
             Try
@@ -864,6 +887,7 @@ Public Class inv_locations_edit_dlg
         dlg.ShowDialog()
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
             If dlg.Cancel Then
+                dlg.Dispose()
                 Return
             End If
             Try
@@ -875,6 +899,7 @@ Public Class inv_locations_edit_dlg
             End Try
 
         End If
+        dlg.Dispose()
 
     End Sub
 
@@ -969,6 +994,8 @@ Public Class inv_locations_edit_dlg
             If cmbWarehouseIndex.SelectedIndex < 0 Then
                 If dtpltCache.Rows.Count > 0 Then
                     cmbWarehouseIndex.SelectedIndex = 0
+                    lnPLantID = CInt(dtpltCache.Rows(0)("PlantID"))
+                    cmbType.Text = dtpltCache.Rows(0)("PlantType")
                 Else
 
                     System.Windows.Forms.MessageBox.Show("No warehouse selected", Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
