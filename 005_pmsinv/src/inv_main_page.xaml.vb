@@ -367,13 +367,18 @@ Public Class inv_main_page
         ElseIf tabName = "TabPageDocuments" Then
             sep2.Visibility = Windows.Visibility.Visible
             btnPDFOpen.Visibility = Windows.Visibility.Visible
-            Dim invObjC As IBse = DirectCast(Activator.GetObject(GetType(IBse), locationURI), IBse)
-            Dim dtm As New glExtTransactionsdata
-            dtm.fromDate = monthFromDate
-            dtm.tillDate = monthTillDate
-            dtm.intEntity2 = 2
-            dgv1.DataSource = invObjC.loadDocsSent(dtm, My.Settings.UserID, m_UserS)
-            dgv1.Columns("Date").Visible = False
+            Try
+                Dim invObjC As IBse = DirectCast(Activator.GetObject(GetType(IBse), locationURI), IBse)
+                Dim dtm As New glExtTransactionsdata
+                dtm.fromDate = monthFromDate
+                dtm.tillDate = monthTillDate
+                dtm.intEntity2 = 2
+                dgv1.DataSource = invObjC.loadDocsSent(dtm, My.Settings.UserID, m_UserS)
+                dgv1.Columns("Date").Visible = False
+            Catch ex As Exception
+                Dim ErrStr As String = Me.Title + " , Error - Unable to load documents"
+                ErrorMsgWrite.WriteMsg(ErrStr, ex.Message, True)
+            End Try
         End If
 
         Dim str As String = ""
@@ -437,10 +442,11 @@ Public Class inv_main_page
 
         Try
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-            Dim p As New System.Diagnostics.Process()
-            Dim info As New ProcessStartInfo(dgv1.SelectedRows.Item(0).Cells("FilePath").Value + "\" + dgv1.SelectedRows.Item(0).Cells("DocumentName").Value)
-            p.StartInfo = info
-            p.Start()
+            Using p As New System.Diagnostics.Process()
+                Dim info As New ProcessStartInfo(dgv1.SelectedRows.Item(0).Cells("FilePath").Value + "\" + dgv1.SelectedRows.Item(0).Cells("DocumentName").Value)
+                p.StartInfo = info
+                p.Start()
+            End Using
         Catch ex As Exception
             Dim strErr As String = Me.Title + ",  Error - unable to open file "
             Dim str As String
