@@ -132,6 +132,7 @@ Partial Public Class inv_order_stat_page
         If fadmin.ShowDialog = Forms.DialogResult.OK Then
             ' get lists etc related to selected company
         End If
+        fadmin.Dispose()
 
 
     End Sub
@@ -193,7 +194,8 @@ Partial Public Class inv_order_stat_page
                 Me.NavigationService.GoBack()
             Else
                 Dim Window1 As New NavigationWindow
-                Window1.Navigate("HomePage.xaml")
+                Window1.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
+                Window1.Show()
             End If
         Catch ex As Exception
             ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
@@ -436,7 +438,7 @@ Partial Public Class inv_order_stat_page
                         leftMargin += x
 
                     ElseIf dtRecords2.Columns(i).ColumnName.ToString = "AckDate" Then
-                        Dim rect As New System.Drawing.RectangleF(leftMargin, topMargin, (x + 40), fHeight)
+                        Dim rect As New System.Drawing.RectangleF(leftMargin, topMargin, (x + 20), fHeight)
                         e.Graphics.DrawString(dtRecords2.Rows(lp)(i).ToString, font, System.Drawing.Brushes.Black, _
                             rect, format)
                         leftMargin += x + 20
@@ -538,9 +540,11 @@ Partial Public Class inv_order_stat_page
             getItemValueRangesDB()
         End Try
 
-        For Each dr In dsAttributesCache.Tables(0).Rows
-            cmbCat.Items.Add(dr("ItemType"))
-        Next
+        If dsAttributesCache.Tables.Count > 0 Then
+            For Each dr In dsAttributesCache.Tables(0).Rows
+                cmbCat.Items.Add(dr("ItemType"))
+            Next
+        End If
 
     End Sub
 
@@ -756,7 +760,7 @@ Partial Public Class inv_order_stat_page
         cmDateFilter.SelectedIndex = 0
         lf = 1
 
-        dataGridCaptionText()
+        Dispatcher.BeginInvoke(System.Windows.Threading.DispatcherPriority.Background, New Action(AddressOf dataGridCaptionText))
 
 
         e.Handled = True
@@ -791,7 +795,7 @@ Partial Public Class inv_order_stat_page
             dtRecords2 = dtRecords.Clone()
             For Each dr As DataRow In dtRecords.Rows
 
-                If String.Compare(CStr(dr("BuildBuy")), cmbType.Text, False) = 0 Then
+                If (cmbType.SelectedIndex = 3 AndAlso CBool(dr("NonStock"))) OrElse (cmbType.SelectedIndex <> 3 AndAlso String.Compare(CStr(dr("BuildBuy")), cmbType.Text, False) = 0) Then
                     If (String.Compare(CStr(dr("Status")), filter, False) = 0) Or filter = "All" Then
                         dtRecords2.ImportRow(dr)
                     End If
@@ -808,7 +812,7 @@ Partial Public Class inv_order_stat_page
         cmDateFilter.SelectedIndex = 0
         lf = 1
 
-        dataGridCaptionText()
+        Dispatcher.BeginInvoke(System.Windows.Threading.DispatcherPriority.Background, New Action(AddressOf dataGridCaptionText))
 
         e.Handled = True
     End Sub
@@ -826,7 +830,7 @@ Partial Public Class inv_order_stat_page
         datesLines1()
 
         dgvRecords.DataSource = dtRecords2
-        dataGridCaptionText()
+        Dispatcher.BeginInvoke(System.Windows.Threading.DispatcherPriority.Background, New Action(AddressOf dataGridCaptionText))
     End Sub
 
 
@@ -840,7 +844,7 @@ Partial Public Class inv_order_stat_page
         'filter datatable by orders date rising etc
         If cmDateFilter.SelectedIndex = 0 Then
             For Each dr As DataRow In dtRecords.Rows
-                If (String.Compare(CStr(dr("BuildBuy")), cmbType.Text, False) = 0) Or cmbType.Text = "All" Then
+                If (cmbType.SelectedIndex = 3 AndAlso CBool(dr("NonStock"))) OrElse (cmbType.SelectedIndex <> 3 AndAlso ((String.Compare(CStr(dr("BuildBuy")), cmbType.Text, False) = 0) Or cmbType.Text = "All")) Then
                     If (String.Compare(CStr(dr("Status")), cmbStatus.Text, False) = 0) Or cmbStatus.Text = "All" Then
                         dtRecords2.ImportRow(dr)
 
@@ -857,7 +861,7 @@ Partial Public Class inv_order_stat_page
             ts = New Date(nwYear, nwMonth, nwDay, 23, 59, 59)
 
             For Each dr As DataRow In dtRecords.Rows
-                If (String.Compare(CStr(dr("BuildBuy")), cmbType.Text, False) = 0) Or cmbType.Text = "All" Then
+                If (cmbType.SelectedIndex = 3 AndAlso CBool(dr("NonStock"))) OrElse (cmbType.SelectedIndex <> 3 AndAlso ((String.Compare(CStr(dr("BuildBuy")), cmbType.Text, False) = 0) Or cmbType.Text = "All")) Then
                     If (String.Compare(CStr(dr("Status")), cmbStatus.Text, False) = 0) Or cmbStatus.Text = "All" Then
 
                         If cmDateFilter.SelectedIndex = 1 Then
@@ -1141,11 +1145,11 @@ Partial Public Class inv_order_stat_page
         frmView.m_ItemNumber = CStr(dgvRecords.SelectedRows(0).Cells("ItemNumber").Value)
         frmView.m_OrderQty = dgvRecords.SelectedRows(0).Cells("OrderQty").Value
 
-        ' The dialog is disposed only when it returns OK.
+        ' The dialog is disposed however it is closed.
         If frmView.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
-            frmView.Dispose()
         End If
+        frmView.Dispose()
 
 
     End Sub
@@ -1202,7 +1206,7 @@ Partial Public Class inv_order_stat_page
                 Exit Sub
             End If
             Dim ItemOrderSourceID As Integer = CInt(dgvRecords.SelectedRows(0).Cells("ItemOrderSourceID").Value)
-            Dim dlgOrder As New frmproCompletedDLG
+            Using dlgOrder As New frmproCompletedDLG
             dlgOrder.dsAttributesCache = dsAttributesCache.Copy
 
             dlgOrder.ItemOrderSourceID = ItemOrderSourceID
@@ -1362,7 +1366,7 @@ Partial Public Class inv_order_stat_page
                 End If 'status selection
 
             End If
-            dlgOrder.Dispose()
+            End Using
 
             '''''''''''''''''
         Catch ex As Exception
@@ -1380,7 +1384,7 @@ Partial Public Class inv_order_stat_page
             Exit Sub
         End If
 
-        Dim dlgOrder As New frmStockOrdersAllocationDLG
+        Using dlgOrder As New frmStockOrdersAllocationDLG
 
         dlgOrder.UserID = My.Settings.UserID
         dlgOrder.UserS = m_UserS
@@ -1423,6 +1427,7 @@ Partial Public Class inv_order_stat_page
             dtRecords2.AcceptChanges()
 
         End If
+        End Using
 
     End Sub
 
