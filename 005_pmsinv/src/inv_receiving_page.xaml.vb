@@ -102,6 +102,7 @@ Partial Public Class inv_receiving_page
         Dim adminLogin As New frmAdmin
         If adminLogin.ShowDialog() = DialogResult.OK Then
         End If
+        adminLogin.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
@@ -610,7 +611,7 @@ Partial Public Class inv_receiving_page
             e.Graphics.DrawString(Me.Title.ToString(), printFontSubHead, Brushes.Black, XStartPos, YStartPos)
             YStartPos += LineHeightSubHead
             YStartPos += LineHeight
-            e.Graphics.DrawString("account: " & selItem.Header.ToString(), printFont, Brushes.Black, XStartPos, YStartPos)
+            e.Graphics.DrawString("filter: " & selItem.Header.ToString(), printFont, Brushes.Black, XStartPos, YStartPos)
             YStartPos += LineHeightSubHead
             e.Graphics.DrawString("account:  " & cmbAccountIDs.Text, printFont, Brushes.Black, XStartPos, YStartPos)
             YStartPos += LineHeightSubHead
@@ -866,7 +867,7 @@ Partial Public Class inv_receiving_page
             Dim setCol10 As New System.Windows.Forms.DataGridViewTextBoxColumn()
             setCol10.DataPropertyName = "UnitDescription"
             setCol10.Name = "UnitDescription"
-            setCol10.Name = "Unit Desc"
+            setCol10.HeaderText = "Unit Desc"
             setCol10.FillWeight = 125
             .Columns.Add(setCol10)
             .DataSource = dtPreview
@@ -1409,7 +1410,7 @@ Partial Public Class inv_receiving_page
             Next
             ' A non-stock item only gets this text. If locations exist, the next line still
             ' selects the first one, and both Receive and Drop Ship need a selected location
-            ' before they go on.
+            ' for a stock item before they go on.
             If dgvOutstanding.SelectedRows(0).Cells("NonStock").Value = True Then cmbStoreName.Text = "Non stock item"
             If cmbStoreName.Items.Count > 0 Then cmbStoreName.SelectedIndex = 0
         Catch ex As Exception
@@ -1434,7 +1435,7 @@ Partial Public Class inv_receiving_page
         e.Handled = True
     End Sub
     ''' <summary>
-    ''' Checks run in this order: a selected line, a selected location, a delivery note, a
+    ''' Checks run in this order: a selected line, a selected location for a stock item, a delivery note, a
     ''' whole-number quantity, an over-receipt confirmation, one preview line per purchase order,
     ''' and a location that belongs to the same item. The line is moved to the preview only if every
     ''' check passes.
@@ -1447,7 +1448,7 @@ Partial Public Class inv_receiving_page
             'check order details have been selected
             If dgvOutstanding.SelectedRows.Count = 0 Then Exit Sub
             selIndex = cmbStoreName.SelectedIndex
-            If selIndex < 0 Then
+            If selIndex < 0 AndAlso Not dgvOutstanding.SelectedRows(0).Cells("NonStock").Value Then
                 MessageBox.Show("Stock Location must be specified", Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
@@ -1487,7 +1488,7 @@ Partial Public Class inv_receiving_page
             Next i
             ' dtLoc belongs to the item that was selected when locations were last loaded. This
             ' guards against posting a location of one item against another item's order line.
-            If dgvOutstanding.SelectedRows(0).Cells("ItemNumber").Value <> dtLoc.Rows(selIndex)("ItemNumber") Then
+            If selIndex >= 0 AndAlso dgvOutstanding.SelectedRows(0).Cells("ItemNumber").Value <> dtLoc.Rows(selIndex)("ItemNumber") Then
                 MessageBox.Show("ItemNumber - Location mismatch", Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
@@ -1519,7 +1520,8 @@ Partial Public Class inv_receiving_page
             ' The grid is bound to the server table, so removing the grid row also removes that
             ' line from the bound data.
             dgvOutstanding.Rows.RemoveAt(dgvOutstanding.SelectedRows(0).Index)
-            moveOrderItemNext()
+            loadLocs()
+            setLinesBind1()
             'reset background to correct colours
             txtAdviceNoteNo.Background = System.Windows.Media.Brushes.White
             txtQtyReceived.Background = System.Windows.Media.Brushes.White
@@ -1532,7 +1534,7 @@ Partial Public Class inv_receiving_page
     ''' <summary>
     ''' Checks and row building follow Receive, except that the location is not matched against the
     ''' item. The line is always stored with StoreID 0 and "Drop ship" as warehouse and location,
-    ''' even though a location must still be selected.
+    ''' even though a location must still be selected for a stock item.
     ''' </summary>
     Private Sub btnDropShip_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim NewRow As DataRow
@@ -1542,7 +1544,7 @@ Partial Public Class inv_receiving_page
             'check order details have been selected
             If dgvOutstanding.SelectedRows.Count = 0 Then Exit Sub
             selIndex = cmbStoreName.SelectedIndex
-            If selIndex < 0 Then
+            If selIndex < 0 AndAlso Not dgvOutstanding.SelectedRows(0).Cells("NonStock").Value Then
                 MessageBox.Show("Stock Location must be specified", Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
@@ -1593,7 +1595,8 @@ Partial Public Class inv_receiving_page
             dtPreview.Rows.Add(NewRow)
             dtPreview.AcceptChanges()
             dgvOutstanding.Rows.RemoveAt(dgvOutstanding.SelectedRows(0).Index)
-            moveOrderItemNext()
+            loadLocs()
+            setLinesBind1()
             'reset background to correct colours
             txtAdviceNoteNo.Background = System.Windows.Media.Brushes.White
             txtQtyReceived.Background = System.Windows.Media.Brushes.White
@@ -1652,10 +1655,12 @@ Partial Public Class inv_receiving_page
         ' leaves the line at 7.
         If CInt(txtQtyReceived.Text) >= dgvOutstanding.SelectedRows(0).Cells("OrderQty").Value Then
             dgvOutstanding.Rows.RemoveAt(dgvOutstanding.SelectedRows(0).Index)
+            loadLocs()
+            setLinesBind1()
         Else        'reduce the qty in the dgv (datasource) - any manipulationof the dgv manipulates the underlying datasource
             dgvOutstanding.SelectedRows(0).Cells("OrderQty").Value -= CInt(txtQtyReceived.Text)
+            moveOrderItemNext()
         End If
-        moveOrderItemNext()
         'reset background to correct colours
         txtAdviceNoteNo.Background = System.Windows.Media.Brushes.White
         txtQtyReceived.Background = System.Windows.Media.Brushes.White
@@ -1682,7 +1687,7 @@ Partial Public Class inv_receiving_page
             lblPreviewRow.Text = "Row " & (indexpos + 1).ToString & " of " & dgvPreview.Rows.Count.ToString
             If indexpos < 0 Then Exit Sub
             'display the selected item in the tool tip
-            lblPreviewRow.ToolTip = "Selected item: " + dtPreview.Rows(indexpos)("ItemNumber")
+            lblPreviewRow.ToolTip = "Selected item: " & dgvPreview.Rows(indexpos).Cells("ItemNumber").Value.ToString
         Catch ex As Exception
             Dim strError As String = Title & " , Error  - unable to read preview list"
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
