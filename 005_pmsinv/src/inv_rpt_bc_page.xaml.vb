@@ -40,8 +40,9 @@ Inherits Page
     Private Sub Page_Loaded(sender As Object, e As System.EventArgs)
 
         statBarSettings()
-        loadValueRanges()
+        Dim attributesLoaded As Boolean = loadValueRanges()
         gridStyle()
+        If Not attributesLoaded Then Exit Sub
 
         ' Set before loadFilter and loadPage; until now lf is 0, so a TabControl SelectionChanged
         ' raised before Loaded does not touch the cache or the server.
@@ -338,13 +339,13 @@ Inherits Page
                 If My.Computer.FileSystem.FileExists(My.Application.Info.DirectoryPath & "\inv_attributes.xml") Then
                     dsAttributesCache.ReadXml(My.Application.Info.DirectoryPath & "\inv_attributes.xml")
                 Else
-                    getItemValueRangesDB()
+                    If Not getItemValueRangesDB() Then Return False
                 End If
 
             Catch ex As Exception
                 Dim myErrorString As String = Me.Title & " , Error  - unable to read attributes file  "
                 ErrorMsgWrite.WriteMsg(myErrorString, ex.Message, True)
-                getItemValueRangesDB()
+                If Not getItemValueRangesDB() Then Return False
             End Try
 
         Catch ex As Exception
@@ -441,6 +442,7 @@ Inherits Page
     End Sub
 
     Private Sub loadPage(ByVal tabname As String)
+        If cmbFilter.SelectedIndex < 0 Then Exit Sub
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
         If tabname = "TabPageCat" Then
@@ -552,7 +554,7 @@ Inherits Page
         If WholeNumber.valid(txtCurrentRow.Text) Then
             Dim No As Integer = CType(txtCurrentRow.Text, Integer)
             ' The number typed is 1-based, while grid rows are 0-based.
-            If No <= dgv1.Rows.Count Then
+            If No >= 1 AndAlso No <= dgv1.Rows.Count Then
                 dgv1.FirstDisplayedScrollingRowIndex = No - 1
                 dgv1.CurrentCell = dgv1.Rows(No - 1).Cells(0)
                 setCaptionttext()
@@ -609,6 +611,7 @@ Inherits Page
                 If verifyDecimalPercentage.valid(txtPercentIncrease.Text) = False Then
                     txtPercentIncrease.ToolTip = "Value must in a ##.00 format"
                     txtPercentIncrease.Background = System.Windows.Media.Brushes.Yellow
+                    Exit Sub
                 End If
 
                 ' The new value is the old one plus the percentage. For example, 20.00 with 5
