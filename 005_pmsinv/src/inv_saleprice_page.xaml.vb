@@ -144,6 +144,7 @@ Partial Public Class inv_saleprice_page
         dRslt = frmADM.ShowDialog
         If dRslt = DialogResult.OK Then
         End If
+        frmADM.Dispose()
 
     End Sub
 
@@ -941,6 +942,8 @@ Partial Public Class inv_saleprice_page
     End Function
 
     Private Function PriceListPDF() As Boolean
+        Dim bg As MemoryStream = Nothing
+        Dim Logoist As System.Drawing.Image = Nothing
 
         Try
 
@@ -952,6 +955,7 @@ Partial Public Class inv_saleprice_page
                 pdfTitle = My.Settings.AccountName
             End If
             Dim inFile As String = "PriceList-" & StripWhiteSpace.stripped(pdfTitle) & "-" & StripWhiteSpace.stripped(dsAttributesCache.Tables(0).Rows(cmbFilter.SelectedIndex).Item("ItemType")) & "-" & StripWhiteSpace.stripped(dsAttributesCache.Tables(4).Rows(cmbPriceType.SelectedIndex).Item("PriceType"))
+            inFile = String.Join("_", inFile.Split(IO.Path.GetInvalidFileNameChars()))
 
             ' Create Document
             Dim doc As New PDF.Document()
@@ -1006,8 +1010,7 @@ Partial Public Class inv_saleprice_page
             ' The logo is drawn only when a row exists and its Logo field is not DBNull.
             If tbl.Rows.Count > 0 AndAlso Not IsDBNull(tbl.Rows(0).Item("Logo")) Then
                 Dim aBytes As Byte() = tbl.Rows(0).Item("Logo")
-                Dim bg As New MemoryStream(aBytes)
-                Dim Logoist As System.Drawing.Image
+                bg = New MemoryStream(aBytes)
 
                 bg.Position = 0
                 Logoist = System.Drawing.Image.FromStream(bg)
@@ -1067,6 +1070,9 @@ Partial Public Class inv_saleprice_page
             'process all row in dgv1
             Dim ir As Integer
             For ir = 0 To dgv1.Rows.Count - 1
+                Dim prevCategoryID As String = curCategoryID
+                Dim prevItemNumber As String = curItemNumber
+                Dim prevPriceType As String = curPriceType
 
                 If fstTbl Then
                     tableroot = New Table.Table()
@@ -1287,6 +1293,9 @@ Partial Public Class inv_saleprice_page
                 ' next table under a new header row.
                 If tableroot.Top + tableroot.Height + 60 > hgtPage100 Then
                     ir = ir - 1
+                    curCategoryID = prevCategoryID
+                    curItemNumber = prevItemNumber
+                    curPriceType = prevPriceType
                     tableroot.Rows.Remove(tableroot.Rows.Size - 1)
                     tableroot.DropLayout()
                     tableroot.Width = 570
@@ -1350,6 +1359,9 @@ Partial Public Class inv_saleprice_page
             Dim strM As String = Title & " , Error  - unable to generate pdf  "
             WriteMsg(strM, ex.Message, True)
             Return False
+        Finally
+            If Logoist IsNot Nothing Then Logoist.Dispose()
+            If bg IsNot Nothing Then bg.Dispose()
         End Try
 
         Return True
