@@ -481,7 +481,7 @@ Partial Public Class inv_ship_page
 
 
     Private Sub bnCreateCustomerShipment_Click(sender As System.Object, e As System.EventArgs)
-        Dim dlg As New frmShippingDLG
+        Using dlg As New frmShippingDLG
         dlg.UserID = My.Settings.UserID
         dlg.UserS = m_UserS
         If dtShip.Rows.Count = 0 Then
@@ -572,6 +572,7 @@ Partial Public Class inv_ship_page
 
             End If
         End If
+        End Using
 
     End Sub
 
