@@ -33,7 +33,7 @@ Partial Public Class inv_ship_page   ' procedures continued
             ' The combo index is used as a row index into dtIndex, so the combo items must stay in
             ' the same order as dtIndex rows.
             selectedRowCount = cmbAccountIDs.SelectedIndex
-            If selectedRowCount < 0 Then Exit Sub
+            If selectedRowCount < 0 AndAlso chkAllCustomers.IsChecked <> True Then Exit Sub
             ' The picked day is widened to its whole span: a picked time of 14:30 gives 00:00:00
             ' to 23:59:59 of that day.
             datStart = New DateTime(wfdateTimePicker.Value.Year, wfdateTimePicker.Value.Month, wfdateTimePicker.Value.Day, 0, 0, 0)
@@ -132,7 +132,7 @@ Partial Public Class inv_ship_page   ' procedures continued
             e.Graphics.DrawString(My.Settings.AccountName, font1, Brushes.Black, charWidth, topHeight)
             topHeight += lineHeight
             topHeight += lineHeight
-            e.Graphics.DrawString("Shipments On:  " & Now.ToLongDateString, font12, Brushes.Black, charWidth, topHeight)
+            e.Graphics.DrawString("Shipments On:  " & wfdateTimePicker.Value.ToLongDateString, font12, Brushes.Black, charWidth, topHeight)
             topHeight += lineHeight
             topHeight += charHeight
             If chkAllCustomers.IsChecked Then
@@ -256,7 +256,7 @@ Partial Public Class inv_ship_page   ' procedures continued
         ' save pick list data to file
         Dim res As String
         ' If anything in this block throws, including the saveAsXML call inside the loop, the
-        ' empty Catch falls through to saveAsXML(False). That call clears both tables.
+        ' Catch logs the error and returns without saving, so the tables are not cleared.
         Try
             Dim i As Integer = 0
             For i = 0 To dtPickListCustomers.Rows.Count - 1
@@ -270,7 +270,10 @@ Partial Public Class inv_ship_page   ' procedures continued
                     Exit Sub
                 End If
             Next
-        Catch
+        Catch ex As Exception
+            Dim strError As String = Me.Title + " , Error - Unable to save pick lists"
+            ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
+            Exit Sub
         End Try
         saveAsXML(False)
     End Sub
