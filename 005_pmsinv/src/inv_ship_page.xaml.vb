@@ -257,12 +257,13 @@ Partial Public Class inv_ship_page
             e.Graphics.DrawString("Page: " + pc.ToString, HFont, Brushes.Black, CSng(e.MarginBounds.Right - 50), e.MarginBounds.Bottom)
             e.Graphics.DrawString(dgvShipCustomers.SelectedRows(0).Cells("AccountID").Value.ToString + "   Date Printed: " + Now + "  Printed by: " + My.Settings.UserName, HFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
             drawFormat.Dispose()
-            drawFont.Dispose()
-            ReportFont.Dispose()
-            HFont.Dispose()
         Catch ex As Exception
             h1 = Title + " , Error  - unable to print shipping ref details  "
             ErrorMsgWrite.WriteMsg(h1, ex.Message, True)
+        Finally
+            If drawFont IsNot Nothing Then drawFont.Dispose()
+            If ReportFont IsNot Nothing Then ReportFont.Dispose()
+            If HFont IsNot Nothing Then HFont.Dispose()
         End Try
 
     End Sub
@@ -296,7 +297,7 @@ Partial Public Class inv_ship_page
         End If
         R = CInt(txtCurrentRowPick.Text)
         ' Numbers beyond the last row are ignored and the selection stays where it is.
-        If R > dgvPickList.Rows.Count Then
+        If R > dgvPickList.Rows.Count Or R < 1 Then
             Exit Sub
         End If
         ' The box holds the 1-based row number that setPickCaption writes, so row 3 selects grid
@@ -311,6 +312,7 @@ Partial Public Class inv_ship_page
     Private Sub dgvPickList_CellValidating(sender As Object, e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgvPickList.CellValidating
         ' Any earlier row error is cleared as soon as a cell in that row is validated again.
         dgvPickList.Rows(e.RowIndex).ErrorText = ""
+        dgvPickList.Rows(e.RowIndex).Cells("Picked").ErrorText = ""
 
         If dgvPickList.Columns(e.ColumnIndex).Name = "Picked" Then
             setPickCaption()
@@ -503,6 +505,7 @@ Partial Public Class inv_ship_page
         Dim d As String
         Dim i As Integer
         Dim f As String
+        Dim j As Integer
         Dim h1 As String
         Try
             f = ""
@@ -514,6 +517,12 @@ Partial Public Class inv_ship_page
                 ' repeated item number on a later row stays unmarked.
                 If String.Compare(d, f, True) = 0 Then
                     dgvPickList.Rows(i).Cells("Picked").Value = "Yes"
+                    For j = 0 To dtLinesPB.Rows.Count - 1
+                        If dtLinesPB.Rows(j)("IndexKey") = CInt(dgvPickList.Rows(i).Cells("IndexKeyCopy").Value) Then
+                            dtLinesPB.Rows(j)("Picked") = "Yes"
+                            Exit For
+                        End If
+                    Next
                     Exit Sub
 
                 End If
@@ -648,6 +657,8 @@ Partial Public Class inv_ship_page
             h1 = Title + " , Error  - unable to edit pick list  "
             ErrorMsgWrite.WriteMsg(h1, ex.Message, True)
 
+        Finally
+            If frmDLG IsNot Nothing Then frmDLG.Dispose()
         End Try
         editPickNote = True
     End Function
