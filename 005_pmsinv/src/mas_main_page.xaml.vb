@@ -56,6 +56,7 @@ Public Class mas_main_page
         If fa.ShowDialog = Windows.Forms.DialogResult.OK Then
 
         End If
+        fa.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
@@ -170,6 +171,12 @@ Public Class mas_main_page
             sep1.Visibility = Windows.Visibility.Hidden
             ChkMonth.Visibility = Windows.Visibility.Hidden
             strAtt = "surplus"
+        Else
+            wfDateHost.Visibility = Windows.Visibility.Visible
+            btnPrevious.Visibility = Windows.Visibility.Visible
+            btnNext.Visibility = Windows.Visibility.Visible
+            sep1.Visibility = Windows.Visibility.Visible
+            ChkMonth.Visibility = Windows.Visibility.Visible
         End If
         ' This check comes after the hiding above, so the controls are hidden even while loads are
         ' blocked.
