@@ -79,6 +79,7 @@ Partial Public Class mas_newstockorders_page
         Dim lf As New frmAdmin
         If lf.ShowDialog = System.Windows.Forms.DialogResult.OK Then
         End If
+        lf.Dispose()
     End Sub
     Private Sub mnuClose_Click(sender As System.Object, e As System.EventArgs)
         Try
@@ -123,9 +124,10 @@ Partial Public Class mas_newstockorders_page
             If Me.NavigationService.CanGoBack = True Then
                 NavigationService.GoBack()
             Else
-                Dim navWindow As New NavigationWindow()
+                Dim navWindow As NavigationService = _
+                NavigationService.GetNavigationService(Me)
                 ' Navigates back to the Home Page.
-                navWindow.Navigate("HomePage.xaml")
+                navWindow.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
             Dim errorMsg As String = Me.Title & " , Error  - unable to close"
@@ -587,13 +589,14 @@ Partial Public Class mas_newstockorders_page
 
 
             If dt.Rows.Count > 0 Then
-                Dim fi As New frmFindItem
+                Using fi As New frmFindItem
                 fi.DataGrid1.DataSource = dt
                 If fi.ShowDialog = Windows.Forms.DialogResult.OK Then
                     Dim row As Integer = fi.DataGrid1.CurrentRowIndex
                     If row < 0 Then Return ""
                     Return fi.DataGrid1.Item(row, 0)
                 End If
+                End Using
             Else
                 MessageBox.Show("Item not found.", "Inventory Search", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return ""
@@ -611,10 +614,11 @@ Partial Public Class mas_newstockorders_page
         lfrm.UserS = m_UserS
         lfrm.ShowDialog()
         If lfrm.DialogResult = System.Windows.Forms.DialogResult.OK Then
-            If lfrm.cancel = True Then Exit Sub
+            If lfrm.cancel = True Then lfrm.Dispose() : Exit Sub
             ' Build items with LevelsID 0 are refused on this page.
             If lfrm.LevelsID = 0 And lfrm.BuildBuy = "Build" Then
                 MessageBox.Show("Assembly orders cannot be loaded here", Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                lfrm.Dispose()
                 Exit Sub
             End If
             addNewItem(lfrm.ItemNo, lfrm.ItemDesc, lfrm.LotSizeLower, lfrm.UnitDesc, lfrm.Unit, lfrm.ProcessID, _
@@ -625,7 +629,7 @@ Partial Public Class mas_newstockorders_page
     Private Sub btnViewAdditionalSearch_Click(sender As System.Object, e As System.EventArgs)
         Try
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-            Dim fSearch As New frmInvSearch1
+            Using fSearch As New frmInvSearch1
             fSearch.UserID = My.Settings.UserID
             fSearch.UserS = m_UserS
             fSearch.ShowDialog()
@@ -637,6 +641,7 @@ Partial Public Class mas_newstockorders_page
                 addNewItem(fSearch.findItem, fSearch.ItemDesc, dt.Rows(0).Item("ReOrderQty"), dt.Rows(0).Item("UnitDesc"), _
                            dt.Rows(0).Item("Units"), dt.Rows(0).Item("ProcessID"), fSearch.buildbuy, dt.Rows(0).Item("Discontinued"))
             End If
+            End Using
         Catch ex As Exception
             Dim errorMsg As String
             errorMsg = Me.Title & " , Error  - Unable to get add search result"
@@ -790,9 +795,9 @@ Partial Public Class mas_newstockorders_page
             Dim litemIndex As IitemIndex = CType(Activator.GetObject(GetType(IitemIndex), locationURI), IitemIndex)
             Dim dtCheck As New DataTable
 
-            ' Every row in the table is re-verified here, not only the imported ones. Each row
+            ' Only the rows added by the import are verified here. Each row
             ' whose item checks out is reset to an unsaved Preview with the current required date.
-            dr = dtRecords.Select()
+            dr = dtRecords.Select("", "", DataViewRowState.Added)
             Dim iRow As Integer = 0
             For Each dRow In dr
                 If IsDBNull(dRow.Item("ItemNumber")) = True Then dRow.Item("ItemNumber") = ""
@@ -866,13 +871,14 @@ Partial Public Class mas_newstockorders_page
                 If dtSave.Rows.Count = 0 Then Exit Sub
 
                 ' Stage 1 releases the numbered rows and then marks them Loaded in memory. Stage 2
-                ' below runs whether or not this stage threw, and it sends the same dtSave. The
+                ' below runs only when this stage did not throw, and it sends the same dtSave. The
                 ' Exit Sub on an empty dtSave skips both stages.
                 invOrder.release(dtSave, 1, 0, 0, 0, My.Settings.UserID, m_UserS)
                 UpdateStatusAsReleased()
             Catch ex As Exception
                 Dim ErrorMsg As String = Me.Title & " , Error  - unable to save orders  "
                 ErrorMsgWrite.WriteMsg(ErrorMsg, ex.Message, True)
+                Exit Sub
             End Try
             Try
                 'datatable insert pln
