@@ -53,6 +53,7 @@ Partial Public Class mas_rpt_grossprofit_page
         Dim adm_users As New frmAdmin
         If adm_users.ShowDialog = System.Windows.Forms.DialogResult.OK Then
         End If
+        adm_users.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(sender As System.Object, e As System.EventArgs)
@@ -352,6 +353,7 @@ Partial Public Class mas_rpt_grossprofit_page
             tillDate = New Date(sYear, timePeriod, daysNo, 23, 59, 59)
         End If
 
+        Try
         Select Case tabName
             Case "TabPageSalesGrossProfit"
                 Dim objR As rem_gen.IreportsPlanning
@@ -366,7 +368,7 @@ Partial Public Class mas_rpt_grossprofit_page
                 objReader.tillDate = tillDate
                 dgv1.DataSource = objR.InvoiceGrossProfitload(objReader, My.Settings.UserID, m_UserS)
                 ' This needs the returned table to have an AccountID column; otherwise the lookup
-                ' throws here, outside any Try. Hidden columns are also left out of the print
+                ' throws here. Hidden columns are also left out of the print
                 ' column widths.
                 dgv1.Columns("AccountID").Visible = False
 
@@ -395,6 +397,11 @@ Partial Public Class mas_rpt_grossprofit_page
         ' This must run after binding, because it rounds and totals the bound rows and fills in
         ' the caption.
         Call readDataset()
+        Catch ex As Exception
+            Dim msg As String
+            msg = Me.Title & " , Error - Unable to load transactions"
+            ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
+        End Try
         Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
 
@@ -433,10 +440,10 @@ Partial Public Class mas_rpt_grossprofit_page
             ElseIf t.Name = "TabPageDirectProductionCosts" Then
                 Dim i, p As Integer, tSale As Decimal
                 For p = 0 To dgv1.Rows.Count - 1
-                    ' With no digits argument, UnitCost is rounded to a whole number (12.5 becomes
-                    ' 12, 13.5 becomes 14). The total below uses this rounded value, so 3 x 2 x 12
-                    ' = 72.
-                    dgv1.Rows(p).Cells("UnitCost").Value = Decimal.Round(CDec(dgv1.Rows(p).Cells("UnitCost").Value))
+                    ' UnitCost is rounded to two decimal places (12.505 becomes 12.50, 12.515
+                    ' becomes 12.52). The total below uses this rounded value, so 3 x 2 x 12.50
+                    ' = 75.
+                    dgv1.Rows(p).Cells("UnitCost").Value = Decimal.Round(CDec(dgv1.Rows(p).Cells("UnitCost").Value), 2)
                     tSale = tSale + dgv1.Rows(p).Cells("Qty").Value * dgv1.Rows(p).Cells("Unit").Value * dgv1.Rows(p).Cells("UnitCost").Value
                 Next
                 For i = 0 To dgv1.Columns.Count - 1
