@@ -45,6 +45,7 @@ Partial Public Class mas_rpt_orders_comp
         Dim myAdmin As New frmAdmin
         If myAdmin.ShowDialog = System.Windows.Forms.DialogResult.OK Then
         End If
+        myAdmin.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
@@ -461,7 +462,9 @@ Partial Public Class mas_rpt_orders_comp
                 ' Net cost is the sum of UnitPrice × QtyCompleted over all loaded rows. The result
                 ' needs columns with exactly these names. For example, rows 3 × 10.50 and 1 × 4
                 ' give 35.50, which is shown as "35.50" with N2.
-                totalCOGS = dgv1.Rows(index).Cells("UnitPrice").Value * dgv1.Rows(index).Cells("QtyCompleted").Value + totalCOGS
+                If Not IsDBNull(dgv1.Rows(index).Cells("UnitPrice").Value) AndAlso Not IsDBNull(dgv1.Rows(index).Cells("QtyCompleted").Value) Then
+                    totalCOGS = dgv1.Rows(index).Cells("UnitPrice").Value * dgv1.Rows(index).Cells("QtyCompleted").Value + totalCOGS
+                End If
             Next
 
 
