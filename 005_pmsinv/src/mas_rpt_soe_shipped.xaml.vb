@@ -64,6 +64,7 @@ Partial Public Class mas_rpt_soe_shipped
         If myAdmin.ShowDialog = Windows.Forms.DialogResult.OK Then
 
         End If
+        myAdmin.Dispose()
 
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -394,7 +395,7 @@ Partial Public Class mas_rpt_soe_shipped
     End Sub
     Private Sub RadioSelectCustomer_click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        Dim dialog As New frmSelectCustGLAccountDialog()
+        Using dialog As New frmSelectCustGLAccountDialog()
         dialog.UserID = My.Settings.UserID
         dialog.UserS = m_UserS
         dialog.ShowDialog()
@@ -410,6 +411,7 @@ Partial Public Class mas_rpt_soe_shipped
             loadPage(tabitem.Name.ToString)
 
         End If
+        End Using
 
     End Sub
     Private Sub TabControl1_SelectionChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -448,6 +450,7 @@ Partial Public Class mas_rpt_soe_shipped
             wfdateTimeDayPicker.Format = Windows.Forms.DateTimePickerFormat.Custom
             wfdateTimeDayPicker.CustomFormat = "MMMM  yyyy"
             wfPicker2.Visibility = Windows.Visibility.Visible
+            wfdateTimeTillPeriodPicker.Visible = True
             wfdateTimeTillPeriodPicker.Format = Windows.Forms.DateTimePickerFormat.Custom
             wfdateTimeTillPeriodPicker.CustomFormat = "MMMM  yyyy"
 
