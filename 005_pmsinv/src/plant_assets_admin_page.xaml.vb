@@ -20,6 +20,7 @@ Partial Public Class plant_assets_admin_page
     Dim dsAttributes As DataSet = New DataSet
     Dim dtDetails As DataTable = New DataTable
     Dim dtImage As DataTable = New DataTable
+    Dim imageBytes() As Byte
 
     ''' <summary>
     ''' Session value passed with every remote call. It must be set before the page loads, because
@@ -60,7 +61,7 @@ Partial Public Class plant_assets_admin_page
         ' Enables the selection handlers from here on. findItem sets lf to 0 and back to 1 around
         ' its own changes.
         lf = 1
-        findItem(srchtext)
+        If srchtext > "" Then findItem(srchtext)
         ' Loads details for the row chosen by the search. Does nothing if no row is selected.
         loadDetailsPage()
     End Sub
@@ -77,6 +78,7 @@ Partial Public Class plant_assets_admin_page
         Dim frmade As New frmAdmin
         If frmade.ShowDialog = Forms.DialogResult.OK Then
         End If
+        frmade.Dispose()
 
     End Sub
 
@@ -428,8 +430,8 @@ Partial Public Class plant_assets_admin_page
             dtIndex = txi.PlantEquipIndexload(lexpr, My.Settings.UserID, m_UserS).Copy
             ' Both columns must be present in the returned table. A missing one throws, and the
             ' load is reported as failed.
-            dtIndex.Columns("EquipID").ColumnMapping = MappingType.Hidden
-            dtIndex.Columns("EquipTypeID").ColumnMapping = MappingType.Hidden
+            dtIndex.Columns("EquipID").ColumnMapping = MappingType.Element
+            dtIndex.Columns("EquipTypeID").ColumnMapping = MappingType.Element
             dgv1.DataSource = dtIndex
             System.Windows.Forms.Cursor.Current = Cursors.Default
         Catch ex As Exception
@@ -551,7 +553,7 @@ Partial Public Class plant_assets_admin_page
         ' skipped.
         Dim l As Integer = str.Length
         For lexpr = 0 To dgv1.Rows.Count - 1
-            indexval = dgv1.Rows(lexpr).Cells(colName).Value
+            indexval = Convert.ToString(dgv1.Rows(lexpr).Cells(colName).Value)
             If l <= indexval.Length AndAlso String.Compare(str, indexval.Substring(0, l), True) = 0 Then
                 Return lexpr
             End If
@@ -742,7 +744,7 @@ Partial Public Class plant_assets_admin_page
         If dtIndex.Rows.Count = 0 Then Exit Sub
         If dtDetails.Rows.Count = 0 Then Exit Sub
 
-        Dim frm As New frmSelectSuppGLAccountDialog
+        Using frm As New frmSelectSuppGLAccountDialog
         frm.UserID = My.Settings.UserID
         frm.UserS = m_UserS
         frm.ShowDialog()
@@ -755,6 +757,7 @@ Partial Public Class plant_assets_admin_page
             dtDetails.Rows(0)("Supplier") = frm.AccountName
             dtDetails.AcceptChanges()
         End If
+        End Using
     End Sub
     '--------------------------------------------------------------------------------------------------------
     '   image 
@@ -772,10 +775,14 @@ Partial Public Class plant_assets_admin_page
                 Dim Data() As Byte = dtImage.Rows(0)("EquipImage")
                 Dim ms As New MemoryStream
                 ms.Write(Data, 0, Data.Length)
-                Dim pwrch As Bitmap = New Bitmap(ms)
+                Dim pwrch As Bitmap
+                Using src As New Bitmap(ms)
+                    pwrch = New Bitmap(src)
+                End Using
                 ms.Close()
                 wfImage.SizeMode = PictureBoxSizeMode.CenterImage
                 wfImage.Image = pwrch
+                imageBytes = Data
             End If
             ' This text later becomes the default file name in btnSaveAsFile_Click.
             lblImageID.Text = ""
@@ -829,7 +836,7 @@ Partial Public Class plant_assets_admin_page
                 Try
 
                     ImageName = extractFileName.strip(.FileName)
-                    Dim inFile As New System.IO.FileStream(.FileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+                    Using inFile As New System.IO.FileStream(.FileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
                     Dim Data(inFile.Length - 1) As Byte
                     inFile.Read(Data, 0, inFile.Length)
                     ' Files up to 50000 bytes are sent without asking. Larger ones need OK.
@@ -851,13 +858,18 @@ Partial Public Class plant_assets_admin_page
                         Dim Data1() As Byte = Data
                         Dim ms As New MemoryStream
                         ms.Write(Data1, 0, Data1.Length)
-                        Dim pwrch As Bitmap = New Bitmap(ms)
+                        Dim pwrch As Bitmap
+                        Using src As New Bitmap(ms)
+                            pwrch = New Bitmap(src)
+                        End Using
                         ms.Close()
                         wfImage.Image = pwrch
+                        imageBytes = Data
                         'end load picture
                         lblImageID.Text = ImageName
                         txtCaptionText.Text = "Image saved to database"
                     End If
+                    End Using
                 Catch ex As Exception
                     Dim msg As String = Me.Title + " , Error - unable to load new  image "
                     ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
@@ -878,9 +890,9 @@ Partial Public Class plant_assets_admin_page
                 .OverwritePrompt = True
                 .FileName = lblImageID.Text
                 If .ShowDialog() = True Then
-                    ' Writes the bytes last loaded into dtImage as they are, not a re-encoding of
-                    ' the displayed bitmap.
-                    Dim Data() As Byte = dtImage.Rows(0)("EquipImage")
+                    ' Writes the bytes of the picture last loaded or inserted as they are, not a
+                    ' re-encoding of the displayed bitmap.
+                    Dim Data() As Byte = imageBytes
                     Dim outFile As System.IO.FileStream = New System.IO.FileStream(dlg1.FileName, System.IO.FileMode.Create, System.IO.FileAccess.Write)
                     outFile.Write(Data, 0, Data.Length)
                     outFile.Close()
@@ -936,7 +948,12 @@ Partial Public Class plant_assets_admin_page
             ' ranges start empty.
             dtIndex.Rows.InsertAt(dr, 0)
             dtIndex.AcceptChanges()
-            dgv1.CurrentCell = dgv1.Rows(0).Cells(0)
+            For Each gr As DataGridViewRow In dgv1.Rows
+                If CType(gr.DataBoundItem, DataRowView).Row Is dr Then
+                    dgv1.CurrentCell = gr.Cells(0)
+                    Exit For
+                End If
+            Next
             setIndexBindings()
             txtCaptionText.Text = "New reference saved"
             System.Windows.Forms.Cursor.Current = Cursors.Default
