@@ -906,6 +906,7 @@ Public Class prod_sro_page
         If dgvPrint.Columns(e.ColumnIndex).Name = "ReOrderQty" Then
             If Not Integer.TryParse(e.FormattedValue.ToString(), newInteger) OrElse newInteger < 0 Then
                 dgvPrint.CurrentCell.ErrorText = "Qty must be a number"
+                e.Cancel = True
             Else
                 Me.dgvPrint.CurrentCell.ErrorText = "--" ' to reset the arrow after an error appears
                 Me.dgvPrint.CurrentCell.ErrorText = ""
@@ -913,6 +914,7 @@ Public Class prod_sro_page
         ElseIf dgvPrint.Columns(e.ColumnIndex).Name = "ReOrderLevel" Then
             If Not Integer.TryParse(e.FormattedValue.ToString(), newInteger) OrElse newInteger < 0 Then
                 dgvPrint.CurrentCell.ErrorText = "Qty must be a number"
+                e.Cancel = True
             Else
                 Me.dgvPrint.CurrentCell.ErrorText = "--" ' to reset the arrow after an error appears
                 Me.dgvPrint.CurrentCell.ErrorText = ""
@@ -1040,7 +1042,7 @@ Public Class prod_sro_page
             If dgvPreview.SelectedRows.Count > 0 Then index = dgvPreview.SelectedRows(0).Index
             lblPreviewRow.Text = "Row " & (index + 1).ToString & " of " & dgvPreview.Rows.Count.ToString
             If index < 0 Then Exit Sub
-            lblPreviewRow.ToolTip = "Selected item: " + dtPreview.Rows(index)("ItemNumber") 'reversed as a result of sort
+            lblPreviewRow.ToolTip = "Selected item: " + dgvPreview.Rows(index).Cells("ItemNumber").Value 'reversed as a result of sort
         Catch ex As Exception
             Dim strf As String = Title & " , Error  - unable to read preview list"
             WriteMsg(strf, ex.Message, True)
