@@ -160,7 +160,16 @@ Partial Public Class pur_backorders_print_page
         ' With no supplier selected the page stops here, after only the header is drawn.
         ' HasMorePages keeps its default of False, so the job ends with no lines, no footer and no
         ' page count.
-        If account_no < 0 Then Exit Sub
+        If account_no < 0 Then
+            printFont.Dispose()
+            fontIT.Dispose()
+            fontTR.Dispose()
+            fontA7.Dispose()
+            fontTR7B.Dispose()
+            fontF7.Dispose()
+            myPn.Dispose()
+            Exit Sub
+        End If
 
         e.Graphics.DrawString("Supplier:   " + dtIndex.Rows(account_no)("AccountName"), fontIT, Brushes.Black, xpos, ypos)
         ypos += LineHEA7
@@ -341,6 +350,7 @@ Partial Public Class pur_backorders_print_page
             e.Graphics.DrawString("Net Total  " + dtIndex.Rows(account_no)("CurrencySymbol"), fontA7, Brushes.Black, rowNo - 85, ypos)
             ' The net total comes from semail and is not summed from the rows printed here.
             e.Graphics.DrawString(semail.GrandTotal.ToString("N2"), fontA7, Brushes.Black, rowNo, ypos)
+            ypos += LineHEIT
 
             Dim n2 As Integer
             ' Only the first seven tax codes have a position. Any more are skipped.
