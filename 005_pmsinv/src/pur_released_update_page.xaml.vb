@@ -93,6 +93,7 @@ Partial Public Class pur_released_update_page
         If frmAdmin.ShowDialog = Windows.Forms.DialogResult.OK Then
 
         End If
+        frmAdmin.Dispose()
 
     End Sub
 
@@ -880,6 +881,7 @@ Partial Public Class pur_released_update_page
     Private Sub btnAlternateSuppliers_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If dgv1.SelectedRows.Count = 0 Then Exit Sub
         Dim suppliers As New frmInvAltSuppliersDLG
+        Try
         suppliers.UserID = My.Settings.UserID
         suppliers.ItemNumber = dgv1.SelectedRows.Item(0).Cells.Item("ItemNumber").Value
         suppliers.ItemDesc = dgv1.SelectedRows.Item(0).Cells.Item("Description").Value
@@ -913,6 +915,9 @@ Partial Public Class pur_released_update_page
                 dgv1.SelectedRows.Item(0).Cells.Item("Source").Value = suppliers.AccountID
             End If
         End If
+        Finally
+            suppliers.Dispose()
+        End Try
     End Sub
 
 #End Region
