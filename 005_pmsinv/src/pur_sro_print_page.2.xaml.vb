@@ -611,7 +611,7 @@ Partial Public Class pur_sro_print_page
                 .DataPropertyName = "ItemNumber"
                 .Name = "ItemNumber"
                 .HeaderText = "ItemNumber"
-                colSupplier.ReadOnly = True
+                .ReadOnly = True
                 .FillWeight = 105
 
 
@@ -841,7 +841,7 @@ Partial Public Class pur_sro_print_page
 
                 .DataPropertyName = "UnitQty"
                 .Name = "UnitQty"
-                colDescription.ReadOnly = True
+                .ReadOnly = True
                 .HeaderText = "Unit"
 
 
