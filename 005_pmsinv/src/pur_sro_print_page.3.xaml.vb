@@ -292,7 +292,7 @@ Partial Public Class pur_sro_print_page
 
                 Try
                     'update the current index
-                    If dgvPrint.SelectedRows.Count = 0 Then Exit Sub
+                    If dgvPrint.SelectedRows.Count = 0 Then Exit Try
                     ' The line is only updated if the dialog ended on the same item as the
                     ' selected line. A contract saved for another item leaves the grid as it is.
                     If dlg.currentItem = dgvPrint.SelectedRows(0).Cells("ItemNumber").Value Then
@@ -493,10 +493,11 @@ Partial Public Class pur_sro_print_page
         End Try
     End Sub
     Private Sub btnAlternateSuppliers_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim dlg As frmInvAltSuppliersDLG = Nothing
         Try
             If dgvPrint.SelectedRows.Count = 0 Then Exit Sub
 
-            Dim dlg As New frmInvAltSuppliersDLG
+            dlg = New frmInvAltSuppliersDLG
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             dlg.UserID = My.Settings.UserID
             dlg.ItemNumber = dgvPrint.SelectedRows(0).Cells("ItemNumber").Value
@@ -536,6 +537,8 @@ Partial Public Class pur_sro_print_page
         Catch ex As Exception
             Dim strF As String = Title + " , Error  - unable to update supplier"
             ErrorMsgWrite.WriteMsg(strF, ex.Message, True)
+        Finally
+            If dlg IsNot Nothing Then dlg.Dispose()
         End Try
     End Sub
     Private Sub dgvPrint_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgvPrint.CellValidating
