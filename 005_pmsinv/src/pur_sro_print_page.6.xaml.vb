@@ -30,7 +30,8 @@ Partial Public Class pur_sro_print_page
             myProcess.Start()
 
         Catch ex As Exception
-
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to open PDF file ", ex.Message, True)
         End Try
 
     End Sub
