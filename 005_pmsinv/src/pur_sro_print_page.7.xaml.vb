@@ -140,6 +140,13 @@ Partial Public Class pur_sro_print_page
         ' With no supplier selected, only the header and addresses are printed. HasMorePages keeps
         ' its default, so the job ends and the page counter is not advanced.
         If lx1 < 0 Then
+            fnt.Dispose()
+            fnHeader.Dispose()
+            fnDetail.Dispose()
+            fnItem.Dispose()
+            fnItemB.Dispose()
+            fnLegal.Dispose()
+            pn1.Dispose()
             Exit Sub
         End If
         ' The combo's selected index is used directly as a row index into dtIndex, so both must
