@@ -169,6 +169,7 @@ Partial Public Class pur_sro_print_page
         Dim frmconnect As New frmAdmin()
         If frmconnect.ShowDialog() = Windows.Forms.DialogResult.OK Then
         End If
+        frmconnect.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
