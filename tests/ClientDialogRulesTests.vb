@@ -223,6 +223,14 @@ Public Class ClientDialogRulesTests
                 Assert.Equal(DialogResult.OK, dlg.DialogResult)
             End Using
         Next
+        Using drv As New WinFormsDriver, dlg As New frmShippingPickDLG
+            dlg.Qty = 7
+            drv.Show(dlg)
+            member(Of ToolStripTextBox)(dlg, "txtQty").Text = "9"
+            raise(drv.Find(dlg, "lblPicked"), "OnClick")
+            Assert.Equal("Qty greater than order quantity", Assert.Single(drv.Messages))
+            Assert.Equal(DialogResult.None, dlg.DialogResult)
+        End Using
     End Sub
 
     <Fact>
@@ -554,7 +562,7 @@ Public Class ClientDialogRulesTests
             Catch ex As IndexOutOfRangeException
             End Try
             Assert.Equal("Net: 130.0000  Tax: 26.0000  Shipping: 10.0000", member(Of DataGrid)(dlg, "dgTransactions").CaptionText)
-            Assert.StartsWith("Unable to verify GL  default.", Assert.Single(drv.Messages))
+            Assert.StartsWith("Unable to verify GL Sales default.", Assert.Single(drv.Messages))
             Assert.False(member(Of ToolStripButton)(dlg, "btnMakePayment").Enabled)
             drv.Click(dlg, "cmdClose")
             Assert.Equal(DialogResult.OK, dlg.DialogResult)
@@ -568,7 +576,7 @@ Public Class ClientDialogRulesTests
                 drv.Show(dlg)
             Catch ex As IndexOutOfRangeException
             End Try
-            Assert.StartsWith("Unable to verify GL  default.", Assert.Single(drv.Messages))
+            Assert.StartsWith("Unable to verify GL Debtors default.", Assert.Single(drv.Messages))
             Assert.False(member(Of ToolStripButton)(dlg, "btnMakePayment").Enabled)
         End Using
     End Sub
@@ -1216,6 +1224,31 @@ Public Class ClientDialogRulesTests
     End Sub
 
     ''' <summary>
+    ''' As HomePage opens it: the day's shipments load at once, and a row clicked in the sorted grid
+    ''' shows its own delivery address and work order.
+    ''' </summary>
+    <Fact>
+    Public Sub ShipmentsOfTheDayLoadWhenTheFormOpens()
+        Dim day As New DataSet
+        day.Tables.Add(table("ShippingRef,WorkOrderID,ItemNumber,Description,ContractNo,QtyShipped:Int32,ShipMethod,InvoiceNo,Customer,Date,UnitPrice:Decimal,AccountID:Int32,AddressID:Int32,Discount:Decimal,SalesUserName,OrderType,LotReference",
+                             New Object() {"S1", "W100", "BOLT-6", "Bolt 6mm", "", 5, "Courier", "", "Acme", "", 1D, 12, 10, 0D, "ann", "std", ""},
+                             New Object() {"S2", "W200", "NUT-6", "Nut 6mm", "", 9, "Post", "", "Acme", "", 1D, 12, 11, 0D, "ann", "std", ""}))
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, frm As New frmViewShipments
+            ServerDoor.Answers("rem_gen.IreportsPlanning.SalesPeriodload") = day
+            ServerDoor.Answers("rem_gen.Iaddresses.loadID") = table("FullAdd", New Object() {"2 Low Rd"})
+            drv.Show(frm)
+            Assert.Equal("Delivery Address - Work OrderID: W100", drv.Find(frm, "lblSelectLoc").Text)
+            Dim grid As DataGrid = member(Of DataGrid)(frm, "dgDailySales")
+            CType(grid.DataSource, DataTable).DefaultView.Sort = "WorkOrderID DESC"
+            grid.CurrentRowIndex = 0
+            raise(grid, "OnClick")
+            Assert.Equal("Delivery Address - Work OrderID: W200", drv.Find(frm, "lblSelectLoc").Text)
+            Assert.Equal("2 Low Rd", drv.Find(frm, "txtDeliveryAddress").Text)
+            Assert.Empty(drv.Messages)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' As cmp_tax_admin_page opens it with the company's codes; the server takes a new code and
     ''' hands back the codes again.
     ''' </summary>
@@ -1252,6 +1285,11 @@ Public Class ClientDialogRulesTests
                 Assert.Equal(3, dlg.dtTaxCode.Rows.Count)
                 Assert.Equal(DialogResult.None, dlg.DialogResult)
                 Assert.Equal(2, drv.Messages.Count)
+                ' An update whose reload fails keeps the codes shown.
+                ServerDoor.Answers.Remove("rem_gen.IBse.loadTxCodes")
+                ServerDoor.Answers("rem_gen.IBse.updateTaxCode") = Nothing
+                drv.Click(dlg, "btnUpdateTaxCode")
+                Assert.Equal(3, dlg.dtTaxCode.Rows.Count)
             End Using
         Finally
             s("UserType") = 0

@@ -150,7 +150,7 @@ Public Class ClientDialogTests
 
     <Fact>
     Public Sub BadDebtWriteDownIsRefusedAboveWhatRemains()
-        Using drv As New WinFormsDriver, dlg As New frmbcJrBDebtDLG
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As New frmbcJrBDebtDLG
             dlg.Ledger = "SL"
             dlg.Remaining = 50D
             drv.Show(dlg)
@@ -163,6 +163,16 @@ Public Class ClientDialogTests
             Assert.Equal("Value must be in a ##.00 format", drv.ErrorOf(dlg, "txtValue"))
             Assert.True(dlg.Visible)
             Assert.False(dlg.Cancel)
+            ' A write-down that fails (a zero rate, or the journal post refused) is handed back as Cancel.
+            ServerDoor.Answers("rem_gen.IglAccountsform.getJournalReference") = 77
+            ServerDoor.Answers("rem_gen.IglAccountsform.verifyGLAccountDefault") = table("AccountID:Int32,AccountName", New Object() {4100, "Bad debts"})
+            drv.Find(dlg, "txtValue").Text = "20.00"
+            drv.Click(dlg, "btnMakePayment")
+            Assert.True(dlg.Cancel)
+            dlg.Cancel = False
+            dlg.ConversionRate = 1D
+            drv.Click(dlg, "btnMakePayment")
+            Assert.True(dlg.Cancel)
         End Using
     End Sub
 

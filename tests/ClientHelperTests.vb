@@ -39,7 +39,7 @@ Public Class ClientHelperTests
             Dim gld As New glDefault
             Assert.False(gld.verifyBadDebt("1", "user"))
             Assert.Equal(0, gld.AccountID)
-            Assert.StartsWith("Unable to verify GL  default.", Assert.Single(drv.Messages))
+            Assert.StartsWith("Unable to verify GL BadDebts default.", Assert.Single(drv.Messages))
         End Using
     End Sub
 
