@@ -787,7 +787,7 @@ Public Class ClientDialogRulesTests
 
     <Fact>
     Public Sub CustomerContractIsCheckedBeforeItIsSentAndNotAddedWhenTheServerCannotVerifyIt()
-        Using drv As New WinFormsDriver, dlg As New frmcuContractsDLG
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As New frmcuContractsDLG
             dlg.UserID = 1
             dlg.UserS = "user"
             dlg.AccountID = 12
@@ -813,11 +813,19 @@ Public Class ClientDialogRulesTests
             Assert.StartsWith("Contract Prices for Acme , Error  - unable to verify new contract , ", drv.Messages(1))
             drv.Find(dlg, "txtSelectedContractNo").Text = "C101"
             drv.Find(dlg, "txtUnitPrice").Text = "0.25"
+            drv.Find(dlg, "txtNotes").Text = New String("n"c, 250)
             drv.Click(dlg, "btnNewcontract")
             Assert.Equal("", drv.ErrorOf(dlg, "txtSelectedContractNo"))
+            Assert.Equal("", drv.ErrorOf(dlg, "txtNotes"))
             Assert.Equal(3, drv.Messages.Count)
             Assert.Equal(1, dlg.dtRecords.Rows.Count)
             Assert.Equal(DialogResult.None, dlg.DialogResult)
+            ' Update sends the loaded contract number, so the row keeps it too.
+            ServerDoor.Answers("rem_gen.IadminCustomer.updateContract") = Nothing
+            drv.Find(dlg, "txtSelectedContractNo").Text = "C102"
+            drv.Click(dlg, "btnUpdateContract")
+            Assert.Equal(250, CStr(dlg.dtRecords.Rows(0)("Notes")).Length)
+            Assert.Equal("C100", dlg.dtRecords.Rows(0)("ContractNo"))
         End Using
     End Sub
 
@@ -847,6 +855,15 @@ Public Class ClientDialogRulesTests
             Assert.Equal("Date must be specified or left blank", drv.ErrorOf(dlg, "txtEffectiveFrom"))
             Assert.StartsWith("Supplier Prices / Contracts: Nuts Ltd , Error  - unable to verify Supplier Primary status , ", Assert.Single(drv.Messages.Skip(loadErrors)))
             Assert.Equal(0, dlg.dtRecords.Rows.Count)
+            Assert.Equal(DialogResult.None, dlg.DialogResult)
+            ' Update with no contract loaded keeps the dialog open.
+            drv.Find(dlg, "txtLeadTimeBuy").Text = "1"
+            drv.Find(dlg, "txtUnitPricePurch").Text = "2.00"
+            drv.Find(dlg, "txtMinQty").Text = "1"
+            drv.Find(dlg, "txtEffectiveFrom").Text = ""
+            drv.Find(dlg, "txtNotes").Text = New String("n"c, 250)
+            drv.Click(dlg, "btnUpdateContract")
+            Assert.Equal("", drv.ErrorOf(dlg, "txtNotes"))
             Assert.Equal(DialogResult.None, dlg.DialogResult)
         End Using
     End Sub
