@@ -66,7 +66,7 @@ Partial Public Class inv_item_status_page
             formdlg.ShowDialog()
 
             If formdlg.DialogResult = Windows.Forms.DialogResult.OK Then
-                If formdlg.selectionCancel = True Then Exit Sub
+                If formdlg.selectionCancel = True Then formdlg.Dispose() : Exit Sub
                 If formdlg.selectionCompletion Then
                     ' Takes the quantity completed in the dialog off the remaining quantity. For
                     ' example, 10 ordered and 4 completed leaves 6. Reaching 0 marks the row
@@ -99,6 +99,7 @@ Partial Public Class inv_item_status_page
                     dsOrdersCache.AcceptChanges()
                 End If
             End If
+            formdlg.Dispose()
 
         Catch ex As Exception
             Dim MsgBoxTitle As String = Me.Title + " , Error  - unable to load Internal Order management "
