@@ -63,6 +63,7 @@ Class acc_admin_attributes_page
 
 
         End If
+        f.Dispose()
 
 
     End Sub
