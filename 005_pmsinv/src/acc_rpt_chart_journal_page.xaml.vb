@@ -75,6 +75,7 @@ Public Class acc_rpt_chart_journal_page
         Dim sf As New frmAdmin
         If sf.ShowDialog = Windows.Forms.DialogResult.OK Then
         End If
+        sf.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As EventArgs)
         Try
@@ -544,7 +545,7 @@ Public Class acc_rpt_chart_journal_page
         ' selected, the button does nothing.
         If cmbSelectDataAgeing.SelectedIndex = 0 Then
             'Get Customer Account
-            Dim frmSD As New frmSelectCustGLAccountDialog
+            Using frmSD As New frmSelectCustGLAccountDialog
             Dim AccountSD As Integer = 0
             Dim AccountNameSD As String
             With frmSD
@@ -564,11 +565,12 @@ Public Class acc_rpt_chart_journal_page
                 ' to that account.
                 Call loadChartDataAgeing(cmbSelectDataAgeing.Text & "  Account: " & lblselectedCustomerName.Text, My.Settings.CurrencySymbol, AccountSD)
             End With
+            End Using
 
 
         ElseIf cmbSelectDataAgeing.SelectedIndex = 1 Then
             'Get Supplier Account
-            Dim frmSD As New frmSelectSuppGLAccountDialog
+            Using frmSD As New frmSelectSuppGLAccountDialog
             Dim AccountSD As Integer = 0
             Dim AccountNameSD As String
             With frmSD
@@ -585,6 +587,7 @@ Public Class acc_rpt_chart_journal_page
                 txtSelectedAccount.Text = "Selected Supplier"
                 Call loadChartDataAgeing(cmbSelectDataAgeing.Text & "  Account: " & lblselectedCustomerName.Text, My.Settings.CurrencySymbol, AccountSD)
             End With
+            End Using
 
         End If
 
