@@ -62,6 +62,7 @@ Public Class cmp_tax_admin_page
         If res = Windows.Forms.DialogResult.OK Then
 
         End If
+        frmConnect.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -148,10 +149,11 @@ Public Class cmp_tax_admin_page
             srvMgr = DirectCast(Activator.GetObject(GetType(rem_gen.IBse), locationURI), rem_gen.IBse)
 
 
+            Dim dtNewTaxcode As DataTable = srvMgr.loadTxCodes(My.Settings.UserID, m_UserS).Copy
             dtTaxcode.Clear()
             ' Copy replaces the table object, so the list is rebound below. If the server call
-            ' fails, the old table has already been cleared and the list shows no rows.
-            dtTaxcode = srvMgr.loadTxCodes(My.Settings.UserID, m_UserS).Copy
+            ' fails, the old table is kept and the list still shows its rows.
+            dtTaxcode = dtNewTaxcode
             ' Hidden columns are left out of the printed report, so TaxCodeID and TaxType never
             ' print.
             dtTaxcode.Columns.Item("TaxCodeID").ColumnMapping = _
@@ -187,6 +189,7 @@ Public Class cmp_tax_admin_page
                 loadTaxCode()
             End If
         End If
+        frm.Dispose()
 
     End Sub
 
@@ -200,6 +203,7 @@ Public Class cmp_tax_admin_page
         If frm.DialogResult = Windows.Forms.DialogResult.OK Then
 
         End If
+        frm.Dispose()
 
     End Sub
 
