@@ -26,10 +26,10 @@ Public Class frmAbout
         LinkLabel1.LinkVisited = True
 
         Try
-            System.Diagnostics.Process.Start(url)
-        
-        Catch
-
+            Dim p As Process = System.Diagnostics.Process.Start(url)
+            If p IsNot Nothing Then p.Dispose()
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Text & " , Error  - unable to open " & url, ex.Message, True)
         End Try
 
 
