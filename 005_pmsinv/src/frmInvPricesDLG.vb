@@ -371,6 +371,7 @@ Public Class frmInvPricesDLG
         itemSelect.ShowDialog()
         If itemSelect.DialogResult = Windows.Forms.DialogResult.OK Then
             If itemSelect.cancel = True Then
+                itemSelect.Dispose()
                 Exit Sub
             End If
             ' The item number and caption change here, and the grid reloads the prices for the
