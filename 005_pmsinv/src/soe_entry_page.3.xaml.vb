@@ -35,9 +35,9 @@ Partial Public Class soe_entry_page
         Try
 
             m = cmbAccountIDs.SelectedIndex
-            ' With no customer selected the handler leaves before setting HasMorePages, which
-            ' stays False, so the job ends after this page.
-            If m < 0 Then Exit Sub
+            ' With no customer selected, unless all customers are listed, the handler leaves
+            ' before setting HasMorePages, which stays False, so the job ends after this page.
+            If m < 0 AndAlso Not chkAllCust.IsChecked Then Exit Sub
 
             fontHead = New Font("Times New Roman", 14, FontStyle.Bold)
             printFont = New Font("Arial", 10)
@@ -242,13 +242,16 @@ Partial Public Class soe_entry_page
             Exit Sub
         End If
         Try
-            Dim proc As New Process
+            Using proc As New Process
             ' Starting a process with a file path opens the PDF in the application associated with
             ' that file type.
             Dim info As New ProcessStartInfo(fullPath)
             proc.StartInfo = info
             proc.Start()
-        Catch
+            End Using
+        Catch ex As Exception
+            Dim strS = Me.Title + " , Error  - unable to open PDF file "
+            ErrorMsgWrite.WriteMsg(strS, ex.Message, True)
         End Try
 
     End Sub
@@ -333,7 +336,7 @@ Partial Public Class soe_entry_page
 
     End Sub
     Private Function addressData() As Boolean
-        If Me.cmbAddressType.SelectedIndex < 0 Then
+        If Me.cmbAddressType.SelectedIndex < 0 AndAlso Not chkAllCust.IsChecked Then
             MsgBox("Select customer address type", MsgBoxStyle.Information, Title)
             Return False
         End If
