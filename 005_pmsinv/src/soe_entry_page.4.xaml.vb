@@ -98,7 +98,7 @@ Partial Public Class soe_entry_page
 
         d.ShowDialog()
         If d.DialogResult = Windows.Forms.DialogResult.OK Then
-            If dtIndex.Rows.Count = 0 Then Exit Sub
+            If dtIndex.Rows.Count = 0 Then d.Dispose() : Exit Sub
             locations()
         End If
         d.Dispose()
@@ -158,7 +158,8 @@ Partial Public Class soe_entry_page
 
             ' The Receiving address is preferred, then the first address. No address is selected
             ' when the list is empty.
-            cmbAddressType.SelectedIndex = dv.Find("Receiving")
+            Dim rcvIdx As Integer = dv.Find("Receiving")
+            cmbAddressType.SelectedIndex = If(rcvIdx < 0, -1, dtLocations.Rows.IndexOf(dv(rcvIdx).Row))
             If cmbAddressType.SelectedIndex < 0 And cmbAddressType.Items.Count > 0 Then cmbAddressType.SelectedIndex = 0
 
             addressIDCache = dtIndex.Rows(row)("AccountID")
@@ -222,6 +223,7 @@ Partial Public Class soe_entry_page
 
     Private Sub btnViewAdditionalSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim d As New frmInvSearch1
+        Try
         d.UserID = My.Settings.UserID
         d.UserS = m_UserS
 
@@ -235,15 +237,18 @@ Partial Public Class soe_entry_page
             If Not ContractTest(d.findItem) Then Exit Sub
             verifyandLoad(d.findItem, False)
         End If
-        d.Dispose()
 
         cmbNewItem.Focus()
-        Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
+        Finally
+            d.Dispose()
+            Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
+        End Try
     End Sub
     Private Sub btnAddNewItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
 
         Dim d As New frmSelectItemIndexOEDialog
+        Try
         d.UserID = My.Settings.UserID
         d.UserS = m_UserS
 
@@ -256,10 +261,12 @@ Partial Public Class soe_entry_page
 
             loadNewItem(d.ItemNo, d.ItemDesc, d.Unit, d.UnitDesc, d.CheckBoxDiscontinued.Checked, d.TaxCodeID, d.NonStock)
         End If
-        d.Dispose()
 
         cmbNewItem.Focus()
-        Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
+        Finally
+            d.Dispose()
+            Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
+        End Try
     End Sub
     ''' <summary>
     ''' Bad quantity, discount or price input cancels the edit. A negative quantity is rejected and
@@ -365,10 +372,11 @@ Partial Public Class soe_entry_page
                 loadNewItem(dt.Rows(0)("ItemNumber"), dt.Rows(0)("ItemDesc"), dt.Rows(0)("Units"), dt.Rows(0)("UnitDesc"), dt.Rows(0)("Discontinued"), dt.Rows(0)("ItemTaxCodeID"), dt.Rows(0)("NonStock"))
             End If
 
-            Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
         Catch ex As Exception
             Dim msg As String = Title + " , Error  - unable to verify item "
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
+        Finally
+            Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
         End Try
         cmbNewItem.Focus()
     End Sub
@@ -379,7 +387,7 @@ Partial Public Class soe_entry_page
             Dim dt As New DataTable
             dt = io.loadItemIndex(My.Settings.UserID, m_UserS, findString, "", "", 0, 1, 0, 1).Copy
             If dt.Rows.Count > 0 Then
-                Dim d As New frmFindItem
+                Using d As New frmFindItem
                 d.DataGrid1.DataSource = dt
                 ' Cancelling the dialog leaves the Try block and returns an empty string. An empty
                 ' string is also returned when nothing is found or the lookup fails.
@@ -388,6 +396,7 @@ Partial Public Class soe_entry_page
                 If currentRow < 0 Then Return ""
                 ' The first column of the chosen grid row is returned as the item number.
                 Return d.DataGrid1.Item(currentRow, 0)
+                End Using
             Else
                 MessageBox.Show("Item not found.", "Inventory Search", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return ""
@@ -446,7 +455,8 @@ Partial Public Class soe_entry_page
             ' The order type starts as SalesOrder, or the first entry if that is not found. A
             ' Contract price row switches it to Contract, and a NonStock item then overrides both
             ' with Service.
-            cmbLineOrderType.SelectedIndex = dv.Find("SalesOrder")
+            Dim soIdx As Integer = dv.Find("SalesOrder")
+            cmbLineOrderType.SelectedIndex = If(soIdx < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dv(soIdx).Row))
             If cmbLineOrderType.SelectedIndex < 0 Then cmbLineOrderType.SelectedIndex = 0
 
             cE = 0
@@ -473,7 +483,8 @@ Partial Public Class soe_entry_page
                 If dtItemPricing.Rows(row)("PriceType") = "Contract" Then
                     Dim dvc As New DataView(dsoeAttributesCache.Tables(0))
                     dvc.Sort = "OrderType"
-                    cmbLineOrderType.SelectedIndex = dvc.Find("Contract")
+                    Dim ctIdx As Integer = dvc.Find("Contract")
+                    cmbLineOrderType.SelectedIndex = If(ctIdx < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dvc(ctIdx).Row))
                 End If
             Else
                 makeline.Item("ContractNo") = ""
@@ -487,7 +498,8 @@ Partial Public Class soe_entry_page
             If NonStock = True Then
                 Dim dvsv As New DataView(dsoeAttributesCache.Tables(0))
                 dvsv.Sort = "OrderType"
-                cmbLineOrderType.SelectedIndex = dvsv.Find("Service")
+                Dim svIdx As Integer = dvsv.Find("Service")
+                cmbLineOrderType.SelectedIndex = If(svIdx < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dvsv(svIdx).Row))
             End If
 
             ' Short stock only marks the quantity cell. The line is still added, with the balance
