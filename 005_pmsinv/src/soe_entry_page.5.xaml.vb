@@ -259,7 +259,7 @@ Partial Public Class soe_entry_page
             Exit Sub
         End If
 
-        Dim frm As New frmMasOEConfdlg
+        Using frm As New frmMasOEConfdlg
         ' The dialog gets copies, so its edits do not touch this page's tables.
         frm.Lines = dtLines.Copy
         frm.UserID = My.Settings.UserID
@@ -282,6 +282,7 @@ Partial Public Class soe_entry_page
             dtItemPricing.Clear()
             setLineEditTextPositions()
         End If
+        End Using
     End Sub
     ''' <summary>
     ''' Returns False when the limit is exceeded or any step throws. It returns True when no account
@@ -337,7 +338,7 @@ out:
     End Function
     Private Sub poS(ByVal i As Integer)
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
-        Dim frmmas As New frmMasOEPOSDLG1
+        Using frmmas As New frmMasOEPOSDLG1
         frmmas.Lines = dtLines.Copy
         frmmas.UserID = My.Settings.UserID
         frmmas.CurrencySymbol = dtIndex.Rows(i)("CurrencySymbol")
@@ -365,6 +366,7 @@ out:
             dtItemPricing.Clear()
             setLineEditTextPositions()
         End If
+        End Using
     End Sub
     Private Sub bntModifyItemSalesPrice_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
@@ -417,8 +419,8 @@ out:
         frmmas.ShipMethodID = dtIndex.Rows(idx)("ShipMethodID")
         frmmas.ShowDialog()
         If frmmas.DialogResult = Windows.Forms.DialogResult.OK Then
-            ' On OK with cancel set, the lines are kept and the dialog is not disposed.
-            If frmmas.cancel Then Exit Sub
+            ' On OK with cancel set, the lines are kept.
+            If frmmas.cancel Then frmmas.Dispose() : Exit Sub
             dtLines.Clear()
             dtItemPricing.Clear()
             setLineEditTextPositions()
