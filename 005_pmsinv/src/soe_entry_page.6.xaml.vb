@@ -80,9 +80,8 @@ Partial Public Class soe_entry_page
             Dim oOrderEntry As rem_gen.IorderEntry
             oOrderEntry = CType(Activator.GetObject(GetType(rem_gen.IorderEntry), locationURI), rem_gen.IorderEntry)
 
-            Dim dlgQuotationStatus As frmMasNewQuoStatusUpdateDLG
             Dim intUpdateStatusIndex As Integer = 0
-            dlgQuotationStatus = New frmMasNewQuoStatusUpdateDLG
+            Using dlgQuotationStatus As New frmMasNewQuoStatusUpdateDLG
             ' The dialog opens on the status currently picked in cmbQuoteStatus.
             dlgQuotationStatus.cmbQuotationStatus.SelectedIndex = cmbQuoteStatus.SelectedIndex
             dlgQuotationStatus.txtQuoName.Text = CStr(dgvQuotationIndex.SelectedRows(0).Cells("QuotationName").Value)
@@ -90,7 +89,7 @@ Partial Public Class soe_entry_page
             If dlgQuotationStatus.DialogResult = System.Windows.Forms.DialogResult.OK Then
                 ' Cancel is checked even after OK; when set, neither the grid nor the server is
                 ' changed.
-                If dlgQuotationStatus.Cancel = True Then Exit Sub
+                If dlgQuotationStatus.Cancel = True Then System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default : Exit Sub
                 intUpdateStatusIndex = dlgQuotationStatus.NewStatusIndex
                 dgvQuotationIndex.SelectedRows(0).Cells("QuotationName").Value = dlgQuotationStatus.txtQuoName.Text
                 oOrderEntry.updateQuoteName(CInt(dgvQuotationIndex.SelectedRows(0).Cells("QuotationID").Value), dlgQuotationStatus.txtQuoName.Text, intUpdateStatusIndex, 1, My.Settings.UserID, m_UserS)
@@ -107,6 +106,7 @@ Partial Public Class soe_entry_page
             Else
                 dgvQuotationIndex.SelectedRows(0).Cells("QuotationName").Value = dlgQuotationStatus.txtQuoName.Text
             End If
+            End Using
 
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Catch ex As Exception
@@ -284,8 +284,7 @@ Partial Public Class soe_entry_page
         If dgvQuotationIndex.SelectedRows.Count = 0 Then Exit Sub
         Dim intCI As Integer = cmbAccountIDs.SelectedIndex
         If intCI < 0 Then Exit Sub
-        Dim dlgQPDF As frmMasQuotePDFDLG
-        dlgQPDF = New frmMasQuotePDFDLG
+        Using dlgQPDF As New frmMasQuotePDFDLG
         dlgQPDF.UserID = My.Settings.UserID
         dlgQPDF.UserS = m_UserS
         dlgQPDF.conversionRate = CDec(dtIndex.Rows(intCI)("ConversionRate"))
@@ -301,6 +300,7 @@ Partial Public Class soe_entry_page
         If dlgQPDF.DialogResult = System.Windows.Forms.DialogResult.OK Then
             Exit Sub
         End If
+        End Using
     End Sub
 #End Region
 
@@ -310,9 +310,9 @@ Partial Public Class soe_entry_page
         loadAckLines()
     End Sub
     Private Sub loadAckLinesDB()
-        ' A customer must be selected even when all customers are requested.
+        ' A customer must be selected unless all customers are requested.
         Dim intCIKey As Integer = cmbAccountIDs.SelectedIndex
-        If intCIKey < 0 Then Exit Sub
+        If intCIKey < 0 AndAlso Not chkAllCust.IsChecked Then Exit Sub
         Try
             Dim intAccountID As Integer
             ' AccountID 0 asks the server for every customer's acknowledged orders.
