@@ -147,7 +147,7 @@ Partial Public Class soe_entry_page
 
         End If
 
-        Dim frmpNow As New frmShippingDLG
+        Using frmpNow As New frmShippingDLG
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         frmpNow.UserID = My.Settings.UserID
         frmpNow.UserS = m_UserS
@@ -178,6 +178,7 @@ Partial Public Class soe_entry_page
             loadPage(tabSoe.Name.ToString)
 
         End If
+        End Using
 
 
     End Sub
@@ -256,9 +257,8 @@ Partial Public Class soe_entry_page
         Dim i As Integer
 
         Dim intIndex As Integer = cmbAccountIDs.SelectedIndex
-        ' An account must be selected even when All Customers is checked, because this exit comes
-        ' before the checkbox is read.
-        If intIndex < 0 Then
+        ' An account must be selected unless All Customers is checked.
+        If intIndex < 0 AndAlso Not chkAllCust2.IsChecked Then
 
             Exit Sub
 
@@ -641,7 +641,14 @@ Partial Public Class soe_entry_page
 
             ' Delete, refresh and save share ContactLogUpdate and are told apart by the second
             ' argument: 1 here, 2 in refresh, 3 in save.
-            mProd.ContactLogUpdate(dgvCRM.Rows(intRowIndex).Cells("TransactionID").Value, 1, 0, "", "", My.Settings.UserID, m_UserS)
+            Try
+                mProd.ContactLogUpdate(dgvCRM.Rows(intRowIndex).Cells("TransactionID").Value, 1, 0, "", "", My.Settings.UserID, m_UserS)
+            Catch ex As Exception
+                System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+                Dim strF As String = Me.Title + " , Error - Unable to delete contact reference "
+                ErrorMsgWrite.WriteMsg(strF, ex.Message, True)
+                Exit Sub
+            End Try
             ' The row is removed only after the server call returns. crmText then loads whichever
             ' row becomes selected.
             dgvCRM.Rows.RemoveAt(intRowIndex)
