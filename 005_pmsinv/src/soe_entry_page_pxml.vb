@@ -25,7 +25,7 @@ Partial Public Class soe_entry_page
         Dim rvIndex As Integer
 
         rvIndex = cmbAccountIDs.SelectedIndex
-        If rvIndex < 0 Then Exit Sub
+        If rvIndex < 0 AndAlso Not (chkAllCust.IsChecked = True AndAlso TabControl1.SelectedItem Is TabPageCurrentOrders) Then Exit Sub
         ' printheader2 is cleared here because the current-orders branch does not set it.
         dtPrint.Clear()
         printheader2 = ""
@@ -489,7 +489,8 @@ Partial Public Class soe_entry_page
                 dv = New DataView(dsoeAttributesCache.Tables(0))
                 dv.Sort = "OrderType"
                 ' Find returns -1 when "Contract" is not among the order types.
-                cmbLineOrderType.SelectedIndex = dv.Find("Contract")          ' cannot combobox.text as may not be unique text
+                Dim ctIdx As Integer = dv.Find("Contract")
+                cmbLineOrderType.SelectedIndex = If(ctIdx < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dv(ctIdx).Row))          ' cannot combobox.text as may not be unique text
                 If cmbLineOrderType.SelectedIndex < 0 Then       ' make sure a row is selected
                     cmbLineOrderType.SelectedIndex = 0
                 End If
