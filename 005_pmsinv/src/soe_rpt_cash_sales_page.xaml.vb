@@ -70,6 +70,7 @@ Public Class soe_rpt_cash_sales_page
 
 
         End If
+        ofrm.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -395,6 +396,7 @@ Public Class soe_rpt_cash_sales_page
             loadPage()
 
         End If
+        frm.Dispose()
 
     End Sub
     Private Sub loadPage()
