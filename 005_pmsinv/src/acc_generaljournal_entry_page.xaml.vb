@@ -60,6 +60,7 @@ Partial Public Class acc_generaljournal_entry_page
         If f.ShowDialog = Windows.Forms.DialogResult.OK Then
 
         End If
+        f.Dispose()
     End Sub
 
 
@@ -663,7 +664,7 @@ Partial Public Class acc_generaljournal_entry_page
         ' Index 0 is the general ledger, 1 customers (sl) and 2 suppliers (pl). Only customer and
         ' supplier accounts carry a conversion rate, and general ledger accounts keep 1.
         If cmbLedger.SelectedIndex = 0 Then
-            Dim f As New frmGeneralLedgerIndex
+            Using f As New frmGeneralLedgerIndex
             f.UserID = My.Settings.UserID
             ' A copy is passed so that nothing the dialog does reaches the cached index.
             f.dtGLIndex = dtIndex.Copy
@@ -677,11 +678,12 @@ Partial Public Class acc_generaljournal_entry_page
                 accName = f.AccountName
                 ledgerAccount = "GL"
             End If
+            End Using
 
 
         ElseIf cmbLedger.SelectedIndex = 1 Then
 
-            Dim f As New frmSelectCustGLAccountDialog
+            Using f As New frmSelectCustGLAccountDialog
             f.UserID = My.Settings.UserID
             f.UserS = m_UserS
             f.ShowDialog()
@@ -697,11 +699,12 @@ Partial Public Class acc_generaljournal_entry_page
                 ledgerAccount = "Sales"
 
             End If
+            End Using
 
 
         ElseIf cmbLedger.SelectedIndex = 2 Then
 
-            Dim f As New frmSelectSuppGLAccountDialog
+            Using f As New frmSelectSuppGLAccountDialog
             f.UserID = My.Settings.UserID
             f.UserS = m_UserS
             f.ShowDialog()
@@ -714,6 +717,7 @@ Partial Public Class acc_generaljournal_entry_page
                 conversRate = f.ConversionRate
                 ledgerAccount = "Purchase"
             End If
+            End Using
 
         End If
 
