@@ -61,6 +61,7 @@ Public Class acc_gl_main_page
         Dim frm As New frmAdmin
         If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
         End If
+        frm.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
