@@ -90,6 +90,7 @@ Public Class acc_purchases_invoices_page
         If frmAdmin.ShowDialog() = Forms.DialogResult.OK Then
 
         End If
+        frmAdmin.Dispose()
     End Sub
     Private Sub mnuClose_Click(sender As Object, e As EventArgs)
         Try
@@ -716,6 +717,7 @@ Public Class acc_purchases_invoices_page
             setLineEditTextPositions()
             Forms.Cursor.Current = Forms.Cursors.Default
         Catch ex As Exception
+            Forms.Cursor.Current = Forms.Cursors.Default
             Dim strMessage As String = Me.Title & " ,  Error - unable to load lines.  "
             ErrorMsgWrite.WriteMsg(strMessage, ex.Message, True)
         End Try
@@ -1112,7 +1114,14 @@ Public Class acc_purchases_invoices_page
         Dim pj As Ipj = CType(Activator.GetObject(GetType(Ipj), locationURI), Ipj)
         Dim dt As New DataTable
         ' The invoice number is unique when the server returns no rows for it.
-        dt = pj.purchaseInvoiceUnique(InvoiceNo, My.Settings.UserID, m_UserS).Copy
+        Try
+            dt = pj.purchaseInvoiceUnique(InvoiceNo, My.Settings.UserID, m_UserS).Copy
+        Catch ex As Exception
+            Forms.Cursor.Current = Forms.Cursors.Default
+            Dim strMessage As String = Me.Title & " , Error  - unable to verify invoice no "
+            ErrorMsgWrite.WriteMsg(strMessage, ex.Message, True)
+            Return False
+        End Try
         If dt.Rows.Count = 0 Then
             Return True
         Else
@@ -1121,7 +1130,7 @@ Public Class acc_purchases_invoices_page
     End Function
     Private Sub btnAdditionalTaxes_Click(sender As Object, e As EventArgs)
         Try
-            Dim editTaxCodes As New frmAddTaxesDLG
+            Using editTaxCodes As New frmAddTaxesDLG
             editTaxCodes.dtTaxes = dtCodes.Copy
             ' dtCodes is filled only by Rates. Until a tax has been computed, this returns without
             ' showing the dialog.
@@ -1161,6 +1170,7 @@ Public Class acc_purchases_invoices_page
                 dtSupplierCodes.AcceptChanges()
                 linesTotals()
             End If
+            End Using
         Catch ex As Exception
             Dim strMessage As String = Me.Title & " , Error  - unable to edit tax codes  "
             ErrorMsgWrite.WriteMsg(strMessage, ex.Message, True)
