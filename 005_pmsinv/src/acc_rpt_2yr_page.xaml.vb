@@ -63,6 +63,7 @@ Partial Public Class acc_rpt_2yr_page
         If ret = System.Windows.Forms.DialogResult.OK Then
 
         End If
+        frm.Dispose()
 
     End Sub
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -275,6 +276,7 @@ Partial Public Class acc_rpt_2yr_page
             e.Graphics.DrawString("Page: " & pc.ToString, tFont, Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
 
             e.Graphics.DrawString("Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, tFont, Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            strFormat.Dispose()
         Catch ex As Exception
             Dim mjs1 As String = Me.Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(mjs1, ex.Message, True)
@@ -388,7 +390,6 @@ Partial Public Class acc_rpt_2yr_page
         Catch ex As Exception
             Dim mjs1 As String = Me.Title & " , Error - Unable to load transactions"
             ErrorMsgWrite.WriteMsg(mjs1, ex.Message, True)
-            Exit Sub
         End Try
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
