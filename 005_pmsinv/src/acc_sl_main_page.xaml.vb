@@ -75,6 +75,7 @@ Partial Public Class acc_sl_main_page
 
 
         End If
+        fGetInfo.Dispose()
 
     End Sub
 
@@ -709,6 +710,7 @@ Partial Public Class acc_sl_main_page
             Dim ps As New ProcessStartInfo(lcCommand)
             p.StartInfo = ps
             p.Start()
+            p.Dispose()
 
         Catch ex As Exception
 
