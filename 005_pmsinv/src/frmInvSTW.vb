@@ -197,10 +197,10 @@ Public Class frmInvSTW
             ' selection unchanged.
             If ConsignmentTrs = 0 Then
                 IndexResult = dvTransactionType.Find("Transfer")
-                cmbTransactionType.SelectedIndex = IndexResult
+                cmbTransactionType.SelectedIndex = If(IndexResult < 0, -1, dsValueRangeCache.Tables(5).Rows.IndexOf(dvTransactionType(IndexResult).Row))
             ElseIf ConsignmentTrs = 1 Then
                 IndexResult = dvTransactionType.Find("Consignment Transfer")
-                cmbTransactionType.SelectedIndex = IndexResult
+                cmbTransactionType.SelectedIndex = If(IndexResult < 0, -1, dsValueRangeCache.Tables(5).Rows.IndexOf(dvTransactionType(IndexResult).Row))
             End If
 
         Catch ex As Exception
@@ -294,6 +294,7 @@ Public Class frmInvSTW
             Dim strMessage As String
             strMessage = Me.Text & " , Error  - unable to verify existing stock for debit transaction  "
             Call ErrorMsgWrite.WriteMsg(strMessage, ex.Message, True)
+            Me.DialogResult = DialogResult.None
             Exit Sub
         End Try
 
