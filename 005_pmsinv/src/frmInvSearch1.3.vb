@@ -36,9 +36,10 @@ Partial Public Class frmInvSearch1
     ''' <summary>
     ''' Returns the value of the attribute row at the same position as the selected item in
     ''' cmbAttributeValues. This relies on setAttributeDetails filling the list from the same table
-    ''' in row order. A selection index of -1 makes the row lookup throw.
+    ''' in row order. With no selection it returns an empty filter.
     ''' </summary>
     Private Function what() As String
+        If cmbAttributeValues.SelectedIndex < 0 Then Return ""
         If cmbTarget.SelectedIndex = 0 Then
             Return dsAttributesCache.Tables(0).Rows(cmbAttributeValues.SelectedIndex)("ItemType")
         ElseIf cmbTarget.SelectedIndex = 1 Then
@@ -89,6 +90,9 @@ Partial Public Class frmInvSearch1
     Private Sub setAttributeDetails()
 
         cmbAttributeValues.Items.Clear()
+        ' When the attributes failed to load, the cache holds only the tables tableSchema adds,
+        ' BuildBuy first, so the first three targets have no table of their own to list.
+        If cmbTarget.SelectedIndex < 3 AndAlso dsAttributesCache.Tables.IndexOf("BuildBuy") = 0 Then Exit Sub
         If cmbTarget.SelectedIndex = 0 Then
             cmbAttributeValues.BeginUpdate()
             For Each row As DataRow In dsAttributesCache.Tables(0).Rows
