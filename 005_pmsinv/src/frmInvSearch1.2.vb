@@ -47,8 +47,8 @@ Partial Public Class frmInvSearch1
         cmbBarcodeType.SelectedIndex = 0
         lf = 1
         setAttributeDetails()
-        ' cmbAttributeValues must hold at least one item by now, or setting index 0 throws.
-        cmbAttributeValues.SelectedIndex = 0
+        ' cmbAttributeValues is empty when the attributes failed to load.
+        If cmbAttributeValues.Items.Count > 0 Then cmbAttributeValues.SelectedIndex = 0
 
         captionText("")
 
