@@ -352,6 +352,7 @@ Partial Public Class soe_quo_nc_edit_win_dlg
 
 #Region "     Load Quote Index"
     Private Sub nc_load_quote_index()
+        Try
         Dim PMS As rem_gen.IorderEntry = DirectCast(Activator.GetObject( _
                                                                             GetType(rem_gen.IorderEntry), locationURI), _
                                                                             rem_gen.IorderEntry)
@@ -373,6 +374,10 @@ Partial Public Class soe_quo_nc_edit_win_dlg
             cmbCustomerName.Items.Add(dtIndex.Rows(i)("QuotationID").ToString + " - " + dtIndex.Rows(i)("Customer"))
         Next
         cmbCustomerName.SelectedIndex = selPoint
+        Catch Exp As Exception
+            Dim strMessage As String = Me.Title + " , Error  - unable to load quotation index "
+            ErrorMsgWrite.WriteMsg(strMessage, Exp.Message, True)
+        End Try
     End Sub
 #End Region
 
@@ -620,7 +625,7 @@ Partial Public Class soe_quo_nc_edit_win_dlg
         End If
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         ' Add discount
-        Dim dlg As New frmSelectCustGLAccountDialog
+        Using dlg As New frmSelectCustGLAccountDialog
         dlg.UserID = My.Settings.UserID
         dlg.UserS = m_UserS
         ' Prefills the account created by New Customer during this dialog. The value is 0 if none
@@ -662,10 +667,15 @@ Partial Public Class soe_quo_nc_edit_win_dlg
 
             ' The quote is given the same status values the delete button uses, but only after the
             ' copy was inserted.
-            PMS.updateQuoteStatusNC(dtIndex.Rows(cmbCustomerName.SelectedIndex)("QuotationID"), 0, Now, 99, My.Settings.UserID, m_UserS)
+            Try
+                PMS.updateQuoteStatusNC(dtIndex.Rows(cmbCustomerName.SelectedIndex)("QuotationID"), 0, Now, 99, My.Settings.UserID, m_UserS)
+            Catch Exp As Exception
+                Dim strMessage As String = Me.Title + " , Error  - unable to update quotation status "
+                ErrorMsgWrite.WriteMsg(strMessage, Exp.Message, True)
+            End Try
 
         End If
-        dlg.Dispose()
+        End Using
     End Sub
 
     Private Function saveQuotation(ByVal AccountID As Integer) As Boolean
@@ -762,6 +772,7 @@ Partial Public Class soe_quo_nc_edit_win_dlg
         If dtIndex.Rows.Count = 0 Then
             Exit Sub
         End If
+        If cmbDefaultShipMethod.SelectedIndex < 0 Then Exit Sub
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         ' Add discount
         Dim Discount As Decimal = dtIndex.Rows(cmbCustomerName.SelectedIndex)("Discount")
