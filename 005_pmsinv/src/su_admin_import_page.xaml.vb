@@ -55,6 +55,7 @@ Partial Public Class su_admin_import_page
         Dim dlg As New frmAdmin
         If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
         End If
+        dlg.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -434,7 +435,7 @@ Partial Public Class su_admin_import_page
     ''' counts and the save no longer see it.
     ''' </summary>
     Private Sub btnRemoveImport_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        If dgvImport.SelectedRows.Count() = 0 Then Exit Sub
+        If dgvImport.SelectedRows.Count() = 0 OrElse dgvImport.SelectedRows(0).IsNewRow Then Exit Sub
         dgvImport.Rows.RemoveAt(dgvImport.SelectedRows(0).Index)
         dtImport.AcceptChanges()
         setErrorStatus()
@@ -782,7 +783,7 @@ Partial Public Class su_admin_import_page
                         rw.SetColumnError("Type", "Type not defined")
                         rw("TypeID") = 0
                     Else
-                        rw("TypeID") = dsDetails.Tables(0).Rows(iChk)("SupplierTypeID")
+                        rw("TypeID") = dvType(iChk)("SupplierTypeID")
                     End If
                 End If
 
@@ -798,7 +799,7 @@ Partial Public Class su_admin_import_page
                         rw.SetColumnError("Status", "Status not defined")
                         rw("StatusID") = 0
                     Else
-                        rw("StatusID") = dsDetails.Tables(1).Rows(iChk)("SupplierStatusID")
+                        rw("StatusID") = dvStatus(iChk)("SupplierStatusID")
                     End If
                 End If
                 'Region
@@ -813,7 +814,7 @@ Partial Public Class su_admin_import_page
                         rw.SetColumnError("Region", "Region not defined")
                         rw("RegionID") = 0
                     Else
-                        rw("RegionID") = dsDetails.Tables(4).Rows(iChk)("RegionID")
+                        rw("RegionID") = dvRegion(iChk)("RegionID")
                     End If
                 End If
                 'CurrencySymbol
@@ -848,7 +849,7 @@ Partial Public Class su_admin_import_page
                         rw.SetColumnError("TaxCode", "Tax code not defined")
                         rw("TaxCodeID") = 0
                     Else
-                        rw("TaxCodeID") = dsDetails.Tables(3).Rows(iChk)("TaxCodeID")
+                        rw("TaxCodeID") = dvTax(iChk)("TaxCodeID")
                     End If
                 End If
                 'Ship
@@ -863,7 +864,7 @@ Partial Public Class su_admin_import_page
                         rw.SetColumnError("ShipMethod", "ShipMethod not defined")
                         rw("ShipMethodID") = 0
                     Else
-                        rw("ShipMethodID") = dsoeAttributesCache.Tables(1).Rows(iChk)("ShipMethodID")
+                        rw("ShipMethodID") = dvShip(iChk)("ShipMethodID")
                     End If
                 End If
 
@@ -949,7 +950,7 @@ Partial Public Class su_admin_import_page
             If iX < 0 Then
                 Return 0
             End If
-            Return CInt(dtAddressTypes.Rows(iX)("AddressTypeID"))
+            Return CInt(dvx(iX)("AddressTypeID"))
         Catch ex As Exception
             Dim strS As String = Title & " ,  Error - unable to find address type "
             ErrorMsgWrite.WriteMsg(strS, ex.Message, True)
