@@ -414,6 +414,17 @@ Public Class ClientDialogRulesTests
             Assert.False(dlg.LoadStoreLocations())
             Assert.Contains("InvBaseDB", Assert.Single(drv.Messages))
         End Using
+        ' The transfer opens on the Transfer type also when the types are not stored alphabetically.
+        Using drv As New WinFormsDriver, dlg As New frmInvSTW
+            dlg.ItemNumber = "BOLT-6"
+            dlg.UserID = 1
+            dlg.UserS = "user"
+            dlg.dsValueRangeCache = cache(5, table("TransactionType,TransactionTypeID:Int32", New Object() {"Transfer", 3}, New Object() {"Stock Adjustment", 4}, New Object() {"Production Complete", 7}))
+            drv.Show(dlg)
+            Dim types As ComboBox = CType(drv.Find(dlg, "cmbTransactionType"), ComboBox)
+            Assert.Equal("Transfer", types.Text)
+            Assert.Equal(3, types.SelectedValue)
+        End Using
     End Sub
 
     <Fact>
@@ -1085,6 +1096,20 @@ Public Class ClientDialogRulesTests
             Assert.Equal("Nut 6mm", f.ItemDesc)
             Assert.Empty(drv.Messages)
         End Using
+        ' With no attributes file and the server's attributes read failing, the search still opens
+        ' and restores a kept search on the Build/Buy target, which it lists itself.
+        IO.File.Delete(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(frmInvSearch1).Assembly.Location), "inv_attributes.xml"))
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Beltevex\SRCSave1").SetValue("position", True)
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Beltevex\SRCSave3").SetValue("position", 3)
+        Using drv As New WinFormsDriver, f As New frmInvSearch1
+            f.UserS = "user"
+            drv.Show(f)
+            Assert.Contains(drv.Messages, Function(m) m.StartsWith("Refresh , Error  - unable to load attributes"))
+            Dim values As ToolStripComboBox = member(Of ToolStripComboBox)(f, "cmbAttributeValues")
+            Assert.Equal(3, member(Of ToolStripComboBox)(f, "cmbTarget").SelectedIndex)
+            Assert.Equal({"Build", "Buy"}, values.Items.Cast(Of Object).Select(Function(o) CStr(o)))
+        End Using
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Beltevex\SRCSave1").SetValue("position", False)
     End Sub
 
     <Fact>
