@@ -91,6 +91,7 @@ Public Class cmp_tax_rpt_page
         Dim dlgResult As System.Windows.Forms.DialogResult = mnuConnect.ShowDialog
         If dlgResult = System.Windows.Forms.DialogResult.OK Then
         End If
+        mnuConnect.Dispose()
 
 
     End Sub
@@ -408,6 +409,7 @@ Public Class cmp_tax_rpt_page
             Exit Sub
 
         Catch ex As Exception
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Dim strFrom As String = Title & ",unable to load tax codes report"
             ErrorMsgWrite.WriteMsg(strFrom, ex.Message, True)
             Exit Sub
