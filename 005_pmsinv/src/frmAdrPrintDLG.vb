@@ -673,7 +673,7 @@ Public Class frmAdrPrintDLG
             RemoveHandler lbl.PrintPage, AddressOf LBL_PrintPage
             AddHandler lbl.PrintPage, AddressOf LBL_PrintPage
 
-            Dim pd As New PrintPreviewDialog
+            Using pd As New PrintPreviewDialog
 
             lbl.DefaultPageSettings.PrinterSettings.PrinterName = cmbPrinters.SelectedItem
             lbl.DefaultPageSettings.PaperSize = cmbPaperSize.SelectedItem
@@ -698,6 +698,7 @@ Public Class frmAdrPrintDLG
             If result = DialogResult.OK Then
 
             End If
+            End Using
 
 
         Catch ex As Exception
