@@ -281,6 +281,7 @@ Public Class frmMasOEConfdlg
                 ' changed or sent.
                 SalesRef = objsvr9.oeWorkOrderget(My.Settings.AccountID, My.Settings.UserID, m_UserS)
             Catch exErr As Exception
+                Me.DialogResult = Windows.Forms.DialogResult.None
                 Dim strErr As String = Me.Text & " , Error  - unable to create new sales ref "
                 ErrorMsgWrite.WriteMsg(strErr, exErr.Message, True)
                 Exit Sub
@@ -293,6 +294,7 @@ Public Class frmMasOEConfdlg
                     m_dtLines.Rows(indx)("WorkOrder") = SalesRef & "W" & (indx + 1).ToString
                 Next
             Catch exErr As Exception
+                Me.DialogResult = Windows.Forms.DialogResult.None
                 Dim strErr As String = Me.Text & " , Error  - unable to create new wo "
                 ErrorMsgWrite.WriteMsg(strErr, exErr.Message, True)
                 Exit Sub
@@ -379,7 +381,12 @@ Public Class frmMasOEConfdlg
     End Sub
 
     Private Sub cmdAck_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAck.Click
-        createAck()
+        Try
+            createAck()
+        Catch exErr As Exception
+            Dim strErr As String = Me.Text & " , Error  - unable to create acknowledgement "
+            ErrorMsgWrite.WriteMsg(strErr, exErr.Message, True)
+        End Try
     End Sub
     ''' <summary>
     ''' Preconditions, checked in order: a customer address is selected, the PDF folder exists, the
@@ -470,6 +477,8 @@ Public Class frmMasOEConfdlg
         Dim indx As Integer
         Dim taxRate As Decimal
         Dim taxcode As String = ""
+        Dim logoStream As MemoryStream = Nothing
+        Dim objLogo As System.Drawing.Image = Nothing
 
         Try
             ' Acknowledgement details
@@ -478,7 +487,7 @@ Public Class frmMasOEConfdlg
             ' stock codes and descriptions, quantitie and costs
             ' line total; sub-total, discount; total less discount; vat; total payable
 
-            Dim scustname As String = SharedFunctions.StripWhiteSpace.stripped(AccountName)
+            Dim scustname As String = String.Join("_", SharedFunctions.StripWhiteSpace.stripped(AccountName).Split(IO.Path.GetInvalidFileNameChars()))
             ' The customer name is cut to 25 characters to keep the file name short. The file
             ' becomes Sales_Ack-name-ref.pdf.
             If scustname.Length > 25 Then scustname = scustname.Substring(0, 25)
@@ -533,9 +542,9 @@ Public Class frmMasOEConfdlg
                 If IsDBNull(dtLogo.Rows(0).Item("Logo")) = False Then
                     Dim Logo() As Byte
                     Logo = dtLogo.Rows(0).Item("Logo")
-                    Dim logoStream As New MemoryStream(Logo)
+                    logoStream = New MemoryStream(Logo)
                     logoStream.Position = 0
-                    Dim objLogo As System.Drawing.Image = System.Drawing.Image.FromStream(logoStream)
+                    objLogo = System.Drawing.Image.FromStream(logoStream)
                     page.Graphics.DrawImage(objLogo, 75, 385, 45, objLogo.Width, objLogo.Height)
                 End If
             End If
@@ -968,6 +977,9 @@ Public Class frmMasOEConfdlg
             Str = Me.Text & " , Error  - unable to generate pdf  "
             ErrorMsgWrite.WriteMsg(Str, exErr.Message, True)
             Return False
+        Finally
+            If objLogo IsNot Nothing Then objLogo.Dispose()
+            If logoStream IsNot Nothing Then logoStream.Dispose()
         End Try
         Return True
     End Function
@@ -1089,7 +1101,9 @@ Public Class frmMasOEConfdlg
             Dim myProcessStartInfo As New ProcessStartInfo(fullPath)
             myProcess.StartInfo = myProcessStartInfo
             myProcess.Start()
-        Catch
+            myProcess.Dispose()
+        Catch ex As Exception
+            MessageBox.Show("Unable to open " & fullPath & ": " & ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
 
     End Sub
