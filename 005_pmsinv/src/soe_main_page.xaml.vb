@@ -77,6 +77,7 @@ Public Class soe_main_page
         If result = System.Windows.Forms.DialogResult.OK Then
 
         End If
+        dlg.Dispose()
 
     End Sub
 
@@ -531,6 +532,7 @@ Public Class soe_main_page
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
         Catch ex As Exception
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Dim strErrMsg As String = Title & ",  Error - unable to open file "
             System.Windows.Forms.MessageBox.Show("Error - unable to open file" & ex.Message.ToString, "File Open", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
 
@@ -550,6 +552,7 @@ Public Class soe_main_page
                 Dim myProcessStartInfo As New ProcessStartInfo(dgv1.SelectedRows.Item(0).Cells.Item("FilePath").Value + "\" + dgv1.SelectedRows.Item(0).Cells.Item("DocumentName").Value)
                 myProcess.StartInfo = myProcessStartInfo
                 myProcess.Start()
+                myProcess.Dispose()
 
             Catch ex As Exception
                 Dim strErrMsg As String = Title & ",  Error - unable to open file "
