@@ -146,6 +146,7 @@ Partial Public Class stock_transfer_page
       Dim dlg As New frmAdmin
       If dlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then
       End If
+      dlg.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
       Try
@@ -197,8 +198,8 @@ Partial Public Class stock_transfer_page
         If (Me.NavigationService.CanGoBack) Then
           Me.NavigationService.GoBack()
         Else
-          Dim nw As New NavigationWindow()
-          nw.Navigate("HomePage.xaml")
+          Dim nw As NavigationService = NavigationService.GetNavigationService(Me)
+          nw.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
         End If
       Catch ex As Exception
         Dim errmsg As String = Title & " , Error  - unable to close"
