@@ -187,12 +187,14 @@ Partial Public Class stock_transfer_page
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             Dim LoadforPrinting As New Process()
-            ' Starting a file path opens it with the program associated with its file type. Any
-            ' failure is ignored.
+            ' Starting a file path opens it with the program associated with its file type. A
+            ' failure is shown to the user.
             Dim LoadInfo As New ProcessStartInfo(fullPath)
             LoadforPrinting.StartInfo = LoadInfo
             LoadforPrinting.Start()
-        Catch
+            LoadforPrinting.Dispose()
+        Catch ex As Exception
+            Fm.MessageBox.Show("Unable to open " & fullPath & ": " & ex.Message, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
@@ -368,6 +370,7 @@ Partial Public Class stock_transfer_page
                 ' address returns False without logging anything.
                 Exit Function
             End If
+            shippingAdr = dtcompanyLoc.Rows.IndexOf(dv(shippingAdr).Row)
         Catch ex As Exception
             Dim MsgString As String
             MsgString = Me.Title & " , Error  - unable to get addresses  "
@@ -652,6 +655,7 @@ Partial Public Class stock_transfer_page
         finvac.ShowDialog()
         If finvac.DialogResult = Fm.DialogResult.OK Then
             If finvac.cancel = True Then
+                finvac.Dispose()
                 Exit Sub
             End If
             ' lf is dropped while the combo text is set from code, so handlers that check lf skip
@@ -673,6 +677,7 @@ Partial Public Class stock_transfer_page
         finvac.ShowDialog()
         If finvac.DialogResult = Fm.DialogResult.OK Then
             If finvac.Cancel = True Then
+                finvac.Dispose()
                 Exit Sub
             End If
             lf = 0
