@@ -144,6 +144,8 @@ Partial Public Class stock_transfer_page
         End Try
     End Sub
     Private Function pdfReceipt() As Boolean
+        Dim ms As MemoryStream = Nothing
+        Dim orImg As Image = Nothing
         Try
             ' The file name depends only on the stripped reference and the day. Saving the same
             ' reference twice on one day gives the same name, and FileMode.Create overwrites the
@@ -199,7 +201,6 @@ Partial Public Class stock_transfer_page
             Dim dT As New DataTable
             Dim oBse As New Bse
             dT = oBse.loadLogo(My.Settings.AccountID, My.Settings.UserID, m_UserS).Copy
-            Dim ms As MemoryStream
             ' With no logo row, or a null Logo, the header is drawn without an image.
             If dT.Rows.Count > 0 Then
                 If Not IsDBNull(dT.Rows(0).Item("Logo")) Then
@@ -208,7 +209,6 @@ Partial Public Class stock_transfer_page
                     ms = New MemoryStream(mybytearray)
                     ms.Position = 0
 
-                    Dim orImg As Image
                     orImg = System.Drawing.Image.FromStream(ms)
                     _holdingPage.Graphics.DrawImage(orImg, 75, 400, 45, orImg.Width, orImg.Height)
                 End If
@@ -398,6 +398,9 @@ Partial Public Class stock_transfer_page
             ErrorMsgWrite.WriteMsg(errorMessage, ex.Message, True)
 
             Return False
+        Finally
+            If orImg IsNot Nothing Then orImg.Dispose()
+            If ms IsNot Nothing Then ms.Dispose()
         End Try
         Return True
     End Function
