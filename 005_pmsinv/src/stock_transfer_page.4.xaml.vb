@@ -22,7 +22,7 @@ Partial Public Class stock_transfer_page
             Return
         End If
         ' cancel is checked only after an OK result.
-        If frmFindItem.cancel = True Then Return
+        If frmFindItem.cancel = True Then frmFindItem.Dispose() : Return
 
         ' lf is 0 while the combo text is set, so the selection handler does not start a second
         ' lookup before the getItem call below.
@@ -50,7 +50,7 @@ Partial Public Class stock_transfer_page
             Return
         End If
 
-        If frmAddSearch.Cancel = True Then Return
+        If frmAddSearch.Cancel = True Then frmAddSearch.Dispose() : Return
 
         lf = 0
         cmbItemNoDebits.Text = frmAddSearch.findItem
@@ -571,6 +571,7 @@ Partial Public Class stock_transfer_page
         ' The row error text is cleared for every validated cell, before the column checks run.
         dgvDebit.Rows(e.RowIndex).ErrorText = ""
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
+        Try
         If dgvDebit.Columns(e.ColumnIndex).Name = "Qty" Then
             ' check Qty  is a whole number
             Dim newqty As Integer
@@ -621,6 +622,11 @@ Partial Public Class stock_transfer_page
                 dgvDebit.CurrentRow.Cells("Warehouse").Value = dtItemLoc.Rows(0).Item("Warehouse")
             End If
         End If
+        Catch ex As Exception
+            Dim msg As String
+            msg = Title + " , Error  - unable to verify item location  "
+            ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
+        End Try
     End Sub
     Private Sub dgvGredit_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvDebit.CellEndEdit
 
