@@ -71,6 +71,7 @@ Partial Public Class stock_transfer_page
                 Exit Sub
             End If
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            Try
 
             '*  validated and display erros if required 
 
@@ -217,11 +218,12 @@ Partial Public Class stock_transfer_page
                     ErrorMsgWrite.WriteMsg(strHead, ex.Message, True)
                 End Try
 
-                System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-
             Catch ex As Exception
                 Dim strHead As String = Me.Title & " , " & "Error  - unable to save transfer details "
                 ErrorMsgWrite.WriteMsg(strHead, ex.Message, True)
+            End Try
+            Finally
+                System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             End Try
         End If
 
