@@ -125,6 +125,7 @@ Partial Public Class su_admin_page
         Dim dlgbox As DialogResult = admDlg.ShowDialog()
         If dlgbox = Windows.Forms.DialogResult.OK Then
         End If
+        admDlg.Dispose()
 
     End Sub
 
@@ -1229,10 +1230,10 @@ Partial Public Class su_admin_page
                 updateIndex(accindex)
                 indexBinding()
 
-                System.Windows.Forms.Cursor.Current = Cursors.Default
-
             Catch ex As Exception
                 ErrorMsgWrite.WriteMsg(Title & " , Error  - unable to update Details ", ex.Message, True)
+            Finally
+                System.Windows.Forms.Cursor.Current = Cursors.Default
             End Try
 
         End If
@@ -1382,12 +1383,13 @@ Partial Public Class su_admin_page
         ' The dialog works on a copy. The grid is reloaded from the server only when the dialog
         ' reports a change.
         dlg.dtAddresses = dtAddresses.Copy
-        If dgvAddresses.SelectedRows.Count > 0 Then dlg.pos = dgvAddresses.SelectedRows(0).Index
+        If dgvAddresses.SelectedRows.Count > 0 Then dlg.pos = dtAddresses.Rows.IndexOf(CType(dgvAddresses.SelectedRows(0).DataBoundItem, DataRowView).Row)
 
         dlg.ShowDialog()
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
             If dlg.Updated = True Then loadAddress()
         End If
+        dlg.Dispose()
 
     End Sub
 
@@ -1408,7 +1410,7 @@ Partial Public Class su_admin_page
     Private Sub btnPrintAddressLine_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
         If dgvAddresses.SelectedRows.Count > 0 Then
 
-            Dim dlg As New frmAdrPrintDLG
+            Using dlg As New frmAdrPrintDLG
             Dim accindex As Integer = cmbAccountIDs.SelectedIndex
             If accindex < 0 Then Exit Sub
 
@@ -1423,6 +1425,7 @@ Partial Public Class su_admin_page
             If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
 
             End If
+            End Using
         End If
         e.Handled = True
     End Sub
@@ -1619,7 +1622,7 @@ Partial Public Class su_admin_page
         dlg.dtRecords = dtContracts.Copy
         dlg.Text = "Supplier Purchase Prices for " + dtIndex.Rows(accindex)("AccountName")
         dlg.dgCurrentContracts.CaptionText = "Current Contracts"
-        If dgvContracts.SelectedRows.Count > 0 Then dlg.pos = dgvContracts.SelectedRows(0).Index
+        If dgvContracts.SelectedRows.Count > 0 Then dlg.pos = dtContracts.Rows.IndexOf(CType(dgvContracts.SelectedRows(0).DataBoundItem, DataRowView).Row)
         dlg.CurrencySymbol = dtIndex.Rows(accindex)("CurrencySymbol")
 
         dlg.ShowDialog()
@@ -1630,6 +1633,7 @@ Partial Public Class su_admin_page
             dtContracts = dlg.dtRecords.Copy
             dgvContracts.DataSource = dtContracts
         End If
+        dlg.Dispose()
         dgContractCaptionText()
     End Sub
 #End Region
