@@ -625,7 +625,8 @@ Public Class ClientDialogRulesTests
     <Fact>
     Public Sub SalesOrderIsNotNumberedWhenTheServerGivesNoSalesRefAndExitAsksFirst()
         Dim lines As DataTable = table("ItemNumber,LeadTime:Int32,WorkOrder", New Object() {"BOLT-6", 3, Nothing}, New Object() {"NUT-6", 7, Nothing})
-        Using drv As New WinFormsDriver, dlg As New frmMasOEConfdlg
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Beltevex\OE8").SetValue("filepath", IO.Path.GetTempPath())
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As New frmMasOEConfdlg
             dlg.Lines = lines
             dlg.UserID = 1
             dlg.UserS = "user"
@@ -649,10 +650,19 @@ Public Class ClientDialogRulesTests
             Assert.StartsWith("Confirm Sales Order , Error  - unable to create new sales ref , ", Assert.Single(drv.Messages))
             Assert.True(IsDBNull(lines.Rows(1)("WorkOrder")))
             Assert.True(drv.Find(dlg, "cmdAcceptWODetails").Enabled)
+            Assert.Equal(DialogResult.None, dlg.DialogResult)
             drv.Reply = DialogResult.Cancel
             drv.Click(dlg, "cmdOK")
             Assert.Equal("Order not saved. Exit Anyway? ", drv.Messages(1))
             Assert.Equal(DialogResult.None, dlg.DialogResult)
+            ' Once saved, an acknowledgement whose company addresses cannot be loaded is reported.
+            ServerDoor.Answers("rem_gen.IorderEntry.oeWorkOrderget") = "SO77"
+            ServerDoor.Answers("rem_gen.IorderEntry.oeOrderLinesinsert") = Nothing
+            CType(drv.Find(dlg, "chkAck"), CheckBox).Checked = False
+            drv.Click(dlg, "cmdAcceptWODetails")
+            Assert.Equal("SO77W2", lines.Rows(1)("WorkOrder"))
+            drv.Click(dlg, "cmdAck")
+            Assert.StartsWith("Confirm Sales Order , Error  - unable to create acknowledgement , ", drv.Messages(2))
         End Using
     End Sub
 
