@@ -5,18 +5,21 @@ Class HomePage
         Dim frm As New frmCurrency
         frm.UserID = My.Settings.UserID
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     Private Sub lnkViewDeliveries_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         Dim frm As New frmViewDeliveries
         frm.UserID = My.Settings.UserID
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     Private Sub lnkViewShipments_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         Dim frm As New frmViewShipments
         frm.UserID = My.Settings.UserID
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     ' The credit notes are posted through the debit notes' journal page, opened for them.
