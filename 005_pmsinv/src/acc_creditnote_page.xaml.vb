@@ -142,6 +142,7 @@ Partial Public Class acc_creditnote_page
         Dim frm As New frmAdmin
         If frm.ShowDialog = Forms.DialogResult.OK Then
         End If
+        frm.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
@@ -1469,7 +1470,7 @@ Partial Public Class acc_creditnote_page
         'edit add tax codes windows
 
         Try
-            Dim frm As New frmAddTaxesDLG
+            Using frm As New frmAddTaxesDLG
             ' dtCodes is filled lazily by Rates. Until totals have been calculated once it is
             ' empty, and the dialog is not opened.
             frm.dtTaxes = dtCodes.Copy
@@ -1523,6 +1524,7 @@ Partial Public Class acc_creditnote_page
                     End If
                 End If
             End If
+            End Using
 
         Catch ex As Exception
             Dim val As String = Me.Title & " , Error  - unable to edit tax codes  "
@@ -1675,6 +1677,7 @@ Partial Public Class acc_creditnote_page
         frm.ShowDialog()
         If frm.DialogResult = Forms.DialogResult.OK Then
             If frm.cancel = True Then
+                frm.Dispose()
                 Exit Sub
             Else
                 lf = 0
@@ -1695,6 +1698,7 @@ Partial Public Class acc_creditnote_page
         frmindex.ShowDialog()
         If frmindex.DialogResult = Forms.DialogResult.OK Then
             If frmindex.Cancel = True Then
+                frmindex.Dispose()
                 Exit Sub
             Else
                 lf = 0
@@ -1744,7 +1748,7 @@ Partial Public Class acc_creditnote_page
             Dim dtItemsFind As New DataTable
             dtItemsFind = mg.loadItemIndex(My.Settings.UserID, m_UserS, findString, "", "", 0, 1, 0, 1).Copy
             If dtItemsFind.Rows.Count > 0 Then
-                Dim frmItem As New frmFindItem
+                Using frmItem As New frmFindItem
                 frmItem.DataGrid1.DataSource = dtItemsFind
                 If frmItem.ShowDialog = Forms.DialogResult.OK Then
                     Dim I As Integer = frmItem.DataGrid1.CurrentRowIndex
@@ -1755,6 +1759,7 @@ Partial Public Class acc_creditnote_page
                     ' The first column of the selected row is returned as the item number.
                     Return frmItem.DataGrid1.Item(I, 0)
                 End If
+                End Using
             Else
                 Forms.MessageBox.Show("Item not found.", "Inventory Search", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return ""
@@ -1874,7 +1879,13 @@ Partial Public Class acc_creditnote_page
             ' server call. On success the Warehouse cell is filled from the location found.
             Dim mg As rem_gen.IStores = CType(Activator.GetObject(GetType(rem_gen.IStores), locationURI), rem_gen.IStores)
             Dim dtLoc As New DataTable
-            dtLoc = mg.verifyStoreLocation(CStr(dgvPreview.CurrentRow.Cells("ItemNumber").Value), e.FormattedValue.ToString, My.Settings.UserID, m_UserS).Copy
+            Try
+                dtLoc = mg.verifyStoreLocation(CStr(dgvPreview.CurrentRow.Cells("ItemNumber").Value), e.FormattedValue.ToString, My.Settings.UserID, m_UserS).Copy
+            Catch ex As Exception
+                Dim val As String = Me.Title & " , Error  - unable to verify location "
+                ErrorMsgWrite.WriteMsg(val, ex.Message, True)
+                Exit Sub
+            End Try
             If dtLoc.Rows.Count = 0 Then
                 dgvPreview.CurrentCell.ErrorText = "Item - location does not exist"
             Else
