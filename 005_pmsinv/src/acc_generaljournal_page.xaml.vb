@@ -56,6 +56,7 @@ Partial Public Class acc_generaljournal_page
         Dim frmAdmin As New frmAdmin
         If frmAdmin.ShowDialog = Windows.Forms.DialogResult.OK Then
         End If
+        frmAdmin.Dispose()
     End Sub
 
 
@@ -488,7 +489,7 @@ Partial Public Class acc_generaljournal_page
         End Try
     End Sub
     Private Sub btnSelectNewDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim frmUseDates As New frmbcjrFromToDLG
+        Using frmUseDates As New frmbcjrFromToDLG
         If fromDate >= frmUseDates.DateTimePicker1.MinDate Then frmUseDates.DateTimePicker1.Value = fromDate ' automatically set the date range to the date last loaded
         If tillDate >= frmUseDates.DateTimePicker2.MinDate Then frmUseDates.DateTimePicker2.Value = tillDate
         frmUseDates.ShowDialog()
@@ -505,6 +506,7 @@ Partial Public Class acc_generaljournal_page
                 loadJournalDetails()
             End If
         End If
+        End Using
     End Sub
 
     Private Sub dgvJournal_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvJournal.Click
