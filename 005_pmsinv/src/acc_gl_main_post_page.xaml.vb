@@ -105,6 +105,7 @@ Partial Public Class acc_gl_main_post_page
         Dim inst As New frmAdmin()
         If (inst.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then
         End If
+        inst.Dispose()
 
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
