@@ -56,6 +56,7 @@ Partial Public Class acc_sales_journal_page
         Dim admDlg As New frmAdmin
         If admDlg.ShowDialog() = DialogResult.OK Then
         End If
+        admDlg.Dispose()
 
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -448,7 +449,7 @@ Partial Public Class acc_sales_journal_page
         End Try
     End Sub
     Private Sub btnSelectNewDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim dlg As New frmbcjrFromToDLG
+        Using dlg As New frmbcjrFromToDLG
         ' The dialog opens on the range currently in use.
         If fromDate >= dlg.DateTimePicker1.MinDate Then dlg.DateTimePicker1.Value = fromDate
         If tillDate >= dlg.DateTimePicker2.MinDate Then dlg.DateTimePicker2.Value = tillDate
@@ -465,6 +466,7 @@ Partial Public Class acc_sales_journal_page
             loadJournalDetails()
 
         End If
+        End Using
     End Sub
     Private Function setTotals() As String
         Dim sNet As Decimal
@@ -583,6 +585,7 @@ Partial Public Class acc_sales_journal_page
         If dlg.DialogResult = DialogResult.OK Then
 
         End If
+        dlg.Dispose()
 
     End Sub
 
@@ -599,7 +602,7 @@ Partial Public Class acc_sales_journal_page
             MessageBox.Show("No transactions to be posted in this period", Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
-        Dim dlg As New frmSIJglPostDLG
+        Using dlg As New frmSIJglPostDLG
         dlg.Text = "Post to General Ledger"
         dlg.UserID = My.Settings.UserID
         dlg.Ledger = "sj"
@@ -612,6 +615,7 @@ Partial Public Class acc_sales_journal_page
             If dlg.cancel = True Then Exit Sub
             loadJournalDetails()
         End If
+        End Using
     End Sub
 
 
