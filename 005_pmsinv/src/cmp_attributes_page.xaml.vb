@@ -82,6 +82,7 @@ Partial Public Class cmp_attribues_page
         If (frm.ShowDialog() = Forms.DialogResult.OK) Then
 
         End If
+        frm.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -960,6 +961,7 @@ Partial Public Class cmp_attribues_page
         Catch ex As Exception
             Dim strError As String = Me.Title & " , Error - unable to remove " & type
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
+            Me.Cursor = Cursors.Arrow
             Return False
         End Try
     End Function
@@ -977,6 +979,7 @@ Partial Public Class cmp_attribues_page
         Catch ex As Exception
             Dim strError As String = Me.Title & " , Error - unable to update " & type
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
+            Me.Cursor = Cursors.Arrow
             Return False
         End Try
     End Function
@@ -991,6 +994,7 @@ Partial Public Class cmp_attribues_page
         Catch ex As Exception
             Dim strError As String = Me.Title & " , Error - unable to insert new " & type
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
+            Me.Cursor = Cursors.Arrow
             Return False
         End Try
 
