@@ -74,6 +74,7 @@ Partial Public Class cmp_usermgt_page
         Dim myForm = New frmAdmin
         If myForm.ShowDialog = Windows.Forms.DialogResult.OK Then
         End If
+        myForm.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -529,19 +530,20 @@ Partial Public Class cmp_usermgt_page
             If sr < 0 Then
                 Exit Sub
             End If
+            Dim dr As DataRow = CType(dgv1.Rows(sr).DataBoundItem, DataRowView).Row
 
             ' The password box is cleared on every row change. Save always sends a new hash and
             ' requires at least 6 characters, so the password has to be typed again for each
             ' update.
             txtUserPassWord.Password = ""
-            lblSelectedItem.Text = "Selected User: " + dtIndex.Rows(sr).Item("UserName")
+            lblSelectedItem.Text = "Selected User: " + dr.Item("UserName")
 
-            txtUserName.Text = dtIndex.Rows(sr).Item("UserName")
-            txtFirstName.Text = dtIndex.Rows(sr).Item("FirstName")
-            txtLastName.Text = dtIndex.Rows(sr).Item("LastName")
+            txtUserName.Text = dr.Item("UserName")
+            txtFirstName.Text = dr.Item("FirstName")
+            txtLastName.Text = dr.Item("LastName")
             ' The stored type number is used directly as the combo index, so cmbUserType items
             ' must be ordered so that their index equals the type value.
-            cmbUserType.SelectedIndex = dtIndex.Rows(sr).Item("UserType")
+            cmbUserType.SelectedIndex = dr.Item("UserType")
 
         Catch ex As Exception
             Dim ErrorString As String = Me.Title & " ,  Error - unable to read index"
@@ -782,10 +784,10 @@ Partial Public Class cmp_usermgt_page
                 Dim userStr As String = dgv1.SelectedRows(0).Cells("UserName").Value
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-                ' Rows of dtIndex are read by grid row index here and in setCaptionttext, so the
-                ' grid must keep the table's own row order. Demoting a user who is currently type
-                ' 2 is allowed only if verifyMinAdministrator finds another type-2 user.
-                If dtIndex.Rows(iRow).Item("UserType") = 2 And cmbUserType.SelectedIndex <> 2 Then
+                ' The user type is read from the grid row, since the grid may be sorted. Demoting
+                ' a user who is currently type 2 is allowed only if verifyMinAdministrator finds
+                ' another type-2 user.
+                If dgv1.Rows(iRow).Cells("UserType").Value = 2 And cmbUserType.SelectedIndex <> 2 Then
 
                     If Not verifyMinAdministrator(cmbUserType.SelectedIndex) Then
                         Exit Sub
@@ -976,7 +978,12 @@ Partial Public Class cmp_usermgt_page
             txtNewUserName.Background = Brushes.White
             txtNewUserPassWord.Background = Brushes.White
             cmbNewUserType.Background = Brushes.White
-            dgv1.CurrentCell = dgv1.Rows(0).Cells(0)
+            For Each gr As System.Windows.Forms.DataGridViewRow In dgv1.Rows
+                If CType(gr.DataBoundItem, DataRowView).Row Is r Then
+                    dgv1.CurrentCell = gr.Cells(0)
+                    Exit For
+                End If
+            Next
             txtNewUserName.Focus()
             txtNewUserName.SelectionLength = 0
             lblStatus.Text = txtNewUserName.Text & " added"
