@@ -791,7 +791,13 @@ Public Class frmMasOEPOSDLG1
         dtBadr.Clear()
         ' These addresses come from the company account in My.Settings, not the customer, and they
         ' head the receipt.
-        dtBadr = ad.loadAddress(My.Settings.AccountID, 1, m_UserID, m_UserS).Copy
+        Try
+            dtBadr = ad.loadAddress(My.Settings.AccountID, 1, m_UserID, m_UserS).Copy
+        Catch ex As Exception
+            Dim ErrorMessage As String = Me.Text + " , Error  - unable to load company addresses "
+            ErrorMsgWrite.WriteMsg(ErrorMessage, ex.Message, True)
+            Return False
+        End Try
 
         Dim dvCust As DataView = New DataView(dtBadr)
 
