@@ -717,6 +717,17 @@ Public Class ClientDialogRulesTests
             Assert.Equal("Net: 27.00", drv.Find(dlg, "lblNetValue").Text)
             Assert.Equal("Tax: 5.40", drv.Find(dlg, "lbltotalTax").Text)
         End Using
+        ' A paid sale saved while the company addresses cannot be read is reported and not saved.
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As frmMasOEPOSDLG1 = cashSale(table("ItemNumber,UnitPrice:Decimal,OrderQty:Int32,ItemDiscount:Decimal,TaxCodeID:Int32", New Object() {"BOLT-6", 10D, 3, 10D, 0}), False, 1D)
+            ServerDoor.Answers("rem_gen.IglAccountsform.loadAccountIndex1") = table("AccountID:Int32,AccountName,AccountTypeID:Int32", New Object() {1200, "Bank", 9})
+            drv.Show(dlg)
+            CType(drv.Find(dlg, "TabControl1"), TabControl).SelectedIndex = 0
+            drv.Click(dlg, "cmbPayment")
+            member(Of ToolStripComboBox)(dlg, "cmbBankAccount").SelectedIndex = 1
+            drv.Click(dlg, "btnSaveNewItems")
+            Assert.Contains(drv.Messages, Function(m) m.Contains("Error  - unable to load company addresses"))
+            Assert.Equal("", member(Of ToolStripStatusLabel)(dlg, "lblSaved").Text)
+        End Using
     End Sub
 
     <Fact>
