@@ -82,6 +82,7 @@ Public Class soe_nc_quote_entry_page
         Dim result As DialogResult = dlg.ShowDialog()
         If result = Windows.Forms.DialogResult.OK Then
         End If
+        dlg.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -827,7 +828,7 @@ Public Class soe_nc_quote_entry_page
     End Sub
 
     Private Sub btnViewAdditionalSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim dlg As New frmInvSearch1
+        Using dlg As New frmInvSearch1
         dlg.UserID = My.Settings.UserID
         dlg.UserS = m_UserS
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -839,7 +840,7 @@ Public Class soe_nc_quote_entry_page
             If ContractTest(dlg.findItem) = False Then Exit Sub
             verifyandLoad(dlg.findItem, False)
         End If
-        dlg.Dispose()
+        End Using
         cmbNewItem.Focus()
         Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
@@ -850,7 +851,7 @@ Public Class soe_nc_quote_entry_page
     Private Sub btnAddNewItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        Dim dlg As New frmSelectItemIndexOEDialog
+        Using dlg As New frmSelectItemIndexOEDialog
         dlg.UserID = My.Settings.UserID
         dlg.UserS = m_UserS
         dlg.cmbItemNo.Text = cmbNewItem.Text    ' show current item
@@ -862,7 +863,7 @@ Public Class soe_nc_quote_entry_page
             If ContractTest(dlg.ItemNo) = False Then Exit Sub
             loadNewItem(dlg.ItemNo, dlg.ItemDesc, dlg.Unit, dlg.UnitDesc, dlg.CheckBoxDiscontinued.Checked, dlg.TaxCodeID, dlg.NonStock)
         End If
-        dlg.Dispose()
+        End Using
         cmbNewItem.Focus()
         Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
@@ -973,7 +974,7 @@ Public Class soe_nc_quote_entry_page
             Dim vdt As New DataTable
             vdt = oc.loadItemIndex(My.Settings.UserID, m_UserS, findString, "", "", 0, 1, 0, 1).Copy()
             If vdt.Rows.Count > 0 Then
-                Dim dlg As New frmFindItem()
+                Using dlg As New frmFindItem()
                 dlg.DataGrid1.DataSource = vdt
                 If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                     Dim n As Integer = dlg.DataGrid1.CurrentRowIndex
@@ -986,6 +987,7 @@ Public Class soe_nc_quote_entry_page
                     End If
                     Return retVal
                 End If
+                End Using
             Else
                 System.Windows.Forms.MessageBox.Show("Item not found.", "Inventory Search", _
                     MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -1060,13 +1062,18 @@ Public Class soe_nc_quote_entry_page
             End If
             newrow("UnitDescription") = UnitDesc
             ' Inserted at position 0 so the newest line sits at the top and becomes the current
-            ' row below. Grid row 0 is this line only while the grid is unsorted.
+            ' row below; in a sorted grid its row is looked up.
             dtLines.Rows.InsertAt(newrow, 0)
             If discontinued Then
                 dtLines.Rows(0).SetColumnError("ItemNumber", "Discontinued")
             End If
 
-            dgvPreview.CurrentCell = dgvPreview.Rows(0).Cells(0)
+            For Each gr As DataGridViewRow In dgvPreview.Rows
+                If CType(gr.DataBoundItem, DataRowView).Row Is newrow Then
+                    dgvPreview.CurrentCell = gr.Cells(0)
+                    Exit For
+                End If
+            Next
             setLineEditTextPositions()
             findTotalValue()
             If ItemNo > "" Then
@@ -1473,6 +1480,7 @@ Public Class soe_nc_quote_entry_page
         dlg.ShowDialog()
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
         End If
+        dlg.Dispose()
         e.Handled = True
 
     End Sub
