@@ -147,6 +147,7 @@ Public Class FirstPage
         ' The connection is refreshed on whatever server address frmAdmin leaves in the settings.
         Dim con As New frmAdmin
         con.ShowDialog()
+        con.Dispose()
         btnRefresh_Click(sender, e)
     End Sub
 
