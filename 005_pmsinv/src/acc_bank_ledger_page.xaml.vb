@@ -78,6 +78,7 @@ Partial Public Class acc_bank_ledger_page
        If oFrmAdmin.ShowDialog = DialogResult.OK Then
 
        End If
+        oFrmAdmin.Dispose()
 
     End Sub
 
@@ -585,7 +586,7 @@ Partial Public Class acc_bank_ledger_page
     End Sub
     Private Sub btnSelectNewDate_Click(sender As Object, e As EventArgs)
         ' use dates in popup 
-        Dim dlg As New frmbcjrFromToDLG
+        Using dlg As New frmbcjrFromToDLG
         ' The dialog opens on the current range. A new range replaces the period selection only
         ' when the dialog returns OK and its cancel flag is not set.
         If fromDate >= dlg.DateTimePicker1.MinDate Then dlg.DateTimePicker1.Value = fromDate
@@ -603,6 +604,7 @@ Partial Public Class acc_bank_ledger_page
             tillDate = dlg.tillDate
             loadJournalDetails()
         End If
+        End Using
     End Sub
 
     ''' <summary>
@@ -755,7 +757,7 @@ Partial Public Class acc_bank_ledger_page
             Return
         End If
 
-        Dim oPostJournalDlg As New frmSIJglPostDLG
+        Using oPostJournalDlg As New frmSIJglPostDLG
         oPostJournalDlg.Text = "Post to General Ledger"
         oPostJournalDlg.UserID = My.Settings.UserID
         oPostJournalDlg.Ledger = "cb"
@@ -772,6 +774,7 @@ Partial Public Class acc_bank_ledger_page
             ' The journal is reloaded so the Posted flags show the result of the posting.
             loadJournalDetails()
         End If
+        End Using
     End Sub
 #End Region
 
