@@ -75,6 +75,7 @@ Partial Public Class acc_bank_main_page
         Dim dlg As New frmAdmin
         If dlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then
         End If
+        dlg.Dispose()
     End Sub
     Private Sub mnuClose_Click(sender As System.Object, e As System.EventArgs)
         Try
@@ -533,6 +534,7 @@ Partial Public Class acc_bank_main_page
         If cmbBankAccount.SelectedIndex < 0 Then
             Exit Function
         End If
+        Try
         Dim remObject As rem_gen.IglAccountsform
         remObject = CType(Activator.GetObject(GetType(rem_gen.IglAccountsform), locationURI), rem_gen.IglAccountsform)
         Dim myData As New rem_gen.glExtTransactionsdata
@@ -547,6 +549,10 @@ Partial Public Class acc_bank_main_page
         Else
             lblBalance.Text = "Account Balance:  Not Available"
         End If
+        Catch ex As Exception
+            Dim myTitle As String = Title & ",  Error - unable to get bank account details "
+            ErrorMsgWrite.WriteMsg(myTitle, ex.Message, True)
+        End Try
 
     End Function
     Private Sub cmbSelectedPeriod_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
@@ -588,7 +594,7 @@ Partial Public Class acc_bank_main_page
         End Try
     End Sub
     Private Sub btnSelectNewDate_Click(sender As System.Object, e As System.EventArgs)
-        Dim dlg As New frmbcjrFromToDLG
+        Using dlg As New frmbcjrFromToDLG
         ' The dialog opens on the current custom range. The range is applied only on OK when the
         ' dialog's cancel flag is not set.
         If fromDate >= dlg.DateTimePicker1.MinDate Then dlg.DateTimePicker1.Value = fromDate
@@ -603,6 +609,7 @@ Partial Public Class acc_bank_main_page
             tillDate = dlg.tillDate
             loadJournalDetails()
         End If
+        End Using
     End Sub
    
     ''' <summary>
@@ -747,7 +754,7 @@ Partial Public Class acc_bank_main_page
             System.Windows.Forms.MessageBox.Show("No transactions to be posted in this period", Title, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
             Exit Sub
         End If
-        Dim dlg As New frmSIJglPostDLG
+        Using dlg As New frmSIJglPostDLG
         dlg.Text = "Post to General Ledger"
         dlg.UserID = My.Settings.UserID
         dlg.Ledger = "cb"
@@ -761,6 +768,7 @@ Partial Public Class acc_bank_main_page
             End If
             loadJournalDetails()
         End If
+        End Using
     End Sub
     ''' <summary>
     ''' Marks Backspace as handled so it does not act as the navigation Back key and leave the page.
