@@ -119,6 +119,7 @@ Partial Public Class acc_general_ledger_page
         Dim admindlg As New frmAdmin()
         If admindlg.ShowDialog = Windows.Forms.DialogResult.OK Then
         End If
+        admindlg.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
@@ -512,7 +513,7 @@ Partial Public Class acc_general_ledger_page
         End Try
     End Sub
     Private Sub btnSelectNewDate_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim ds As New frmbcjrFromToDLG
+        Using ds As New frmbcjrFromToDLG
         If fromDate >= ds.DateTimePicker1.MinDate Then ds.DateTimePicker1.Value = fromDate
         If tillDate >= ds.DateTimePicker2.MinDate Then ds.DateTimePicker2.Value = tillDate
         ds.ShowDialog()
@@ -529,6 +530,7 @@ Partial Public Class acc_general_ledger_page
             End If
 
         End If
+        End Using
     End Sub
 
     Private Sub dgvJournal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dgvJournal.Click
@@ -807,6 +809,7 @@ Partial Public Class acc_general_ledger_page
             findIndex(df.AccountID <> 0)
 
         End If
+        df.Dispose()
     End Sub
 
     Public Sub SetControlFillProperties()
@@ -1063,7 +1066,7 @@ Partial Public Class acc_general_ledger_page
 
         ElseIf tabname = "TabPageDefault" Then
             loadGLDefaults()
-            If ListBoxglDefaults.SelectedIndex >= 0 Then
+            If ListBoxglDefaults.SelectedIndex >= 0 AndAlso dsDefaults.Tables.Count > 0 Then
                 txtCaptionText.Text = "Account GL Default " + dsDefaults.Tables(0).Rows(ListBoxglDefaults.SelectedIndex).Item("Description")
             Else
                 txtCaptionText.Text = "Account GL Default  None"
@@ -1112,11 +1115,11 @@ Partial Public Class acc_general_ledger_page
                 Exit Sub
             End If
 
-            ' The chart always covers whole months. The start is one second after midnight on day
+            ' The chart always covers whole months. The start is midnight at the beginning of day
             ' 1 of the From month. The end is 23:59:59.997 on the last day of the Till month,
             ' which is the 29th for February in a leap year. These locals hide the fromDate and
             ' tillDate fields used by the statement dialog.
-            Dim fromDate As Date = New Date(wfdateTimeFromPicker.Value.Year, wfdateTimeFromPicker.Value.Month, 1, 0, 0, 1)
+            Dim fromDate As Date = New Date(wfdateTimeFromPicker.Value.Year, wfdateTimeFromPicker.Value.Month, 1, 0, 0, 0)
             Dim tillDate As Date = New Date(wfdateTimeTillPicker.Value.Year, wfdateTimeTillPicker.Value.Month, _
                                             System.DateTime.DaysInMonth(wfdateTimeTillPicker.Value.Year, wfdateTimeTillPicker.Value.Month), 23, 59, 59, 997)
             Dim ot As rem_gen.Iaccounts_rpt
@@ -1217,6 +1220,7 @@ Partial Public Class acc_general_ledger_page
                 End If
             End If
 
+            Try
             Dim ot As rem_gen.IglAccountsform
 
             ot = DirectCast(System.Activator.GetObject(GetType(rem_gen.IglAccountsform), locationURI), rem_gen.IglAccountsform)
@@ -1238,6 +1242,10 @@ Partial Public Class acc_general_ledger_page
 
             tabName = TabControl1.SelectedItem
             loadPage(tabName.Name.ToString)
+            Catch ex As Exception
+                Dim s As String = Title + ",  Error - unable to delete selected account  "
+                ErrorMsgWrite.WriteMsg(s, ex.Message, True)
+            End Try
 
 
         End If
