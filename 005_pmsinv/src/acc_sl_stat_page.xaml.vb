@@ -138,6 +138,7 @@ Partial Public Class acc_sl_stat_page
         If ctserv.ShowDialog = Windows.Forms.DialogResult.OK Then
 
         End If
+        ctserv.Dispose()
 
     End Sub
 
@@ -388,7 +389,10 @@ Partial Public Class acc_sl_stat_page
             Dim pr As New System.Diagnostics.Process
             pr.StartInfo = pi
             pr.Start()
-        Catch
+            pr.Dispose()
+        Catch ex As Exception
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to open PDF file ", ex.Message, True)
         End Try
 
     End Sub
@@ -425,6 +429,7 @@ Partial Public Class acc_sl_stat_page
             Exit Sub
         End If
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
+        Try
         ' SelectedIndex is also the dtIndex row, because findIndex and loadNext give cmbAccountIDs
         ' one item per dtIndex row in the same order.
         Dim x As Integer = cmbAccountIDs.SelectedIndex
@@ -504,7 +509,12 @@ Partial Public Class acc_sl_stat_page
             End If
         End If
 
-        System.Windows.Forms.Cursor.Current = Cursors.Default
+        Catch ex As Exception
+            Dim pName As String = Me.Title & " , Error  - unable to create pdf  "
+            ErrorMsgWrite.WriteMsg(pName, ex.Message, True)
+        Finally
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+        End Try
 
     End Sub
 
@@ -514,6 +524,8 @@ Partial Public Class acc_sl_stat_page
     ''' nothing is selected, or on an error, which is logged.
     ''' </summary>
     Private Function SaveAsPDFStatement() As Boolean
+        Dim ms As IO.MemoryStream = Nothing
+        Dim im As System.Drawing.Image = Nothing
         Try
             If dgvPreview.Rows.Count = 0 Then
                 Return False
@@ -521,7 +533,7 @@ Partial Public Class acc_sl_stat_page
             Dim x As Integer = cmbAccountIDs.SelectedIndex
             If x < 0 Then Exit Function
 
-            Dim sname As String = SharedFunctions.StripWhiteSpace.stripped(dtIndex.Rows(x).Item("AccountName"))
+            Dim sname As String = String.Join("_", SharedFunctions.StripWhiteSpace.stripped(dtIndex.Rows(x).Item("AccountName")).Split(IO.Path.GetInvalidFileNameChars()))
             ' The name part is capped at 30 characters, so a 45-character name keeps only its
             ' first 30.
             If sname.Length > 30 Then
@@ -588,9 +600,8 @@ Partial Public Class acc_sl_stat_page
                 If Not IsDBNull(glo.Rows(0).Item("Logo")) Then
 
                     Dim b As Byte() = glo.Rows(0).Item("Logo")
-                    Dim ms As New IO.MemoryStream(b)
+                    ms = New IO.MemoryStream(b)
                     ms.Position = 0
-                    Dim im As System.Drawing.Image
                     im = System.Drawing.Image.FromStream(ms)
                     page.Graphics.DrawImage(im, 75, 385, 45, im.Width, im.Height)
 
@@ -858,6 +869,9 @@ Partial Public Class acc_sl_stat_page
             Dim pName As String = Me.Title & " , Error  - unable to generate pdf  "
             ErrorMsgWrite.WriteMsg(pName, ex.Message, True)
             Return False
+        Finally
+            If im IsNot Nothing Then im.Dispose()
+            If ms IsNot Nothing Then ms.Dispose()
         End Try
 
     End Function
@@ -867,6 +881,8 @@ Partial Public Class acc_sl_stat_page
     ''' SaveAsPDFStatement. Only the title, the columns and the text under the table differ.
     ''' </summary>
     Private Function SaveAsPDFInvoices() As Boolean
+        Dim ms As IO.MemoryStream = Nothing
+        Dim im As System.Drawing.Image = Nothing
         Try
 
             If dgvPreview.Rows.Count = 0 Then
@@ -875,7 +891,7 @@ Partial Public Class acc_sl_stat_page
             Dim x As Integer = cmbAccountIDs.SelectedIndex
             If x < 0 Then Exit Function
 
-            Dim sname As String = SharedFunctions.StripWhiteSpace.stripped(dtIndex.Rows(x).Item("AccountName"))
+            Dim sname As String = String.Join("_", SharedFunctions.StripWhiteSpace.stripped(dtIndex.Rows(x).Item("AccountName")).Split(IO.Path.GetInvalidFileNameChars()))
 
             If sname.Length > 30 Then
                 sname = sname.Substring(0, 30)
@@ -935,9 +951,8 @@ Partial Public Class acc_sl_stat_page
                 If Not IsDBNull(glo.Rows(0).Item("Logo")) Then
 
                     Dim b As Byte() = glo.Rows(0).Item("Logo")
-                    Dim ms As New IO.MemoryStream(b)
+                    ms = New IO.MemoryStream(b)
                     ms.Position = 0
-                    Dim im As System.Drawing.Image
                     im = System.Drawing.Image.FromStream(ms)
                     page.Graphics.DrawImage(im, 75, 385, 45, im.Width, im.Height)
 
@@ -1204,6 +1219,9 @@ Partial Public Class acc_sl_stat_page
             ErrorMsgWrite.WriteMsg(pName, ex.Message, True)
             Return False
 
+        Finally
+            If im IsNot Nothing Then im.Dispose()
+            If ms IsNot Nothing Then ms.Dispose()
         End Try
 
     End Function
@@ -1676,6 +1694,7 @@ Partial Public Class acc_sl_stat_page
         frm.ShowDialog()
         If frm.DialogResult = Windows.Forms.DialogResult.OK Then
         End If
+        frm.Dispose()
 
     End Sub
 
