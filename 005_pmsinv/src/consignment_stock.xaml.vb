@@ -20,11 +20,13 @@ Partial Public Class inv_consignment_stock_page
     Inherits System.Windows.Controls.Page
 
     Private Function SaveAsPDF() As Boolean
+        Dim ms As IO.MemoryStream = Nothing
+        Dim myImage As System.Drawing.Image = Nothing
 
         Try
 
             Dim strCompanyName As String = getAttributes(dtIndex.Rows(cmbSearchIndex.SelectedIndex).Item("ConsignmentCustomer")).Rows(0).Item("AccountName")
-            Dim strCustomer As String = SharedFunctions.StripWhiteSpace.stripped(strCompanyName)
+            Dim strCustomer As String = String.Join("_", SharedFunctions.StripWhiteSpace.stripped(strCompanyName).Split(IO.Path.GetInvalidFileNameChars()))
             ' Caps the customer part of the file name at 25 characters. A 30 character name keeps
             ' its first 25.
             If strCustomer.Length > 25 Then
@@ -109,12 +111,11 @@ Partial Public Class inv_consignment_stock_page
 
                 If Not IsDBNull(dtLogo.Rows(0).Item("Logo")) Then
                     Dim bytes() As Byte = dtLogo.Rows(0).Item("Logo")
-                    Dim ms As New IO.MemoryStream(bytes)
+                    ms = New IO.MemoryStream(bytes)
 
                     ' The image is decoded from the stream's current position, so it must start at
                     ' the first byte.
                     ms.Position = 0
-                    Dim myImage As System.Drawing.Image
 
                     myImage = Drawing.Bitmap.FromStream(ms)
 
@@ -496,6 +497,9 @@ Partial Public Class inv_consignment_stock_page
 
             Return False
 
+        Finally
+            If myImage IsNot Nothing Then myImage.Dispose()
+            If ms IsNot Nothing Then ms.Dispose()
         End Try
         Return True
     End Function
