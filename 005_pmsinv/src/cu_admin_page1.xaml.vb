@@ -831,6 +831,7 @@ Partial Public Class cu_admin_page1
     ''' means nothing was chosen.
     ''' </summary>
     Private Sub btnAddTaxes_Click(sender As Object, e As RoutedEventArgs)
+        If Me.dsDetails.Tables.Count < 5 Then Exit Sub
         Dim dlg As New frmAddTaxesDLG
         dlg.dtTaxes = Me.dsDetails.Tables(4)
 
@@ -1063,11 +1064,11 @@ Partial Public Class cu_admin_page1
                 If updateRecordDB(dt, Me.dtIndex.Rows(indx).Item("AccountID")) = False Then Exit Try
                 updateIndex(indx)
                 indexBinding()
-                System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Catch ex As Exception
                 Dim errMsg As String = Me.Title + " , Error  - unable to update Details "
                 ErrorMsgWrite.WriteMsg(errMsg, ex.Message, True)
             End Try
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         End If ' OK = True
     End Sub
     ''' <summary>
@@ -1201,7 +1202,7 @@ Partial Public Class cu_admin_page1
         dlg.EntityType = 3
         dlg.dtAddresses = dtAddresses.Copy
         ' Opens the dialog at the row selected in the grid.
-        If Me.dgvAddresses.SelectedRows.Count > 0 Then dlg.pos = Me.dgvAddresses.SelectedRows.Item(0).Index
+        If Me.dgvAddresses.SelectedRows.Count > 0 Then dlg.pos = dtAddresses.Rows.IndexOf(CType(Me.dgvAddresses.SelectedRows.Item(0).DataBoundItem, DataRowView).Row)
 
         dlg.ShowDialog()
         If dlg.DialogResult = System.Windows.Forms.DialogResult.OK Then
@@ -1210,6 +1211,7 @@ Partial Public Class cu_admin_page1
                 loadAddress()
             End If
         End If
+        dlg.Dispose()
         e.Handled = True
     End Sub
     Private Sub btnPreviousAddress_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
@@ -1231,7 +1233,7 @@ Partial Public Class cu_admin_page1
     End Sub
     Private Sub btnPrintAddressLine_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
         If Me.dgvAddresses.SelectedRows.Count > 0 Then
-            Dim dlg As New frmAdrPrintDLG
+            Using dlg As New frmAdrPrintDLG
             Dim indx As Integer = Me.cmbAccountIDs.SelectedIndex
             If indx < 0 Then Exit Sub
             dlg.AccountName = Me.dtIndex.Rows.Item(indx).Item("AccountName")
@@ -1247,6 +1249,7 @@ Partial Public Class cu_admin_page1
             dlg.ShowDialog()
             If dlg.DialogResult = System.Windows.Forms.DialogResult.OK Then
             End If
+            End Using
         End If
         e.Handled = True
     End Sub
@@ -1424,7 +1427,7 @@ Partial Public Class cu_admin_page1
         dlg.dtRecords = dtContracts.Copy
         dlg.Text = "Contract Prices for " + Me.dtIndex.Rows.Item(indx).Item("AccountName")
         dlg.dgCurrentContracts.CaptionText = "Current Contracts"
-        If Me.dgvContracts.SelectedRows.Count > 0 Then dlg.Pos = Me.dgvContracts.SelectedRows.Item(0).Index
+        If Me.dgvContracts.SelectedRows.Count > 0 Then dlg.Pos = dtContracts.Rows.IndexOf(CType(Me.dgvContracts.SelectedRows.Item(0).DataBoundItem, DataRowView).Row)
         dlg.CurrencySymbol = Me.dtIndex.Rows.Item(indx).Item("CurrencySymbol")
 
         dlg.ShowDialog()
@@ -1435,6 +1438,7 @@ Partial Public Class cu_admin_page1
             Me.dtContracts = dlg.dtRecords.Copy
             Me.dgvContracts.DataSource = Me.dtContracts
         End If
+        dlg.Dispose()
         dgContractCaptionText()
         e.Handled = True
     End Sub
