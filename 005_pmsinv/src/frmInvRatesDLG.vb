@@ -83,7 +83,7 @@ Public Class frmInvRatesDLG
             MsgBox("You do not have permission for this action", MsgBoxStyle.OkOnly, Text)
             Exit Sub
         End If
-        Dim frm As New frmSelectItemIndexOEDialog
+        Using frm As New frmSelectItemIndexOEDialog
         frm.ShowDialog()
         If frm.DialogResult = Windows.Forms.DialogResult.OK Then
             If frm.cancel = True Then Exit Sub
@@ -116,6 +116,7 @@ Public Class frmInvRatesDLG
                 ErrorMsgWrite.WriteMsg(strMsg, ex.Message, True)
             End Try
         End If
+        End Using
     End Sub
 
     Private Sub cmdItemTaxCodeDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdItemTaxCodeDelete.Click
