@@ -116,13 +116,14 @@ Partial Public Class inv_consignment_stock_page
             loadPage(selectedTab.Name.ToString())
 
         End If
+        newPlant.Dispose()
 
 
     End Sub
 
     Private Sub btnAssociateCustomer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        Dim associateAccountCust As New frmSelectCustGLAccountDialog
+        Using associateAccountCust As New frmSelectCustGLAccountDialog
         Dim searchposition As Integer
         associateAccountCust.UserID = My.Settings.UserID
         associateAccountCust.UserS = m_UserS
@@ -168,6 +169,7 @@ Partial Public Class inv_consignment_stock_page
             End Try
 
         End If
+        End Using
 
     End Sub
     Private Sub btnEditAddress_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -216,6 +218,7 @@ Partial Public Class inv_consignment_stock_page
         If editContract.DialogResult = Windows.Forms.DialogResult.OK Then
 
         End If
+        editContract.Dispose()
 
 
     End Sub
