@@ -125,6 +125,7 @@ Partial Public Class soe_rpt_sales_chart_dlg
             m_AccountID = frm.AccountID
             loadPage()
         End If
+        frm.Dispose()
     End Sub
 
 Public Sub SetControlFillProperties()
