@@ -60,6 +60,7 @@ Partial Public Class soe_rpt_shipmethods
         Dim frmA As New frmAdmin
         If frmA.ShowDialog = System.Windows.Forms.DialogResult.OK Then
         End If
+        frmA.Dispose()
 
     End Sub
 
@@ -278,6 +279,7 @@ Partial Public Class soe_rpt_shipmethods
         ' The attributes are fetched from the server only once per page instance. The totals table
         ' is copied fresh from the cache on each call, so adding the "Usage" column never repeats
         ' on the same table.
+        Try
         If dsoeAttributesCache.Tables.Count = 0 Then
             Dim oI As Iadministration = CType(Activator.GetObject(GetType(Iadministration), locationURI), Iadministration)
             dsoeAttributesCache = oI.oeAttributesload(My.Settings.UserID, m_UserS).Copy
@@ -288,6 +290,9 @@ Partial Public Class soe_rpt_shipmethods
         ' through DisplayMemberPath.
         dtTypeTotals.Columns("Both").ColumnMapping = MappingType.Hidden
         dtTypeTotals.Columns("ShipMethodID").ColumnMapping = MappingType.Hidden
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to load oe attributes ", ex.Message, True)
+        End Try
     End Sub
 
 #End Region
@@ -344,6 +349,7 @@ Partial Public Class soe_rpt_shipmethods
             Dim tabIsSelected As TabItem = CType(TabControl1.SelectedItem, TabItem)
             loadPage(tabIsSelected.Name.ToString())
         End If
+        frmP.Dispose()
     End Sub
 
 #Region " Page layout "
