@@ -92,6 +92,7 @@ Partial Public Class acc_bank_pl_pay_page
         Dim frm_con As New frmAdmin
         If frm_con.ShowDialog() = Windows.Forms.DialogResult.OK Then
         End If
+        frm_con.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -386,6 +387,7 @@ Partial Public Class acc_bank_pl_pay_page
             Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
 
         Catch ex As Exception
+            Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
             Dim ErrorString As String = Title + ",  Error - unable to get bank account details "
             ErrorMsgWrite.WriteMsg(ErrorString, ex.Message, True)
         End Try
@@ -943,13 +945,14 @@ Partial Public Class acc_bank_pl_pay_page
             ' still reads it through its own hidden column.
             dsInvoices.Tables(0).Columns("TransactionID").ColumnMapping = System.Data.MappingType.Hidden
             Me.dgvPreview.DataSource = dsInvoices.Tables(0)
-            Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
 
         Catch ex As Exception
 
             Dim ErrorString As String = Title & ",  Error - unable to load outstanding invoice details   "
             ErrorMsgWrite.WriteMsg(ErrorString, ex.Message, True)
             Return False
+        Finally
+            Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
         End Try
         setInvoicesBind()
         setCaptionText()
@@ -1329,6 +1332,7 @@ Partial Public Class acc_bank_pl_pay_page
                     txtCaptionText.Text = "Preview"
                 End If
             End If
+            frm.Dispose()
         End If
     End Sub
 
@@ -1415,6 +1419,7 @@ Partial Public Class acc_bank_pl_pay_page
             ' posted.
             Dim GLno As New getJournalNo
             If Not GLno.f(My.Settings.UserID, m_UserS) Then
+                Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
                 Exit Sub
             End If
             Dim jrnlNo As String = GLno.JournalNo
@@ -1599,6 +1604,7 @@ Partial Public Class acc_bank_pl_pay_page
                 setInvoicesBind()
             End If
         End If
+        PJclose.Dispose()
 
     End Sub
 
@@ -1625,6 +1631,7 @@ Partial Public Class acc_bank_pl_pay_page
         If frm.DialogResult = Windows.Forms.DialogResult.OK Then
 
         End If
+        frm.Dispose()
 
     End Sub
 
