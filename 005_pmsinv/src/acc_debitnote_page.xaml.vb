@@ -144,6 +144,7 @@ Partial Public Class acc_debitnote_page
 
         If frmAdmin.ShowDialog() = Forms.DialogResult.OK Then
         End If
+        frmAdmin.Dispose()
 
     End Sub
 
@@ -1532,7 +1533,7 @@ Partial Public Class acc_debitnote_page
     ''' </summary>
     Private Sub btnAdditionalTaxes_Click(sender As Object, e As EventArgs)
         Try
-            Dim frmTxAdd As New frmAddTaxesDLG()
+            Using frmTxAdd As New frmAddTaxesDLG()
 
             frmTxAdd.dtTaxes = dtCodes.Copy
             If dtCodes.Rows.Count = 0 Then
@@ -1577,6 +1578,7 @@ Partial Public Class acc_debitnote_page
                 dtSupplierCodes.AcceptChanges()
                 linesTotals()
             End If
+            End Using
 
         Catch ex As Exception
             Dim strError As String = Title + " , Error  - unable to edit tax codes  "
@@ -1715,7 +1717,7 @@ Partial Public Class acc_debitnote_page
 
     Private Sub btnAddNewItem_Click(sender As Object, e As EventArgs)
 
-        Dim frmfs As New frmSelectItemIndexOEDialog
+        Using frmfs As New frmSelectItemIndexOEDialog
         frmfs.UserID = My.Settings.UserID
         frmfs.UserS = m_UserS
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -1730,11 +1732,11 @@ Partial Public Class acc_debitnote_page
             loadItem(frmfs.ItemNo, frmfs.ItemDesc, "", frmfs.StoreName, frmfs.StoreLocation)
 
         End If
-        frmfs.Dispose()
+        End Using
     End Sub
 
     Private Sub btnViewAdditionalSearch_Click(sender As Object, e As EventArgs)
-        Dim frmf As New frmInvSearch1
+        Using frmf As New frmInvSearch1
         frmf.UserID = My.Settings.UserID
         frmf.UserS = m_UserS
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -1748,7 +1750,7 @@ Partial Public Class acc_debitnote_page
             lf = 1
             getItem(frmf.findItem, "", "")
         End If
-        frmf.Dispose()
+        End Using
     End Sub
 
     Private Sub txtItemNo_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Input.KeyEventArgs)
@@ -1805,7 +1807,7 @@ Partial Public Class acc_debitnote_page
             dtItemsFind = ii.loadItemIndex(My.Settings.UserID, m_UserS, findString, "", "", 0, 1, 0, 1).Copy
 
             If dtItemsFind.Rows.Count > 0 Then
-                Dim frmf As New frmFindItem
+                Using frmf As New frmFindItem
                 frmf.DataGrid1.DataSource = dtItemsFind
                 If frmf.ShowDialog() <> Windows.Forms.DialogResult.OK Then
                     Exit Try
@@ -1818,6 +1820,7 @@ Partial Public Class acc_debitnote_page
                 Else
                     Return frmf.DataGrid1.Item(rowIndex, 0)
                 End If
+                End Using
             Else
                 Forms.MessageBox.Show("Item not found.", "Inventory Search", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return ""
@@ -1943,6 +1946,7 @@ Partial Public Class acc_debitnote_page
         dgvPreview.Rows(e.RowIndex).ErrorText = ""
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
+        Try
         If dgvPreview.Columns(e.ColumnIndex).Name = "Qty" Then
 
             Dim newInteger As Integer
@@ -1984,6 +1988,11 @@ Partial Public Class acc_debitnote_page
             End If
 
         End If
+        Catch ex As Exception
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            Dim strError As String = Title + " , Error  - unable to verify item location  "
+            ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
+        End Try
 
 
     End Sub
