@@ -57,6 +57,7 @@ Partial Public Class acc_purchase_journal_dr_page
         Dim conn = New frmAdmin
         If conn.ShowDialog() = 1 Then
         End If
+        conn.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -464,7 +465,7 @@ Partial Public Class acc_purchase_journal_dr_page
         End Try
     End Sub
     Private Sub btnSelectNewDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim dateFromTill = New frmbcjrFromToDLG
+        Using dateFromTill = New frmbcjrFromToDLG
         ' The dialog opens pre-filled with the current range. The range changes only when the
         ' result is OK and cancel is not set.
         If fromDate >= dateFromTill.DateTimePicker1.MinDate Then dateFromTill.DateTimePicker1.Value = fromDate
@@ -478,6 +479,7 @@ Partial Public Class acc_purchase_journal_dr_page
             tillDate = dateFromTill.tillDate
             loadJournalDetails()
         End If
+        End Using
     End Sub
 
     Private Function setTotals() As String
@@ -557,7 +559,7 @@ Partial Public Class acc_purchase_journal_dr_page
             Exit Sub
         End If
 
-        Dim setSale = New frmSIJglPostDLG
+        Using setSale = New frmSIJglPostDLG
         setSale.Text = "Post to General Ledger"
         setSale.UserID = My.Settings.UserID
         setSale.Ledger = Ledger
@@ -570,6 +572,7 @@ Partial Public Class acc_purchase_journal_dr_page
             ' The grid is reloaded after posting so the Posted flags show the new state.
             loadJournalDetails()
         End If
+        End Using
 
 
     End Sub
