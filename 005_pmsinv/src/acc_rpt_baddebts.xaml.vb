@@ -56,6 +56,7 @@ Partial Public Class acc_rpt_baddebts
         Dim result As System.Windows.Forms.DialogResult = dlg.ShowDialog()
         If (result = System.Windows.Forms.DialogResult.OK) Then
         End If
+        dlg.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -412,7 +413,6 @@ Partial Public Class acc_rpt_baddebts
 
             Catch ex As Exception
                 WriteMsg(Me.Title & " , Error - Unable to load transactions", ex.Message, True)
-                Exit Sub
             End Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
