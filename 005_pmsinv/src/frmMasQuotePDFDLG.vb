@@ -1383,13 +1383,16 @@ Public Class frmMasQuotePDFDLG
         Try
             Cursor.Current = Cursors.WaitCursor
 
-            Dim p As New Process()
+            Using p As New Process()
             ' The PDF opens in whatever application Windows has associated with .pdf files.
             Dim psi As New ProcessStartInfo(fullPath)
             p.StartInfo = psi
 
             p.Start()
-        Catch
+            End Using
+        Catch ex As Exception
+            Cursor.Current = Cursors.Default
+            ErrorMsgWrite.WriteMsg(Me.Text + " , Error  - unable to open PDF file ", ex.Message, True)
         End Try
 
 
