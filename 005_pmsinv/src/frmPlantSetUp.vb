@@ -339,6 +339,7 @@ Public Class frmPlantSetUp
                 Dim Msg As String
                 Msg = Me.Text + " , Error - unable to insert new Plant "
                 ErrorMsgWrite.WriteMsg(Msg, ex.Message, True)
+                DialogResult = Windows.Forms.DialogResult.None
                 Exit Sub
             End Try
 
@@ -445,6 +446,7 @@ Public Class frmPlantSetUp
                 Dim Msg As String
                 Msg = Me.Text + " , Error  - unable to save "
                 ErrorMsgWrite.WriteMsg(Msg, ex.Message, True)
+                DialogResult = Windows.Forms.DialogResult.None
                 Exit Sub
             End Try
             defaultFormSetUp()
@@ -504,8 +506,8 @@ Public Class frmPlantSetUp
     Private Sub txtNotes_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtNotes.TextChanged
         ErrorProvider1.SetError(txtNotes, "")
 
-        ' Any text of 1000 characters or more is marked.
-        If txtNotes.Text.Length() > 999 Then
+        ' Any text of more than 1000 characters is marked.
+        If txtNotes.Text.Length() > 1000 Then
             ErrorProvider1.SetError(txtNotes, "Plant notes cannot exceed 1000 characters")
         End If
 
