@@ -182,7 +182,7 @@ Partial Public Class inv_item_status_page
                 Exit Sub
             End If
 
-            Dim myForm As frmInvASMgt = New frmInvASMgt
+            Using myForm As frmInvASMgt = New frmInvASMgt
             myForm.UserID = My.Settings.UserID
             myForm.UserS = m_UserS
             ' The dialog gets a copy so its changes cannot reach the page's cache.
@@ -205,6 +205,7 @@ Partial Public Class inv_item_status_page
                 loadLocations()
 
             End If
+            End Using
 
         Catch ex As Exception
             Dim errorMessage As String
@@ -409,6 +410,7 @@ Partial Public Class inv_item_status_page
             errorMessage = Me.Title + " , " + "Error  - unable to update Inventory changes "
             ErrorMsgWrite.WriteMsg(errorMessage, ex.Message, True)
         End Try
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
 
     End Sub
@@ -468,6 +470,7 @@ Partial Public Class inv_item_status_page
                     ErrorMsgWrite.WriteMsg(errorMessage, ex.Message, True)
                 End Try
             End If
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         End If
     End Sub
     Private Sub lnkSalesPricesModify_Click(ByVal sender As Object, ByVal e As System.EventArgs)
