@@ -143,7 +143,7 @@ Partial Public Class pur_sro_print_page
                 Exit Sub
             End If
 
-            lblPreviewRow.ToolTip = "Selected item: " + dtPreview.Rows(itemidx).Item("ItemNumber")
+            lblPreviewRow.ToolTip = "Selected item: " + CType(dgvPreview.Rows(itemidx).DataBoundItem, System.Data.DataRowView).Row.Item("ItemNumber")
 
         Catch ex As Exception
             Dim strMsg As String = Title & " , Error  - unable to read preview list"
@@ -262,7 +262,7 @@ Partial Public Class pur_sro_print_page
         ' later click skips numbering and release, and only prints or saves the order again.
         If txtCaptionText.Text <> "Order_saved" Then
 
-            addPurchaseOrderID()
+            If Not addPurchaseOrderID() Then Exit Sub
 
             Dim DateReq As DateTime = New DateTime
             Dim GrandTotal As Decimal = New Decimal
@@ -396,9 +396,15 @@ Partial Public Class pur_sro_print_page
         End If
 
         'log this documnet
-        Dim bseLog As IBse = DirectCast(Activator.GetObject(GetType(IBse), locationURI), IBse)
-        ' The document is logged only after printing or saving succeeded.
-        bseLog.documentLogInsert(typeID, filepath, "pur", My.Settings.UserID, My.Computer.Name, refID)
+        Try
+            Dim bseLog As IBse = DirectCast(Activator.GetObject(GetType(IBse), locationURI), IBse)
+            ' The document is logged only after printing or saving succeeded.
+            bseLog.documentLogInsert(typeID, filepath, "pur", My.Settings.UserID, My.Computer.Name, refID)
+        Catch ex As Exception
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            Dim strMsg As String = Title & " , Error  - unable to save document log entry "
+            ErrorMsgWrite.WriteMsg(strMsg, ex.Message, True)
+        End Try
 
         ' The preview is cleared only after the document has been produced and logged.
         dtPreview.Clear()
