@@ -24,6 +24,8 @@ Partial Public Class pur_sro_print_page
     ''' ErrorMsgWrite.
     ''' </summary>
     Private Function SaveAsPDF() As Boolean
+        Dim mstream As sio.MemoryStream = Nothing
+        Dim logo As sd.Image = Nothing
         Try
 
             Dim i As Integer, a As Integer
@@ -44,7 +46,7 @@ Partial Public Class pur_sro_print_page
             i = cmbAccountIDs.SelectedIndex
             ' With no supplier selected, there is no account name to build the file name from.
             If i < 0 Then Return False
-            accountName = StripWhiteSpace.stripped(dtIndex.Rows(i)("AccountName"))
+            accountName = String.Join("_", StripWhiteSpace.stripped(dtIndex.Rows(i)("AccountName")).Split(sio.Path.GetInvalidFileNameChars()))
             ' The account name is cut to 30 characters to keep the file name short.
             If accountName.Length > 30 Then accountName = accountName.Substring(0, 30)
             ' The order number comes from the first preview row, as does the reference printed on
@@ -94,9 +96,8 @@ Partial Public Class pur_sro_print_page
                 If Not IsDBNull(dtLogo.Rows(0).Item("Logo")) Then
                     Dim barrC() As Byte
                     barrC = dtLogo.Rows(0).Item("Logo")
-                    Dim mstream As New sio.MemoryStream(barrC)
+                    mstream = New sio.MemoryStream(barrC)
                     mstream.Position = 0
-                    Dim logo As sd.Image
                     logo = sd.Image.FromStream(mstream)
                     page.Graphics.DrawImage(logo, 75, 385, 10, logo.Width, logo.Height)
 
@@ -144,7 +145,7 @@ Partial Public Class pur_sro_print_page
             tx.AddContent(ControlChars.Cr)
             tx.AddContent(semail.DateRequired, style7)
             tx.Alignment = rn.Layout.TextAlignment.Left
-            tx.Width = 570
+            tx.Width = 260
             tx.Spacings.Bottom = 10
             tx.Measure(page.Graphics)
             tx.Left = 25
@@ -454,7 +455,7 @@ Partial Public Class pur_sro_print_page
             Dim toppos As Integer = table.Top + table.Height + 5
             page.Graphics.Font = New sd.Font("Arial", 7)
             page.Graphics.Brush = New sd.SolidBrush(sd.Color.Black)
-            page.Graphics.DrawString(25, toppos, "Date Printed: " + Now.ToShortDateString)
+            page.Graphics.DrawString(25, toppos + 40, "Date Printed: " + Now.ToShortDateString)
             page.Graphics.DrawString(page.Width - 130, toppos, "Net Total   " + dtIndex.Rows(i)("CurrencySymbol") + " " + semail.GrandTotal.ToString("N2"))
 
             page.Graphics.Font = New sd.Font("Arial", 7)
@@ -516,6 +517,9 @@ Partial Public Class pur_sro_print_page
             Dim Msg As String = Title + " , Error  - unable to generate pdf  "
             Call ErrorMsgWrite.WriteMsg(Msg, ex.Message, True)
             Return False
+        Finally
+            If logo IsNot Nothing Then logo.Dispose()
+            If mstream IsNot Nothing Then mstream.Dispose()
         End Try
 
         Return True
