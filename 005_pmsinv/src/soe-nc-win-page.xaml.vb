@@ -75,6 +75,7 @@ Public Class soe_nc_main_page
         result = frm.ShowDialog()
         If result = Windows.Forms.DialogResult.OK Then
         End If
+        frm.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(sender As System.Object, e As System.EventArgs)
@@ -507,11 +508,12 @@ Public Class soe_nc_main_page
         End If
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-            Dim Proc As New System.Diagnostics.Process
+            Using Proc As New System.Diagnostics.Process
             Dim StartInfo As System.Diagnostics.ProcessStartInfo
             StartInfo = New System.Diagnostics.ProcessStartInfo(dgv1.SelectedRows(0).Cells("FilePath").Value + "\" + dgv1.SelectedRows(0).Cells("DocumentName").Value)
             Proc.StartInfo = StartInfo
             Proc.Start()
+            End Using
         Catch ex As Exception
             Dim strSource As String = Me.Title & ",  Error - unable to open file "
             System.Windows.Forms.MessageBox.Show("Error - unable to open file" + ex.Message.ToString, "File Open", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
@@ -545,7 +547,7 @@ Public Class soe_nc_main_page
             Dim buildSE As IorderEntry
             buildSE = CType(Activator.GetObject(GetType(IorderEntry), locationURI), IorderEntry)
             Dim newIndex As Integer = 0
-            Dim frmL As New frmMasNewQuoStatusUpdateDLG() 'change status
+            Using frmL As New frmMasNewQuoStatusUpdateDLG() 'change status
             frmL.cmbQuotationStatus.Text = dgv1.SelectedRows(0).Cells("Status").Value
             frmL.txtQuoName.Text = dgv1.SelectedRows(0).Cells("QuotationName").Value
             frmL.ShowDialog()
@@ -554,7 +556,7 @@ Public Class soe_nc_main_page
                 ' The change is saved only when the dialog returns OK and its Cancel flag is not
                 ' set.
                 If frmL.Cancel Then
-                    Exit Sub
+                    Exit Try
                 End If
                 newIndex = frmL.NewStatusIndex
                 ' The grid cells are updated in place, so no reload follows the save.
@@ -564,11 +566,12 @@ Public Class soe_nc_main_page
                                         CInt(newIndex), 1, My.Settings.UserID, m_UserS)
 
             End If
-            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            End Using
         Catch ex As Exception
             Dim strSource As String = Me.Title & " , Error  - unable to update Quotation Reference "
             ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
     End Sub
 
