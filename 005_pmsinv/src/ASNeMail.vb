@@ -14,7 +14,7 @@ Public Class ASNeMail
                 System.Windows.MessageBox.Show("Company " & Type & " address not defined.")
                 Return -1
             Else
-                Return xInt
+                Return dtBadr.Rows.IndexOf(dv(xInt).Row)
             End If
         End Get
     End Property
@@ -55,7 +55,7 @@ Public Class ASNeMail
                 System.Windows.MessageBox.Show("Customer " & Type & " address not defined.")
                 Return -1
             Else
-                Return xInt
+                Return dtCadr.Rows.IndexOf(dv(xInt).Row)
             End If
         End Get
     End Property
