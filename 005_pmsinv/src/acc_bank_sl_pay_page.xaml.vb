@@ -103,6 +103,7 @@ Public Class acc_bank_sl_pay_page
         Dim frmAdm As New frmAdmin
         If frmAdm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
         End If
+        frmAdm.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -350,6 +351,7 @@ Public Class acc_bank_sl_pay_page
             End If
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Catch ex As Exception
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             ErrorMsgWrite.WriteMsg(Title & ",  Error - unable to get bank account details ", ex.Message, True)
         End Try
     End Function
@@ -800,6 +802,7 @@ Public Class acc_bank_sl_pay_page
         MydlgS.ShowDialog()
         If MydlgS.DialogResult = System.Windows.Forms.DialogResult.OK Then
             If MydlgS.Cancel = True Then
+                MydlgS.Dispose()
                 Exit Sub
             End If
             dgvPreview.SelectedRows(0).Cells("Remaining").Value = Decimal.Round(CDec(dgvPreview.SelectedRows(0).Cells("Remaining").Value - CDec(MydlgS.txtValue.Text)), 4)
@@ -807,6 +810,7 @@ Public Class acc_bank_sl_pay_page
 
             getBalance()
         End If
+        MydlgS.Dispose()
     End Sub
 
     ''' <summary>
@@ -874,6 +878,8 @@ Public Class acc_bank_sl_pay_page
         Catch ex As Exception
             ErrorMsgWrite.WriteMsg(Title & ",  Error - unable to load outstanding invoice details   ", ex.Message, True)
             Return False
+        Finally
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         End Try
         setInvoicesBind()
         setCaptionText()
@@ -1204,6 +1210,7 @@ Public Class acc_bank_sl_pay_page
                     txtCaptionText.Text = "Preview"
                 End If
             End If
+            MydlgS1.Dispose()
         End If
     End Sub
 
@@ -1281,12 +1288,13 @@ Public Class acc_bank_sl_pay_page
             ' posted, and the caption stays as it was so the user can try again.
             Dim JR As New getJournalNo
             If JR.f(My.Settings.UserID, m_UserS) = False Then
+                System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                 Exit Sub
             End If
             Dim JnO As String = JR.JournalNo
             Dim glT As New glTransactions
             Dim rowX As Integer = cmbAccountIDs.SelectedIndex
-            If rowX < 0 Then Exit Sub
+            If rowX < 0 Then System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default : Exit Sub
             Dim debit As String = ""
             Dim credit As String = ""
             If chkCreditBalanceApply.IsChecked = False Then
@@ -1447,6 +1455,7 @@ Public Class acc_bank_sl_pay_page
         MydlgS.ShowDialog()
         If MydlgS.DialogResult = System.Windows.Forms.DialogResult.OK Then
             If MydlgS.Cancel = True Then
+                MydlgS.Dispose()
                 Exit Sub
             End If
             dgvPreview.SelectedRows(0).Cells("Remaining").Value = dgvPreview.SelectedRows(0).Cells("Remaining").Value - CDec(MydlgS.txtValue.Text)
@@ -1454,6 +1463,7 @@ Public Class acc_bank_sl_pay_page
             getBalance()
             setInvoicesBind()
         End If
+        MydlgS.Dispose()
     End Sub
 
 
@@ -1475,6 +1485,7 @@ Public Class acc_bank_sl_pay_page
         aL.ShowDialog()
         If aL.DialogResult = System.Windows.Forms.DialogResult.OK Then
         End If
+        aL.Dispose()
     End Sub
 
     ''' <summary>
