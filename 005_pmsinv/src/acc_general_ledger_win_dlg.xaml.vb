@@ -334,11 +334,12 @@ Partial Public Class GeneralLedgerWindow
         dlg.ShowDialog()
         If dlg.DialogResult = System.Windows.Forms.DialogResult.OK Then
             ' Even after OK, a set cancel flag leaves the dates and the mode unchanged.
-            If dlg.cancel = True Then Exit Sub
+            If dlg.cancel = True Then dlg.Dispose() : Exit Sub
             usePeriodDate = False
             fromDate = dlg.fromDate : tillDate = dlg.tillDate
             Call loadJournalDetails()
         End If
+        dlg.Dispose()
     End Sub
 
     Private Sub dgvJournal_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvJournal.Click
