@@ -146,6 +146,7 @@ Partial Public Class acc_pl_stat_page
         If dlgFrm.ShowDialog = Windows.Forms.DialogResult.OK Then
 
         End If
+        dlgFrm.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
@@ -379,7 +380,10 @@ Partial Public Class acc_pl_stat_page
             Dim startInfo = New System.Diagnostics.ProcessStartInfo(fullpath)
             pdf.StartInfo = startInfo
             pdf.Start()
-        Catch
+            pdf.Dispose()
+        Catch ex As Exception
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            WriteMsg(Me.Title & " , Error  - unable to open PDF file ", ex.Message, True)
         End Try
     End Sub
     Private Sub btnFilePath_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -406,6 +410,7 @@ Partial Public Class acc_pl_stat_page
             Exit Sub
         End If
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
+        Try
         Dim indx As Integer = cmbAccountIDs.SelectedIndex
         If indx < 0 Then Exit Sub
 
@@ -470,9 +475,15 @@ Partial Public Class acc_pl_stat_page
 
         End If
 
+        Catch ex As Exception
+            WriteMsg(Me.Title & " , Error  - unable to load addresses ", ex.Message, True)
+        Finally
         System.Windows.Forms.Cursor.Current = Cursors.Default
+        End Try
     End Sub
     Private Function SaveAsPDFStatement() As Boolean
+        Dim ms As MemoryStream = Nothing
+        Dim bmp As System.Drawing.Image = Nothing
         Try
             'declare
             If Me.dgvPreview.Rows.Count = 0 Then Return Nothing
@@ -491,7 +502,7 @@ Partial Public Class acc_pl_stat_page
             If AccountName.Length > 30 Then AccountName = AccountName.Substring(0, 30)
             ' The name ends in year, short month name and day. A second statement for the same
             ' account on the same day therefore gets the same file name.
-            Dim filename As String = "Statement-" + AccountName + "-" + Now.Year.ToString + "-" + glPeriods.returnMonthNameShort(Now.Month).ToString + "-" + Now.Day.ToString
+            Dim filename As String = "Statement-" + String.Join("_", AccountName.Split(IO.Path.GetInvalidFileNameChars())) + "-" + Now.Year.ToString + "-" + glPeriods.returnMonthNameShort(Now.Month).ToString + "-" + Now.Day.ToString
 
             Dim doc As New Document
             doc.Options.Compress = True
@@ -549,10 +560,10 @@ Partial Public Class acc_pl_stat_page
                 If Not IsDBNull(dtLogo.Rows(0)("Logo")) Then
                     Dim img() As Byte = dtLogo.Rows(0)("Logo")
 
-                    Dim ms As New MemoryStream(img)
+                    ms = New MemoryStream(img)
                     ms.Position = 0
 
-                    Dim bmp As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
+                    bmp = System.Drawing.Image.FromStream(ms)
 
                     page.Graphics.DrawImage(bmp, 75, 385, 45, bmp.Width, bmp.Height)
                 End If
@@ -884,10 +895,15 @@ Partial Public Class acc_pl_stat_page
             Dim strMessage As String = Me.Title & " , Error  - unable to generate pdf  "
             WriteMsg(strMessage, ex.Message, True)
             Return False
+        Finally
+            If bmp IsNot Nothing Then bmp.Dispose()
+            If ms IsNot Nothing Then ms.Dispose()
         End Try
         Return True
     End Function
     Private Function SaveAsPDFInvoices() As Boolean
+        Dim ms As MemoryStream = Nothing
+        Dim bmp As System.Drawing.Image = Nothing
         Try
             'declare
             If Me.dgvPreview.Rows.Count = 0 Then Return Nothing
@@ -899,7 +915,7 @@ Partial Public Class acc_pl_stat_page
 
             Dim AccountName As String = stripWhiteSpace.stripped(dtIndex.Rows(indx)("AccountName"))
             If AccountName.Length > 30 Then AccountName = AccountName.Substring(0, 30)
-            Dim filename As String = "AgeingInvoices-" + AccountName + "-" + Now.Year.ToString + "-" + glPeriods.returnMonthNameShort(Now.Month).ToString + "-" + Now.Day.ToString
+            Dim filename As String = "AgeingInvoices-" + String.Join("_", AccountName.Split(IO.Path.GetInvalidFileNameChars())) + "-" + Now.Year.ToString + "-" + glPeriods.returnMonthNameShort(Now.Month).ToString + "-" + Now.Day.ToString
 
             'create document
             Dim doc As New Document
@@ -954,10 +970,10 @@ Partial Public Class acc_pl_stat_page
                 If Not IsDBNull(dtLogo.Rows(0)("Logo")) Then
                     Dim img() As Byte = dtLogo.Rows(0)("Logo")
 
-                    Dim ms As New MemoryStream(img)
+                    ms = New MemoryStream(img)
                     ms.Position = 0
 
-                    Dim bmp As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
+                    bmp = System.Drawing.Image.FromStream(ms)
 
                     page.Graphics.DrawImage(bmp, 75, 385, 45, bmp.Width, bmp.Height)
                 End If
@@ -1282,6 +1298,9 @@ Partial Public Class acc_pl_stat_page
             Dim strMessage As String = Me.Title & " , Error  - unable to generate pdf  "
             WriteMsg(strMessage, ex.Message, True)
             Return False
+        Finally
+            If bmp IsNot Nothing Then bmp.Dispose()
+            If ms IsNot Nothing Then ms.Dispose()
         End Try
         Return True
     End Function
@@ -1762,6 +1781,7 @@ Partial Public Class acc_pl_stat_page
         dlg.ShowDialog()
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
         End If
+        dlg.Dispose()
     End Sub
     Private Function getOsInvoices() As Boolean
         If dtIndex.Rows.Count = 0 Then Exit Function
