@@ -60,6 +60,7 @@ Partial Public Class acc_purchase_journal_page
 
         If res = Windows.Forms.DialogResult.OK Then
         End If
+        connectDbOption.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(sender As Object, e As System.EventArgs)
@@ -489,7 +490,7 @@ Partial Public Class acc_purchase_journal_page
         ' changed.
         If dlg2.DialogResult = Windows.Forms.DialogResult.OK Then
 
-            If dlg2.cancel = True Then Exit Sub
+            If dlg2.cancel = True Then dlg2.Dispose() : Exit Sub
             ' Explicit dates take over from the period combo until another period is chosen.
             usePeriodDate = False
             fromDate = dlg2.fromDate
@@ -497,6 +498,7 @@ Partial Public Class acc_purchase_journal_page
 
             loadJournalDetails()
         End If
+        dlg2.Dispose()
     End Sub
     Private Function setTotals() As String
         Dim Row As Integer
@@ -615,6 +617,7 @@ Partial Public Class acc_purchase_journal_page
         If InvoicesDlg.DialogResult = Windows.Forms.DialogResult.OK Then
 
         End If
+        InvoicesDlg.Dispose()
     End Sub
 
     Private Sub btnTransferToGeneralLedger_Click(sender As Object, e As System.EventArgs)
@@ -647,10 +650,11 @@ Partial Public Class acc_purchase_journal_page
         ' The DialogResult converts to True for any result other than None, including Cancel. That
         ' is why the cancel flag is checked before reloading.
         If dlg.ShowDialog Then
-            If dlg.cancel = True Then Exit Sub
+            If dlg.cancel = True Then dlg.Dispose() : Exit Sub
             ' Reloads so the Posted column shows what the dialog changed.
             loadJournalDetails()
         End If
+        dlg.Dispose()
     End Sub
     Private Sub BackKey_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs)
     End Sub
