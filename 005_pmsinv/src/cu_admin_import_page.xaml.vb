@@ -68,6 +68,7 @@ Class cu_admin_import_page
         Dim fn As New frmAdmin
         If fn.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
         End If
+        fn.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -521,7 +522,7 @@ Class cu_admin_import_page
     End Sub
 
     Private Sub btnRemoveImport_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        If dgvImport.SelectedRows.Count = 0 Then
+        If dgvImport.SelectedRows.Count = 0 OrElse dgvImport.SelectedRows(0).IsNewRow Then
             Return
         End If
         ' Removing the grid row deletes the bound DataRow. After validate those rows are
