@@ -66,6 +66,7 @@ Class cu_list_full_page
         If frm.ShowDialog() = Forms.DialogResult.OK Then
 
         End If
+        frm.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
@@ -901,6 +902,7 @@ Class cu_list_full_page
         If frm.DialogResult = Windows.Forms.DialogResult.OK Then
 
         End If
+        frm.Dispose()
     End Sub
     Private Sub btnAddressDetails_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
