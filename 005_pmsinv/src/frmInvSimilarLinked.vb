@@ -148,7 +148,7 @@ Partial Public Class frmInvSimilarLinked
 
 
     Private Sub cmdSelectNewItem_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddNewItem.Click
-        Dim myform As New frmSelectItemIndexOEDialog
+        Using myform As New frmSelectItemIndexOEDialog
 
         myform.UserID = m_UserID
         myform.UserS = m_UserS
@@ -216,6 +216,7 @@ Partial Public Class frmInvSimilarLinked
             End If
 
         End If
+        End Using
 
     End Sub
 
