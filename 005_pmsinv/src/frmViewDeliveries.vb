@@ -103,6 +103,7 @@ Public Class frmViewDeliveries
             loadDailyPurchasing()
 
         End If
+        dlg.Dispose()
 
     End Sub
 
