@@ -119,6 +119,7 @@ Public Class new_records_main_page
         Dim FM As New frmAdmin
         If FM.ShowDialog = System.Windows.Forms.DialogResult.OK Then
         End If
+        FM.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
