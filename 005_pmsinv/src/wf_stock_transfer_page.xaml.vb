@@ -15,7 +15,7 @@ Partial Public Class stock_transfer_page
 
     ''' <summary>
     ''' Fetches the debit log for the chosen day or month and branch, binds it to dgvDebitLog and
-    ''' builds the caption. There is no Try, so a failed remote call propagates to the caller.
+    ''' builds the caption. A failed remote call is reported and leaves the grid as it was.
     ''' </summary>
     Private Sub loadDebitsHistory()
         If lf = 0 Then Exit Sub
@@ -69,8 +69,14 @@ Partial Public Class stock_transfer_page
 
         Dim dt As New DataTable
         Dim loc As rem_gen.IinvReports
-        loc = DirectCast(Activator.GetObject(GetType(rem_gen.IinvReports), locationURI), rem_gen.IinvReports)
-        dt = loc.loadStockTransferLog(params, My.Settings.UserID, m_UserS)
+        Try
+            loc = DirectCast(Activator.GetObject(GetType(rem_gen.IinvReports), locationURI), rem_gen.IinvReports)
+            dt = loc.loadStockTransferLog(params, My.Settings.UserID, m_UserS)
+        Catch ex As Exception
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            ErrorMsgWrite.WriteMsg(Title + " , Error  - Unable to load stock transfer log", ex.Message, True)
+            Exit Sub
+        End Try
 
         dgvDebitLog.DataSource = dt
 
