@@ -18,8 +18,11 @@ Public Class frmAbout
         s = "http://" & Me.LinkLabel1.Text
         Me.LinkLabel1.LinkVisited = True
         Try
-            System.Diagnostics.Process.Start(s)
-        Catch
+            Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(s)
+            If p IsNot Nothing Then p.Dispose()
+        Catch ex As Exception
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            ErrorMsgWrite.WriteMsg(Me.Text & " , Error  - unable to open link ", ex.Message, True)
         End Try
     End Sub
 
