@@ -125,6 +125,7 @@ Partial Public Class acc_sales_invoices_page
         Dim con As New frmAdmin
         If con.ShowDialog = System.Windows.Forms.DialogResult.OK Then
         End If
+        con.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As EventArgs)
