@@ -108,6 +108,7 @@ Public Class acc_bank_dep_page
         Dim Connect As New frmAdmin
         If Connect.ShowDialog = Windows.Forms.DialogResult.OK Then
         End If
+        Connect.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -441,6 +442,7 @@ Public Class acc_bank_dep_page
 
             Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
         Catch ex As Exception
+            Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
             ErrorMsgWrite.WriteMsg(Me.Title & ",  Error - unable to get bank account details ", ex.Message, True)
         End Try
     End Function
@@ -642,7 +644,7 @@ Public Class acc_bank_dep_page
     End Sub
 
     Private Sub btnAddNewAccount_Click(sender As System.Object, e As System.EventArgs)
-        Dim x As New frmGeneralLedgerIndex
+        Using x As New frmGeneralLedgerIndex
         x.ShowDialog()
         If x.DialogResult = Windows.Forms.DialogResult.OK Then
             If x.cancel = True Then Exit Sub
@@ -650,6 +652,7 @@ Public Class acc_bank_dep_page
             addPayAccount(x.AccountID, x.AccountName)
 
         End If
+        End Using
     End Sub
 
     Private Sub addPayAccount(ByVal AccountID As Integer, ByVal AccountName As String)
