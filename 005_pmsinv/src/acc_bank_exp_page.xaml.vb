@@ -84,6 +84,7 @@ Partial Public Class acc_bank_exp_page
         Dim conFm As New frmAdmin
         If conFm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
         End If
+        conFm.Dispose()
     End Sub
     Private Sub mnuClose_Click(sender As Object, e As EventArgs)
         Try
@@ -360,6 +361,7 @@ Partial Public Class acc_bank_exp_page
 
 
         Catch ex As Exception
+            System.Windows.Forms.Cursor.Current = Cursors.Default
             Dim errorMsg As String = Me.Title & ",  Error - unable to get bank account details "
             ErrorMsgWrite.WriteMsg(errorMsg, ex.Message, True)
         End Try
@@ -520,12 +522,13 @@ Partial Public Class acc_bank_exp_page
     End Sub
 
     Private Sub btnAddNewAccount_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim LL As New frmGeneralLedgerIndex
+        Using LL As New frmGeneralLedgerIndex
         LL.ShowDialog()
         If LL.DialogResult = Windows.Forms.DialogResult.OK Then
             If LL.cancel = True Then Exit Sub
             addPayAccount(LL.AccountID, LL.AccountName)
         End If
+        End Using
     End Sub
     Private Sub addPayAccount(ByVal AccountID As Integer, ByVal AccountName As String)
         'check that bank account is different
