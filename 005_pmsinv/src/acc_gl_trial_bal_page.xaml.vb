@@ -98,6 +98,7 @@ Public Class acc_gl_trial_bal_page
         If frmax.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
         End If
+        frmax.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
@@ -177,7 +178,7 @@ Public Class acc_gl_trial_bal_page
 
     End Sub
     ''' <summary>
-    ''' Opens the last PDF written with the program associated with PDF files. Failures are ignored.
+    ''' Opens the last PDF written with the program associated with PDF files. Failures are reported.
     ''' </summary>
     Private Sub btnPDFOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If fullpath = "" Then
@@ -189,7 +190,10 @@ Public Class acc_gl_trial_bal_page
             Dim start As ProcessStartInfo = New ProcessStartInfo(fullpath)
             p.StartInfo = start
             p.Start()
-        Catch
+            p.Dispose()
+        Catch ex As Exception
+            Dim strError As String = Me.Title & " , Error  - unable to open file "
+            ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
         End Try
     End Sub
 
@@ -389,6 +393,8 @@ Public Class acc_gl_trial_bal_page
             Exit Function
         End If
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
+        Dim objMemStream As System.IO.MemoryStream = Nothing
+        Dim img As System.Drawing.Image = Nothing
         Try
             ' An empty preview writes no file and returns False. A missing folder above also
             ' returns False, after the prompt.
@@ -403,6 +409,7 @@ Public Class acc_gl_trial_bal_page
             ' to today's year, short month name and day. A second export of the same statement on
             ' the same day overwrites the first, because the file is opened with FileMode.Create.
             Dim fname As String = "TrialBalance-" & sTitle & "-" & Now.Year.ToString & "-" & SharedFunctions.glPeriods.returnMonthNameShort(Now.Month).ToString & "-" & Now.Day.ToString
+            fname = String.Join("_", fname.Split(IO.Path.GetInvalidFileNameChars()))
 
             Dim pdf As Siberix.PDF.Document
             pdf = New Siberix.PDF.Document()
@@ -458,9 +465,8 @@ Public Class acc_gl_trial_bal_page
             dt = ap.loadLogo(My.Settings.AccountID, My.Settings.UserID, m_UserS).Copy     'if a logo then will exist in datetable
             If dt.Rows.Count > 0 Then
                 If IsDBNull(dt.Rows(0).Item("Logo")) = False Then
-                    Dim img As System.Drawing.Image
                     Dim pictureData As Byte() = CType(dt.Rows(0).Item("Logo"), Byte())
-                    Dim objMemStream As New System.IO.MemoryStream(pictureData)
+                    objMemStream = New System.IO.MemoryStream(pictureData)
                     objMemStream.Position = 0
                     img = System.Drawing.Image.FromStream(objMemStream)
                     p1.Graphics.DrawImage(img, 75, 440, 20, img.Width, img.Height)
@@ -485,6 +491,7 @@ Public Class acc_gl_trial_bal_page
             Dim colCode As String = ""
 
             For r = 0 To dtPreview.Rows.Count - 1
+                Dim prevColCode As String = colCode
                 If blnNewHead = True Then
                     rptTable = New Siberix.Drawing.Layout.Table.Table()
                     rptTable.Borders = New Siberix.Drawing.Layout.Borders(0.5, System.Drawing.Color.White, Drawing2D.DashStyle.Solid)
@@ -604,6 +611,7 @@ Public Class acc_gl_trial_bal_page
                 ' table.
                 If rptTable.Top + rptTable.Height + 20 > convertedY Then
                     r -= 1
+                    colCode = prevColCode
                     rptTable.Rows.Remove(rptTable.Rows.Size - 1)
                     rptTable.DropLayout()
                     rptTable.Width = 560
@@ -657,6 +665,9 @@ Public Class acc_gl_trial_bal_page
             Dim strError As String = Me.Title & " , Error  - unable to generate pdf  "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
             Return False
+        Finally
+            If img IsNot Nothing Then img.Dispose()
+            If objMemStream IsNot Nothing Then objMemStream.Dispose()
         End Try
         Return True
     End Function
@@ -666,6 +677,8 @@ Public Class acc_gl_trial_bal_page
             Exit Function
         End If
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
+        Dim objMemStream As System.IO.MemoryStream = Nothing
+        Dim img As System.Drawing.Image = Nothing
         Try
             If dtPreview.Rows.Count = 0 Then Exit Function
             Dim fs As FileStream
@@ -675,6 +688,7 @@ Public Class acc_gl_trial_bal_page
                 sTitle = sTitle.Substring(0, 30)
             End If
             Dim fname As String = "ProfitLoss-" & sTitle & "-" & Now.Year.ToString & "-" & SharedFunctions.glPeriods.returnMonthNameShort(Now.Month).ToString & "-" & Now.Day.ToString
+            fname = String.Join("_", fname.Split(IO.Path.GetInvalidFileNameChars()))
 
             Dim pdf As Siberix.PDF.Document
             pdf = New Siberix.PDF.Document()
@@ -728,9 +742,8 @@ Public Class acc_gl_trial_bal_page
             dt = ap.loadLogo(My.Settings.AccountID, My.Settings.UserID, m_UserS).Copy     'if a logo then will exist in datetable
             If dt.Rows.Count > 0 Then
                 If IsDBNull(dt.Rows(0).Item("Logo")) = False Then
-                    Dim img As System.Drawing.Image
                     Dim pictureData As Byte() = CType(dt.Rows(0).Item("Logo"), Byte())
-                    Dim objMemStream As New System.IO.MemoryStream(pictureData)
+                    objMemStream = New System.IO.MemoryStream(pictureData)
                     objMemStream.Position = 0
                     img = System.Drawing.Image.FromStream(objMemStream)
                     p1.Graphics.DrawImage(img, 75, 440, 20, img.Width, img.Height)
@@ -901,6 +914,9 @@ Public Class acc_gl_trial_bal_page
             Dim strError As String = Me.Title & " , Error  - unable to generate pdf  "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
             Return False
+        Finally
+            If img IsNot Nothing Then img.Dispose()
+            If objMemStream IsNot Nothing Then objMemStream.Dispose()
         End Try
         Return True
     End Function
@@ -911,6 +927,8 @@ Public Class acc_gl_trial_bal_page
             Exit Function
         End If
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
+        Dim objMemStream As System.IO.MemoryStream = Nothing
+        Dim img As System.Drawing.Image = Nothing
         Try
             If dtPreview.Rows.Count = 0 Then Exit Function
             Dim fs As FileStream
@@ -920,6 +938,7 @@ Public Class acc_gl_trial_bal_page
                 sTitle = sTitle.Substring(0, 30)
             End If
             Dim fname As String = "BalanceSheet-" & sTitle & "-" & Now.Year.ToString & "-" & SharedFunctions.glPeriods.returnMonthNameShort(Now.Month).ToString & "-" & Now.Day.ToString
+            fname = String.Join("_", fname.Split(IO.Path.GetInvalidFileNameChars()))
 
             Dim pdf As Siberix.PDF.Document
             pdf = New Siberix.PDF.Document()
@@ -970,9 +989,8 @@ Public Class acc_gl_trial_bal_page
             dt = ap.loadLogo(My.Settings.AccountID, My.Settings.UserID, m_UserS).Copy     'if a logo then will exist in datetable
             If dt.Rows.Count > 0 Then
                 If IsDBNull(dt.Rows(0).Item("Logo")) = False Then
-                    Dim img As System.Drawing.Image
                     Dim pictureData As Byte() = CType(dt.Rows(0).Item("Logo"), Byte())
-                    Dim objMemStream As New System.IO.MemoryStream(pictureData)
+                    objMemStream = New System.IO.MemoryStream(pictureData)
                     objMemStream.Position = 0
                     img = System.Drawing.Image.FromStream(objMemStream)
                     p1.Graphics.DrawImage(img, 75, 440, 20, img.Width, img.Height)
@@ -1144,6 +1162,9 @@ Public Class acc_gl_trial_bal_page
             Dim strError As String = Me.Title & " , Error  - unable to generate pdf  "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
             Return False
+        Finally
+            If img IsNot Nothing Then img.Dispose()
+            If objMemStream IsNot Nothing Then objMemStream.Dispose()
         End Try
         Return True
     End Function
