@@ -84,6 +84,7 @@ Partial Public Class acc_main_page
         Dim frm As New frmAdmin
         If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
         End If
+        frm.Dispose()
     End Sub
 
 
@@ -417,6 +418,7 @@ Partial Public Class acc_main_page
             m_ChartControl.Draw()
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
         Catch ex As Exception
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Arrow
             Dim strExMsg As String = Me.Title & ",  Error - unable to load ageing invoice data"
             Call ErrorMsgWrite.WriteMsg(strExMsg, ex.Message, True)
         End Try
