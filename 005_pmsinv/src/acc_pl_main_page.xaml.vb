@@ -68,6 +68,7 @@ Partial Public Class acc_pl_main_page
 
 
         End If
+        th.Dispose()
     End Sub
 
 
