@@ -38,7 +38,7 @@ Partial Public Class acc_sales_invoices_page
 	Private Sub btnAdditionalTaxes_Click(sender As Object, e As EventArgs)
 
 		Try
-			Dim frmDLG As New frmAddTaxesDLG
+			Using frmDLG As New frmAddTaxesDLG
 			frmDLG.dtTaxes = dtCodes.Copy
 			If dtCodes.Rows.Count = 0 Then Exit Sub
 			If dtPreview.Rows.Count = 0 Then Exit Sub
@@ -79,6 +79,7 @@ Partial Public Class acc_sales_invoices_page
 				dtCustCodes.AcceptChanges()
 				linesTotals()
 			End If
+			End Using
 
 		Catch ex As Exception
 			Dim msg As String = Title + " , Error  - unable to edit tax codes  "
@@ -103,8 +104,15 @@ Partial Public Class acc_sales_invoices_page
 		End If
 
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-		semail.loadCmpAddr(My.Settings.UserID, m_UserS)
-		semail.loadSLAddr(dtShippingIndex.Rows(ndx)("AccountID"), My.Settings.UserID, m_UserS)
+		Try
+			semail.loadCmpAddr(My.Settings.UserID, m_UserS)
+			semail.loadSLAddr(dtShippingIndex.Rows(ndx)("AccountID"), My.Settings.UserID, m_UserS)
+		Catch ex As Exception
+			System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+			Dim msg As String = Title + " , Error  - unable to load addresses  "
+			ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
+			Exit Sub
+		End Try
 		Dim cmpAddr As Integer = semail.cmpAcc
 		' A value of -1 means no address was loaded, and saving stops.
 		If cmpAddr = -1 Then Return
@@ -188,9 +196,14 @@ Partial Public Class acc_sales_invoices_page
 		' If the PDF fails, the page keeps its lines and the saved caption, so the user can retry
 		' the PDF without posting again.
 		If Not SaveAsPDF() Then Exit Sub
-		Dim dbE As IBse
-		dbE = Activator.GetObject(GetType(IBse), locationURI)
-		dbE.documentLogInsert(lblPDFfilename.Text, filePath, "salesinvoice", My.Settings.UserID, My.Computer.Name, "pdf")
+		Try
+			Dim dbE As IBse
+			dbE = Activator.GetObject(GetType(IBse), locationURI)
+			dbE.documentLogInsert(lblPDFfilename.Text, filePath, "salesinvoice", My.Settings.UserID, My.Computer.Name, "pdf")
+		Catch ex As Exception
+			Dim msg As String = Title + " , Error  - unable to log document  "
+			ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
+		End Try
 		dtPreview.Clear()
 		dtInvoiceTaxCodes.Clear()
 		linesTotals()
