@@ -17,6 +17,8 @@ Partial Public Class acc_sales_invoices_page
     Private Function SaveAsPDF() As Boolean
 
         Dim curBalance As Decimal
+        Dim oimage As System.IO.MemoryStream = Nothing
+        Dim image As System.Drawing.Image = Nothing
 
         Try
 
@@ -37,6 +39,7 @@ Partial Public Class acc_sales_invoices_page
             If accname.Length > 30 Then accname = accname.Substring(0, 30)
 
             pdfname = "Invoice-" & accname & "-" & semail.InvoiceNo
+            pdfname = String.Join("_", pdfname.Split(IO.Path.GetInvalidFileNameChars()))
 
             Dim doc As Siberix.PDF.Document
 
@@ -108,9 +111,8 @@ Partial Public Class acc_sales_invoices_page
                 Else
 
                     Dim data() As Byte 'load the source data array
-                    Dim image As System.Drawing.Image
                     data = dtLogo.Rows(0)("Logo")
-                    Dim oimage As New System.IO.MemoryStream(data)
+                    oimage = New System.IO.MemoryStream(data)
                     oimage.Position = 0
                     image = System.Drawing.Image.FromStream(oimage)
                     page.Graphics.DrawImage(image, 75, 385, 45, image.Width, image.Height)
@@ -377,6 +379,7 @@ Partial Public Class acc_sales_invoices_page
             ' x is also changed inside the loop when a row overflows the page, so this For loop
             ' revisits that row.
             For x = x To dtPreview.Rows.Count - 1
+                Dim prevPref As String = pref
                 ' Proceed is True for the first table and again after each page break. A new table
                 ' is then started with its own header row.
                 If Proceed = True Then
@@ -633,6 +636,7 @@ Partial Public Class acc_sales_invoices_page
                     ' re-adds that same row as the first data row of the new table on the new
                     ' page.
                     x = x - 1
+                    pref = prevPref
                     table.Rows.Remove(table.Rows.Size - 1)
 
                     table.DropLayout()
@@ -806,6 +810,9 @@ Partial Public Class acc_sales_invoices_page
             shortMsg = Title & " , Error  - unable to generate pdf  "
             ErrorMsgWrite.WriteMsg(shortMsg, ex.Message, True)
             Return False
+        Finally
+            If image IsNot Nothing Then image.Dispose()
+            If oimage IsNot Nothing Then oimage.Dispose()
         End Try
 
         Return True
