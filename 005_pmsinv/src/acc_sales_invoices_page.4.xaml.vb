@@ -36,15 +36,19 @@ Partial Public Class acc_sales_invoices_page
         Try
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             ' Starting the PDF path itself opens it in whatever program Windows associates with
-            ' the file; any failure is ignored by the empty Catch.
+            ' the file; any failure is reported by the Catch.
             Dim processRecord As New  _
         ProcessStartInfo(fullPath)
 
             Dim procRecord As New Process
             procRecord.StartInfo = processRecord
             procRecord.Start()
+            procRecord.Dispose()
 
-        Catch
+        Catch ex As Exception
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            Dim message As String = Title & " , Error  - unable to open file "
+            ErrorMsgWrite.WriteMsg(message, ex.Message, True)
         End Try
     End Sub
 
