@@ -403,6 +403,7 @@ Public Class frmSelectGLAccountDialog
             ' not to the search overload.
             Me.findIndex(frmOEIndex.AccountID)
         End If
+        frmOEIndex.Dispose()
     End Sub
     ''' <summary>
     ''' Linear lookup by exact AccountID. If the ID is absent, the position and display stay as they
