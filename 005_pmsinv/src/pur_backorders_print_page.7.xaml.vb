@@ -23,8 +23,10 @@ Partial Public Class pur_backorders_print_page
             myProcessStartInfo = New ProcessStartInfo(fullPath)
             myProcess.StartInfo = myProcessStartInfo
             myProcess.Start()
+            myProcess.Dispose()
         Catch ex As Exception
-
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to open PDF file ", ex.Message, True)
         End Try
     End Sub
 
