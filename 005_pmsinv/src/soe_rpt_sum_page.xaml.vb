@@ -76,6 +76,7 @@ Public Partial Class soe_rpt_sum_page
         If adminFrm.ShowDialog = Forms.DialogResult.OK Then
 
         End If
+        adminFrm.Dispose()
 
     End Sub
 
