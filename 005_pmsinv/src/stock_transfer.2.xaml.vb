@@ -75,7 +75,7 @@ Partial Public Class stock_transfer_page
             dt = myItemList.loadItemIndex(My.Settings.UserID, m_UserS, findString, "", "", 0, 1, 0, 1).Copy
 
             If dt.Rows.Count > 0 Then
-                Dim newFrm As New frmFindItem
+                Using newFrm As New frmFindItem
                 newFrm.DataGrid1.DataSource = dt
                 If newFrm.ShowDialog() = Windows.Forms.DialogResult.OK Then
                     Dim rowIndex As Integer = newFrm.DataGrid1.CurrentRowIndex
@@ -85,6 +85,7 @@ Partial Public Class stock_transfer_page
                     ' The item number is read from column 0 of the selected grid row.
                     Return CType(newFrm.DataGrid1(rowIndex, 0), String)
                 End If
+                End Using
             Else
                 MessageBox.Show("Item not found.", "Inventory Search", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return ""
@@ -313,8 +314,11 @@ Partial Public Class stock_transfer_page
                     ' early. The "$" suffix addresses the whole worksheet.
                     Dim myData As New OleDb.OleDbDataAdapter("Select * from [" & txtWorkSheetName.Text.Replace("]", "") & "$]", mSheet)
                     objConn.Open()
-                    myData.Fill(dtCredits)
-                    objConn.Close()
+                    Try
+                        myData.Fill(dtCredits)
+                    Finally
+                        objConn.Close()
+                    End Try
                 End If
             End If
             ' This runs after every branch, including a cancelled file dialog, so all existing
@@ -382,7 +386,7 @@ Partial Public Class stock_transfer_page
                 If locIndex < 0 Then
                     row.SetColumnError("Warehouse", "Invalid Warehouse ")
                 Else
-                    Dim plantID As Integer = CType(dtStoreLocs.Rows(locIndex)("PlantID"), Integer)
+                    Dim plantID As Integer = CType(dvPlantList(locIndex)("PlantID"), Integer)
                     ' The warehouse is compared only when the item-location lookup found a row.
                     ' Otherwise the location error already covers the row.
                     If dtReturn.Rows.Count > 0 Then
@@ -470,7 +474,13 @@ Partial Public Class stock_transfer_page
         ElseIf dgvCredit.Columns(e.ColumnIndex).Name = "Location" Then
             Dim myStoreList As rem_gen.IStores = CType(Activator.GetObject(GetType(rem_gen.IStores), locationURI), rem_gen.IStores)
             Dim dtReturn As New Data.DataTable
-            dtReturn = myStoreList.verifyStoreLocation(CType(dgvCredit.CurrentRow.Cells("ItemNumber").Value, String), e.FormattedValue.ToString(), My.Settings.UserID, m_UserS).Copy()
+            Try
+                dtReturn = myStoreList.verifyStoreLocation(CType(dgvCredit.CurrentRow.Cells("ItemNumber").Value, String), e.FormattedValue.ToString(), My.Settings.UserID, m_UserS).Copy()
+            Catch ex As Exception
+                Dim strMsg As String = Title + " , Error  - unable to verify location "
+                ErrorMsgWrite.WriteMsg(strMsg, ex.Message, True)
+                Exit Sub
+            End Try
             If dtReturn.Rows.Count = 0 Then
                 dgvCredit.CurrentCell.ErrorText = "Item - location does not exist"
             Else
@@ -499,12 +509,14 @@ Partial Public Class stock_transfer_page
     End Sub
 
     ''' <summary>
-    ''' Handling DataError stops the grid from showing its default exception dialog. The user sees
-    ''' this message instead.
+    ''' Handling DataError stops the grid from showing its default exception dialog. This marks the
+    ''' failing cell and, outside painting, shows this message instead.
     ''' </summary>
     Private Sub dgvCredit_DataError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgvCredit.DataError
-        If dgvCredit.SelectedRows.Count > 0 Then dgvCredit.CurrentCell.ErrorText = "Input Error"
-        MessageBox.Show("Data entry error ", Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then dgvCredit.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Input Error"
+        If (e.Context And DataGridViewDataErrorContexts.Display) = 0 Then
+            MessageBox.Show("Data entry error ", Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
     End Sub
 
     Private Sub dgvCredit_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles dgvCredit.EditingControlShowing
