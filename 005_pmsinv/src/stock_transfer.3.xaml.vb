@@ -20,11 +20,14 @@ Partial Public Class stock_transfer_page
 
 #Region "Generate Pdf"
     Private Function SaveAsPDF() As Boolean
+        Dim ms As System.IO.MemoryStream = Nothing
+        Dim Getimage As System.Drawing.Image = Nothing
         Try
             ' The file name is made of the branch name with its whitespace removed, the transfer
             ' reference, the year, the short month name and the day. Two runs on the same day for
             ' the same branch and reference give the same name.
             Dim n As String = "Debit_Stock_" & StripWhiteSpace.stripped(cmbBranchName.SelectedItem) & "_" & trRef & "_" & Microsoft.VisualBasic.Now.Year.ToString & "_" & glPeriods.returnMonthNameShort(Now.Month).ToString & "_" & Now.Day.ToString
+            n = String.Join("_", n.Split(IO.Path.GetInvalidFileNameChars()))
 
             'Create a new document
             Dim doc As New Document()
@@ -91,9 +94,8 @@ Partial Public Class stock_transfer_page
                     imageBytes = data.Rows(0)("Logo")
 
 
-                    Dim ms As New System.IO.MemoryStream(imageBytes)
+                    ms = New System.IO.MemoryStream(imageBytes)
                     ms.Position = 0
-                    Dim Getimage As System.Drawing.Image
                     Getimage = System.Drawing.Image.FromStream(ms)
                     page.Graphics.DrawImage(Getimage, 75, 400, 45, Getimage.Width, Getimage.Height)
                 End If
@@ -517,6 +519,9 @@ Partial Public Class stock_transfer_page
             Dim msg As String = Me.Title & " , Error  - unable to generate pdf  "
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
             Return False
+        Finally
+            If Getimage IsNot Nothing Then Getimage.Dispose()
+            If ms IsNot Nothing Then ms.Dispose()
         End Try
 
         Return True
