@@ -996,27 +996,7 @@ Partial Public Class import_items_saleprices_page
         ' add new item to grid
 
         If e.Key = Key.Escape = True Or e.Key = Key.Escape = True Or e.Key = Key.Return = True Then
-            ' verify item number
-
-            ' verify item number
-            Dim itemOut As rem_gen.IitemIndex
-
-            itemOut = DirectCast(Activator.GetObject(GetType(rem_gen.IitemIndex), locationURI), rem_gen.IitemIndex)
-            Dim tbl As New DataTable
-            Try
-                tbl = itemOut.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
-            Catch ex As Exception
-                Dim strMsg As String = Me.Title & " , Error  - unable to verify item "
-                WriteMsg(strMsg, ex.Message, True)
-                Exit Sub
-            End Try
-
-            If tbl.Rows.Count = 0 Then
-                txtNewItem.Text = findItem(txtNewItem.Text)
-                If txtNewItem.Text = "" Then Exit Sub
-            End If
-            NewItemEntry(txtNewItem.Text, "")
-            txtNewItem.Focus()
+            btnGo_Click(sender, e)
             e.Handled = True
         End If
     End Sub

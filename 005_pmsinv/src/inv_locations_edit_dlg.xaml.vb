@@ -463,27 +463,16 @@ Public Class inv_locations_edit_dlg
     Private Sub txtNewItem_Keydown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs)
         ' Escape and Return both run the search. Other keys pass through to the text box.
         If e.Key = System.Windows.Input.Key.Escape Or e.Key = System.Windows.Input.Key.Escape Or e.Key = System.Windows.Input.Key.Return Then
-            ' Zero rows from verifyItemNumber means the text is not a whole item number, so it is
-            ' used as a partial search. findItem returns "" when nothing is chosen, and the page
-            ' is then loaded with an empty item.
-            Dim itemIndex As IitemIndex = DirectCast(Activator.GetObject(GetType(IitemIndex), locationURI), IitemIndex)
-            Dim isVerified As New DataTable
-            Try
-                isVerified = itemIndex.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
-            Catch ex As Exception
-                ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to verify item ", ex.Message, True)
-                Exit Sub
-            End Try
-            If isVerified.Rows.Count = 0 Then 'item number is not verified and could be partial on search on the itemIndex
-                txtNewItem.Text = findItem(txtNewItem.Text)
-            End If
-            loadPage(CType(TabControl1.SelectedItem, TabItem).Name.ToString)
+            btnGo_Click(sender, e)
             e.Handled = True
         End If
     End Sub
 
     Private Sub btnGo_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
+        ' Zero rows from verifyItemNumber means the text is not a whole item number, so it is
+        ' used as a partial search. findItem returns "" when nothing is chosen, and the page
+        ' is then loaded with an empty item.
         Dim itemIndex As IitemIndex = DirectCast(Activator.GetObject(GetType(IitemIndex), locationURI), IitemIndex)
         Dim isVerified As New DataTable
         Try
