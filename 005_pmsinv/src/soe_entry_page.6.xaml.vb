@@ -91,8 +91,11 @@ Partial Public Class soe_entry_page
                 ' changed.
                 If dlgQuotationStatus.Cancel = True Then System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default : Exit Sub
                 intUpdateStatusIndex = dlgQuotationStatus.NewStatusIndex
-                dgvQuotationIndex.SelectedRows(0).Cells("QuotationName").Value = dlgQuotationStatus.txtQuoName.Text
                 oOrderEntry.updateQuoteName(CInt(dgvQuotationIndex.SelectedRows(0).Cells("QuotationID").Value), dlgQuotationStatus.txtQuoName.Text, intUpdateStatusIndex, 1, My.Settings.UserID, m_UserS)
+                dgvQuotationIndex.SelectedRows(0).Cells("QuotationName").Value = dlgQuotationStatus.txtQuoName.Text
+            Else
+                System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+                Exit Sub
             End If
             ' Accepts the name edit made on the bound row so it is not left pending.
             dtQuotationsIndex.AcceptChanges()
@@ -469,7 +472,7 @@ Partial Public Class soe_entry_page
         ' Both checks run before exiting, so each bad field gets its tooltip in one pass.
         If WholeNumber.valid(txtAckQty.Text) = False Then
             txtAckQty.ToolTip = "Enter a whole number. e.g.(1,2,3..)"
-            txtAckQty.Background = System.Windows.Media.Brushes.White
+            txtAckQty.Background = System.Windows.Media.Brushes.Yellow
             bOK = False
         End If
         ' The stripped text is written back into the box, so the saved time matches what passed
@@ -477,7 +480,7 @@ Partial Public Class soe_entry_page
         txtReqDateHHMM.Text = StripWhiteSpace.stripped(txtReqDateHHMM.Text)
         If verifyTime.is24HrFormat(txtReqDateHHMM.Text) = False Then
             txtReqDateHHMM.ToolTip = "Enter a time in a 24 hr format."
-            txtReqDateHHMM.Background = System.Windows.Media.Brushes.White
+            txtReqDateHHMM.Background = System.Windows.Media.Brushes.Yellow
             bOK = False
         End If
         If bOK = False Then Exit Sub
