@@ -92,7 +92,8 @@ Public Class soe_main_page
                 backNav.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
 
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
 
         End Try
     End Sub
