@@ -12,7 +12,7 @@ Partial Public Class soe_rpt_sales_chart_dlg
 
     Private m_UserS As String
     Private locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr" 'holds the uniform resource locator - url for webservice
-    Private dtChartData As DataTable
+    Private dtChartData As New DataTable
     ''' <summary>
     ''' lf stays 0 until Page_Loaded finishes. While it is 0, loadPage and the change handlers
     ''' return early, so setting up the picker does not start a remote load.
@@ -197,7 +197,7 @@ Public Sub SetControlFillProperties()
                 title.Text = fromDate.AddDays(-6).ToShortDateString + "  till " + tillDate.ToShortDateString
             Else
 
-                title.Text = SharedFunctions.glPeriods.returnMonthName(fromDate.AddMonths(-5).Month) + " " + fromDate.Year.ToString + "  till " + SharedFunctions.glPeriods.returnMonthName(tillDate.Month) + " " + tillDate.Year.ToString
+                title.Text = SharedFunctions.glPeriods.returnMonthName(fromDate.AddMonths(-5).Month) + " " + fromDate.AddMonths(-5).Year.ToString + "  till " + SharedFunctions.glPeriods.returnMonthName(tillDate.Month) + " " + tillDate.Year.ToString
             End If
         End With
 
