@@ -95,7 +95,7 @@ Partial Public Class stock_transfer_page
             End If
 
             '* print statement ensure printers are available 
-            If System.Drawing.Printing.PrinterSettings.InstalledPrinters.Count <= 0 Then
+            If cmbPrintAcrobatDebit.SelectedIndex <> 1 AndAlso System.Drawing.Printing.PrinterSettings.InstalledPrinters.Count <= 0 Then
                 ' Return an error message 
                 System.Windows.Forms.MessageBox.Show("No installed printers found", Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -122,10 +122,31 @@ Partial Public Class stock_transfer_page
             End If
 
 
+            ' The caption is set to Transfer_saved only after a successful server save, so a
+            ' repeat click after that does not add a second label prefix.
+            If txtCaptionText.Text <> "Transfer_saved" Then
+                '*  add text if column data has values 'and prepare for printing 
+                If dtcompanyLoc.Rows(shippingAdr)(6) > "" Then
+                    dtcompanyLoc.Rows(shippingAdr)(6) = "tel: " + dtcompanyLoc.Rows(shippingAdr)(6)
+                End If
+                If dtcompanyLoc.Rows(shippingAdr)(8) > "" Then
+                    dtcompanyLoc.Rows(shippingAdr)(8) = "fax: " + dtcompanyLoc.Rows(shippingAdr)(8)
+                End If
+                If dtcompanyLoc.Rows(shippingAdr)(7) > "" Then
+                    dtcompanyLoc.Rows(shippingAdr)(7) = "email: " + dtcompanyLoc.Rows(shippingAdr)(7)
+                End If
+                If dtcompanyLoc.Rows(shippingAdr)(9) > "" Then
+                    dtcompanyLoc.Rows(shippingAdr)(9) = "contact: " + dtcompanyLoc.Rows(shippingAdr)(9)
+                End If
+            End If
+
             Dim strDocReference As String = ""
             Dim strFilePath As String = ""
             Dim strDocType As String = ""
             trRef = pickNoteRef().ToString
+            If trRef = "" Then
+                Exit Sub
+            End If
             '  print the note or save it 
             If cmbPrintAcrobatDebit.SelectedIndex = 0 Then
                 ' print reprt 
@@ -161,24 +182,6 @@ Partial Public Class stock_transfer_page
                 strDocReference = lblPDFfilename.Text
                 strFilePath = filepath
                 strDocType = "pdf"
-            End If
-
-            ' The caption is set to Transfer_saved only after a successful server save, so a
-            ' repeat click after that does not add a second label prefix.
-            If txtCaptionText.Text <> "Transfer_saved" Then
-                '*  add text if column data has values 'and prepare for printing 
-                If dtcompanyLoc.Rows(shippingAdr)(6) > "" Then
-                    dtcompanyLoc.Rows(shippingAdr)(6) = "tel: " + dtcompanyLoc.Rows(shippingAdr)(6)
-                End If
-                If dtcompanyLoc.Rows(shippingAdr)(8) > "" Then
-                    dtcompanyLoc.Rows(shippingAdr)(8) = "fax: " + dtcompanyLoc.Rows(shippingAdr)(8)
-                End If
-                If dtcompanyLoc.Rows(shippingAdr)(7) > "" Then
-                    dtcompanyLoc.Rows(shippingAdr)(7) = "email: " + dtcompanyLoc.Rows(shippingAdr)(7)
-                End If
-                If dtcompanyLoc.Rows(shippingAdr)(9) > "" Then
-                    dtcompanyLoc.Rows(shippingAdr)(9) = "contact: " + dtcompanyLoc.Rows(shippingAdr)(9)
-                End If
             End If
 
             Try
