@@ -67,6 +67,8 @@ Public Class IndexDB
             ' with the Row and Count columns but no rows.
             If rs.Rows.Count > 0 Then
                 Dim Sql As String = "Select count(ItemNumber) from inv_in where ItemNumber<=@ItemNumber"
+                If Column = 1 Then Sql = "Select count(ItemNumber) from inv_in where ItemDesc<=(select ItemDesc from inv_in where ItemNumber=@ItemNumber)"
+                If Column = 2 Then Sql = "Select count(ItemNumber) from inv_in where SupplierDesc<=(select SupplierDesc from inv_in where ItemNumber=@ItemNumber)"
                 Dim cmd1 As New SqlCommand(Sql, con)
                 ' The row's ItemNumber is sent as text. The <= compare uses SQL Server's ordering
                 ' for that text, not numeric order.
@@ -76,7 +78,7 @@ Public Class IndexDB
                 ' ExecuteScalar needs it open.
                 con.Open()
                 ' This is the 1-based position of the first returned row among all items in
-                ' ItemNumber order. If 41 items sort at or before it, the rows are numbered 41,
+                ' the searched column's order. If 41 items sort at or before it, the rows are numbered 41,
                 ' 42, 43 and so on. Later rows are not looked up; each one is the first row's
                 ' position plus its index.
                 Dim objectItemNumber As Integer = cmd1.ExecuteScalar()
@@ -158,7 +160,8 @@ Public Class IndexDB
     End Function
 
     ''' <summary>
-    ''' Same as Iin_seamless, but steps by item description through inv_in_seamlessb.
+    ''' Same as Iin_seamless, but steps by item description through inv_in_seamlessb, and rows are
+    ''' numbered in item description order.
     ''' </summary>
     Public Shared Function Iin_seamless2(ByVal UserID As Integer, ByVal userS As String, ByVal ItemDesc As String, ByVal Dir As Integer, Optional ByVal CategoryID As Integer = 0) As DataTable
         Dim con As New SqlConnection(My.Settings.currentDBStr)
@@ -175,7 +178,7 @@ Public Class IndexDB
             rs.Columns.Add("Row", GetType(Integer))
             rs.Columns.Add("Count", GetType(Integer))
             If rs.Rows.Count > 0 Then
-                Dim Sql As String = "Select count(ItemNumber) from inv_in where ItemNumber<=@ItemNumber"
+                Dim Sql As String = "Select count(ItemNumber) from inv_in where ItemDesc<=(select ItemDesc from inv_in where ItemNumber=@ItemNumber)"
                 Dim cmd1 As New SqlCommand(Sql, con)
                 cmd1.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 50).Value = rs.Rows(0)("ItemNumber")
                 cmd1.CommandType = CommandType.Text
@@ -206,7 +209,8 @@ Public Class IndexDB
     End Function
 
     ''' <summary>
-    ''' Same as Iin_seamless, but steps by supplier description through inv_in_seamlessc.
+    ''' Same as Iin_seamless, but steps by supplier description through inv_in_seamlessc, and rows
+    ''' are numbered in supplier description order.
     ''' </summary>
     Public Shared Function Iin_seamless3(ByVal UserID As Integer, ByVal userS As String, ByVal ItemSupplierDesc As String, ByVal Dir As Integer, Optional ByVal CategoryID As Integer = 0) As DataTable
         Dim con As New SqlConnection(My.Settings.currentDBStr)
@@ -223,7 +227,7 @@ Public Class IndexDB
             rs.Columns.Add("Row", GetType(Integer))
             rs.Columns.Add("Count", GetType(Integer))
             If rs.Rows.Count > 0 Then
-                Dim Sql As String = "Select count(ItemNumber) from inv_in where ItemNumber<=@ItemNumber"
+                Dim Sql As String = "Select count(ItemNumber) from inv_in where SupplierDesc<=(select SupplierDesc from inv_in where ItemNumber=@ItemNumber)"
                 Dim cmd1 As New SqlCommand(Sql, con)
                 cmd1.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 50).Value = rs.Rows(0)("ItemNumber")
                 cmd1.CommandType = CommandType.Text
