@@ -58,6 +58,10 @@ Public Class InvBaseDB
             Dim Msg As String = "InvBaseDB , Database Error 2"
             ErrorMsgWrite.WriteMsg(Msg, ex.Message, False)
             Throw New rem_gen.ServerException(Msg, ex, 0)
+        Finally
+            If sqlConn IsNot Nothing Then
+                sqlConn.Close()
+            End If
         End Try
         Return dsDetails
     End Function
@@ -1003,7 +1007,10 @@ Public Class InvBaseDB
             sqlcomm.ExecuteNonQuery()
             sqltrans.Commit()
         Catch ex As Exception
-            sqltrans.Rollback()
+            Try
+                sqltrans.Rollback()
+            Catch
+            End Try
             Dim Msg As String = "InvBaseDB , Database Error 32"
             ErrorMsgWrite.WriteMsg(Msg, ex.Message, False)
             Throw New rem_gen.ServerException(Msg, ex, 0)
@@ -1035,7 +1042,10 @@ Public Class InvBaseDB
             sqlcomm.ExecuteNonQuery()
             sqltrans.Commit()
         Catch ex As Exception
-            sqltrans.Rollback()
+            Try
+                sqltrans.Rollback()
+            Catch
+            End Try
             ErrorMsgWrite.WriteMsg("InvBaseDB , Database Error 33", ex.Message, False)
             ' Here the exception carries the caller's UserID, where the other methods pass 0.
             Throw New rem_gen.ServerException("InvBaseDB , Database Error 33", ex, UserID)
@@ -1104,6 +1114,10 @@ Public Class InvBaseDB
             Dim Msg As String = "InvBaseDB , Database Error 36"
             ErrorMsgWrite.WriteMsg(Msg, ex.Message, False)
             Throw New rem_gen.ServerException(Msg, ex, 0)
+        Finally
+            If sqlConn IsNot Nothing Then
+                sqlConn.Close()
+            End If
         End Try
         Return dt
     End Function
