@@ -530,7 +530,7 @@ Public Class SrvMgr
         Dim mySjtrns As New TransactionsDB
         mySjtrns.setTransaction()
         If mySjtrns.sjLinesUpdate(sAd.GeneralPurposeDS.Tables("Table2"), sAd.strEntity, UserID, userS) = False Then
-            Exit Sub
+            Throw New Exception("Transaction failed - unable to update invoice lines.")
         End If
 
         If sAd.GeneralPurposeDS.Tables("Tax").Rows.Count > 0 Then
@@ -545,7 +545,7 @@ Public Class SrvMgr
         mySjtrns.setTransaction()
         If mySjtrns.updateReceiving(ds.Tables("Table2"), UserID, userS) = False Then
 
-            Exit Sub
+            Throw New Exception("Transaction failed - unable to update goods receiving.")
         End If
 
         If ds.Tables("Tax").Rows.Count > 0 Then
