@@ -55,6 +55,7 @@ Public Class TransactionsDB
                     ' calls made on the same transaction. The exception then leaves the method
                     ' before Commit is reached.
                     tr.Rollback()
+                    pmsConn.Close()
                     Throw New ServerException(msg, ex, 0)
                 End Try
 
@@ -75,6 +76,7 @@ Public Class TransactionsDB
                     cmd.ExecuteNonQuery()
                 Catch ex As Exception
                     tr.Rollback()
+                    pmsConn.Close()
                     Dim msg As String = "TransactionsDB , Database Error 2"
                     Throw New ServerException(msg, ex, 0)
                 End Try
@@ -99,6 +101,7 @@ Public Class TransactionsDB
 
                 Catch ex As Exception
                     tr.Rollback()
+                    pmsConn.Close()
                     Dim msg As String = "TransactionsDB , Database Error 3"
                     Throw New ServerException(msg, ex, 0)
                 End Try
@@ -116,6 +119,7 @@ Public Class TransactionsDB
 
                 Catch ex As Exception
                     tr.Rollback()
+                    pmsConn.Close()
                     Dim msg As String = "TransactionsDB , Database Error 4"
                     Throw New ServerException(msg, ex, 0)
                 End Try
@@ -132,6 +136,7 @@ Public Class TransactionsDB
 
                 Catch ex As Exception
                     tr.Rollback()
+                    pmsConn.Close()
                     Dim msg As String = "TransactionsDB , Database Error 5"
                     Throw New ServerException(msg, ex, 0)
                 End Try
@@ -155,6 +160,7 @@ Public Class TransactionsDB
 
                 Catch ex As Exception
                     tr.Rollback()
+                    pmsConn.Close()
                     Dim msg As String = "TransactionsDB , Database Error 6"
                     Throw New ServerException(msg, ex, 0)
                 End Try
@@ -179,6 +185,7 @@ Public Class TransactionsDB
                     cmd.ExecuteNonQuery()
                 Catch ex As Exception
                     tr.Rollback()
+                    pmsConn.Close()
                     Dim msg As String = "TransactionsDB , Database Error 7"
                     Throw New ServerException(msg, ex, 0)
                 End Try
@@ -202,6 +209,7 @@ Public Class TransactionsDB
                     cmd.ExecuteNonQuery()
                 Catch ex As Exception
                     tr.Rollback()
+                    pmsConn.Close()
                     Dim msg As String = "TransactionsDB , Database Error 8"
                     Throw New ServerException(msg, ex, 0)
                 End Try
@@ -232,6 +240,8 @@ Public Class TransactionsDB
                     cmd.ExecuteNonQuery()
 
                 Catch ex As Exception
+                    tr.Rollback()
+                    pmsConn.Close()
                     Dim msg As String = "TransactionsDB , Database Error 9"
                     Throw New ServerException(msg, ex, 0)
                 End Try
@@ -260,6 +270,8 @@ Public Class TransactionsDB
                     cmd.ExecuteNonQuery()
 
                 Catch ex As Exception
+                    tr.Rollback()
+                    pmsConn.Close()
                     Dim msg As String = "TransactionsDB , Database Error 10"
                     WriteMsg(msg, ex.Message, False)
                     Throw New ServerException(msg, ex, 0)
@@ -272,6 +284,7 @@ Public Class TransactionsDB
         ' Reached only when every row succeeded. Everything posted through this instance since
         ' setTransaction becomes permanent here.
         tr.Commit()
+        pmsConn.Close()
         Return True
 
     End Function
@@ -313,6 +326,7 @@ Public Class TransactionsDB
 
         Catch ex As Exception
             tr.Rollback()
+            pmsConn.Close()
             Dim msg As String = "TransactionsDB , Database Error 11"
             WriteMsg(msg, ex.Message, False)
             Throw New ServerException(msg, ex, 0)
@@ -353,6 +367,7 @@ Public Class TransactionsDB
             str.Update(dttransactions)
         Catch ex As Exception
             tr.Rollback()
+            pmsConn.Close()
             Dim msg As String = "TransactionsDB , Database Error 12"
             WriteMsg(msg, ex.Message, False)
             Throw New ServerException(msg, ex, 0)
@@ -395,6 +410,7 @@ Public Class TransactionsDB
             str.Update(dttransactions)
         Catch ex As Exception
             tr.Rollback()
+            pmsConn.Close()
             Dim msg As String = "TransactionsDB , Database Error 13"
             WriteMsg(msg, ex.Message, False)
             Throw New ServerException(msg, ex, 0)
@@ -436,6 +452,7 @@ Public Class TransactionsDB
 
         Catch ex As Exception
             tr.Rollback()
+            pmsConn.Close()
             Dim msg As String = "TransactionsDB , Database Error 14"
             WriteMsg(msg, ex.Message, False)
             Throw New ServerException(msg, ex, 0)
@@ -466,6 +483,7 @@ Public Class TransactionsDB
             adp.Update(dtOrderLines)
         Catch ex As Exception
             tr.Rollback()
+            pmsConn.Close()
             Dim msg As String = "TransactionsDB , Database Error 15"
             WriteMsg(msg, ex.Message, False)
             Throw New ServerException(msg, ex, 0)
@@ -502,6 +520,7 @@ Public Class TransactionsDB
             str.Update(dt)
         Catch ex As Exception
             tr.Rollback()
+            pmsConn.Close()
             Dim msg As String = "TransactionsDB , Database Error 16"
             WriteMsg(msg, ex.Message, False)
             Throw New ServerException(msg, ex, 0)
