@@ -172,7 +172,7 @@ GO
 CREATE PROCEDURE user_insert
     @UserName varchar(50),
     @UserPassword varchar(50),
-    @FirstName varchar(40),
+    @FirstName varchar(50),
     @LastName varchar(50),
     @UserType int
 AS

@@ -53,7 +53,7 @@ Public Class UserFormDB
 
         dbcomm.Parameters.Add("@UserName", SqlDbType.VarChar, 50).Value = UserName
         dbcomm.Parameters.Add("@UserPassword", SqlDbType.VarChar, 50).Value = UserPassword
-        dbcomm.Parameters.Add("@FirstName", SqlDbType.VarChar, 40).Value = FirstName
+        dbcomm.Parameters.Add("@FirstName", SqlDbType.VarChar, 50).Value = FirstName
         dbcomm.Parameters.Add("@LastName", SqlDbType.VarChar, 50).Value = LastName
         dbcomm.Parameters.Add("@UserType", SqlDbType.Int, 10).Value = UserType
         dbcomm.CommandType = CommandType.StoredProcedure
