@@ -1,4 +1,5 @@
 Imports Microsoft.Win32
+Imports System.Globalization
 Imports System.Windows
 Public Class WindowPositionHelper
     Public RegPath As String = "SOFTWARE\Beltevex\"
@@ -7,7 +8,7 @@ Public Class WindowPositionHelper
         Dim key As RegistryKey = Registry.CurrentUser.CreateSubKey(RegPath & win.Name)
         ' RestoreBounds keeps the normal bounds, so a maximized or minimized window still saves a
         ' restorable position and size.
-        key.SetValue("Bounds", win.RestoreBounds.ToString())
+        key.SetValue("Bounds", win.RestoreBounds.ToString(CultureInfo.InvariantCulture))
         key.Close()
     End Sub
     Public Sub SetSize(ByVal win As Window)
