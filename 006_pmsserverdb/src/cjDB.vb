@@ -81,19 +81,19 @@ Public Class cjDB
         Dim sqlcom As String = ""
         If Template = 0 Then
             sqlcom = "Declare @ID int " & _
-                     "set @ID=isnull((Select max(TransactionNo) from gl_gj_trn_ids),0) " & _
+                     "set @ID=isnull((Select max(TransactionNo) from gl_gj_trn_ids with (updlock, holdlock)),0) " & _
                      "Insert gl_gj_trn_ids(TransactionNo,DateRaised,Template) " & _
                      "Values(@ID+1,getdate(),0) " & _
                      "Select @ID+1 AS TransactionNo"
         ElseIf Template = 1 Then
             sqlcom = "Declare @ID int " & _
-                     "set @ID=isnull((Select max(TransactionNo) from gl_gj_trn_ids),0) " & _
+                     "set @ID=isnull((Select max(TransactionNo) from gl_gj_trn_ids with (updlock, holdlock)),0) " & _
                      "Insert gl_gj_trn_ids(TransactionNo,DateRaised,Template) " & _
                      "Values(@ID+1,getdate(),1) " & _
                      "Select @ID+1 AS TransactionNo"
         ElseIf Template = 2 Then
             sqlcom = "Declare @ID int " & _
-                     "set @ID=isnull((Select max(TransactionNo) from gl_gj_trn_ids),0) " & _
+                     "set @ID=isnull((Select max(TransactionNo) from gl_gj_trn_ids with (updlock, holdlock)),0) " & _
                      "Insert gl_gj_trn_ids(TransactionNo,DateRaised,Template) " & _
                      "Values(@ID+1,getdate(),2) " & _
                      "Select @ID+1 AS TransactionNo"
@@ -106,9 +106,12 @@ Public Class cjDB
         Dim transNo As Integer
         Try
             sqlcon.Open()
+            Dim sqltran As SqlTransaction = sqlcon.BeginTransaction
+            sqlcmd.Transaction = sqltran
             ' ExecuteScalar reads the first column of the first row, which is the closing Select
             ' of @ID+1, not a row count.
             transNo = CInt(sqlcmd.ExecuteScalar)
+            sqltran.Commit()
         Catch ex As Exception
             Dim errStr As String = "cjDB , Database Error 3"
             ErrorMsgWrite.WriteMsg(errStr, ex.Message, False)
@@ -215,6 +218,8 @@ Public Class cjDB
             Dim errStr As String = "cjDB , Database Error 5"
             ErrorMsgWrite.WriteMsg(errStr, ex.Message, False)
             Throw New ServerException(errStr, ex, 0)
+        Finally
+            sqlcon.Close()
         End Try
 
     End Sub
@@ -361,6 +366,8 @@ Public Class cjDB
             Dim errStr As String = "cjDB , Database Error 9"
             ErrorMsgWrite.WriteMsg(errStr, ex.Message, False)
             Throw New ServerException(errStr, ex, 0)
+        Finally
+            sqlcon.Close()
         End Try
     End Sub
 
