@@ -181,7 +181,7 @@ Public Class cpDB
     Public Shared Sub insertTaxCode(TaxCode As String, TaxRate As Decimal, TaxDescription As String, TaxType As Integer, TaxShipping As Integer, accum As Integer, UserID As Integer, ByVal userS As String)
         ' The new TaxCodeID is the current maximum plus one, and isnull makes it 1 when gl_tx is
         ' empty. Existing IDs 1, 2 and 5 give 6, so gaps left by deleted codes are never reused.
-        Dim inst As String = "Declare @ID int set @ID=isnull((Select max(TaxCodeID) from gl_tx),0) insert gl_tx(TaxCodeID,TaxCode, TaxRate, Description, LastUpdated, TaxType,TaxShipping,Accum)Values(@ID+1,@TaxCode,@TaxRate,@TaxDescription,getdate(),@TaxType,@TaxShipping,@Accum)"
+        Dim inst As String = "insert gl_tx(TaxCodeID,TaxCode, TaxRate, Description, LastUpdated, TaxType,TaxShipping,Accum) Select isnull(max(TaxCodeID),0)+1,@TaxCode,@TaxRate,@TaxDescription,getdate(),@TaxType,@TaxShipping,@Accum from gl_tx with (updlock, holdlock)"
         Dim cn As New SqlClient.SqlConnection(My.Settings.currentDBStr)
         Dim cmd As New SqlClient.SqlCommand(inst, cn)
         cmd.Parameters.Add("@TaxCode", SqlDbType.VarChar, 50).Value = TaxCode
@@ -504,7 +504,7 @@ Public Class cpDB
         cn.Open()
         Dim cmd As New SqlClient.SqlCommand(inst, cn)
         cmd.Parameters.Add("@docName", SqlDbType.VarChar, 50).Value = docName
-        cmd.Parameters.Add("@filepath", SqlDbType.VarChar, 50).Value = filepath
+        cmd.Parameters.Add("@filepath", SqlDbType.VarChar, 255).Value = filepath
         cmd.Parameters.Add("@SourceID", SqlDbType.Int, 50).Value = SourceIDInteger
         cmd.Parameters.Add("@UserID", SqlDbType.VarChar, 50).Value = UserID
         cmd.Parameters.Add("@MachineName", SqlDbType.VarChar, 50).Value = MachineName
