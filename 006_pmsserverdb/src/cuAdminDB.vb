@@ -375,7 +375,7 @@ Public Class cuAdminDB
 
                 Dim sql2 As String = ""
 
-                If Column = 0 Then
+                If Column = 0 OrElse searchString = "0" Then
                     ' Counting keys less than or equal to the first row's key gives that row's
                     ' 1-based position. The count must use the same column that the page is sorted
                     ' on.
@@ -388,7 +388,7 @@ Public Class cuAdminDB
 
                 Dim comm2 As New SqlCommand(sql2, conn)
 
-                If Column = 0 Then
+                If Column = 0 OrElse searchString = "0" Then
                     comm2.Parameters.Add("@AccountID", SqlDbType.Int, 50).Value = dt.Rows(0).Item("AccountID")
                 ElseIf Column = 1 Then
                     comm2.Parameters.Add("@AccountName", SqlDbType.VarChar, 50).Value = dt.Rows(0).Item("AccountName")
@@ -409,8 +409,13 @@ Public Class cuAdminDB
                     ' Row is the position of each returned row in the full key ordering, counted
                     ' from the first row. If 41 accounts have a key at or below the first row's
                     ' key, six rows are numbered 41..46, and Count holds the total number of
-                    ' accounts.
-                    dt.Rows(i).Item("Row") = recount + i
+                    ' accounts. An ID digit search can skip IDs, so there each row is counted.
+                    If i > 0 AndAlso Column = 0 AndAlso searchString <> "0" Then
+                        comm2.Parameters("@AccountID").Value = dt.Rows(i).Item("AccountID")
+                        dt.Rows(i).Item("Row") = CInt(comm2.ExecuteScalar())
+                    Else
+                        dt.Rows(i).Item("Row") = recount + i
+                    End If
                     dt.Rows(i).Item("Count") = countTot
                 Next
                 ' AcceptChanges stops the Row and Count values from showing as pending
