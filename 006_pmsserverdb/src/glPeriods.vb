@@ -46,7 +46,7 @@ Public Class glPeriods
             Dim prevPeriod As Integer = 1
 
             'add periods of prev years
-            While startDate >= startGL
+            While startDate >= New Date(startGL.Year, startGL.Month, 1)
                 row = dataTab.NewRow
                 ' The first 12 earlier months are labelled "prev yr"; after that the label carries
                 ' the year.
