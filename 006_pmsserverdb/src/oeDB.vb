@@ -236,6 +236,7 @@ Public Class oeDB
         Catch ex As System.Exception
             mySQLTransaction.Rollback()
             Dim errorStr As String = "oeDB , Database Error 5A "
+            mySQLConnection.Close()
             Throw New ServerException(errorStr, ex, 0)
         End Try
 
@@ -318,6 +319,7 @@ Public Class oeDB
         Catch ex As System.Exception
             mySQLTransaction.Rollback()
             Dim errorStr As String = "oeDB , Database Error 7a "
+            mySQLConnection.Close()
             Throw New ServerException(errorStr, ex, 0)
         End Try
 
@@ -783,7 +785,7 @@ Public Class oeDB
                     myCmd2.Parameters.Add("@SalesOrderRef", SqlDbType.VarChar, 50).Value = SalesOrderRef
                     myCmd2.Parameters.Add("@AccountID", SqlDbType.Int, 50).Value = AccountID
                     myCmd2.Parameters.Add("@UserID", SqlDbType.Int, 50).Value = UserID
-                    myCmd2.Parameters.Add("@ItemDiscount", SqlDbType.Int, 50).Value = dt.Rows(i).Item("ItemDiscount")
+                    myCmd2.Parameters.Add("@ItemDiscount", SqlDbType.Decimal, 50).Value = dt.Rows(i).Item("ItemDiscount")
                     myCmd2.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 50).Value = dt.Rows(i).Item("ItemNumber")
                     myCmd2.Parameters.Add("@ItemOrderTypeID", SqlDbType.Int, 50).Value = OrderTypeID
                     myCmd2.Parameters.Add("@ContractNo", SqlDbType.VarChar, 50).Value = dt.Rows(i).Item("ContractNo")
