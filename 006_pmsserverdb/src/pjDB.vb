@@ -153,6 +153,7 @@ Public Class pjDB
 
         Catch ex As Exception
             Dim progName As String = "pjDB , Database Error 6 "
+            ErrorMsgWrite.WriteMsg(progName, ex.Message, False)
             Throw New ServerException(progName, ex, 0)
         Finally
             If Not conn Is Nothing Then conn.Close()
