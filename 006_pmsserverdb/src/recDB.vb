@@ -38,6 +38,8 @@ Public Class recDB
             sqlDA.UpdateCommand = sqlComm
             ' An empty table sends nothing and the empty transaction still commits.
             sqlDA.Update(dt)
+            ' This is reached only when Update succeeds.
+            sqlTran.Commit()
         Catch ex As Exception
             sqlTran.Rollback()
             Dim mess As String = "recDB , Database Error  1"
@@ -45,12 +47,10 @@ Public Class recDB
             ' throw server exception
             Throw New ServerException(mess, ex, 0)
 
+        Finally
+            If cnnection IsNot Nothing Then
+                cnnection.Close()
+            End If
         End Try
-        ' This is reached only when Update succeeds, because the Catch block always rethrows.
-        sqlTran.Commit()
-
-        If cnnection IsNot Nothing Then
-            cnnection.Close()
-        End If
     End Sub
 End Class
