@@ -54,14 +54,14 @@ Public Class suAdminDB
             If Dt.Rows.Count > 0 Then
                 Dim SQLString2 As String
                 SQLString2 = ""
-                If Column = 0 Then
+                If Column = 0 OrElse searchString = "0" Then
                     SQLString2 = "Select count(AccountID) from pl_acc where AccountID<=@AccountID"
                 ElseIf Column = 1 Then
                     SQLString2 = "Select count(AccountName) from pl_acc where AccountName<=@AccountName"
 
                 End If
                 Dim sqlCmd2 As New SqlCommand(SQLString2, sqlConn)
-                If Column = 0 Then
+                If Column = 0 OrElse searchString = "0" Then
                     sqlCmd2.Parameters.Add("@AccountID", SqlDbType.Int, 50).Value = Dt.Rows(0)("AccountID")
                 ElseIf Column = 1 Then
                     sqlCmd2.Parameters.Add("@AccountName", SqlDbType.VarChar, 50).Value = Dt.Rows(0)("AccountName")
@@ -73,14 +73,20 @@ Public Class suAdminDB
                 sqlConn.Open()
                 ' RowNumber is the 1-based position of the first returned row in the full key
                 ' order. With IDs 3, 7, 9 and 12 and 9 returned first, the count is 3, so the rows
-                ' are numbered 3, 4, 5 and so on. With duplicate names the count includes every
+                ' are numbered 3, 4, 5 and so on; an ID digit search can skip IDs, so there each
+                ' later row is counted too. With duplicate names the count includes every
                 ' equal name, so it points at the last of them.
                 Dim RowNumber As Integer = sqlCmd2.ExecuteScalar
                 Dim sqlCmd1 As New SqlCommand("Select count(AccountID) from pl_acc", sqlConn)
                 sqlCmd1.CommandType = CommandType.Text
                 Dim TotalNumber As Integer = sqlCmd1.ExecuteScalar
                 For i = 0 To Dt.Rows.Count - 1
-                    Dt.Rows(i)("Row") = RowNumber + i
+                    If i > 0 AndAlso Column = 0 AndAlso searchString <> "0" Then
+                        sqlCmd2.Parameters("@AccountID").Value = Dt.Rows(i)("AccountID")
+                        Dt.Rows(i)("Row") = sqlCmd2.ExecuteScalar
+                    Else
+                        Dt.Rows(i)("Row") = RowNumber + i
+                    End If
                     Dt.Rows(i)("Count") = TotalNumber
                 Next i
 
@@ -310,7 +316,7 @@ Public Class suAdminDB
         Dim sqlConn As SqlConnection
         sqlConn = New SqlConnection(My.MySettings.Default.currentDBStr)
         ' Child rows are deleted first: the postings, then the supplier's addresses (SourceID 2),
-        ' then the account itself. The batch has no transaction, so each delete stands on its own.
+        ' then the account itself. The batch runs in one transaction, so a failing delete undoes them all.
         sqlCmd = New SqlCommand("Delete pl_trn where AccountID = @AccountID " & _
                                 "Delete add_adr where AccountID = @AccountID and SourceID=2 " & _
                                 "Delete pl_acc where AccountID = @AccountID", sqlConn)
@@ -321,9 +327,12 @@ Public Class suAdminDB
 
         Try
             sqlConn.Open()
+            sqlCmd.Transaction = sqlConn.BeginTransaction()
             sqlCmd.ExecuteNonQuery()
+            sqlCmd.Transaction.Commit()
 
         Catch ex As Exception
+            If sqlCmd.Transaction IsNot Nothing AndAlso sqlCmd.Transaction.Connection IsNot Nothing Then sqlCmd.Transaction.Rollback()
             Dim errorLocation As String = "suAdminDB , Database Error 6 "
             ErrorMsgWrite.WriteMsg(errorLocation, ex.Message, False)
             Throw New ServerException(errorLocation, ex, 0)
