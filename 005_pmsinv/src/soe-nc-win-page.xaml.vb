@@ -88,7 +88,9 @@ Public Class soe_nc_main_page
                 ns = NavigationService.GetNavigationService(Me)
                 ns.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
@@ -560,10 +562,10 @@ Public Class soe_nc_main_page
                 End If
                 newIndex = frmL.NewStatusIndex
                 ' The grid cells are updated in place, so no reload follows the save.
-                dgv1.SelectedRows(0).Cells("QuotationName").Value = frmL.txtQuoName.Text
-                dgv1.SelectedRows(0).Cells("Status").Value = frmL.cmbQuotationStatus.Text
                 buildSE.updateQuoteName(CInt(dgv1.SelectedRows(0).Cells("QuotationID").Value), frmL.txtQuoName.Text, _
                                         CInt(newIndex), 1, My.Settings.UserID, m_UserS)
+                dgv1.SelectedRows(0).Cells("QuotationName").Value = frmL.txtQuoName.Text
+                dgv1.SelectedRows(0).Cells("Status").Value = frmL.cmbQuotationStatus.Text
 
             End If
             End Using
@@ -591,7 +593,8 @@ Public Class soe_nc_main_page
                 ' an exception.
                 buildBSE.updateQuoteName(CInt(dgv1.SelectedRows(0).Cells("QuotationID").Value), "", 0, 99, My.Settings.UserID, m_UserS)
                 dgv1.Rows.RemoveAt(dgv1.SelectedRows(0).Index)
-                lblStatus.Text = "Total Items: " + dgv1.Rows.Count.ToString
+                Dim tbSel As TabItem = TabControl1.SelectedItem
+                loadPage(tbSel.Name.ToString)
             Catch ex As Exception
                 Dim strSource As String = Title + " , Error  - unable to delete quote "
                 ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
