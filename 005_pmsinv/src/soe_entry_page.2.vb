@@ -69,6 +69,7 @@ Partial Public Class soe_entry_page
 
                 ' Notifications, index upkeep and constraints are suspended until EndLoadData.
                 ' That call re-checks constraints and can throw into the Catch.
+                Dim importStart As Integer = dtLines.Rows.Count
                 dtLines.BeginLoadData()
                 For Each sel In Regex.Matches(filetext, pattern, RegexOptions.Multiline)
                     ' The seven slots map by position onto the first seven dtLines columns: item,
@@ -113,10 +114,10 @@ Partial Public Class soe_entry_page
                 node = CType(Activator.GetObject(GetType(rem_gen.IitemIndex), locationURI), rem_gen.IitemIndex)
                 dt = New DataTable
 
-                ' This loop runs over every row in dtLines, not only the rows just imported.
-                ' Existing lines are re-verified and their notes, price type and discount are
-                ' overwritten.
-                For Each row In dtLines.Rows
+                ' This loop runs over only the rows just imported, so existing lines keep their
+                ' notes, price type and discount.
+                For importIndex As Integer = importStart To dtLines.Rows.Count - 1
+                    row = dtLines.Rows(importIndex)
                     dt.Clear()
                     dt = node.verifyItemNumber(CStr(row.Item("ItemNumber")), My.Settings.UserID, m_UserS).Copy
                     ' handle any service items 
@@ -249,6 +250,7 @@ Partial Public Class soe_entry_page
                     Exit Sub
                 End If
 
+                Dim importStart As Integer = dtLines.Rows.Count
                 dtLines.BeginLoadData()
                 For Each sel In Regex.Matches(filetext, pattern, RegexOptions.Multiline)
                     Dim values(6) As Object
@@ -285,7 +287,8 @@ Partial Public Class soe_entry_page
                 dt = New DataTable
 
 
-                For Each row In dtLines.Rows
+                For importIndex As Integer = importStart To dtLines.Rows.Count - 1
+                    row = dtLines.Rows(importIndex)
                     row.Item("OrderType") = dsoeAttributesCache.Tables(0).Rows(cmbLineOrderType.SelectedIndex).Item("OrderType")
                     row.Item("OrderTypeID") = cmbLineOrderType.SelectedValue
                     dt.Clear()
@@ -358,6 +361,7 @@ Partial Public Class soe_entry_page
         ' lookup fails.
         lblCreditLimit.Text = "Credit Limit: "
         lblRowCount.Text = "Row 0 of 0"
+        lblBalance.Text = ""
         lblType.Text = ""
         lblCreditLimit.Text = ""
         lblDiscount.Text = ""
