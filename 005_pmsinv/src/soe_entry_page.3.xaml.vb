@@ -73,8 +73,10 @@ Partial Public Class soe_entry_page
             ' which becomes 81. The header offsets below must stay in step with the cell rectangle
             ' widths used for the rows (j-10, j-20, j+10, j+60, 50, 110, j-30, j).
             j = CInt(j / 8)
-            e.Graphics.DrawString("Customer", font12cn, Brushes.Black, left, Top)
-            left += j - 10
+            If Me.chkAllCust.IsChecked Then
+                e.Graphics.DrawString("Customer", font12cn, Brushes.Black, left, Top)
+                left += j - 10
+            End If
             e.Graphics.DrawString("WorkOrderID", font12cn, Brushes.Black, left, Top)
             left += j - 20
             e.Graphics.DrawString("ItemNumber", font12cn, Brushes.Black, left, Top)
@@ -289,6 +291,10 @@ Partial Public Class soe_entry_page
                 Exit Sub
 
             End If
+            If adrTo < 0 Then
+                MessageBox.Show("Customer address not defined", "Document send", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
             If Not EMail.valid(dtLocations.Rows(adrTo)("eMail")) Then
                 MessageBox.Show("Customer email format incorrect", "Document send", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
@@ -376,6 +382,8 @@ Partial Public Class soe_entry_page
                 MessageBox.Show("Customer address not defined.", "Document create", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End If
+        Else
+            adrTo = -1
         End If
 
         If dtBadr.Rows(adrFr).Item(6) > "" Then
