@@ -99,6 +99,7 @@ Partial Public Class soe_entry_page
         d.ShowDialog()
         If d.DialogResult = Windows.Forms.DialogResult.OK Then
             If dtIndex.Rows.Count = 0 Then d.Dispose() : Exit Sub
+            addressIDCache = 0
             locations()
         End If
         d.Dispose()
@@ -145,7 +146,7 @@ Partial Public Class soe_entry_page
             'used in preview tab (orders) and quotes table
             Dim row As Integer = cmbAccountIDs.SelectedIndex
             If row < 0 Then Exit Sub
-            ' Addresses reload only when the account changes. The cache is set after a successful
+            ' Addresses reload only when the account changes or the cache is reset. The cache is set after a successful
             ' load, so a failed load is tried again next time.
             If addressIDCache = dtIndex.Rows(row)("AccountID") Then Exit Sub
 
@@ -283,10 +284,10 @@ Partial Public Class soe_entry_page
                 dgvPreview.CurrentCell.ErrorText = "--"
                 dgvPreview.CurrentCell.ErrorText = ""
                 findTotalValue()
-                Dim qtyavailable As Integer = getstock(dgvPreview.CurrentRow.Cells("ItemNumber").Value)
+                Dim qtyavailable As Integer = getstock(dgvPreview.Rows(e.RowIndex).Cells("ItemNumber").Value)
                 ' Free stock below the quantity only warns, because a backorder is allowed.
-                If qtyavailable < dgvPreview.SelectedRows(0).Cells("OrderQty").Value Then
-                    dgvPreview.SelectedRows(0).Cells("OrderQty").ErrorText = "Insufficient free stock: " + qtyavailable.ToString + " - backorder required"
+                If qtyavailable < qty Then
+                    dgvPreview.Rows(e.RowIndex).Cells("OrderQty").ErrorText = "Insufficient free stock: " + qtyavailable.ToString + " - backorder required"
                 End If
             End If
         ElseIf dgvPreview.Columns(e.ColumnIndex).Name = "ItemDiscount" Then
@@ -362,7 +363,7 @@ Partial Public Class soe_entry_page
                 lf = 1
                 If cmbNewItem.Text = "" Then Exit Sub
 
-                dt = io.verifyItemNumber(ItemNo, My.Settings.UserID, m_UserS).Copy
+                dt = io.verifyItemNumber(cmbNewItem.Text, My.Settings.UserID, m_UserS).Copy
             End If
 
             If dt.Rows.Count = 1 Then
