@@ -66,6 +66,9 @@ Partial Public Class soe_entry_page
         dgvPreview.FirstDisplayedScrollingRowIndex = goto_row - 1
         dgvPreview.CurrentCell = dgvPreview.Rows(goto_row - 1).Cells(0)
         setLineEditTextPositions()
+        ContractTest(dgvPreview.Rows(goto_row - 1).Cells("ItemNumber").Value)
+        findTotalValue()
+        matchPricing()
     End Sub
     Private Sub setLineEditTextPositions()
         Try
@@ -338,6 +341,9 @@ out:
     End Function
     Private Sub poS(ByVal i As Integer)
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
+        If cmbAddressType.SelectedIndex < 0 Then
+            Exit Sub
+        End If
         Using frmmas As New frmMasOEPOSDLG1
         frmmas.Lines = dtLines.Copy
         frmmas.UserID = My.Settings.UserID
@@ -407,6 +413,10 @@ out:
                 dtLines.Rows(i)("TaxCodeID") = 0
             End If
         Next
+
+        If cmbAddressType.SelectedIndex < 0 Then
+            Exit Sub
+        End If
 
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
         frmmas = New frmMasOEConfQuoteDLG
