@@ -164,7 +164,8 @@ Partial Public Class soe_entry_page
 
             End If
 
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
 
         End Try
 
@@ -259,15 +260,16 @@ Partial Public Class soe_entry_page
 
 
 
-            ' The second argument lets the reader detect the encoding from a byte order mark. If
-            ' this file is missing, the exception also skips the index99 file, leaving both lists
-            ' empty or partial.
-            sr = New StreamReader(My.Application.Info.DirectoryPath & "\" & Name & "_items_index99.txt", True)
-            While sr.Peek <> -1
-                line = sr.ReadLine()
-                cmbNewItem.Items.Add(line)
-            End While
-            sr.Close()
+            ' The second argument lets the reader detect the encoding from a byte order mark. A
+            ' missing items file is skipped, so the index99 file is still read.
+            If My.Computer.FileSystem.FileExists(My.Application.Info.DirectoryPath & "\" & Name & "_items_index99.txt") Then
+                sr = New StreamReader(My.Application.Info.DirectoryPath & "\" & Name & "_items_index99.txt", True)
+                While sr.Peek <> -1
+                    line = sr.ReadLine()
+                    cmbNewItem.Items.Add(line)
+                End While
+                sr.Close()
+            End If
             'get index 99 data 
             sr = New StreamReader(My.Application.Info.DirectoryPath & "\" & Name & "index99.txt", True)
             While sr.Peek <> -1
