@@ -41,7 +41,7 @@ Partial Public Class soe_entry_page
             printheader2 = "Account: " + dtIndex.Rows(rvIndex).Item("AccountName")
             standardPrint(True)
         ElseIf tb.Name.ToString = "TabPageQuote" Then
-            dtPrint = dtLines.Copy
+            dtPrint = dtQuotationsIndex.Copy
             printheader = "Quotations"
             printheader2 = "Account: " + dtIndex.Rows(rvIndex).Item("AccountName") + "   filter by status: " + cmbQuoteStatus.Text.ToString
             standardPrint(False)
@@ -53,7 +53,7 @@ Partial Public Class soe_entry_page
             printheader2 = "Account: " + dtIndex.Rows(rvIndex).Item("AccountName") + "    " + lblStatus.Text
             dgvSalesOrderhistoryPrint()                 ' printing with special datagrid
         ElseIf tb.Name.ToString = "TabPageContactLog" Then
-            dtPrint = dgvCRM.DataSource
+            dtPrint = DirectCast(dgvCRM.DataSource, DataTable).Copy
             printheader = "Contact History"
             printheader2 = "Account: " + dtIndex.Rows(rvIndex).Item("AccountName") + "    "
             standardPrint(True)
@@ -467,6 +467,7 @@ Partial Public Class soe_entry_page
                 End If
 
                 ' commence copy of characters from file to data table 
+                Dim firstNewLine As Integer = dtLines.Rows.Count
                 dtLines.BeginLoadData()
                 For Each m In Regex.Matches(strAllGridFile, strPattern, RegexOptions.Multiline)       ' this part gets the fields required
                     ' first element is the pattern that matches the entire file and is not when row value = contractNo 
@@ -512,6 +513,7 @@ Partial Public Class soe_entry_page
                 ' trim the itemNumber string  
                 ' think need same date else cannot add second record to list ( compensation transaction )
                 For Each dr In dtLines.Rows
+                    If dtLines.Rows.IndexOf(dr) < firstNewLine Then Continue For
                     ' if item is already in orders datatable 
                     ' if already in table
                     found = False
