@@ -95,7 +95,8 @@ Public Class soe_nc_quote_entry_page
                 Dim ns As NavigationService = NavigationService.GetNavigationService(Me)
                 ns.Navigate(NewPage)
             End If
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
 
@@ -613,6 +614,7 @@ Public Class soe_nc_quote_entry_page
                         MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Exit Sub
                 End If
+                Dim firstNew As Integer = dtLines.Rows.Count
                 dtLines.BeginLoadData()
                 Dim m As Match
                 For Each m In mCol
@@ -636,6 +638,7 @@ Public Class soe_nc_quote_entry_page
                 Dim vdt As New DataTable
                 Dim dr As DataRow
                 For Each dr In dtLines.Rows
+                    If dtLines.Rows.IndexOf(dr) < firstNew Then Continue For
                     vdt.Clear()
                     vdt = oc.verifyItemNumber(CStr(dr("ItemNumber")), My.Settings.UserID, m_UserS).Copy
                     ' No match marks the item invalid and zeroes price and unit quantity so totals
@@ -707,6 +710,7 @@ Public Class soe_nc_quote_entry_page
                         "Import CSV", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Exit Sub
                 End If
+                Dim firstNew As Integer = dtLines.Rows.Count
                 dtLines.BeginLoadData()
                 Dim m As Match
                 For Each m In mCol
@@ -723,6 +727,7 @@ Public Class soe_nc_quote_entry_page
                 Dim vdt As New DataTable
                 Dim dr As DataRow
                 For Each dr In dtLines.Rows
+                    If dtLines.Rows.IndexOf(dr) < firstNew Then Continue For
 
                     vdt.Clear()
 
@@ -891,7 +896,7 @@ Public Class soe_nc_quote_entry_page
                 findTotalValue()
                 StockValue = getstock(dgvPreview.CurrentRow.Cells("ItemNumber").Value)
                 ' With FullRowSelect the selected row is the row being edited.
-                If StockValue < dgvPreview.SelectedRows(0).Cells("OrderQty").Value Then
+                If StockValue < newInteger Then
                     dgvPreview.SelectedRows(0).Cells("OrderQty").ErrorText = "Insufficient free stock: " + StockValue.ToString + " - backorder required"
                 End If
 
@@ -906,6 +911,11 @@ Public Class soe_nc_quote_entry_page
                 findTotalValue()
 
         End Select
+    End Sub
+
+    Private Sub dgvPreview_CellValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvPreview.CellValidated
+        Dim q As Integer
+        If dgvPreview.Columns(e.ColumnIndex).Name = "OrderQty" AndAlso Integer.TryParse(Convert.ToString(dgvPreview.Rows(e.RowIndex).Cells(e.ColumnIndex).Value), q) Then findTotalValue()
     End Sub
 
     Private Sub cmbNewItem_SelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs)
@@ -1134,7 +1144,7 @@ Public Class soe_nc_quote_entry_page
         ' find row index identified by entry in the rowtextbox to the screen (not position in the array)
         If SharedFunctions.WholeNumber.valid(txtCurrentRowPreview.Text) = False Then Exit Sub
         Dim t As Integer = CInt(txtCurrentRowPreview.Text)
-        If t > dgvPreview.Rows.Count Then Exit Sub
+        If t < 1 OrElse t > dgvPreview.Rows.Count Then Exit Sub
         ' The typed row number is 1-based; the grid index is 0-based.
         dgvPreview.FirstDisplayedScrollingRowIndex = t - 1
         dgvPreview.CurrentCell = dgvPreview.Rows(t - 1).Cells(0)
@@ -1399,6 +1409,7 @@ Public Class soe_nc_quote_entry_page
             Exit Sub
         End Try
         saveQuotation(QuotationID)
+        If QuotationID = 0 Then Exit Sub
         txtNewQuoteRef.Text = "New Quote No: " + QuotationID.ToString
     End Sub
 
@@ -1426,6 +1437,7 @@ Public Class soe_nc_quote_entry_page
         Catch ex As Exception
             Dim strS As String = Me.Title + " , Error  - unable to save Quotation details. "
             ErrorMsgWrite.WriteMsg(strS, ex.Message, True)
+            Me.QuotationID = 0
         End Try
 
     End Sub
