@@ -101,7 +101,11 @@ Partial Public Class soe_quo_nc_edit_win_dlg
 
         Try
             Dim ns As NavigationService = NavigationService.GetNavigationService(Me)
-            ns.Navigate(New Uri(My.Settings.manualURL), UriKind.Absolute, True)
+            If ns IsNot Nothing Then
+                ns.Navigate(New Uri(My.Settings.manualURL), UriKind.Absolute, True)
+            Else
+                System.Diagnostics.Process.Start(My.Settings.manualURL)
+            End If
 
         Catch Exp As Exception
             Dim strMessage As String = Me.Title + " , Error  - unable to load help file url "
@@ -624,6 +628,8 @@ Partial Public Class soe_quo_nc_edit_win_dlg
             Exit Sub
         End If
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
+        ' Reload the lines so prices start from the stored values on every run.
+        loadQuotationItems()
         ' Add discount
         Using dlg As New frmSelectCustGLAccountDialog
         dlg.UserID = My.Settings.UserID
@@ -703,8 +709,8 @@ Partial Public Class soe_quo_nc_edit_win_dlg
     End Function
 
     ''' <summary>
-    ''' Converts prices in dtItems in place. The grid shows the converted prices afterwards, and
-    ''' each further run converts the current values again.
+    ''' Converts prices in dtItems in place. The grid shows the converted prices afterwards. Add
+    ''' To Customer reloads the stored lines first, so each run converts the stored prices.
     ''' </summary>
     Private Sub currCheck(ByVal conversionRate As Decimal)
         For r As Integer = 0 To dtItems.Rows.Count - 1
