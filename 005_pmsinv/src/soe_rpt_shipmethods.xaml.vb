@@ -72,7 +72,8 @@ Partial Public Class soe_rpt_shipmethods
                 Dim navService As NavigationService = navigationservice.GetNavigationService(Me)
                 navService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
 
         End Try
     End Sub
@@ -393,6 +394,7 @@ Partial Public Class soe_rpt_shipmethods
             wfdateTimeDayPicker.Format = DateTimePickerFormat.Custom
             wfdateTimeDayPicker.CustomFormat = "MMMM  yyyy"
             wfPicker2.Visibility = Windows.Visibility.Visible
+            wfdateTimeTillPeriodPicker.Visible = True
             wfdateTimeTillPeriodPicker.Format = DateTimePickerFormat.Custom
             wfdateTimeTillPeriodPicker.CustomFormat = "MMMM  yyyy"
 
