@@ -90,7 +90,9 @@ Public Partial Class soe_rpt_sum_page
                 ns.Navigate(New System.Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
+            Dim msg As String = Me.Title & " , Error  - unable to close"
 
+            ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
         End Try
 
 
