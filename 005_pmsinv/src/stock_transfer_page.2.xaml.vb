@@ -76,7 +76,9 @@ Partial Public Class stock_transfer_page
             Next
             ' The margin width is shared equally by the visible columns. Example: 650 wide with 6
             ' visible columns gives 108.33, stored as 108.
-            colwid = colwid / colcount
+            If colcount > 0 Then
+                colwid = colwid / colcount
+            End If
             For i = 0 To dtR.Columns.Count - 1
                 If dtR.Columns(i).ColumnMapping <> MappingType.Hidden Then
                     e.Graphics.DrawString(dtR.Columns(i).ColumnName.ToString, sfont, System.Drawing.Brushes.Black, cx, cy)
@@ -375,6 +377,7 @@ Partial Public Class stock_transfer_page
             Dim MsgString As String
             MsgString = Me.Title & " , Error  - unable to get addresses  "
             ErrorMsgWrite.WriteMsg(MsgString, ex.Message, True)
+            Return False
         End Try
         Return True
     End Function
@@ -613,6 +616,7 @@ Partial Public Class stock_transfer_page
         ' lf = 0 means the page is not ready or a value is being set from code, so tab changes do
         ' not reload anything.
         If lf = 0 Then Exit Sub
+        If e.OriginalSource IsNot Me.TabControl1 Then Exit Sub
         Dim tabChoice As TabItem = CType(Me.TabControl1.SelectedItem, TabItem)
         Dim tabname As String = tabChoice.Name.ToString
         loadPage(tabname)
