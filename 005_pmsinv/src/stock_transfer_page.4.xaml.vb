@@ -140,7 +140,8 @@ Partial Public Class stock_transfer_page
                     Next
                     Try
                         Me.dtDebits.EndLoadData()
-                    Catch
+                    Catch ex As Exception
+                        ErrorMsgWrite.WriteMsg("Import CSV - some imported rows do not meet the table constraints", ex.Message, True)
                     End Try
 
                 End If
@@ -182,8 +183,8 @@ Partial Public Class stock_transfer_page
                     Next
                     Try
                         Me.dtDebits.EndLoadData()
-                    Catch
-
+                    Catch ex As Exception
+                        ErrorMsgWrite.WriteMsg("Import CSV - some imported rows do not meet the table constraints", ex.Message, True)
                     End Try
 
                 End If
@@ -210,9 +211,11 @@ Partial Public Class stock_transfer_page
                     objOleDbConnection.Open()
 
 
-                    objOleDbDataAdapter.Fill(Me.dtDebits)
-
-                    objOleDbConnection.Close()
+                    Try
+                        objOleDbDataAdapter.Fill(Me.dtDebits)
+                    Finally
+                        objOleDbConnection.Close()
+                    End Try
 
                 End If
 
@@ -495,7 +498,7 @@ Partial Public Class stock_transfer_page
             ' The typed number is 1-based, so "3" selects grid index 2. Numbers above the row
             ' count are ignored.
             intRow = txtDebitCurrentRow.Text
-            If intRow <= dgvDebit.Rows.Count Then
+            If intRow >= 1 AndAlso intRow <= dgvDebit.Rows.Count Then
                 dgvDebit.FirstDisplayedScrollingRowIndex = intRow - 1
                 dgvDebit.CurrentCell = dgvDebit.Rows(intRow - 1).Cells(0)
                 Call setTextPosition()
