@@ -159,6 +159,7 @@ Partial Public Class stock_transfer_page
           _myService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
         End If
       Catch ex As Exception
+          ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
       End Try
     End Sub
 
