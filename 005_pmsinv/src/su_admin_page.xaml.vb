@@ -137,7 +137,8 @@ Partial Public Class su_admin_page
                 Dim nav As NavigationService = NavigationService.GetNavigationService(Me)
                 nav.Navigate(New System.Uri("HomePage.xaml", System.UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
 
