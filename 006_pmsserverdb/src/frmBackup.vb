@@ -82,9 +82,9 @@ Public Class frmBackup
         lbllastBackup.Text = "Last Backup :" & lastdDBBackup()
 
         lblTimerStatus.Text = "Stopped"
-        ' Elapsed runs on a thread-pool thread, not the UI thread, so backupDatabase touches
-        ' controls from there; this depends on cross-thread checks being turned off earlier in
-        ' Load.
+        ' SynchronizingObject makes Elapsed run on the UI thread, so backupDatabase can touch
+        ' controls from there.
+        t.SynchronizingObject = Me
         AddHandler t.Elapsed, AddressOf timerFired
         ' Must stay within the designer range of 1 to 23, or assigning it throws.
         numTimer.Value = 12
@@ -391,6 +391,8 @@ Public Class frmBackup
     Private Sub frmBackup_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         'save form settings
         saveIndexes()
+        t.Enabled = False
+        t.Dispose()
 
     End Sub
     ''' <summary>
