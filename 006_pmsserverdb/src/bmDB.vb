@@ -70,8 +70,8 @@ Public Class bmDB
         Dim cmd As SqlCommand = New SqlCommand(sSQL, conn)
 
 
-        cmd.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 30).Value = ItemNumber
-        cmd.Parameters.Add("@ChildItem", SqlDbType.VarChar, 30).Value = ChildItem
+        cmd.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 50).Value = ItemNumber
+        cmd.Parameters.Add("@ChildItem", SqlDbType.VarChar, 50).Value = ChildItem
         cmd.Parameters.Add("@Qty", SqlDbType.Int, 10).Value = Qty
         cmd.Parameters.Add("@userID", SqlDbType.Int, 10).Value = UserID
         cmd.CommandType = CommandType.Text
@@ -96,8 +96,8 @@ Public Class bmDB
         Dim conn As SqlConnection = New SqlConnection(My.Settings.currentDBStr)
         Dim cmd As SqlCommand = New SqlCommand("Delete bm_prs where ItemNumber = @ItemNumber and ChildItem = @ChildItem", conn)
 
-        cmd.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 30).Value = ItemNumber
-        cmd.Parameters.Add("@ChildItem", SqlDbType.VarChar, 30).Value = ChildItem
+        cmd.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 50).Value = ItemNumber
+        cmd.Parameters.Add("@ChildItem", SqlDbType.VarChar, 50).Value = ChildItem
         cmd.Parameters.Add("@UserID", SqlDbType.Int, 10).Value = UserID
         cmd.CommandType = CommandType.Text
         Try
