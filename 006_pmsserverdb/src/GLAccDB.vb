@@ -54,8 +54,8 @@ Public Class GLAccDB
     Public Shared Sub deleteAccount(ByVal AccountID As Integer, ByVal UserID As Integer, ByVal userS As String)
 
         Dim conn As New SqlConnection(My.Settings.currentDBStr)
-        ' Both deletes run as one batch with no transaction. If the second statement fails, the
-        ' account's transactions are already gone. Deleting them first means the account row is
+        ' Both deletes run as one batch in one transaction, so if the second statement fails the
+        ' account's transactions are restored. Deleting them first means the account row is
         ' never removed while transaction rows still point at it.
         Dim strSQL As String = "Delete gl_acc_trn where AccountID=@AccountID " & _
                                   "Delete gl_acc where AccountID = @AccountID"
@@ -66,8 +66,11 @@ Public Class GLAccDB
 
         Try
             conn.Open()
+            cmd.Transaction = conn.BeginTransaction()
             cmd.ExecuteNonQuery()
+            cmd.Transaction.Commit()
         Catch ex As Exception
+            If cmd.Transaction IsNot Nothing AndAlso cmd.Transaction.Connection IsNot Nothing Then cmd.Transaction.Rollback()
             Dim errmsg As String = "GlAccDB , Database Error 2"
             ErrorMsgWrite.WriteMsg(errmsg, ex.Message, False)
 
@@ -300,12 +303,14 @@ Public Class GLAccDB
         ' References start at 1 when gl_jr is empty and otherwise are max(JournalNo)+1. The row is
         ' inserted before the number is returned, so each call uses up a number even if the caller
         ' never uses it.
-        Dim cmd As New SqlCommand("Declare @ID int set @ID=isnull((Select max(JournalNo) from gl_jr),0) Insert gl_jr(JournalNo,DateRaised) Values(@ID+1,getdate()) Select @ID+1 as Ref", conn)
+        Dim cmd As New SqlCommand("Declare @ID int set @ID=isnull((Select max(JournalNo) from gl_jr with (updlock, holdlock)),0) Insert gl_jr(JournalNo,DateRaised) Values(@ID+1,getdate()) Select @ID+1 as Ref", conn)
         cmd.CommandType = CommandType.Text
 
         Try
             conn.Open()
+            cmd.Transaction = conn.BeginTransaction()
             Ref = CInt(cmd.ExecuteScalar)
+            cmd.Transaction.Commit()
         Catch ex As Exception
             Dim errmsg As String = "GlAccDB , Database Error  11"
             ErrorMsgWrite.WriteMsg(errmsg, ex.Message, False)
