@@ -79,15 +79,13 @@ Public Class AccAdmininstrationDB
         If tableName = "gl_acc_type" Then
             ' The new TypeID is the current maximum plus one (highest 7 gives 8; an empty table
             ' gives 1).
-            CmdStr = "Declare @ID int Set @ID=isnull((Select max(TypeID) from gl_acc_type),0) " & _
-            " Insert gl_acc_type(TypeID,TypeDesc, DateRaised, LowerLimit, UpperLimit)" & _
-            " Values(@ID+1,@attributename,getdate(),@intCode1,@intCode2)"
+            CmdStr = " Insert gl_acc_type(TypeID,TypeDesc, DateRaised, LowerLimit, UpperLimit)" & _
+            " Select isnull(max(TypeID),0)+1,@attributename,getdate(),@intCode1,@intCode2 from gl_acc_type with (updlock, holdlock)"
         ElseIf tableName = "gl_defaults" Then
             ' "gl_defaults" writes to the gl_acc_defaults table; only this name and "gl_acc_type"
             ' build a statement.
-            CmdStr = "Declare @ID int Set @ID=isnull((Select max(DefaultID) from gl_acc_defaults),0) " & _
-            " Insert gl_acc_defaults(DefaultID,Description, DateRaised) " & _
-            "Values(@ID+1,@attributename,getdate())"
+            CmdStr = " Insert gl_acc_defaults(DefaultID,Description, DateRaised) " & _
+            "Select isnull(max(DefaultID),0)+1,@attributename,getdate() from gl_acc_defaults with (updlock, holdlock)"
         End If
 
         cmd = New SqlCommand(CmdStr, conn)
