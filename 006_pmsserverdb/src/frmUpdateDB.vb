@@ -127,6 +127,7 @@ Public Class frmUpdateDB
 
 
         Dim constDB As SqlConnectionStringBuilder = New SqlConnectionStringBuilder
+        Dim connection As New SqlConnection()
         Try
             Try
                 Cursor.Current = Cursors.WaitCursor
@@ -147,7 +148,6 @@ Public Class frmUpdateDB
                 Exit Sub
             End Try
 
-            Dim connection As New SqlConnection()
             connection.ConnectionString = constDB.ConnectionString
             'att prev database
             connection.Open()
@@ -189,6 +189,8 @@ Public Class frmUpdateDB
             Dim message As String = Me.Text & " ,  Error - unable to update database "
             ErrorMsgWrite.WriteMsg(message, ex.Message.ToString, True)
 
+        Finally
+            connection.Close()
         End Try
 
     End Sub
@@ -235,8 +237,9 @@ Public Class frmUpdateDB
     Private Sub detachCurrentDB()
 
 
+        Dim connection As New SqlConnection()
         Try
-            Dim connection As New SqlConnection(My.Settings.currentDBStr)
+            connection.ConnectionString = My.Settings.currentDBStr
             connection.Open()
 
             ' Errors are logged and not rethrown, so the caller cannot tell whether the detach
@@ -252,6 +255,8 @@ Public Class frmUpdateDB
         Catch ex2 As Exception
             Dim message2 As String = Me.Text & " ,  Error - unable to detach database "
             ErrorMsgWrite.WriteMsg(message2, ex2.Message.ToString, True)
+        Finally
+            connection.Close()
         End Try
     End Sub
 #End Region
