@@ -36,9 +36,9 @@ Public Shared Function GLperiods(ByVal startGL As Date) As DataTable
             dtWorkDate = dtWorkDate.AddMonths(-1)
         Next
         Dim j As Integer = 1
-        ' dtWorkDate is always the first of a month at midnight. A start on the 15th therefore
-        ' stops before its own month.
-        Do While dtWorkDate >= startGL
+        ' dtWorkDate is always the first of a month at midnight, so it is compared with the first
+        ' of startGL's month. A start on the 15th still lists its own month.
+        Do While dtWorkDate >= New Date(startGL.Year, startGL.Month, 1)
             Dim dr As DataRow = dt1.NewRow
             ' The first 12 rows of this loop say "prev yr", and older rows show their year.
             If j > 12 Then
