@@ -681,13 +681,14 @@ Public Class frmcuContractsDLG
         frmSelectItem.ShowDialog()
         If frmSelectItem.DialogResult = Windows.Forms.DialogResult.OK Then
             ' The picker's cancel flag is honoured even when it returns OK.
-            If frmSelectItem.cancel = True Then Exit Sub
+            If frmSelectItem.cancel = True Then frmSelectItem.Dispose() : Exit Sub
             Me.m_ItemNumber = frmSelectItem.ItemNo
             Me.m_ItemDesc = frmSelectItem.ItemDesc
             Me.m_Unit = frmSelectItem.Unit
             Me.lblNewItem.Text = "New Item: " + Me.m_ItemNumber + "   " + Me.m_ItemDesc
             NewItemCaptionText()
         End If
+        frmSelectItem.Dispose()
         ' This keeps this dialog open after the item picker closes.
         Me.DialogResult = Windows.Forms.DialogResult.None
     End Sub
@@ -701,7 +702,7 @@ Public Class frmcuContractsDLG
         find.UserS = Me.m_UserS
         find.ShowDialog()
         If find.DialogResult = Windows.Forms.DialogResult.OK Then
-            If find.Cancel = True Then Exit Sub
+            If find.Cancel = True Then find.Dispose() : Exit Sub
             Me.m_ItemNumber = find.findItem
             Me.m_ItemDesc = find.ItemDesc
             Me.m_Unit = find.itemUnit
@@ -709,6 +710,7 @@ Public Class frmcuContractsDLG
             Me.lblNewItem.Text = "New Item: " + Me.m_ItemNumber + "   " + Me.m_ItemDesc
 
         End If
+        find.Dispose()
         Me.DialogResult = Windows.Forms.DialogResult.None
     End Sub
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
