@@ -394,6 +394,7 @@ Public Class frmproCompletedDLG
                     If frm.DialogResult = Windows.Forms.DialogResult.OK Then
                         If frm.cancel = True Then
                             DialogResult = Windows.Forms.DialogResult.None
+                            frm.Dispose()
                             Exit Sub
                         Else
                             SKU = frm.StoreLocation
@@ -401,8 +402,10 @@ Public Class frmproCompletedDLG
                         End If
                     Else
                         DialogResult = Windows.Forms.DialogResult.None
+                        frm.Dispose()
                         Exit Sub
                     End If
+                    frm.Dispose()
                 End If
             End If
 
@@ -730,10 +733,12 @@ Public Class frmproCompletedDLG
         frm2.ShowDialog()
         If frm2.DialogResult = Windows.Forms.DialogResult.OK Then
             If frm2.cancel = True Then
+                frm2.Dispose()
                 Return False
 
             End If
         End If
+        frm2.Dispose()
         Return True
 
     End Function
