@@ -711,6 +711,7 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
             lblNewItem.Text = "New Item: " + m_ItemNumber + "   " + m_ItemDesc
 
         End If
+        SelectItem.Dispose()
         DialogResult = DialogResult.None
     End Sub
     Private Sub cmdViewAdditionalSearch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAdditionalSearch.Click
@@ -725,7 +726,7 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
 
         If SelectItem.DialogResult = Windows.Forms.DialogResult.OK Then
             ' The search form's Cancel flag is checked even when it returns OK.
-            If SelectItem.Cancel Then Exit Sub
+            If SelectItem.Cancel Then SelectItem.Dispose() : Exit Sub
             m_ItemNumber = SelectItem.findItem
             m_ItemDesc = SelectItem.ItemDesc
             m_Unit = SelectItem.itemUnit
@@ -733,6 +734,7 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
             lblNewItem.Text = "New Item: " + m_ItemNumber + "   " + m_ItemDesc
 
         End If
+        SelectItem.Dispose()
         DialogResult = DialogResult.None
     End Sub
 
