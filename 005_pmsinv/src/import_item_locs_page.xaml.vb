@@ -65,6 +65,7 @@ Partial Public Class import_item_locs_page
         Dim frm As New frmAdmin
         If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
         End If
+        frm.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
@@ -74,7 +75,9 @@ Partial Public Class import_item_locs_page
                 Dim ns As NavigationService = NavigationService.GetNavigationService(Me)
                 ns.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -149,10 +152,11 @@ Partial Public Class import_item_locs_page
 
     End Sub
     Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        Dim font As Font = New Font("Times New Roman", 14, FontStyle.Bold)
+        Dim secondfont As Font = New Font("Arial", 10)
+        Dim thirdfont As Font = New Font("Arial", 7)
+        Dim stringFormat As StringFormat = New StringFormat
         Try
-            Dim font As Font = New Font("Times New Roman", 14, FontStyle.Bold)
-            Dim secondfont As Font = New Font("Arial", 10)
-            Dim thirdfont As Font = New Font("Arial", 7)
             Dim leftMargin As Single = e.MarginBounds.Left
             Dim topMargin As Single = e.MarginBounds.Top
             Dim stringheight As Single = thirdfont.GetHeight(e.Graphics)
@@ -190,7 +194,6 @@ Partial Public Class import_item_locs_page
             topMargin = topMargin + stringheight2
             leftMargin = e.MarginBounds.Left
             '= Column headers - end  
-            Dim stringFormat As StringFormat = New StringFormat
             ' Rows that fit above the footer; each row takes two small-font line heights, and 25
             ' units are kept for the footer line at Bottom - 15 and the text at Bottom. Example:
             ' Bottom 800, topMargin 180 and a line height of 11 give (800 - 25 - 180) / 22 =
@@ -239,6 +242,11 @@ Partial Public Class import_item_locs_page
         Catch ex As Exception
             Dim strMsg As String = Title & " , Error  - unable to print transactions  "
             WriteMsg(strMsg, ex.Message, True)
+        Finally
+            font.Dispose()
+            secondfont.Dispose()
+            thirdfont.Dispose()
+            stringFormat.Dispose()
         End Try
     End Sub
 #Region "Page"
@@ -785,6 +793,7 @@ Partial Public Class import_item_locs_page
         Dim frm As New frmPlantSetUp
         If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
         End If
+        frm.Dispose()
     End Sub
     ''' <summary>
     ''' Headers are the visible column names, the same names the CSV header check and the Excel
@@ -858,7 +867,13 @@ Partial Public Class import_item_locs_page
     Private Sub btnGo_Click(sender As Object, e As System.EventArgs)
         Dim rem_inv As rem_gen.IitemIndex = Activator.GetObject(GetType(rem_gen.IitemIndex), locationURI)
         Dim dtItemNo As New DataTable
-        dtItemNo = rem_inv.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
+        Try
+            dtItemNo = rem_inv.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
+        Catch ex As Exception
+            Dim strMsg As String = Title & " , Error  - unable to verify item "
+            WriteMsg(strMsg, ex.Message, True)
+            Exit Sub
+        End Try
         If dtItemNo.Rows.Count = 0 Then
             txtNewItem.Text = findItem(txtNewItem.Text)
             If txtNewItem.Text = "" Then Exit Sub
@@ -876,7 +891,7 @@ Partial Public Class import_item_locs_page
             Dim dt2 As New DataTable
             dt2 = rem_inv.loadItemIndex(My.Settings.UserID, m_UserS, findString, "", "", 0, 1, 0, 1).Copy
             If dt2.Rows.Count > 0 Then
-                Dim frm As New frmFindItem
+                Using frm As New frmFindItem
                 frm.DataGrid1.DataSource = dt2
                 If frm.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     Dim rowIndex As Integer = frm.DataGrid1.CurrentRowIndex
@@ -886,6 +901,7 @@ Partial Public Class import_item_locs_page
                         Return frm.DataGrid1.Item(rowIndex, 0)
                     End If
                 End If
+                End Using
             Else
                 MessageBox.Show("Item not found.", "Inventory Search", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return ""
@@ -925,7 +941,7 @@ Partial Public Class import_item_locs_page
         frm.UserS = m_UserS
         frm.ShowDialog()
         If frm.DialogResult = System.Windows.Forms.DialogResult.OK Then
-            If frm.Cancel = True Then Exit Sub
+            If frm.Cancel = True Then frm.Dispose() : Exit Sub
             Try
                 NewItemEntry(frm.findItem, frm.ItemDesc)
             Catch ex As Exception
@@ -933,6 +949,7 @@ Partial Public Class import_item_locs_page
                 WriteMsg(strMsg, ex.Message, True)
             End Try
         End If
+        frm.Dispose()
     End Sub
 
     '= Updated entry and fill item details
