@@ -76,6 +76,7 @@ Partial Public Class import_items_page
 
 
         End If
+        AdminForm.Dispose()
 
     End Sub
 
@@ -89,7 +90,9 @@ Partial Public Class import_items_page
                 nav = System.Windows.Navigation.NavigationService.GetNavigationService(Me)
                 nav.Navigate(New System.Uri("HomePage.xaml", System.UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(sender As System.Object, e As System.EventArgs)
@@ -1035,8 +1038,11 @@ Partial Public Class import_items_page
                     ' Closing brackets are stripped so the name cannot end the bracket early.
                     Dim adapter As New System.Data.OleDb.OleDbDataAdapter("Select * from [" & txtWorkSheetName.Text.Replace("]", "") & "$]", connectionstring)
                     conn.Open()
-                    adapter.Fill(dtRecords)
-                    conn.Close()
+                    Try
+                        adapter.Fill(dtRecords)
+                    Finally
+                        conn.Close()
+                    End Try
 
                 End If
             End If
