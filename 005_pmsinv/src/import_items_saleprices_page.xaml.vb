@@ -89,6 +89,7 @@ Partial Public Class import_items_saleprices_page
         If frmAdmin.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 
         End If
+        frmAdmin.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -101,7 +102,9 @@ Partial Public Class import_items_saleprices_page
                 navService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
 
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
@@ -1288,6 +1291,8 @@ Partial Public Class import_items_saleprices_page
                 rkSubKey.SetValue("ty", cmbPriceType.SelectedIndex.ToString)
                 ' Close key.
                 rkSubKey.Close()
+                swBeltevex.Close()
+                swSource.Close()
             End If
         Catch ex As Exception
         End Try
