@@ -64,6 +64,7 @@ Public Partial Class in_rpt_assy
         frmres = myform.ShowDialog()
         If frmres = Windows.Forms.DialogResult.OK Then
         End If
+        myform.Dispose()
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
@@ -74,6 +75,8 @@ Public Partial Class in_rpt_assy
                 myNav.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -539,9 +542,10 @@ Public Partial Class in_rpt_assy
         Dim frmres As System.Windows.Forms.DialogResult
         frmres = myform.ShowDialog()
         If frmres = Windows.Forms.DialogResult.OK Then
-            If myform.cancel = True Then Exit Sub
+            If myform.cancel = True Then myform.Dispose() : Exit Sub
             loadChild(myform.ItemNo, myform.ItemDesc, dgvIndex.SelectedRows(0).Cells("ItemNumber").Value, myform.ProcessID)
         End If
+        myform.Dispose()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
     Private Sub loadChild(ByVal ItemNo As String, ByVal ItemDesc As String, ByVal ParentItem As String, ByVal ProcessID As String)
