@@ -140,6 +140,7 @@ Partial Public Class inv_consignment_stock_page
         Dim xForm As New frmAdmin
         If xForm.ShowDialog = DialogResult.OK Then
         End If
+        xForm.Dispose()
 
     End Sub
 
@@ -153,7 +154,8 @@ Partial Public Class inv_consignment_stock_page
             End If
 
         Catch ex As Exception
-
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
