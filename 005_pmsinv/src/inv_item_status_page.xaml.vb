@@ -79,6 +79,7 @@ Partial Public Class inv_item_status_page
         Dim cInfo As New frmAdmin
         If cInfo.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
         End If
+        cInfo.Dispose()
     End Sub
     Private Sub mnuClose_Click(sender As System.Object, e As System.EventArgs)
         Try
@@ -89,8 +90,9 @@ Partial Public Class inv_item_status_page
                 nav.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
 
-        Catch
-
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(sender As System.Object, e As System.EventArgs)
