@@ -52,6 +52,7 @@ Public Class inv_main_page
         If dlgConnect.ShowDialog = System.Windows.Forms.DialogResult.OK Then
 
         End If
+        dlgConnect.Dispose()
 
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
