@@ -146,7 +146,9 @@ Partial Public Class inv_order_stat_page
                 ns = NavigationService.GetNavigationService(Me)
                 ns.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
