@@ -112,7 +112,9 @@ Partial Public Class inv_receiving_page
                 Dim mainPage As System.Windows.Navigation.NavigationService = System.Windows.Navigation.NavigationService.GetNavigationService(Me)
                 mainPage.Navigate(New System.Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(ByVal sender As Object, ByVal e As System.EventArgs)
