@@ -89,6 +89,7 @@ Inherits Page
         If f.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
         End If
+        f.Dispose()
 
     End Sub
 
@@ -104,7 +105,8 @@ Inherits Page
             End If
 
         Catch ex As Exception
-
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
