@@ -85,8 +85,9 @@ Partial Public Class inv_rpt_stock_val
                 Dim NavigationService As System.Windows.Navigation.NavigationService = System.Windows.Navigation.NavigationService.GetNavigationService(Me)
                 NavigationService.Navigate(New System.Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
-            ''no need to discdontinued code
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
