@@ -117,7 +117,9 @@ Partial Public Class inv_rpt_stocktake
                 pageHome.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
 
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
