@@ -156,8 +156,9 @@ Partial Public Class inv_saleprice_page
                 Dim navService = NavigationService.GetNavigationService(Me)
                 navService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
-
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
@@ -1379,7 +1380,8 @@ Partial Public Class inv_saleprice_page
             Dim info As New ProcessStartInfo(fullpath)
             prc.StartInfo = info
             prc.Start()
-        Catch
+        Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show("Unable to open PDF file: " & ex.Message, Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
