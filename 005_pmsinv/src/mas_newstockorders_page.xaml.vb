@@ -92,7 +92,8 @@ Partial Public Class mas_newstockorders_page
                 navWindow.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
-
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(sender As System.Object, e As System.EventArgs)
@@ -555,6 +556,7 @@ Partial Public Class mas_newstockorders_page
     Private Sub btnGo_Click(sender As System.Object, e As System.EventArgs)
         Dim litemIndex As IitemIndex = CType(Activator.GetObject(GetType(IitemIndex), locationURI), IitemIndex)
         Dim dt As New DataTable
+        Try
         dt = litemIndex.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
         If dt.Rows.Count = 0 Then
             'look for item
@@ -562,6 +564,10 @@ Partial Public Class mas_newstockorders_page
             If txtNewItem.Text = "" Then Exit Sub
             dt = litemIndex.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
         End If
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to verify item ", ex.Message, True)
+            Exit Sub
+        End Try
         If dt.Rows.Count > 0 Then
             Dim BuildBuy As String = ""
             If dt.Rows(0).Item("BuildBuy") = 0 Then
