@@ -86,7 +86,9 @@ Partial Public Class mas_rpt_deliveries
             Dim nav As System.Windows.Navigation.NavigationService = System.Windows.Navigation.NavigationService.GetNavigationService(Me)
             nav.Navigate(New System.Uri("HomePage.xaml", UriKind.Relative))
 
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
