@@ -65,7 +65,8 @@ Partial Public Class mas_rpt_grossprofit_page
                 nav.Navigate(New System.Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
-
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
