@@ -59,7 +59,8 @@ Partial Public Class mas_rpt_orders_comp
                 nvSrvGB.Navigate(New System.Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
-
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
