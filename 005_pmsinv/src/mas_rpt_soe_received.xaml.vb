@@ -88,8 +88,9 @@ Public Class mas_rpt_soe_received
                 removeService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
 
-        Catch
-            'do nothing
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
