@@ -76,8 +76,9 @@ Partial Public Class mas_rpt_soe_shipped
                 ns.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
 
-        Catch
-
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
 
     End Sub
