@@ -134,8 +134,9 @@ Public Class new_records_main_page
             End If
 
 
-        Catch
-
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
