@@ -92,7 +92,9 @@ Partial Public Class plant_assets_admin_page
             Dim ns As System.Windows.Navigation.NavigationService
             ns = System.Windows.Navigation.NavigationService.GetNavigationService(Me)
             ns.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
