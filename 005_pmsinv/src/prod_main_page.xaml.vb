@@ -70,9 +70,10 @@ Class prod_main_page
         Dim myfrmProgress As New frmAdmin
         If myfrmProgress.ShowDialog = Windows.Forms.DialogResult.OK Then
         End If
+        myfrmProgress.Dispose()
     End Sub
     ''' <summary>
-    ''' Goes back in history when possible, else to the home page. Any navigation error is ignored.
+    ''' Goes back in history when possible, else to the home page. A navigation error is logged.
     ''' </summary>
     Private Sub mnuClose_Click(sender As Object, e As EventArgs)
         Try
@@ -83,7 +84,8 @@ Class prod_main_page
                 myNav.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
-            'do nothing
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(sender As Object, e As EventArgs)
