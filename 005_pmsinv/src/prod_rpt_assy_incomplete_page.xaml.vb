@@ -75,6 +75,7 @@ Partial Public Class prod_rpt_assy_incomplete_page
         If adminform.ShowDialog() = Forms.DialogResult.OK Then
 
         End If
+        adminform.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -86,7 +87,9 @@ Partial Public Class prod_rpt_assy_incomplete_page
                 Dim nav As NavigationService = NavigationService.GetNavigationService(Me)
                 nav.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
