@@ -87,6 +87,7 @@ Public Class prod_sro_page
 
         If frmAdmin.ShowDialog = Windows.Forms.DialogResult.OK Then
         End If
+        frmAdmin.Dispose()
     End Sub
     '
     ' ---- Close current page
@@ -101,7 +102,9 @@ Public Class prod_sro_page
 
                 navService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
