@@ -173,6 +173,7 @@ Partial Public Class pur_backorders_print_page
         If AdminWin.ShowDialog = Forms.DialogResult.OK Then
             'data saved to registry keys - ignore, done in OK command
         End If
+        AdminWin.Dispose()
 
     End Sub
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -184,7 +185,9 @@ Partial Public Class pur_backorders_print_page
                 Dim navigator As NavigationService = NavigationService.GetNavigationService(Me)
                 navigator.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
