@@ -266,12 +266,17 @@ Partial Public Class pur_backorders_print_page
         End If
 
 
+        Try
         Dim isob As IBse = _
               Activator.GetObject(GetType(IBse), _
               locationURI)
 
         ' Logged only after output succeeded, because a failed print or PDF exits above.
         isob.documentLogInsert(item_str, filepath, "pur", My.Settings.UserID, My.Computer.Name, sdate_str)
+        Catch ex As Exception
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            ErrorMsgWrite.WriteMsg(Title & " , Error  - unable to save document log entry ", ex.Message, True)
+        End Try
 
         ' With the table empty, another click stops at the "No Order Lines" check.
         dtPreview.Clear()
