@@ -89,7 +89,8 @@ Class pur_list_full_page
             End If
 
         Catch ex As Exception
-
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
