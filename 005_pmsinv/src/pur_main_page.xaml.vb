@@ -67,6 +67,7 @@ Partial Public Class pur_main_page
         If frmAdmin.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 
         End If
+        frmAdmin.Dispose()
 
     End Sub
 
@@ -78,7 +79,9 @@ Partial Public Class pur_main_page
                 Dim nsPage As NavigationService = NavigationService.GetNavigationService(Me)
                 nsPage.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
 
     End Sub
