@@ -55,6 +55,7 @@ Partial Public Class pur_rpt_sum_page
         If load.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
         End If
+        load.Dispose()
     End Sub
 
     Private Sub mnuClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -65,7 +66,9 @@ Partial Public Class pur_rpt_sum_page
                 Dim navigate__1 As NavigationService = NavigationService.GetNavigationService(Me)
                 navigate__1.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
