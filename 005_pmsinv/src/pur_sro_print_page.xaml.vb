@@ -182,6 +182,8 @@ Partial Public Class pur_sro_print_page
                 ns.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
+            Dim strSource As String = Me.Title & " , Error  - unable to close"
+            WriteMsg(strSource, ex.Message, True)
         End Try
     End Sub
 
