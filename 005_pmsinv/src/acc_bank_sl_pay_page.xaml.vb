@@ -72,6 +72,7 @@ Public Class acc_bank_sl_pay_page
                     ' The stored filter is written by saveIndexes as "1" or "0" and converts
                     ' back to the checkbox state.
                     chkSearchBy.IsChecked = i
+                    subKey.Close()
                 End If
             Catch ex As Exception
             End Try
@@ -116,6 +117,7 @@ Public Class acc_bank_sl_pay_page
                 navService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
 
@@ -188,11 +190,11 @@ Public Class acc_bank_sl_pay_page
     Private Sub dgvPreview_Print _
            (ByVal sender As Object, _
            ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        Dim printFont As New System.Drawing.Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)
+        Dim tFont As New System.Drawing.Font("Arial", 10)
+        Dim printFontS As New System.Drawing.Font("Arial", 7)
+        Dim printFormat As New System.Drawing.StringFormat
         Try
-            Dim printFont As New System.Drawing.Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)
-            Dim tFont As New System.Drawing.Font("Arial", 10)
-            Dim printFontS As New System.Drawing.Font("Arial", 7)
-            Dim printFormat As New System.Drawing.StringFormat
             Dim cCount As Integer
             Dim leftMargin As Single = e.MarginBounds.Left
             Dim topMargin As Single = e.MarginBounds.Top
@@ -298,6 +300,11 @@ Public Class acc_bank_sl_pay_page
             e.Graphics.DrawString("Date Printed: " + Now() + "  Printed by: " + My.Settings.UserName, printFontS, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
         Catch ex As Exception
             ErrorMsgWrite.WriteMsg(Title & " , Error  - unable to print transactions  ", ex.Message, True)
+        Finally
+            printFont.Dispose()
+            tFont.Dispose()
+            printFontS.Dispose()
+            printFormat.Dispose()
         End Try
 
     End Sub
