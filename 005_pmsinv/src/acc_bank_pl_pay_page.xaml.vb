@@ -105,7 +105,7 @@ Partial Public Class acc_bank_pl_pay_page
             End If
 
         Catch ex As Exception
-
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
 
@@ -192,12 +192,12 @@ Partial Public Class acc_bank_pl_pay_page
     End Sub
 
     Private Sub dgvPreview_Print(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        Dim f10b As New Drawing.Font("Times New Roman", 14, Drawing.FontStyle.Bold)
+        Dim f10 As New Drawing.Font("Arial", 10)
+        Dim fsm As New Drawing.Font("Arial", 7)
         Try
 
 
-            Dim f10b As New Drawing.Font("Times New Roman", 14, Drawing.FontStyle.Bold)
-            Dim f10 As New Drawing.Font("Arial", 10)
-            Dim fsm As New Drawing.Font("Arial", 7)
             Dim numColumnstoprint As Integer
             Dim x As Single = e.MarginBounds.Left
             Dim y As Single = e.MarginBounds.Top
@@ -329,14 +329,15 @@ Partial Public Class acc_bank_pl_pay_page
             e.Graphics.DrawString("Page: " & pc.ToString, fsm, Drawing.Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             e.Graphics.DrawString("Date Printed: " _
             & Now() & "  Printed by: " & My.Settings.UserName, fsm, Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
-            f10b.Dispose()
-            f10.Dispose()
-            fsm.Dispose()
             ss.Dispose()
 
         Catch ex As Exception
             Dim ErrorString As String = Title & " , Error  - unable to print transactions  "
             ErrorMsgWrite.WriteMsg(ErrorString, ex.Message, True)
+        Finally
+            f10b.Dispose()
+            f10.Dispose()
+            fsm.Dispose()
         End Try
     End Sub
 
