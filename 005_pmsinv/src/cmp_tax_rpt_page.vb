@@ -109,7 +109,7 @@ Public Class cmp_tax_rpt_page
             End If
 
         Catch ex As Exception
-
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(ByVal sender As System.Object, _
@@ -609,6 +609,7 @@ Public Class cmp_tax_rpt_page
                 lp += 1
 
             End While
+            myString.Dispose()
 
             ' HasMorePages makes the PrintDocument raise PrintPage again for the next page, which
             ' starts at lp.
