@@ -139,6 +139,7 @@ Partial Public Class acc_sales_invoices_page
                 ns.Navigate(New System.Uri("HomePage.xaml", System.UriKind.Relative))
             End If
         Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
 
