@@ -79,8 +79,8 @@ Class acc_admin_attributes_page
                 Win1 = System.Windows.Navigation.NavigationService.GetNavigationService(Me)
                 Win1.Navigate(New System.Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
-
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
 
 
