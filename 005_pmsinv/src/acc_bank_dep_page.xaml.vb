@@ -121,7 +121,8 @@ Public Class acc_bank_dep_page
                 _navService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
 
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
 
