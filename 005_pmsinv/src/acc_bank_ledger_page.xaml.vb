@@ -92,8 +92,8 @@ Partial Public Class acc_bank_ledger_page
             End If
 
 
-        Catch
-
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
 
