@@ -88,7 +88,7 @@ Partial Public Class acc_bank_main_page
                 nav.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
-
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
 
     End Sub
