@@ -155,6 +155,7 @@ Partial Public Class acc_creditnote_page
 
             End If
         Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
