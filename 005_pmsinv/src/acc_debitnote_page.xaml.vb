@@ -157,7 +157,8 @@ Partial Public Class acc_debitnote_page
                 myservice = Windows.Navigation.NavigationService.GetNavigationService(CType(Me, DependencyObject))
                 myservice.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
 
