@@ -131,7 +131,8 @@ Partial Public Class acc_general_ledger_page
                 NavService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
 
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
 
 
