@@ -72,7 +72,8 @@ Partial Public Class acc_generaljournal_entry_page
                 Dim mNService As NavigationService = NavigationService.GetNavigationService(Me)
                 mNService.Navigate(New System.Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
 
     End Sub
