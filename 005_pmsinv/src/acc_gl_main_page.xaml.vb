@@ -72,7 +72,8 @@ Public Class acc_gl_main_page
                 nav = System.Windows.Navigation.NavigationService.GetNavigationService(Me)
                 nav.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
