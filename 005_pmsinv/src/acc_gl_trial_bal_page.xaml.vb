@@ -109,6 +109,7 @@ Public Class acc_gl_trial_bal_page
                 ns.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
