@@ -99,6 +99,7 @@ Partial Public Class acc_main_page
                 nvs.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
 
