@@ -86,8 +86,8 @@ Partial Public Class acc_pl_main_page
                 nav.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
 
-        Catch
-
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
 
