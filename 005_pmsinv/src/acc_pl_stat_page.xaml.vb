@@ -156,7 +156,8 @@ Partial Public Class acc_pl_stat_page
                 Dim nvs As NavigationService = NavigationService.GetNavigationService(Me)
                 nvs.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(ByVal sender As Object, ByVal e As System.EventArgs)
