@@ -68,7 +68,8 @@ Partial Public Class acc_purchase_journal_dr_page
                 Dim objService As NavigationService = NavigationService.GetNavigationService(Me)
                 objService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
 
     End Sub
