@@ -75,6 +75,7 @@ Partial Public Class acc_purchase_journal_page
                 objNavigate.Navigate(New Uri("HomePage.xaml", System.UriKind.Relative))
             End If
         Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
 
