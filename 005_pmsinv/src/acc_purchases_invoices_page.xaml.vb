@@ -100,7 +100,8 @@ Public Class acc_purchases_invoices_page
                 Dim ns As NavigationService = NavigationService.GetNavigationService(Me)
                 ns.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(sender As Object, e As EventArgs)
