@@ -76,7 +76,8 @@ Partial Public Class acc_rpt_2yr_page
                 Dim objns As NavigationService = NavigationService.GetNavigationService(Me)
                 objns.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(ByVal sender As Object, ByVal e As System.EventArgs)
