@@ -73,8 +73,8 @@ Partial Public Class acc_rpt_baddebts
                 ns.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
 
-        Catch
-
+        Catch ex As Exception
+            WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
             Exit Sub
         End Try
     End Sub
