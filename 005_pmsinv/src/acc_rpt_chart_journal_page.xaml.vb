@@ -87,8 +87,8 @@ Public Class acc_rpt_chart_journal_page
                 Dim ns As System.Windows.Navigation.NavigationService = System.Windows.Navigation.NavigationService.GetNavigationService(Me)
                 ns.Navigate(New Uri("HomePage.xaml", System.UriKind.Relative))
             End If
-        Catch
-            ' Do nothing
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
 
         End Try
     End Sub
