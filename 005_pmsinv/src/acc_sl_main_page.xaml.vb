@@ -94,7 +94,7 @@ Partial Public Class acc_sl_main_page
             End If
 
         Catch ex As Exception
-
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
 
     End Sub
