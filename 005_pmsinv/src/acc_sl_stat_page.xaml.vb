@@ -152,6 +152,7 @@ Partial Public Class acc_sl_stat_page
                 ns.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
 
     End Sub
