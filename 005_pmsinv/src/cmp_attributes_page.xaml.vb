@@ -93,8 +93,8 @@ Partial Public Class cmp_attribues_page
                 Dim nsMaster As NavigationService = NavigationService.GetNavigationService(Me)
                 nsMaster.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
-
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
 
