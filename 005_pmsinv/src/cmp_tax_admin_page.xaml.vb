@@ -82,7 +82,8 @@ Public Class cmp_tax_admin_page
             End If
 
 
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
 
 
