@@ -89,7 +89,8 @@ Partial Public Class cmp_usermgt_page
                 myPage1.Navigate(New System.Uri("HomePage.xaml", UriKind.Relative))
             End If
 
-        Catch
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
 
     End Sub
