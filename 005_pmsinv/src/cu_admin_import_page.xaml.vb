@@ -80,8 +80,8 @@ Class cu_admin_import_page
                     NavigationService.GetNavigationService(Me)
                 AdminBrowser.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
-        Catch
-
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
 
@@ -673,11 +673,11 @@ Class cu_admin_import_page
                     Next
                     Try
                         ' EndLoadData turns constraints back on, so a duplicate AccountName from
-                        ' the file raises here. The empty Catch lets the import go on to validate
-                        ' with the loaded rows.
+                        ' the file raises here. The error is logged and the import goes on to
+                        ' validate with the loaded rows.
                         dtImport.EndLoadData()
-                    Catch
-
+                    Catch ex As Exception
+                        ErrorMsgWrite.WriteMsg("Import CSV - some imported rows do not meet the table constraints", ex.Message, True)
                     End Try
 
                 End If
