@@ -80,8 +80,8 @@ Class cu_list_full_page
             Dim _service As NavigationService = NavigationService.GetNavigationService(Me)
 
             _service.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
-        Catch
-
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", ex.Message, True)
         End Try
     End Sub
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
