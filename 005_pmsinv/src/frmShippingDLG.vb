@@ -1799,8 +1799,8 @@ Public Class frmShippingDLG
             ' The PDF opens in whatever application the shell associates with the file type.
             objProcess.Start()
 
-        Catch
-            ' do nothing
+        Catch ex As Exception
+            MessageBox.Show("Unable to open " & fullPath & ": " & ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
