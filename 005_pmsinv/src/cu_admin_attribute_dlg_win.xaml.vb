@@ -539,10 +539,15 @@ Partial Public Class cu_admin_attribute_dlg_win
             MessageBox.Show("Name exists. ", "New customer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
+        Try
         If Not verifyAccNameNewDB(txtNewCustomerName.Text) Then
             MessageBox.Show("Name exists. ", "New customer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
+        Catch ex As Exception
+            ErrorMsgWrite.WriteMsg(Title & " , Error  - unable to verify account name  ", ex.Message, True)
+            Exit Sub
+        End Try
         txtCreditLimit.Background = System.Windows.Media.Brushes.White
         cmbType.Background = System.Windows.Media.Brushes.White
         cmbStatus.Background = System.Windows.Media.Brushes.White
