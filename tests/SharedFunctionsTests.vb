@@ -48,6 +48,8 @@ Public Class SharedFunctionsTests
         Assert.Equal(thisMonth.AddMonths(-3), dt.Rows(3)("PeriodStart"))
         Assert.Equal(glPeriods.returnMonthName(thisMonth.AddMonths(-3).Month) & "    prev yr ", dt.Rows(3)("PeriodEnd"))
         Assert.Equal(thisMonth.AddMonths(-14), dt.Rows(14)("PeriodStart"))
+        ' A start after the 1st of its month still lists that month.
+        Assert.Equal(15, glPeriods.GLperiods(thisMonth.AddMonths(-14).AddDays(14)).Rows.Count)
         ' A start more than three years back lists the current month alone.
         Assert.Equal(1, glPeriods.GLperiods(thisMonth.AddYears(-5)).Rows.Count)
     End Sub
