@@ -1299,12 +1299,7 @@ Partial Public Class acc_creditnote_page
                 If dtCustomerCodes.Rows(K)("ReCalc") = 1 Then '-1 recal else apply
                     tl = tl + addTaxCode(drValue, CInt(dtCustomerCodes.Rows(K)("TaxCodeID")), CBool(dtCustomerCodes.Rows(K)("TaxShipping")), CBool(dtCustomerCodes.Rows(K)("Accum")), CInt(dtCustomerCodes.Rows(K)("Standard")))
                 Else
-                    addTaxCode(0, CInt(dtCustomerCodes.Rows(K)("TaxCodeID")), CBool(dtCustomerCodes.Rows(K)("TaxShipping")), CBool(dtCustomerCodes.Rows(K)("Accum")), CInt(dtCustomerCodes.Rows(K)("Standard")))
-                    Dim drEntered As DataRow = dtInvoiceTaxCodes.Rows(dtInvoiceTaxCodes.Rows.Count - 1)
-                    drEntered("Tax") = Decimal.Round(CDec(dtCustomerCodes.Rows(K)("Tax")), 4)
-                    drEntered("Total") = CStr(drEntered("TaxCode")) & " Tax: " & Format(drEntered("Tax"), "####.00")
-                    dtInvoiceTaxCodes.AcceptChanges()
-                    tl = tl + CDec(drEntered("Tax"))
+                    tl = tl + addTaxCode(CDec(dtCustomerCodes.Rows(K)("Tax")), CInt(dtCustomerCodes.Rows(K)("TaxCodeID")), CBool(dtCustomerCodes.Rows(K)("TaxShipping")), CBool(dtCustomerCodes.Rows(K)("Accum")), CInt(dtCustomerCodes.Rows(K)("Standard")), True)
                 End If
             Next
             If cmbAddTaxes.Items.Count > 0 Then
@@ -1353,7 +1348,7 @@ Partial Public Class acc_creditnote_page
     ''' Appends one tax row with ReCalc 0 and returns its tax: rate times val over 100, rounded to
     ''' four places. Example: 5% of 110 gives 5.5.
     ''' </summary>
-    Private Function addTaxCode(ByVal val As Decimal, ByVal taxCodeID As Integer, ByVal taxShipping As Boolean, ByVal accum As Boolean, ByVal standard As Integer) As Decimal
+    Private Function addTaxCode(ByVal val As Decimal, ByVal taxCodeID As Integer, ByVal taxShipping As Boolean, ByVal accum As Boolean, ByVal standard As Integer, Optional ByVal asEntered As Boolean = False) As Decimal
 
         Dim tcode As Integer
         Dim drTax As DataRow
@@ -1361,7 +1356,8 @@ Partial Public Class acc_creditnote_page
         tcode = Rates(taxCodeID)
         ' Rates returns the row position in dtCodes, not the ID. That position stays valid because
         ' dtCodes is loaded only once per page instance.
-        tx = Decimal.Round(dtCodes.Rows(tcode)("TaxRate") * val / 100, 4)
+        ' With asEntered, val is the tax amount itself and is charged as entered.
+        tx = If(asEntered, Decimal.Round(val, 4), Decimal.Round(dtCodes.Rows(tcode)("TaxRate") * val / 100, 4))
         drTax = dtInvoiceTaxCodes.NewRow
         drTax("Standard") = standard
         drTax("Accum") = accum

@@ -1372,12 +1372,7 @@ Partial Public Class acc_debitnote_page
                 If dtSupplierCodes.Rows(i).Item("ReCalc") = 1 Then
                     accum = accum + addTaxCode(taxableVal, dtSupplierCodes.Rows(i).Item("TaxCodeID"), dtSupplierCodes.Rows(i).Item("TaxShipping"), dtSupplierCodes.Rows(i).Item("Accum"), dtSupplierCodes.Rows(i).Item("Standard"))
                 Else
-                    addTaxCode(0, dtSupplierCodes.Rows(i).Item("TaxCodeID"), dtSupplierCodes.Rows(i).Item("TaxShipping"), dtSupplierCodes.Rows(i).Item("Accum"), dtSupplierCodes.Rows(i).Item("Standard"))
-                    Dim rowEntered As DataRow = dtInvoiceTaxCodes.Rows(dtInvoiceTaxCodes.Rows.Count - 1)
-                    rowEntered("Tax") = Decimal.Round(CDec(dtSupplierCodes.Rows(i).Item("Tax")), 4)
-                    rowEntered("Total") = rowEntered("TaxCode") + " Tax: " + Format(rowEntered("Tax"), "####.00")
-                    dtInvoiceTaxCodes.AcceptChanges()
-                    accum = accum + rowEntered("Tax")
+                    accum = accum + addTaxCode(CDec(dtSupplierCodes.Rows(i).Item("Tax")), dtSupplierCodes.Rows(i).Item("TaxCodeID"), dtSupplierCodes.Rows(i).Item("TaxShipping"), dtSupplierCodes.Rows(i).Item("Accum"), dtSupplierCodes.Rows(i).Item("Standard"), True)
                 End If
 
             Next
@@ -1406,10 +1401,11 @@ Partial Public Class acc_debitnote_page
         Return (Decimal.Round(tx, 4))
     End Function
 
-    Private Function addTaxCode(ByVal val As Decimal, ByVal taxCodeID As Integer, ByVal taxShipping As Boolean, ByVal accum As Boolean, ByVal standard As Integer) As Decimal
+    Private Function addTaxCode(ByVal val As Decimal, ByVal taxCodeID As Integer, ByVal taxShipping As Boolean, ByVal accum As Boolean, ByVal standard As Integer, Optional ByVal asEntered As Boolean = False) As Decimal
 
         Dim rate As Integer = Rates(taxCodeID)
-        Dim tax As Decimal = Decimal.Round((dtCodes.Rows(rate).Item("TaxRate") * val / 100), 4)
+        ' With asEntered, val is the tax amount itself and is charged as entered.
+        Dim tax As Decimal = If(asEntered, Decimal.Round(val, 4), Decimal.Round((dtCodes.Rows(rate).Item("TaxRate") * val / 100), 4))
 
         Dim rowTx As DataRow = dtInvoiceTaxCodes.NewRow
         rowTx("Standard") = standard

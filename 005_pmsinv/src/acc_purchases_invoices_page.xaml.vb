@@ -871,12 +871,7 @@ Public Class acc_purchases_invoices_page
                     runningTax = Me.addTaxCode(taxChargeBase, CInt(dtSupplierCodes.Rows(i).Item("TaxCodeID")), CBool(dtSupplierCodes.Rows(i).Item("TaxShipping")), CBool(dtSupplierCodes.Rows(i).Item("Accum")), CInt(dtSupplierCodes.Rows(i).Item("Standard"))) + runningTax
                 Else
                     ' With ReCalc other than 1, the stored Tax amount is charged as entered.
-                    Me.addTaxCode(0, CInt(dtSupplierCodes.Rows(i).Item("TaxCodeID")), CBool(dtSupplierCodes.Rows(i).Item("TaxShipping")), CBool(dtSupplierCodes.Rows(i).Item("Accum")), CInt(dtSupplierCodes.Rows(i).Item("Standard")))
-                    Dim drEntered As DataRow = dtInvoiceTaxCodes.Rows(dtInvoiceTaxCodes.Rows.Count - 1)
-                    drEntered.Item("Tax") = Decimal.Round(CDec(dtSupplierCodes.Rows(i).Item("Tax")), 4)
-                    drEntered.Item("Total") = CStr(drEntered.Item("TaxCode")) & " Tax: " & Format(drEntered.Item("Tax"), "####.00")
-                    dtInvoiceTaxCodes.AcceptChanges()
-                    runningTax = CDec(drEntered.Item("Tax")) + runningTax
+                    runningTax = Me.addTaxCode(CDec(dtSupplierCodes.Rows(i).Item("Tax")), CInt(dtSupplierCodes.Rows(i).Item("TaxCodeID")), CBool(dtSupplierCodes.Rows(i).Item("TaxShipping")), CBool(dtSupplierCodes.Rows(i).Item("Accum")), CInt(dtSupplierCodes.Rows(i).Item("Standard")), True) + runningTax
                 End If
             Next
             'taxCodes are applied to line charges
@@ -935,12 +930,13 @@ Public Class acc_purchases_invoices_page
         Next
         Return False
     End Function
-    Private Function addTaxCode(ByVal val As Decimal, ByVal taxCodeID As Integer, ByVal taxShipping As Boolean, ByVal accum As Boolean, ByVal standard As Integer) As Decimal
+    Private Function addTaxCode(ByVal val As Decimal, ByVal taxCodeID As Integer, ByVal taxShipping As Boolean, ByVal accum As Boolean, ByVal standard As Integer, Optional ByVal asEntered As Boolean = False) As Decimal
         'Return tax 
         Dim rw As Integer = Rates(taxCodeID)
         ' Tax here is rate × val / 100, rounded to 2 places. The header row rounds to 4. For
-        ' example, 7.5% of 33.33 = 2.49975, which is stored as 2.50.
-        Dim tx As Decimal = Decimal.Round(CDec((dtCodes.Rows(rw).Item("TaxRate") * val) / 100), 2)
+        ' example, 7.5% of 33.33 = 2.49975, which is stored as 2.50. With asEntered, val is the
+        ' tax amount itself and is charged as entered, to 4 places.
+        Dim tx As Decimal = If(asEntered, Decimal.Round(val, 4), Decimal.Round(CDec((dtCodes.Rows(rw).Item("TaxRate") * val) / 100), 2))
         Dim drHeader As DataRow = dtInvoiceTaxCodes.NewRow
         drHeader.Item("Standard") = standard '1=std 0=add charge
         drHeader.Item("Accum") = accum

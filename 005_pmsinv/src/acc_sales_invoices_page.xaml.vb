@@ -120,13 +120,8 @@ Partial Public Class acc_sales_invoices_page
                                            CBool(dtCustCodes.Rows(k)("Accum")), dtCustCodes.Rows(k)("Standard")) + accum_taxes
                 Else
                     ' When ReCalc is not 1, the row's stored Tax is charged as entered.
-                    addTaxCode(0, dtCustCodes.Rows(k)("TaxCodeID"), CBool(dtCustCodes.Rows(k)("TaxShipping")), _
-                                            CBool(dtCustCodes.Rows(k)("Accum")), dtCustCodes.Rows(k)("Standard"))
-                    Dim drEntered As DataRow = dtInvoiceTaxCodes.Rows(dtInvoiceTaxCodes.Rows.Count - 1)
-                    drEntered("Tax") = Decimal.Round(CDec(dtCustCodes.Rows(k)("Tax")), 4)
-                    drEntered("Total") = CStr(drEntered("TaxCode")) & " Tax: " & Format(drEntered("Tax"), "####.00")
-                    dtInvoiceTaxCodes.AcceptChanges()
-                    accum_taxes = CDec(drEntered("Tax")) + accum_taxes
+                    accum_taxes = addTaxCode(CDec(dtCustCodes.Rows(k)("Tax")), dtCustCodes.Rows(k)("TaxCodeID"), CBool(dtCustCodes.Rows(k)("TaxShipping")), _
+                                            CBool(dtCustCodes.Rows(k)("Accum")), dtCustCodes.Rows(k)("Standard"), True) + accum_taxes
                 End If
             Next
             ' item tax codes
@@ -185,11 +180,12 @@ Partial Public Class acc_sales_invoices_page
     ''' Returns only this code's tax, so callers must add it to their own running total. Rows added
     ''' here get ReCalc 0. Standard 99 labels the row as an item code and 299 as an added code.
     ''' </summary>
-    Private Function addTaxCode(ByVal val As Decimal, ByVal taxCodeID As Integer, ByVal taxShipping As Boolean, ByVal accum As Boolean, ByVal standard As Integer) As Decimal
+    Private Function addTaxCode(ByVal val As Decimal, ByVal taxCodeID As Integer, ByVal taxShipping As Boolean, ByVal accum As Boolean, ByVal standard As Integer, Optional ByVal asEntered As Boolean = False) As Decimal
         Dim addrow As DataRow
         Dim code_val As Decimal
         Dim itemCode As Integer = Rates(taxCodeID)
-        code_val = Decimal.Round(CDec(dtCodes.Rows(itemCode)("TaxRate") * val / 100), 4)
+        ' With asEntered, val is the tax amount itself and is charged as entered.
+        code_val = If(asEntered, Decimal.Round(val, 4), Decimal.Round(CDec(dtCodes.Rows(itemCode)("TaxRate") * val / 100), 4))
         addrow = dtInvoiceTaxCodes.NewRow
         addrow("Standard") = standard
         addrow("Accum") = accum
