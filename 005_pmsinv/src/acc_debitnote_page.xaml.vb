@@ -2463,15 +2463,6 @@ Partial Public Class acc_debitnote_page
             Dim key As Microsoft.Win32.RegistryKey
             key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Name, True)
             If key IsNot Nothing Then
-                key.Close()
-            End If
-        Catch ex As Exception
-        End Try
-
-        Try
-            Dim key As Microsoft.Win32.RegistryKey
-            key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" + Name, True)
-            If key IsNot Nothing Then
                 key.SetValue("decimals", cmbDecimals.SelectedIndex)
                 key.Close()
             Else

@@ -125,14 +125,8 @@ Partial Public Class acc_sales_invoices_page
                 End If
             Next
             ' item tax codes
-            Dim itemCode As Integer
             For k As Integer = 0 To (dtPreview.Rows.Count - 1)
                 If dtPreview.Rows(k)("ItemTaxCodeID") > 0 Then
-                    itemCode = Rates(dtPreview.Rows(k)("ItemTaxCodeID"))
-                    If itemCode = -1 Then
-                        System.Windows.Forms.MessageBox.Show("Item " + dtPreview.Rows(k)("ItemNumber") + " has an invalid taxcode", Title, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
-                        dtPreview.Rows(k)("ItemTaxCodeID") = 0
-                    End If
                     item_discount = (dtPreview.Rows(k)("UnitPrice") * dtPreview.Rows(k)("OrderQty") * dtPreview.Rows(k)("ItemDiscount")) / 100
 
                     tot_taxable_value = dtPreview.Rows(k)("UnitPrice") * dtPreview.Rows(k)("OrderQty") - (item_discount)
