@@ -410,7 +410,7 @@ Public Class acc_gl_trial_bal_page
             ' to today's year, short month name and day. A second export of the same statement on
             ' the same day overwrites the first, because the file is opened with FileMode.Create.
             Dim fname As String = "TrialBalance-" & sTitle & "-" & Now.Year.ToString & "-" & SharedFunctions.glPeriods.returnMonthNameShort(Now.Month).ToString & "-" & Now.Day.ToString
-            fname = String.Join("_", fname.Split(IO.Path.GetInvalidFileNameChars()))
+            fname = SharedFunctions.safeFileName.clean(fname)
 
             Dim pdf As Siberix.PDF.Document
             pdf = New Siberix.PDF.Document()
@@ -689,7 +689,7 @@ Public Class acc_gl_trial_bal_page
                 sTitle = sTitle.Substring(0, 30)
             End If
             Dim fname As String = "ProfitLoss-" & sTitle & "-" & Now.Year.ToString & "-" & SharedFunctions.glPeriods.returnMonthNameShort(Now.Month).ToString & "-" & Now.Day.ToString
-            fname = String.Join("_", fname.Split(IO.Path.GetInvalidFileNameChars()))
+            fname = SharedFunctions.safeFileName.clean(fname)
 
             Dim pdf As Siberix.PDF.Document
             pdf = New Siberix.PDF.Document()
@@ -939,7 +939,7 @@ Public Class acc_gl_trial_bal_page
                 sTitle = sTitle.Substring(0, 30)
             End If
             Dim fname As String = "BalanceSheet-" & sTitle & "-" & Now.Year.ToString & "-" & SharedFunctions.glPeriods.returnMonthNameShort(Now.Month).ToString & "-" & Now.Day.ToString
-            fname = String.Join("_", fname.Split(IO.Path.GetInvalidFileNameChars()))
+            fname = SharedFunctions.safeFileName.clean(fname)
 
             Dim pdf As Siberix.PDF.Document
             pdf = New Siberix.PDF.Document()

@@ -503,7 +503,7 @@ Partial Public Class acc_pl_stat_page
             If AccountName.Length > 30 Then AccountName = AccountName.Substring(0, 30)
             ' The name ends in year, short month name and day. A second statement for the same
             ' account on the same day therefore gets the same file name.
-            Dim filename As String = "Statement-" + String.Join("_", AccountName.Split(IO.Path.GetInvalidFileNameChars())) + "-" + Now.Year.ToString + "-" + glPeriods.returnMonthNameShort(Now.Month).ToString + "-" + Now.Day.ToString
+            Dim filename As String = "Statement-" + SharedFunctions.safeFileName.clean(AccountName) + "-" + Now.Year.ToString + "-" + glPeriods.returnMonthNameShort(Now.Month).ToString + "-" + Now.Day.ToString
 
             Dim doc As New Document
             doc.Options.Compress = True
@@ -916,7 +916,7 @@ Partial Public Class acc_pl_stat_page
 
             Dim AccountName As String = stripWhiteSpace.stripped(dtIndex.Rows(indx)("AccountName"))
             If AccountName.Length > 30 Then AccountName = AccountName.Substring(0, 30)
-            Dim filename As String = "AgeingInvoices-" + String.Join("_", AccountName.Split(IO.Path.GetInvalidFileNameChars())) + "-" + Now.Year.ToString + "-" + glPeriods.returnMonthNameShort(Now.Month).ToString + "-" + Now.Day.ToString
+            Dim filename As String = "AgeingInvoices-" + SharedFunctions.safeFileName.clean(AccountName) + "-" + Now.Year.ToString + "-" + glPeriods.returnMonthNameShort(Now.Month).ToString + "-" + Now.Day.ToString
 
             'create document
             Dim doc As New Document

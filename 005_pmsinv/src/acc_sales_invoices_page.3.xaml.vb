@@ -39,7 +39,7 @@ Partial Public Class acc_sales_invoices_page
             If accname.Length > 30 Then accname = accname.Substring(0, 30)
 
             pdfname = "Invoice-" & accname & "-" & semail.InvoiceNo
-            pdfname = String.Join("_", pdfname.Split(IO.Path.GetInvalidFileNameChars()))
+            pdfname = SharedFunctions.safeFileName.clean(pdfname)
 
             Dim doc As Siberix.PDF.Document
 

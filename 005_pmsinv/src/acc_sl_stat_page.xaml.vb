@@ -534,7 +534,7 @@ Partial Public Class acc_sl_stat_page
             Dim x As Integer = cmbAccountIDs.SelectedIndex
             If x < 0 Then Exit Function
 
-            Dim sname As String = String.Join("_", SharedFunctions.StripWhiteSpace.stripped(dtIndex.Rows(x).Item("AccountName")).Split(IO.Path.GetInvalidFileNameChars()))
+            Dim sname As String = SharedFunctions.safeFileName.clean(SharedFunctions.StripWhiteSpace.stripped(dtIndex.Rows(x).Item("AccountName")))
             ' The name part is capped at 30 characters, so a 45-character name keeps only its
             ' first 30.
             If sname.Length > 30 Then
@@ -892,7 +892,7 @@ Partial Public Class acc_sl_stat_page
             Dim x As Integer = cmbAccountIDs.SelectedIndex
             If x < 0 Then Exit Function
 
-            Dim sname As String = String.Join("_", SharedFunctions.StripWhiteSpace.stripped(dtIndex.Rows(x).Item("AccountName")).Split(IO.Path.GetInvalidFileNameChars()))
+            Dim sname As String = SharedFunctions.safeFileName.clean(SharedFunctions.StripWhiteSpace.stripped(dtIndex.Rows(x).Item("AccountName")))
 
             If sname.Length > 30 Then
                 sname = sname.Substring(0, 30)

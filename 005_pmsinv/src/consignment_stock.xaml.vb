@@ -26,7 +26,7 @@ Partial Public Class inv_consignment_stock_page
         Try
 
             Dim strCompanyName As String = getAttributes(dtIndex.Rows(cmbSearchIndex.SelectedIndex).Item("ConsignmentCustomer")).Rows(0).Item("AccountName")
-            Dim strCustomer As String = String.Join("_", SharedFunctions.StripWhiteSpace.stripped(strCompanyName).Split(IO.Path.GetInvalidFileNameChars()))
+            Dim strCustomer As String = SharedFunctions.safeFileName.clean(SharedFunctions.StripWhiteSpace.stripped(strCompanyName))
             ' Caps the customer part of the file name at 25 characters. A 30 character name keeps
             ' its first 25.
             If strCustomer.Length > 25 Then

@@ -487,7 +487,7 @@ Public Class frmMasOEConfdlg
             ' stock codes and descriptions, quantitie and costs
             ' line total; sub-total, discount; total less discount; vat; total payable
 
-            Dim scustname As String = String.Join("_", SharedFunctions.StripWhiteSpace.stripped(AccountName).Split(IO.Path.GetInvalidFileNameChars()))
+            Dim scustname As String = SharedFunctions.safeFileName.clean(SharedFunctions.StripWhiteSpace.stripped(AccountName))
             ' The customer name is cut to 25 characters to keep the file name short. The file
             ' becomes Sales_Ack-name-ref.pdf.
             If scustname.Length > 25 Then scustname = scustname.Substring(0, 25)

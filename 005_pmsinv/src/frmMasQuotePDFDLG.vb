@@ -347,7 +347,7 @@ Public Class frmMasQuotePDFDLG
         Try
             ' Whitespace is stripped from the customer name before it becomes part of the file
             ' name.
-            cust = String.Join("_", StripWhiteSpace.stripped(Me.CustomerName).Split(Path.GetInvalidFileNameChars()))
+            cust = safeFileName.clean(StripWhiteSpace.stripped(Me.CustomerName))
             filename = "Quotation-" + cust + "-" + QuotationID.ToString
 
             pdf = New Document
@@ -943,7 +943,7 @@ Public Class frmMasQuotePDFDLG
         Dim st As String
 
         Try
-            filename = "Quotation-" + String.Join("_", StripWhiteSpace.stripped(nc_CustName).Split(Path.GetInvalidFileNameChars())) + "-" + QuotationID.ToString
+            filename = "Quotation-" + safeFileName.clean(StripWhiteSpace.stripped(nc_CustName)) + "-" + QuotationID.ToString
 
             pdf = New Document
             pdf.Options.Compress = True

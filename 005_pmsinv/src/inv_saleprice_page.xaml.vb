@@ -956,7 +956,7 @@ Partial Public Class inv_saleprice_page
                 pdfTitle = My.Settings.AccountName
             End If
             Dim inFile As String = "PriceList-" & StripWhiteSpace.stripped(pdfTitle) & "-" & StripWhiteSpace.stripped(dsAttributesCache.Tables(0).Rows(cmbFilter.SelectedIndex).Item("ItemType")) & "-" & StripWhiteSpace.stripped(dsAttributesCache.Tables(4).Rows(cmbPriceType.SelectedIndex).Item("PriceType"))
-            inFile = String.Join("_", inFile.Split(IO.Path.GetInvalidFileNameChars()))
+            inFile = SharedFunctions.safeFileName.clean(inFile)
 
             ' Create Document
             Dim doc As New PDF.Document()

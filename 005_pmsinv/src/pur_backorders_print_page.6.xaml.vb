@@ -46,9 +46,7 @@ Partial Public Class pur_backorders_print_page
                 Exit Function
             End If
             strAccountSName = SharedFunctions.StripWhiteSpace.stripped(dtIndex.Rows(j).Item("AccountName"))
-            For Each c As Char In System.IO.Path.GetInvalidFileNameChars()
-                strAccountSName = strAccountSName.Replace(c, "_"c)
-            Next
+            strAccountSName = SharedFunctions.safeFileName.clean(strAccountSName)
             ' The supplier name is cut to 30 characters so the file name stays bounded. A
             ' 42-character name keeps its first 30.
             If strAccountSName.Length > 30 Then

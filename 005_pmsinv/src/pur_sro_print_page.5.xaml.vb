@@ -46,7 +46,7 @@ Partial Public Class pur_sro_print_page
             i = cmbAccountIDs.SelectedIndex
             ' With no supplier selected, there is no account name to build the file name from.
             If i < 0 Then Return False
-            accountName = String.Join("_", StripWhiteSpace.stripped(dtIndex.Rows(i)("AccountName")).Split(sio.Path.GetInvalidFileNameChars()))
+            accountName = safeFileName.clean(StripWhiteSpace.stripped(dtIndex.Rows(i)("AccountName")))
             ' The account name is cut to 30 characters to keep the file name short.
             If accountName.Length > 30 Then accountName = accountName.Substring(0, 30)
             ' The order number comes from the first preview row, as does the reference printed on

@@ -33,7 +33,7 @@ Partial Public Class soe_entry_page
             Dim fileName As String
             ' The filename takes the form OrderStatus-name-year-short month-day. The day is not
             ' zero-padded, and a second run on the same day overwrites the same file.
-            fileName = "OrderStatus" & "-" & String.Join("_", AcctName.Split(IO.Path.GetInvalidFileNameChars())) & "-" & Now.Year.ToString & "-" & SharedFunctions.glPeriods.returnMonthNameShort(Now.Month).ToString() & "-" & Now.Day.ToString
+            fileName = "OrderStatus" & "-" & SharedFunctions.safeFileName.clean(AcctName) & "-" & Now.Year.ToString & "-" & SharedFunctions.glPeriods.returnMonthNameShort(Now.Month).ToString() & "-" & Now.Day.ToString
 
             Dim doc As New Siberix.PDF.Document()
 

@@ -27,7 +27,7 @@ Partial Public Class stock_transfer_page
             ' reference, the year, the short month name and the day. Two runs on the same day for
             ' the same branch and reference give the same name.
             Dim n As String = "Debit_Stock_" & StripWhiteSpace.stripped(cmbBranchName.SelectedItem) & "_" & trRef & "_" & Microsoft.VisualBasic.Now.Year.ToString & "_" & glPeriods.returnMonthNameShort(Now.Month).ToString & "_" & Now.Day.ToString
-            n = String.Join("_", n.Split(IO.Path.GetInvalidFileNameChars()))
+            n = SharedFunctions.safeFileName.clean(n)
 
             'Create a new document
             Dim doc As New Document()
