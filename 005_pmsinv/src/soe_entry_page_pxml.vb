@@ -512,8 +512,8 @@ Partial Public Class soe_entry_page
                 ' check if dr("ItemNumber") exists in datatable dtcheck() 
                 ' trim the itemNumber string  
                 ' think need same date else cannot add second record to list ( compensation transaction )
-                For Each dr In dtLines.Rows
-                    If dtLines.Rows.IndexOf(dr) < firstNewLine Then Continue For
+                For importIndex As Integer = firstNewLine To dtLines.Rows.Count - 1
+                    dr = dtLines.Rows(importIndex)
                     ' if item is already in orders datatable 
                     ' if already in table
                     found = False

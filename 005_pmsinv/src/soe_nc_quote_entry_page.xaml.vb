@@ -637,8 +637,8 @@ Public Class soe_nc_quote_entry_page
                 oc = CType(Activator.GetObject(GetType(IitemIndex), locationURI), IitemIndex)
                 Dim vdt As New DataTable
                 Dim dr As DataRow
-                For Each dr In dtLines.Rows
-                    If dtLines.Rows.IndexOf(dr) < firstNew Then Continue For
+                For importIndex As Integer = firstNew To dtLines.Rows.Count - 1
+                    dr = dtLines.Rows(importIndex)
                     vdt.Clear()
                     vdt = oc.verifyItemNumber(CStr(dr("ItemNumber")), My.Settings.UserID, m_UserS).Copy
                     ' No match marks the item invalid and zeroes price and unit quantity so totals
@@ -726,8 +726,8 @@ Public Class soe_nc_quote_entry_page
                 oc = CType(Activator.GetObject(GetType(IitemIndex), locationURI), IitemIndex)
                 Dim vdt As New DataTable
                 Dim dr As DataRow
-                For Each dr In dtLines.Rows
-                    If dtLines.Rows.IndexOf(dr) < firstNew Then Continue For
+                For importIndex As Integer = firstNew To dtLines.Rows.Count - 1
+                    dr = dtLines.Rows(importIndex)
 
                     vdt.Clear()
 
