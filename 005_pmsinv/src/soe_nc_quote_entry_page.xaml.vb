@@ -893,7 +893,6 @@ Public Class soe_nc_quote_entry_page
                 End If
                 dgvPreview.CurrentCell.ErrorText = "--"
                 dgvPreview.CurrentCell.ErrorText = ""
-                findTotalValue()
                 StockValue = getstock(dgvPreview.CurrentRow.Cells("ItemNumber").Value)
                 ' With FullRowSelect the selected row is the row being edited.
                 If StockValue < newInteger Then
