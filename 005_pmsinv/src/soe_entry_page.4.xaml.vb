@@ -87,7 +87,7 @@ Partial Public Class soe_entry_page
         Dim row As Integer = cmbAccountIDs.SelectedIndex
         If row < 0 Then Exit Sub
 
-        Dim d As New frmAdrDetailsDLG
+        Using d As New frmAdrDetailsDLG
         d.UserID = My.Settings.UserID
         d.UserS = m_UserS
         d.AccountID = dtIndex.Rows(row)("AccountID")
@@ -98,11 +98,11 @@ Partial Public Class soe_entry_page
 
         d.ShowDialog()
         If d.DialogResult = Windows.Forms.DialogResult.OK Then
-            If dtIndex.Rows.Count = 0 Then d.Dispose() : Exit Sub
+            If dtIndex.Rows.Count = 0 Then Exit Sub
             addressIDCache = 0
             locations()
         End If
-        d.Dispose()
+        End Using
     End Sub
     Private Sub TabControl1_SelectionChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' lf is 0 until the page is ready, so tab changes load nothing before then.

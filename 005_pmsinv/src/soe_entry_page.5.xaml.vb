@@ -396,7 +396,6 @@ out:
     End Sub
 
     Private Sub btnSaveAsQuotation1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim frmmas As frmMasOEConfQuoteDLG
         If dtLines.Rows.Count = 0 Then
             Exit Sub
         End If
@@ -419,7 +418,7 @@ out:
         End If
 
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
-        frmmas = New frmMasOEConfQuoteDLG
+        Using frmmas As New frmMasOEConfQuoteDLG
         frmmas.UserID = My.Settings.UserID
         frmmas.UserS = m_UserS
         frmmas.OrderLines = dtLines.Copy
@@ -430,12 +429,12 @@ out:
         frmmas.ShowDialog()
         If frmmas.DialogResult = Windows.Forms.DialogResult.OK Then
             ' On OK with cancel set, the lines are kept.
-            If frmmas.cancel Then frmmas.Dispose() : Exit Sub
+            If frmmas.cancel Then Exit Sub
             dtLines.Clear()
             dtItemPricing.Clear()
             setLineEditTextPositions()
         End If
-        frmmas.Dispose()
+        End Using
     End Sub
     Private Sub cmbQuoteStatus_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
         ' While lf is 0, status changes do nothing.

@@ -650,7 +650,7 @@ Partial Public Class stock_transfer_page
     End Sub
 
     Private Sub btnAddNewItemCredit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim finvac As New frmSelectItemIndexOEDialog
+        Using finvac As New frmSelectItemIndexOEDialog
         finvac.UserID = My.Settings.UserID
         finvac.UserS = m_UserS
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
@@ -659,7 +659,6 @@ Partial Public Class stock_transfer_page
         finvac.ShowDialog()
         If finvac.DialogResult = Fm.DialogResult.OK Then
             If finvac.cancel = True Then
-                finvac.Dispose()
                 Exit Sub
             End If
             ' lf is dropped while the combo text is set from code, so handlers that check lf skip
@@ -669,19 +668,18 @@ Partial Public Class stock_transfer_page
             lf = 1
             getItemImport(finvac.ItemNo, finvac.StoreName, finvac.StoreLocation, False)
         End If
-        finvac.Dispose()
+        End Using
 
     End Sub
 
     Private Sub btnViewAdditionalSearchImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim finvac As New frmInvSearch1
+        Using finvac As New frmInvSearch1
         finvac.UserID = My.Settings.UserID
         finvac.UserS = m_UserS
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         finvac.ShowDialog()
         If finvac.DialogResult = Fm.DialogResult.OK Then
             If finvac.Cancel = True Then
-                finvac.Dispose()
                 Exit Sub
             End If
             lf = 0
@@ -689,6 +687,6 @@ Partial Public Class stock_transfer_page
             lf = 1
             getItemImport(finvac.findItem, "", "", False)
         End If
-        finvac.Dispose()
+        End Using
     End Sub
 End Class

@@ -7,7 +7,7 @@ Partial Public Class stock_transfer_page
 
     Private Sub btnAddNewItemDebit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        Dim frmFindItem As New frmSelectItemIndexOEDialog
+        Using frmFindItem As New frmSelectItemIndexOEDialog
         frmFindItem.UserID = My.Settings.UserID
         frmFindItem.UserS = m_UserS
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
@@ -17,12 +17,11 @@ Partial Public Class stock_transfer_page
         frmFindItem.dsAttributesCache = dsAttributesCache.Copy
         frmFindItem.ShowDialog()
         If Not frmFindItem.DialogResult = Windows.Forms.DialogResult.OK Then
-            frmFindItem.Dispose()
             cmbItemNoDebits.Focus()
             Return
         End If
         ' cancel is checked only after an OK result.
-        If frmFindItem.cancel = True Then frmFindItem.Dispose() : Return
+        If frmFindItem.cancel = True Then Return
 
         ' lf is 0 while the combo text is set, so the selection handler does not start a second
         ' lookup before the getItem call below.
@@ -30,7 +29,7 @@ Partial Public Class stock_transfer_page
         Me.cmbItemNoDebits.Text = frmFindItem.ItemNo
         lf = 1
         getItem(frmFindItem.ItemNo, frmFindItem.StoreName, frmFindItem.StoreLocation, frmFindItem.LotReference, False)
-        frmFindItem.Dispose()
+        End Using
         Me.cmbItemNoDebits.Focus()
 
     End Sub
@@ -38,19 +37,18 @@ Partial Public Class stock_transfer_page
 
 
     Private Sub btnViewAdditionalSearchDebit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim frmAddSearch As New frmInvSearch1
+        Using frmAddSearch As New frmInvSearch1
         frmAddSearch.UserID = My.Settings.UserID
         frmAddSearch.UserS = m_UserS
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
         frmAddSearch.ShowDialog()
 
         If Not frmAddSearch.DialogResult = Windows.Forms.DialogResult.OK Then
-            frmAddSearch.Dispose()
             cmbItemNoDebits.Focus()
             Return
         End If
 
-        If frmAddSearch.Cancel = True Then frmAddSearch.Dispose() : Return
+        If frmAddSearch.Cancel = True Then Return
 
         lf = 0
         cmbItemNoDebits.Text = frmAddSearch.findItem
@@ -58,7 +56,7 @@ Partial Public Class stock_transfer_page
         ' This search supplies no store, location or lot, so the line is added with Warehouse and
         ' Location errors.
         getItem(frmAddSearch.findItem, "", "", "", False)
-        frmAddSearch.Dispose()
+        End Using
         cmbItemNoDebits.Focus()
 
 

@@ -983,7 +983,7 @@ Partial Public Class su_admin_page
     End Sub
 
     Private Sub btnAddTaxes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim dlg As New frmAddTaxesDLG
+        Using dlg As New frmAddTaxesDLG
         dlg.dtTaxes = dsDetails.Tables(3)
         dlg.ToolStripSeparator2.Visible = False
         dlg.lblTaxCharged.Visible = False
@@ -994,12 +994,12 @@ Partial Public Class su_admin_page
 
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
 
-            If dlg.Cancel = True Then dlg.Dispose() : Exit Sub
+            If dlg.Cancel = True Then Exit Sub
 
             Dim idxAccountID As Integer = cmbAccountIDs.SelectedIndex
-            If idxAccountID < 0 Then dlg.Dispose() : Exit Sub
+            If idxAccountID < 0 Then Exit Sub
             ' A TaxCodeID of 0 from the dialog adds nothing.
-            If dlg.TaxCodeID = 0 Then dlg.Dispose() : Exit Sub
+            If dlg.TaxCodeID = 0 Then Exit Sub
 
             Dim drv As DataRow = dtAddCodes.NewRow
 
@@ -1029,7 +1029,7 @@ Partial Public Class su_admin_page
 
         End If
 
-        dlg.Dispose()
+        End Using
 
 
     End Sub
