@@ -97,14 +97,12 @@ Partial Public Class soe_entry_page
 
                 dvSoAttributes = New DataView(dsoeAttributesCache.Tables(0))
                 dvSoAttributes.Sort = "OrderType"
-                Dim svIdx As Integer = dvSoAttributes.Find("Service")
-                cmbLineOrderType.SelectedIndex = If(svIdx < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dvSoAttributes(svIdx).Row))
+                cmbLineOrderType.SelectedIndex = orderTypeRow(dvSoAttributes, "Service")
                 ' Despite its name, leadtime holds the Service order type's value. It becomes
                 ' OrderTypeID for non-stock items below. If there is no Service entry, Find
                 ' returns -1, SelectedValue is Nothing and leadtime becomes 0.
                 leadtime = cmbLineOrderType.SelectedValue
-                Dim soIdx As Integer = dvSoAttributes.Find("SalesOrder")
-                cmbLineOrderType.SelectedIndex = If(soIdx < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dvSoAttributes(soIdx).Row))
+                cmbLineOrderType.SelectedIndex = orderTypeRow(dvSoAttributes, "SalesOrder")
                 If cmbLineOrderType.SelectedIndex < 0 Then
                     cmbLineOrderType.SelectedIndex = 0
                 End If
@@ -274,11 +272,9 @@ Partial Public Class soe_entry_page
 
                 dvSoAttributes = New DataView(dsoeAttributesCache.Tables(0))
                 dvSoAttributes.Sort = "OrderType"
-                Dim svIdx As Integer = dvSoAttributes.Find("Service")
-                cmbLineOrderType.SelectedIndex = If(svIdx < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dvSoAttributes(svIdx).Row))
+                cmbLineOrderType.SelectedIndex = orderTypeRow(dvSoAttributes, "Service")
                 leadTime = cmbLineOrderType.SelectedValue
-                Dim soIdx As Integer = dvSoAttributes.Find("SalesOrder")
-                cmbLineOrderType.SelectedIndex = If(soIdx < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dvSoAttributes(soIdx).Row))
+                cmbLineOrderType.SelectedIndex = orderTypeRow(dvSoAttributes, "SalesOrder")
                 If cmbLineOrderType.SelectedIndex < 0 Then
                     cmbLineOrderType.SelectedIndex = 0
                 End If

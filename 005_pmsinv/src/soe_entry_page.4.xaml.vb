@@ -456,8 +456,7 @@ Partial Public Class soe_entry_page
             ' The order type starts as SalesOrder, or the first entry if that is not found. A
             ' Contract price row switches it to Contract, and a NonStock item then overrides both
             ' with Service.
-            Dim soIdx As Integer = dv.Find("SalesOrder")
-            cmbLineOrderType.SelectedIndex = If(soIdx < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dv(soIdx).Row))
+            cmbLineOrderType.SelectedIndex = orderTypeRow(dv, "SalesOrder")
             If cmbLineOrderType.SelectedIndex < 0 Then cmbLineOrderType.SelectedIndex = 0
 
             cE = 0
@@ -484,8 +483,7 @@ Partial Public Class soe_entry_page
                 If dtItemPricing.Rows(row)("PriceType") = "Contract" Then
                     Dim dvc As New DataView(dsoeAttributesCache.Tables(0))
                     dvc.Sort = "OrderType"
-                    Dim ctIdx As Integer = dvc.Find("Contract")
-                    cmbLineOrderType.SelectedIndex = If(ctIdx < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dvc(ctIdx).Row))
+                    cmbLineOrderType.SelectedIndex = orderTypeRow(dvc, "Contract")
                 End If
             Else
                 makeline.Item("ContractNo") = ""
@@ -499,8 +497,7 @@ Partial Public Class soe_entry_page
             If NonStock = True Then
                 Dim dvsv As New DataView(dsoeAttributesCache.Tables(0))
                 dvsv.Sort = "OrderType"
-                Dim svIdx As Integer = dvsv.Find("Service")
-                cmbLineOrderType.SelectedIndex = If(svIdx < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dvsv(svIdx).Row))
+                cmbLineOrderType.SelectedIndex = orderTypeRow(dvsv, "Service")
             End If
 
             ' Short stock only marks the quantity cell. The line is still added, with the balance
@@ -556,5 +553,14 @@ Partial Public Class soe_entry_page
             If dtItemPricing.Rows(index)("ContractNo") > "" Then Return index
         Next
         Return 0
+    End Function
+    ''' <summary>
+    ''' The row of the named order type in dsoeAttributesCache.Tables(0), found through dv (sorted on
+    ''' OrderType). cmbLineOrderType lists that table in row order, so the row is its index; -1 when
+    ''' there is no such order type.
+    ''' </summary>
+    Private Function orderTypeRow(ByVal dv As DataView, ByVal orderType As String) As Integer
+        Dim i As Integer = dv.Find(orderType)
+        Return If(i < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dv(i).Row))
     End Function
 End Class

@@ -300,8 +300,7 @@ Partial Public Class soe_entry_page
             dv.Sort = "OrderType"
             ' Find returns -1 when no "SalesOrder" row exists, which leaves the combo box with no
             ' selection.
-            Dim soIdx As Integer = dv.Find("SalesOrder")
-            cmbLineOrderType.SelectedIndex = If(soIdx < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dv(soIdx).Row)) ' - to set the combo box to this value when starting program
+            cmbLineOrderType.SelectedIndex = orderTypeRow(dv, "SalesOrder") ' - to set the combo box to this value when starting program
 
         Catch ex As Exception
             Dim str As String

@@ -490,8 +490,7 @@ Partial Public Class soe_entry_page
                 dv = New DataView(dsoeAttributesCache.Tables(0))
                 dv.Sort = "OrderType"
                 ' Find returns -1 when "Contract" is not among the order types.
-                Dim ctIdx As Integer = dv.Find("Contract")
-                cmbLineOrderType.SelectedIndex = If(ctIdx < 0, -1, dsoeAttributesCache.Tables(0).Rows.IndexOf(dv(ctIdx).Row))          ' cannot combobox.text as may not be unique text
+                cmbLineOrderType.SelectedIndex = orderTypeRow(dv, "Contract")          ' cannot combobox.text as may not be unique text
                 If cmbLineOrderType.SelectedIndex < 0 Then       ' make sure a row is selected
                     cmbLineOrderType.SelectedIndex = 0
                 End If
