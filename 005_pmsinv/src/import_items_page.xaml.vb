@@ -126,17 +126,7 @@ Partial Public Class import_items_page
 
     End Sub
     Private Sub btnOK_Click(sender As System.Object, e As System.EventArgs)
-        Try
-            If Me.NavigationService.CanGoBack Then
-                Me.NavigationService.GoBack()
-            Else
-                Dim nav As System.Windows.Navigation.NavigationService
-                nav = System.Windows.Navigation.NavigationService.GetNavigationService(Me)
-                nav.Navigate(New System.Uri("HomePage.xaml", System.UriKind.Relative))
-            End If
-        Catch myError As Exception
-            ErrorMsgWrite.WriteMsg(Me.Title & " , Error  - unable to close", myError.Message, True)
-        End Try
+        mnuClose_Click(sender, e)
     End Sub
     Private Sub btnExcelDatatable_Click(sender As System.Object, e As System.EventArgs)
         Dim copyToExcel As New pmsPrintFunctions.ExcelPrintData

@@ -146,19 +146,7 @@ Partial Public Class import_items_saleprices_page
     ''' Goes back in the journal when there is history.
     ''' </summary>
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        '----------------------------------------------------
-        ' close window
-        '----------------------------------------------------
-        Try
-            If Me.NavigationService.CanGoBack Then
-                Me.NavigationService.GoBack()
-            Else
-                Me.NavigationService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
-            End If
-        Catch ex As Exception
-            Dim strMsg As String = Me.Title & " , Error  - unable to close"
-            WriteMsg(strMsg, ex.Message, True)
-        End Try
+        mnuClose_Click(sender, e)
     End Sub
 
 #End Region

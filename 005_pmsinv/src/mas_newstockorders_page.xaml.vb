@@ -121,19 +121,7 @@ Partial Public Class mas_newstockorders_page
 
     End Sub
     Private Sub btnOK_Click(sender As System.Object, e As System.EventArgs)
-        Try
-            If Me.NavigationService.CanGoBack = True Then
-                NavigationService.GoBack()
-            Else
-                Dim navWindow As NavigationService = _
-                NavigationService.GetNavigationService(Me)
-                ' Navigates back to the Home Page.
-                navWindow.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
-            End If
-        Catch ex As Exception
-            Dim errorMsg As String = Me.Title & " , Error  - unable to close"
-            ErrorMsgWrite.WriteMsg(errorMsg, ex.Message, True)
-        End Try
+        mnuClose_Click(sender, e)
     End Sub
     Private Sub btnExcelDatatable_Click(sender As System.Object, e As System.EventArgs)
         Dim excelStock As New pmsPrintFunctions.ExcelPrintData
