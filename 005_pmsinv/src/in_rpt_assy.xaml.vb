@@ -316,7 +316,6 @@ Public Partial Class in_rpt_assy
             End If
             ' Show All sends 0 in place of a category ID in the assyIndex call; the row lookup
             ' above is skipped then.
-            If chkShowAll.IsChecked = True Then iCat = 0
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             Dim pmsRemoting As IinvReports = Activator.GetObject(GetType(IinvReports), locationURI)
             dtIndex.Clear()
