@@ -754,7 +754,6 @@ Partial Public Class inv_order_stat_page
         'filter datatable by Buy build 
 
         filterByBuildBuy()
-        dataGridCaptionText()
 
 
         lf = 0
@@ -807,8 +806,6 @@ Partial Public Class inv_order_stat_page
         End If
 
         dgvRecords.DataSource = dtRecords2
-
-        dataGridCaptionText()
 
         lf = 0
         cmDateFilter.SelectedIndex = 0
