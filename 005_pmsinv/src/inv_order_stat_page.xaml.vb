@@ -796,7 +796,7 @@ Partial Public Class inv_order_stat_page
             dtRecords2 = dtRecords.Clone()
             For Each dr As DataRow In dtRecords.Rows
 
-                If (cmbType.SelectedIndex = 3 AndAlso CBool(dr("NonStock"))) OrElse (cmbType.SelectedIndex <> 3 AndAlso String.Compare(CStr(dr("BuildBuy")), cmbType.Text, False) = 0) Then
+                If matchesType(dr) Then
                     If (String.Compare(CStr(dr("Status")), filter, False) = 0) Or filter = "All" Then
                         dtRecords2.ImportRow(dr)
                     End If
@@ -834,6 +834,16 @@ Partial Public Class inv_order_stat_page
 
 
     ''' <summary>
+    ''' True when the row fits the selected type: NonStock (index 3) keeps rows flagged NonStock,
+    ''' All keeps every row, and Build or Buy keeps rows whose BuildBuy matches cmbType.Text.
+    ''' cmbType.Text must already show the selection, so this is not called from
+    ''' cmbType_SelectionChanged.
+    ''' </summary>
+    Private Function matchesType(ByVal dr As DataRow) As Boolean
+        Return (cmbType.SelectedIndex = 3 AndAlso CBool(dr("NonStock"))) OrElse (cmbType.SelectedIndex <> 3 AndAlso ((String.Compare(CStr(dr("BuildBuy")), cmbType.Text, False) = 0) Or cmbType.Text = "All"))
+    End Function
+
+    ''' <summary>
     ''' The cut-off ts is today at 23:59:59. For example, at 10 Mar 14:00, "Due Next 24 Hours" keeps
     ''' DateReq up to 11 Mar 23:59:59. "Due Next Working Week" keeps DateReq up to 14 Mar 23:59:59,
     ''' which is four calendar days. "Due Later" keeps anything after that. Neither "due" filter has
@@ -843,7 +853,7 @@ Partial Public Class inv_order_stat_page
         'filter datatable by orders date rising etc
         If cmDateFilter.SelectedIndex = 0 Then
             For Each dr As DataRow In dtRecords.Rows
-                If (cmbType.SelectedIndex = 3 AndAlso CBool(dr("NonStock"))) OrElse (cmbType.SelectedIndex <> 3 AndAlso ((String.Compare(CStr(dr("BuildBuy")), cmbType.Text, False) = 0) Or cmbType.Text = "All")) Then
+                If matchesType(dr) Then
                     If (String.Compare(CStr(dr("Status")), cmbStatus.Text, False) = 0) Or cmbStatus.Text = "All" Then
                         dtRecords2.ImportRow(dr)
 
@@ -860,7 +870,7 @@ Partial Public Class inv_order_stat_page
             ts = New Date(nwYear, nwMonth, nwDay, 23, 59, 59)
 
             For Each dr As DataRow In dtRecords.Rows
-                If (cmbType.SelectedIndex = 3 AndAlso CBool(dr("NonStock"))) OrElse (cmbType.SelectedIndex <> 3 AndAlso ((String.Compare(CStr(dr("BuildBuy")), cmbType.Text, False) = 0) Or cmbType.Text = "All")) Then
+                If matchesType(dr) Then
                     If (String.Compare(CStr(dr("Status")), cmbStatus.Text, False) = 0) Or cmbStatus.Text = "All" Then
 
                         If cmDateFilter.SelectedIndex = 1 Then
