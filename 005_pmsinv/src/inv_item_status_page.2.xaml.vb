@@ -402,7 +402,6 @@ Partial Public Class inv_item_status_page
 
                 toolTips()
 
-                System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                 txtCaptionText.Text = "Updated"
             End If
         Catch ex As Exception
@@ -462,7 +461,6 @@ Partial Public Class inv_item_status_page
                     ' The current tab is reloaded for whichever row is selected after the removal.
                     loadPage(newItem.Name.ToString)
 
-                    System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                     txtCaptionText.Text = "Item " + newID + " deleted"
                 Catch ex As Exception
                     Dim errorMessage As String
