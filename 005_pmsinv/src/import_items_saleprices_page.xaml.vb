@@ -1059,29 +1059,25 @@ Partial Public Class import_items_saleprices_page
     Private Sub btnAddNewItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' load item
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        Dim frmSel As New frmSelectItemIndexOEDialog
+        Using frmSel As New frmSelectItemIndexOEDialog
         ' Passed as a copy, so the dialog cannot change this page's cache.
         frmSel.dsAttributesCache = Me.dsAttributesCache.Copy
         frmSel.UserID = My.Settings.UserID
         frmSel.UserS = m_UserS
         frmSel.ShowDialog()
         If frmSel.DialogResult = System.Windows.Forms.DialogResult.OK Then
-            If frmSel.cancel = True Then
-                frmSel.Dispose()
-                Exit Sub
-            End If
+            If frmSel.cancel = True Then Exit Sub
             Try
                 NewItemEntry(frmSel.ItemNo, frmSel.ItemDesc)
             Catch ex As Exception
                 Dim strMsg As String = Me.Title & " , Error  - unable to add item "
                 WriteMsg(strMsg, ex.Message, True)
-                frmSel.Dispose()
                 Exit Sub
             End Try
         End If
 
         ' clean up
-        frmSel.Dispose()
+        End Using
 
 
     End Sub
@@ -1090,15 +1086,12 @@ Partial Public Class import_items_saleprices_page
 
         ' call find cat no
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        Dim frmCatSearch As New frmInvSearch1
+        Using frmCatSearch As New frmInvSearch1
         frmCatSearch.UserID = My.Settings.UserID
         frmCatSearch.UserS = m_UserS
         frmCatSearch.ShowDialog()
         If frmCatSearch.DialogResult = System.Windows.Forms.DialogResult.OK Then
-            If frmCatSearch.Cancel = True Then
-                frmCatSearch.Dispose()
-                Exit Sub
-            End If
+            If frmCatSearch.Cancel = True Then Exit Sub
             Try
                 NewItemEntry(frmCatSearch.findItem, frmCatSearch.ItemDesc)
             Catch ex As Exception
@@ -1106,7 +1099,7 @@ Partial Public Class import_items_saleprices_page
                 WriteMsg(strMsg, ex.Message, True)
             End Try
         End If
-        frmCatSearch.Dispose()
+        End Using
     End Sub
 
     Private Sub NewItemEntry(ByVal itemno As String, ByVal itemdesc As String)

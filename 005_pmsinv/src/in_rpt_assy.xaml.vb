@@ -531,7 +531,7 @@ Public Partial Class in_rpt_assy
     End Function
     Private Sub btnAddChildItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        Dim myform As New frmSelectItemIndexDialogBM
+        Using myform As New frmSelectItemIndexDialogBM
         If dgvIndex.SelectedRows.Count = 0 Then Exit Sub
         myform.ParentChildItem = dgvIndex.SelectedRows(0).Cells("ItemNumber").Value
         myform.ParentChildIndex = False
@@ -541,10 +541,10 @@ Public Partial Class in_rpt_assy
         Dim frmres As System.Windows.Forms.DialogResult
         frmres = myform.ShowDialog()
         If frmres = Windows.Forms.DialogResult.OK Then
-            If myform.cancel = True Then myform.Dispose() : Exit Sub
+            If myform.cancel = True Then Exit Sub
             loadChild(myform.ItemNo, myform.ItemDesc, dgvIndex.SelectedRows(0).Cells("ItemNumber").Value, myform.ProcessID)
         End If
-        myform.Dispose()
+        End Using
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
     Private Sub loadChild(ByVal ItemNo As String, ByVal ItemDesc As String, ByVal ParentItem As String, ByVal ProcessID As String)

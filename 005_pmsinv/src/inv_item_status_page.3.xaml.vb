@@ -250,7 +250,7 @@ Partial Public Class inv_item_status_page
     Private Sub btnAddChildItem_Click(sender As Object, e As EventArgs)
 
         Forms.Cursor.Current = Forms.Cursors.WaitCursor
-        Dim itemSlect As New frmSelectItemIndexDialogBM
+        Using itemSlect As New frmSelectItemIndexDialogBM
 
         If DataGridView1.SelectedRows.Count = 0 Then Exit Sub
         itemSlect.ParentChildItem = DataGridView1.SelectedRows(0).Cells("ItemNumber").Value
@@ -262,12 +262,12 @@ Partial Public Class inv_item_status_page
         itemSlect.ShowDialog()
 
         If itemSlect.DialogResult = Forms.DialogResult.OK Then
-            If itemSlect.cancel Then itemSlect.Dispose() : Exit Sub
+            If itemSlect.cancel Then Exit Sub
             ' The child is linked to the item selected in the main grid. The dialog's cancel
             ' flag can still stop the add after OK.
             loadChild(itemSlect.ItemNo, itemSlect.ItemDesc, 0, DataGridView1.SelectedRows(0).Cells("ItemNumber").Value, itemSlect.ProcessID)
         End If
-        itemSlect.Dispose()
+        End Using
 
         Forms.Cursor.Current = Forms.Cursors.Default
 
@@ -641,7 +641,7 @@ Partial Public Class inv_item_status_page
 
         Forms.Cursor.Current = Forms.Cursors.WaitCursor
 
-        Dim dd As New frmInvAltSuppliersDLG
+        Using dd As New frmInvAltSuppliersDLG
         dd.UserID = My.Settings.UserID
         dd.UserS = m_UserS
         dd.ItemNumber = DataGridView1.SelectedRows(0).Cells("ItemNumber").Value
@@ -656,7 +656,7 @@ Partial Public Class inv_item_status_page
 
         If dd.DialogResult = Forms.DialogResult.OK Then
 
-            If dd.Cancel Then dd.Dispose() : Exit Sub
+            If dd.Cancel Then Exit Sub
             ' The labels and cached supplier row change only when the dialog returns a real
             ' account (AccountID above 0).
             If dd.AccountID > 0 Then
@@ -678,7 +678,7 @@ Partial Public Class inv_item_status_page
 
         ' The dialog is disposed whichever way it closed, because it was shown with
         ' ShowDialog.
-        dd.Dispose()
+        End Using
 
     End Sub
 

@@ -396,7 +396,8 @@ Partial Public Class inv_item_status_page
         ' view.
         If chkViewAllItems.IsChecked = True Then Exit Sub
         If DataGridView1.SelectedRows.Count = 0 Then Exit Sub
-        With New frmInvSAW
+        Using d As New frmInvSAW
+        With d
             .ItemNumber = DataGridView1.SelectedRows(0).Cells("ItemNumber").Value
             .UserID = My.Settings.UserID
             .UserS = m_UserS
@@ -408,11 +409,11 @@ Partial Public Class inv_item_status_page
             ' afterwards.
             .dtStocklog = dgvItemLog.DataSource
             ' If store locations cannot be loaded, the dialog is not shown.
-            If .LoadStoreLocations() = False Then .Dispose() : Exit Sub
+            If .LoadStoreLocations() = False Then Exit Sub
             .ShowDialog()
             If .DialogResult = System.Windows.Forms.DialogResult.OK Then
                 ' An OK result with cancel set leaves the log and caption unchanged.
-                If .cancel = True Then .Dispose() : Exit Sub
+                If .cancel = True Then Exit Sub
                 dgvItemLog.DataSource = .dtStocklog
                 Dim cre As Integer = 0
                 Dim deb As Integer = 0
@@ -425,15 +426,16 @@ Partial Public Class inv_item_status_page
                 Next i
                 txtCaptionText.Text = "Credit:  " & cre.ToString & "  Debit:  " & deb.ToString & "  Transactions:  " & .dtStocklog.Rows.Count.ToString
             End If
-            .Dispose()
         End With
+        End Using
 
     End Sub
 
     Private Sub btnTransfer_Click(sender As Object, e As EventArgs)
         If chkViewAllItems.IsChecked = True Then Exit Sub
         If DataGridView1.SelectedRows.Count = 0 Then Exit Sub
-        With New frmInvSTW
+        Using d As New frmInvSTW
+        With d
             .ItemNumber = DataGridView1.SelectedRows(0).Cells("ItemNumber").Value
             .UserID = My.Settings.UserID
             .UserS = m_UserS
@@ -442,11 +444,11 @@ Partial Public Class inv_item_status_page
 
             ' The store locations are loaded before the log table is passed in. If they fail, the
             ' dialog is not shown.
-            If .LoadStoreLocations() = False Then .Dispose() : Exit Sub
+            If .LoadStoreLocations() = False Then Exit Sub
             .dtStocklog = dgvItemLog.DataSource
             .ShowDialog()
             If .DialogResult = System.Windows.Forms.DialogResult.OK Then
-                If .cancel = True Then .Dispose() : Exit Sub
+                If .cancel = True Then Exit Sub
                 dgvItemLog.DataSource = .dtStocklog
                 Dim cre As Integer = 0
                 Dim deb As Integer = 0
@@ -458,8 +460,8 @@ Partial Public Class inv_item_status_page
                 txtCaptionText.Text = "Credit:  " & cre.ToString & "  Debit:  " & deb.ToString & "    Transactions:  " & .dtStocklog.Rows.Count.ToString
 
             End If
-            .Dispose()
         End With
+        End Using
     End Sub
 
     Private Sub PrintLog()

@@ -21,7 +21,6 @@ Partial Public Class inv_item_status_page
         ' The grid row index is used as the row index into the cached table, so the grid must list
         ' that table's rows in the same order.
         Dim currentRow = dgvOnOrder.SelectedRows(0).Index
-        Dim formdlg As frmproCompletedDLG
         Dim i = 0
         Dim tabT = 0
         Dim ReSetCostsOnOrderComp = False
@@ -45,7 +44,7 @@ Partial Public Class inv_item_status_page
                 i = 2
             End If
             If i = 2 Then Exit Sub
-            formdlg = New frmproCompletedDLG
+            Using formdlg As New frmproCompletedDLG
             formdlg.dsAttributesCache = dsAttributesCache.Copy()
             formdlg.ItemOrderSourceID = tabT
             formdlg.ReSetCostsOnOrderComp = ReSetCostsOnOrderComp
@@ -66,7 +65,7 @@ Partial Public Class inv_item_status_page
             formdlg.ShowDialog()
 
             If formdlg.DialogResult = Windows.Forms.DialogResult.OK Then
-                If formdlg.selectionCancel = True Then formdlg.Dispose() : Exit Sub
+                If formdlg.selectionCancel = True Then Exit Sub
                 If formdlg.selectionCompletion Then
                     ' Takes the quantity completed in the dialog off the remaining quantity. For
                     ' example, 10 ordered and 4 completed leaves 6. Reaching 0 marks the row
@@ -99,7 +98,7 @@ Partial Public Class inv_item_status_page
                     dsOrdersCache.AcceptChanges()
                 End If
             End If
-            formdlg.Dispose()
+            End Using
 
         Catch ex As Exception
             Dim MsgBoxTitle As String = Me.Title + " , Error  - unable to load Internal Order management "

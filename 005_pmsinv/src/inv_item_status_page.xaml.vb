@@ -281,7 +281,7 @@ Partial Public Class inv_item_status_page
     End Sub
     Private Sub btnViewAdditionalSearch_Click(sender As System.Object, e As System.EventArgs)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        Dim f2 As New frmInvSearch1
+        Using f2 As New frmInvSearch1
         f2.UserS = m_UserS
         f2.UserID = My.Settings.UserID
         ' The dialog gets a copy, so changes it makes never alter this page's attribute cache.
@@ -290,7 +290,6 @@ Partial Public Class inv_item_status_page
         If f2.DialogResult = System.Windows.Forms.DialogResult.OK Then
             ' Cancel is checked even after OK, and then no search is run.
             If f2.Cancel = True Then
-                f2.Dispose()
                 Exit Sub
             End If
             If f2.find = True Then
@@ -300,7 +299,7 @@ Partial Public Class inv_item_status_page
                 findItem(f2.findItem)
             End If
         End If
-        f2.Dispose()
+        End Using
     End Sub
     Sub findItem(itemno As String)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor

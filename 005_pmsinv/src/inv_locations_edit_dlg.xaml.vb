@@ -538,13 +538,12 @@ Public Class inv_locations_edit_dlg
         ' ** add a new item not previously used
         ' ******************************************************
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        Dim dlg As New frmSelectItemIndexOEDialog
+        Using dlg As New frmSelectItemIndexOEDialog
         dlg.UserID = My.Settings.UserID
         dlg.UserS = m_UserS
         dlg.ShowDialog()
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
             If dlg.cancel Then
-                dlg.Dispose()
                 Return
             End If
             Try
@@ -553,12 +552,11 @@ Public Class inv_locations_edit_dlg
             Catch ex As Exception
                 Dim ErrMsg As String = Me.Title & " , Error  - unable to add item "
                 ErrorMsgWrite.WriteMsg(ErrMsg, ex.Message, True)
-                dlg.Dispose()
                 Exit Sub
             End Try
 
         End If
-        dlg.Dispose()
+        End Using
 
     End Sub
 
@@ -567,14 +565,13 @@ Public Class inv_locations_edit_dlg
         'Load additional inventory search screen
         '*********************************************************
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        Dim dlg As New frmInvSearch1
+        Using dlg As New frmInvSearch1
         dlg.UserID = My.Settings.UserID
         dlg.UserS = m_UserS
 
         dlg.ShowDialog()
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
             If dlg.Cancel Then
-                dlg.Dispose()
                 Return
             End If
             Try
@@ -586,7 +583,7 @@ Public Class inv_locations_edit_dlg
             End Try
 
         End If
-        dlg.Dispose()
+        End Using
 
     End Sub
 
@@ -841,13 +838,12 @@ Public Class inv_locations_edit_dlg
         ' ** add a new item not previously used
         ' ******************************************************
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        Dim dlg As New frmSelectItemIndexOEDialog
+        Using dlg As New frmSelectItemIndexOEDialog
         dlg.UserID = My.Settings.UserID
         dlg.UserS = m_UserS
         dlg.ShowDialog()
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
             If dlg.cancel Then
-                dlg.Dispose()
                 Return
             End If
             Try
@@ -860,7 +856,7 @@ Public Class inv_locations_edit_dlg
             End Try
 
         End If
-        dlg.Dispose()
+        End Using
 
     End Sub
 
@@ -869,14 +865,13 @@ Public Class inv_locations_edit_dlg
         'Load additional inventory search screen
         '*********************************************************
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        Dim dlg As New frmInvSearch1
+        Using dlg As New frmInvSearch1
         dlg.UserID = My.Settings.UserID
         dlg.UserS = m_UserS
 
         dlg.ShowDialog()
         If dlg.DialogResult = Windows.Forms.DialogResult.OK Then
             If dlg.Cancel Then
-                dlg.Dispose()
                 Return
             End If
             Try
@@ -888,7 +883,7 @@ Public Class inv_locations_edit_dlg
             End Try
 
         End If
-        dlg.Dispose()
+        End Using
 
     End Sub
 

@@ -603,22 +603,21 @@ Partial Public Class mas_newstockorders_page
         Return ""
     End Function
     Private Sub btnAddNewItem_Click(sender As System.Object, e As System.EventArgs)
-        Dim lfrm As frmSelectItemIndexOEDialog = New frmSelectItemIndexOEDialog()
+        Using lfrm As frmSelectItemIndexOEDialog = New frmSelectItemIndexOEDialog()
         lfrm.UserID = My.Settings.UserID
         lfrm.UserS = m_UserS
         lfrm.ShowDialog()
         If lfrm.DialogResult = System.Windows.Forms.DialogResult.OK Then
-            If lfrm.cancel = True Then lfrm.Dispose() : Exit Sub
+            If lfrm.cancel = True Then Exit Sub
             ' Build items with LevelsID 0 are refused on this page.
             If lfrm.LevelsID = 0 And lfrm.BuildBuy = "Build" Then
                 MessageBox.Show("Assembly orders cannot be loaded here", Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
-                lfrm.Dispose()
                 Exit Sub
             End If
             addNewItem(lfrm.ItemNo, lfrm.ItemDesc, lfrm.LotSizeLower, lfrm.UnitDesc, lfrm.Unit, lfrm.ProcessID, _
                        lfrm.BuildBuy, lfrm.CheckBoxDiscontinued.Checked)
         End If
-        lfrm.Dispose()
+        End Using
     End Sub
     Private Sub btnViewAdditionalSearch_Click(sender As System.Object, e As System.EventArgs)
         Try
