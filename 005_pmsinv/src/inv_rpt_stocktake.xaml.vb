@@ -1002,11 +1002,9 @@ Partial Public Class inv_rpt_stocktake
                 lblRow.Text = "Search Item"
                 txtCurrentRow.Text = ""
 
-                getLocations(txtItemNo.Text, "")
                 txtItemNo.Focus()
-            Else
-                getLocations(txtItemNo.Text, "")
             End If
+            getLocations(txtItemNo.Text, "")
 
         End If
 
