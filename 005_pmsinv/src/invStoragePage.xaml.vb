@@ -299,12 +299,6 @@ Partial Public Class inv_item_status_page
     Private Sub stdprint()
 
 
-        If dtPrint Is dgStoreLocations.DataSource OrElse dtPrint Is dgvOnOrder.DataSource Then
-            dtPrint = New DataTable
-        Else
-            dtPrint.Clear()
-        End If
-
         Dim selectedTab As TabItem = CType(TabControl1.SelectedItem, TabItem)
 
         ' Every branch that builds printheader2 reads SelectedRows(0), so an index row must be
