@@ -100,7 +100,6 @@ Public Class frmAdrPrintDLG
                 Me.cmbPaperSize.SelectedIndex = paperIndex
 
             End If
-            regKey.Close()
 
         Catch ex As Exception
 

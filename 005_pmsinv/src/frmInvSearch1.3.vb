@@ -284,7 +284,6 @@ Partial Public Class frmInvSearch1
                     regKey.Close()
                 End Try
             End If
-            regKey.Close()
 
         Catch ex As Exception
         End Try

@@ -71,7 +71,6 @@ Public Class frmShippingPrintDLG
                 rk.Close()
                 cmbPaperSize.SelectedIndex = paperIndex
             End If
-            rk.Close()
 
         Catch ex As Exception
         End Try

@@ -86,7 +86,6 @@ Public Class frmStoresLocPrintDLG
                 registrykey2.Close()
                 cmbPaperSize.SelectedIndex = paperIndex
             End If
-            registrykey2.Close()
 
         Catch ex As Exception
         End Try

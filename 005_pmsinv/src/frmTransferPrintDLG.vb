@@ -79,7 +79,6 @@ Public Class frmTransferPrintDLG
                 key2.Close()
                 cmbPaperSize.SelectedIndex = paperIndex
             End If
-            key2.Close()
         Catch ex As Exception
         End Try
         '******** default orientation printing ***********
