@@ -435,9 +435,6 @@ Public Class frmInvProCostsDLG
                 Me.m_ItemNumber = item.ItemNo
                 Me.m_ItemDescription = item.ItemDesc
                 Me.Text = "Build cost details: " & item.ItemNo & "  " & item.ItemDesc
-            Else
-                item.Dispose()
-                Exit Sub
             End If
 
         End If

@@ -928,7 +928,6 @@ Partial Public Class import_item_locs_page
             Catch ex As Exception
                 Dim strMsg As String = Title & " , Error  - unable to add item "
                 WriteMsg(strMsg, ex.Message, True)
-                frm.Dispose() : Exit Sub
             End Try
         End If
         frm.Dispose()
