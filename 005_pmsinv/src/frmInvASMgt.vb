@@ -85,15 +85,8 @@ Public Class frmInvASMgt
             Me.cmbTransactionType.DataSource = dsValueRangeCache.Tables(5).Copy
             'set default to supply to jobs
             'now find index of supply transactions
-            Dim x As New DataView(dsValueRangeCache.Tables(5))
-            x.Sort = "TransactionType"
-            Dim supplyRow As Integer = x.Find("Production Issue")
-            ' Find returns -1 when no row matches, leaving no selection.
-            If supplyRow < 0 Then
-                Me.cmbTransactionType.SelectedIndex = -1
-            Else
-                Me.cmbTransactionType.SelectedValue = x(supplyRow)("TransactionTypeID")
-            End If
+            ' FindStringExact returns -1 when no row matches, leaving no selection.
+            Me.cmbTransactionType.SelectedIndex = Me.cmbTransactionType.FindStringExact("Production Issue")
         Catch oExcept As Exception
             Dim strMessage As String = Me.Text & " , Error  - unable to read stock transaction types "
             ErrorMsgWrite.WriteMsg(strMessage, oExcept.Message, True)

@@ -207,14 +207,10 @@ Public Class frmInvSAW
             cmbTransactionType.ValueMember = "TransactionTypeID"
             cmbTransactionType.DisplayMember = "TransactionType"
             cmbTransactionType.DataSource = dsValueRangeCache.Tables(5).Copy()
-            Dim dtv As New DataView(dsValueRangeCache.Tables(5))
-            dtv.Sort = "TransactionType"
 
-            ' Find returns -1 when "Stock Adjustment" is absent, which leaves no type selected.
+            ' FindStringExact returns -1 when "Stock Adjustment" is absent, which leaves no type selected.
             ' Save then refuses with "No transaction type selected".
-            Dim typePos As Int32 = dtv.Find("Stock Adjustment")
-            If typePos >= 0 Then typePos = dsValueRangeCache.Tables(5).Rows.IndexOf(dtv(typePos).Row)
-            cmbTransactionType.SelectedIndex = typePos
+            cmbTransactionType.SelectedIndex = cmbTransactionType.FindStringExact("Stock Adjustment")
             Me.Text = "Inventory Stock Adjustments for Item: " + m_ItemNumber
         Catch ex As Exception
             Dim ErrorMsg As String

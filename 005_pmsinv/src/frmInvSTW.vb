@@ -186,21 +186,13 @@ Public Class frmInvSTW
             cmbTransactionType.DataSource = dsValueRangeCache.Tables(5).Copy
 
             ' default to Transfer
-            Dim dvTransactionType As DataView
-            Dim IndexResult As Integer
-
-            dvTransactionType = New DataView(dsValueRangeCache.Tables(5))
-            dvTransactionType.Sort = "TransactionType"
-
-            ' Find returns -1 when the name is absent, which clears the selection. The save check
+            ' FindStringExact returns -1 when the name is absent, which clears the selection. The save check
             ' then rejects the empty choice. Other ConsignmentTrs values leave the default
             ' selection unchanged.
             If ConsignmentTrs = 0 Then
-                IndexResult = dvTransactionType.Find("Transfer")
-                cmbTransactionType.SelectedIndex = If(IndexResult < 0, -1, dsValueRangeCache.Tables(5).Rows.IndexOf(dvTransactionType(IndexResult).Row))
+                cmbTransactionType.SelectedIndex = cmbTransactionType.FindStringExact("Transfer")
             ElseIf ConsignmentTrs = 1 Then
-                IndexResult = dvTransactionType.Find("Consignment Transfer")
-                cmbTransactionType.SelectedIndex = If(IndexResult < 0, -1, dsValueRangeCache.Tables(5).Rows.IndexOf(dvTransactionType(IndexResult).Row))
+                cmbTransactionType.SelectedIndex = cmbTransactionType.FindStringExact("Consignment Transfer")
             End If
 
         Catch ex As Exception

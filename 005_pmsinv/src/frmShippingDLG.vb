@@ -358,12 +358,9 @@ Public Class frmShippingDLG
             cmbTransactionType.DataSource = dsAttributesCache.Tables(5).Copy
 
             ' set to ship as default
-            Dim ddmain As DataView = New DataView(dsAttributesCache.Tables(5))
-            ddmain.Sort = "TransactionType"
-            ' Find returns -1 when there is no "Ship" row, which leaves nothing selected. The save
+            ' FindStringExact returns -1 when there is no "Ship" row, which leaves nothing selected. The save
             ' then stops at the transaction type check.
-            Dim shipIdx As Integer = ddmain.Find("Ship")
-            cmbTransactionType.SelectedIndex = If(shipIdx < 0, -1, dsAttributesCache.Tables(5).Rows.IndexOf(ddmain(shipIdx).Row))
+            cmbTransactionType.SelectedIndex = cmbTransactionType.FindStringExact("Ship")
 
             ' display local cache
             cmbShipMethod.DisplayMember = "ShipMethod"
