@@ -380,7 +380,7 @@ Partial Public Class cu_admin_attribute_dlg_win
     ''' The picker dialog lists the rows of dsDetails.Tables(4).
     ''' </summary>
     Private Sub btnAddTaxes_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim objTax As New frmAddTaxesDLG
+        Using objTax As New frmAddTaxesDLG
         objTax.dtTaxes = dsDetails.Tables(4)
         objTax.Text = "Add Tax Codes"
         objTax.ToolStripSeparator2.Visible = False
@@ -390,13 +390,11 @@ Partial Public Class cu_admin_attribute_dlg_win
 
         If objTax.DialogResult = System.Windows.Forms.DialogResult.OK Then
             If objTax.Cancel Then
-                objTax.Dispose()
                 Exit Sub
             End If
 
             ' A TaxCodeID of 0 means nothing was picked.
             If objTax.TaxCodeID = 0 Then
-                objTax.Dispose()
                 Exit Sub
             End If
 
@@ -425,7 +423,7 @@ Partial Public Class cu_admin_attribute_dlg_win
             cmbTaxCode.SelectedIndex = 0
 
         End If
-        objTax.Dispose()
+        End Using
     End Sub
 
     Private Function addTaxes(ByVal AccountID As Integer, ByVal CodeID As Integer) As Boolean

@@ -832,7 +832,7 @@ Partial Public Class cu_admin_page1
     ''' </summary>
     Private Sub btnAddTaxes_Click(sender As Object, e As RoutedEventArgs)
         If Me.dsDetails.Tables.Count < 5 Then Exit Sub
-        Dim dlg As New frmAddTaxesDLG
+        Using dlg As New frmAddTaxesDLG
         dlg.dtTaxes = Me.dsDetails.Tables(4)
 
         dlg.ToolStripSeparator2.Visible = False
@@ -841,10 +841,10 @@ Partial Public Class cu_admin_page1
         dlg.txtTaxCharged.Visible = False
         dlg.ShowDialog()
         If dlg.DialogResult = System.Windows.Forms.DialogResult.OK Then
-            If dlg.Cancel Then dlg.Dispose() : Exit Sub
+            If dlg.Cancel Then Exit Sub
             Dim indx As Integer = Me.cmbAccountIDs.SelectedIndex
-            If indx < 0 Then dlg.Dispose() : Exit Sub
-            If dlg.TaxCodeID = 0 Then dlg.Dispose() : Exit Sub
+            If indx < 0 Then Exit Sub
+            If dlg.TaxCodeID = 0 Then Exit Sub
             Dim dr As DataRow = Me.dtAddCodes.NewRow
             dr("TaxCodeID") = dlg.TaxCodeID
             dr("TaxCode") = dlg.TaxCode
@@ -865,7 +865,7 @@ Partial Public Class cu_admin_page1
             End If
             Me.cmbTaxCode.SelectedIndex = 0
         End If
-        dlg.Dispose()
+        End Using
         e.Handled = True
     End Sub
     ''' <summary>

@@ -379,7 +379,7 @@ Public Class frmproCompletedDLG
                 End Try
 
                 If CInt(txtOrderQty.Text) > 0 Then
-                    Dim frm As New frmStockCreditWindow
+                    Using frm As New frmStockCreditWindow
                     frm.dtLoc = dtLoc.Copy
                     frm.ItemNumber = ItemNumber
                     frm.dsAttributesCache = dsAttributesCache.Copy
@@ -394,7 +394,6 @@ Public Class frmproCompletedDLG
                     If frm.DialogResult = Windows.Forms.DialogResult.OK Then
                         If frm.cancel = True Then
                             DialogResult = Windows.Forms.DialogResult.None
-                            frm.Dispose()
                             Exit Sub
                         Else
                             SKU = frm.StoreLocation
@@ -402,10 +401,9 @@ Public Class frmproCompletedDLG
                         End If
                     Else
                         DialogResult = Windows.Forms.DialogResult.None
-                        frm.Dispose()
                         Exit Sub
                     End If
-                    frm.Dispose()
+                    End Using
                 End If
             End If
 
@@ -721,7 +719,7 @@ Public Class frmproCompletedDLG
     Private Function updateCosts() As Boolean
 
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        Dim frm2 As New frmInvProCostsDLG
+        Using frm2 As New frmInvProCostsDLG
         frm2.UserID = m_UserID
         frm2.UserS = m_UserS
         frm2.lblFixedCostValue.Text = "Value "
@@ -733,12 +731,11 @@ Public Class frmproCompletedDLG
         frm2.ShowDialog()
         If frm2.DialogResult = Windows.Forms.DialogResult.OK Then
             If frm2.cancel = True Then
-                frm2.Dispose()
                 Return False
 
             End If
         End If
-        frm2.Dispose()
+        End Using
         Return True
 
     End Function
