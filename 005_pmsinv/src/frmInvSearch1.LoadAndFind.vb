@@ -133,7 +133,7 @@ Partial Public Class frmInvSearch1
 
             ' The filter text is shown only when the previous search is restored; otherwise the
             ' caption carries an empty filter.
-            captionText(what())
+            captionText(selectedAttributeValue())
 
         End If
         toolTips()
@@ -393,7 +393,7 @@ Partial Public Class frmInvSearch1
             Dim frmWFr As IInventoryForm = CType(Activator.GetObject(GetType(IInventoryForm), locationURI), IInventoryForm)
             Dim dtSearchData As New DataTable
             ' The target is sent as its index in string form, e.g. the second entry is "1".
-            dtSearchData = frmWFr.searchIndex(IDs(), txtFindItem.Text, CStr(cmbTarget.SelectedIndex), ItemNumberString, My.Settings.UserID, m_UserS).Copy
+            dtSearchData = frmWFr.searchIndex(selectedAttributeID(), txtFindItem.Text, CStr(cmbTarget.SelectedIndex), ItemNumberString, My.Settings.UserID, m_UserS).Copy
 
             Dim dr As DataRow
 
@@ -409,7 +409,7 @@ Partial Public Class frmInvSearch1
             Next
             dtIndex.AcceptChanges()
             gridStyle()
-            captionText(what())
+            captionText(selectedAttributeValue())
         Catch ex As Exception
             Dim strHeading As String = Me.Text & " , Error  - unable to load details "
             ErrorMsgWrite.WriteMsg(strHeading, ex.Message, True)

@@ -38,7 +38,7 @@ Partial Public Class frmInvSearch1
     ''' cmbAttributeValues. This relies on setAttributeDetails filling the list from the same table
     ''' in row order. With no selection it returns an empty filter.
     ''' </summary>
-    Private Function what() As String
+    Private Function selectedAttributeValue() As String
         If cmbAttributeValues.SelectedIndex < 0 Then Return ""
         If cmbTarget.SelectedIndex = 0 Then
             Return dsAttributesCache.Tables(0).Rows(cmbAttributeValues.SelectedIndex)("ItemType")
@@ -60,10 +60,10 @@ Partial Public Class frmInvSearch1
     End Function
 
     ''' <summary>
-    ''' Uses the same target-to-table mapping as what(), but returns the ID column. Returns 0 when
+    ''' Uses the same target-to-table mapping as selectedAttributeValue(), but returns the ID column. Returns 0 when
     ''' no target matches.
     ''' </summary>
-    Private Function IDs() As Integer
+    Private Function selectedAttributeID() As Integer
         If cmbTarget.SelectedIndex = 0 Then
             Return dsAttributesCache.Tables(0).Rows(cmbAttributeValues.SelectedIndex)("ItemTypeID")
         ElseIf cmbTarget.SelectedIndex = 1 Then
@@ -84,7 +84,7 @@ Partial Public Class frmInvSearch1
 
 
     ''' <summary>
-    ''' Item order must follow row order, because what() and IDs() turn the selected position back
+    ''' Item order must follow row order, because selectedAttributeValue() and selectedAttributeID() turn the selected position back
     ''' into a row. BeginUpdate and EndUpdate hold off repainting while the items are added.
     ''' </summary>
     Private Sub setAttributeDetails()
