@@ -10,7 +10,7 @@ Imports System.Runtime.InteropServices.Marshal
 Partial Public Class frmInvSearch1
     Inherits System.Windows.Forms.Form
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub searchResults_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Dim btf As Font = New Font("Times New Roman", 14, FontStyle.Bold)
         Dim bf As Font = New Font("Arial", 10)
         Dim sf As Font = New Font("Arial", 7)

@@ -703,10 +703,10 @@ Partial Public Class frmInvSearch1
         ' An empty result table opens no print dialog.
         If dtIndex.Rows.Count = 0 Then Exit Sub
 
-        AssemblyStatus()
+        printSearchResults()
 
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printSearchResults()
 
 
         Dim printDoc As New PrintDocument()
@@ -719,7 +719,7 @@ Partial Public Class frmInvSearch1
         printDoc.DocumentName = "Search Results"
 
         ' A new PrintDocument is created for each print, so the handler is never attached twice.
-        AddHandler printDoc.PrintPage, AddressOf assyS_PrintPage
+        AddHandler printDoc.PrintPage, AddressOf searchResults_PrintPage
 
         Dim dlgPrint As New PrintDialog()
 
