@@ -194,10 +194,10 @@ Partial Public Class frmInvSearch1
         Try
             dsAttributesCache.Clear()
             ' GetObject only builds a proxy; the network call happens at loadItemTypeClass.
-            Dim frmWFr As Iadministration = CType(Activator.GetObject(GetType(Iadministration), locationURI), Iadministration)
+            Dim adminObj As Iadministration = CType(Activator.GetObject(GetType(Iadministration), locationURI), Iadministration)
             ' Copy gives a local DataSet detached from the remoting result. Anything bound to the
             ' previous instance keeps the old object.
-            dsAttributesCache = frmWFr.loadItemTypeClass(My.Settings.UserID, m_UserS).Copy
+            dsAttributesCache = adminObj.loadItemTypeClass(My.Settings.UserID, m_UserS).Copy
             Try
                 ' WriteSchema keeps column types so ReadXml restores the same typed tables.
                 dsAttributesCache.WriteXml(My.Application.Info.DirectoryPath & "\" & "inv_attributes.xml", XmlWriteMode.WriteSchema)
@@ -390,10 +390,10 @@ Partial Public Class frmInvSearch1
 
         Try
             Cursor.Current = Cursors.WaitCursor
-            Dim frmWFr As IInventoryForm = CType(Activator.GetObject(GetType(IInventoryForm), locationURI), IInventoryForm)
+            Dim inventoryObj As IInventoryForm = CType(Activator.GetObject(GetType(IInventoryForm), locationURI), IInventoryForm)
             Dim dtSearchData As New DataTable
             ' The target is sent as its index in string form, e.g. the second entry is "1".
-            dtSearchData = frmWFr.searchIndex(selectedAttributeID(), txtFindItem.Text, CStr(cmbTarget.SelectedIndex), ItemNumberString, My.Settings.UserID, m_UserS).Copy
+            dtSearchData = inventoryObj.searchIndex(selectedAttributeID(), txtFindItem.Text, CStr(cmbTarget.SelectedIndex), ItemNumberString, My.Settings.UserID, m_UserS).Copy
 
             Dim dr As DataRow
 
