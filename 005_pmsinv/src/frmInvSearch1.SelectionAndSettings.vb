@@ -673,8 +673,7 @@ Partial Public Class frmInvSearch1
 
     Private Sub ExitToolStripMenuItem_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         ' Shuts down the whole WPF application, not just this dialog.
-        Dim window As System.Windows.Application = System.Windows.Application.Current
-        window.Shutdown()
+        System.Windows.Application.Current.Shutdown()
     End Sub
     Private Sub FileToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileToolStripMenuItem1.Click
         ' Returns OK with find still False unless a row was chosen, so the caller must check find.
