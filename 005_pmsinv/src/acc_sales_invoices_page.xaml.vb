@@ -398,17 +398,17 @@ Partial Public Class acc_sales_invoices_page
     ''' For example, a price of 50, a quantity of 2 and 10% give 90.
     ''' </summary>
     Private Function returnNetValue(ByVal Code As Decimal) As Decimal
-        Dim tax_total, taxable_value As Decimal
+        Dim discount_total, taxable_value As Decimal
         For k As Integer = 0 To (dtPreview.Rows.Count - 1)
             If Code = -1 Then
-                tax_total = tax_total + (dtPreview.Rows(k)("UnitPrice") * CDec(dtPreview.Rows(k)("OrderQty")) * (CDec(dtPreview.Rows(k)("ItemDiscount")) / 100.0))
+                discount_total = discount_total + (dtPreview.Rows(k)("UnitPrice") * CDec(dtPreview.Rows(k)("OrderQty")) * (CDec(dtPreview.Rows(k)("ItemDiscount")) / 100.0))
                 taxable_value = dtPreview.Rows(k)("UnitPrice") * dtPreview.Rows(k)("OrderQty") + taxable_value
             ElseIf dtPreview.Rows(k)("ItemTaxCodeID") = Code Then
-                tax_total = tax_total + (dtPreview.Rows(k)("UnitPrice") * CDec(dtPreview.Rows(k)("OrderQty")) * (CDec(dtPreview.Rows(k)("ItemDiscount")) / 100.0))
+                discount_total = discount_total + (dtPreview.Rows(k)("UnitPrice") * CDec(dtPreview.Rows(k)("OrderQty")) * (CDec(dtPreview.Rows(k)("ItemDiscount")) / 100.0))
                 taxable_value = dtPreview.Rows(k)("UnitPrice") * dtPreview.Rows(k)("OrderQty") + taxable_value
             End If
         Next
-        Return Decimal.Round(taxable_value - tax_total, 4)
+        Return Decimal.Round(taxable_value - discount_total, 4)
     End Function
     Private Sub btnNextPreview_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         If dgvPreview.SelectedRows.Count > 0 Then
