@@ -21,7 +21,7 @@ Partial Public Class inv_item_status_page
     Dim dsOrdersCache As New DataSet
     Dim sf As Integer
     Dim sa As Integer
-    Dim locationURI As String = CType(My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr", String)
+    Dim locationURI As String = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr"
     Dim dgvLocationsStyles As Boolean = True
     Dim dtPrint As New DataTable
 
