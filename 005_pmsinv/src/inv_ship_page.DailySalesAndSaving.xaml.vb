@@ -324,33 +324,33 @@ Partial Public Class inv_ship_page   ' procedures continued
     End Sub
 
     Private Sub saveIndexes()
-        Dim Ao As String
+        Dim searchEntry As String
         Try
-            Ao = "0"
+            searchEntry = "0"
             Dim i As Integer = cmbAccountIDs.SelectedIndex
             If i >= 0 Then   ' add the account selected to the combo list
                 If chkSearchBy.IsChecked = False Then
-                    Ao = dtIndex.Rows(i).Item("AccountID")
+                    searchEntry = dtIndex.Rows(i).Item("AccountID")
                 ElseIf chkSearchBy.IsChecked = True Then
-                    Ao = dtIndex.Rows(i).Item("AccountName")
+                    searchEntry = dtIndex.Rows(i).Item("AccountName")
                 End If
-                If cmbSearchIndex.Items.Contains(Ao) Then
-                    cmbSearchIndex.Items.Remove(Ao)  ' remove duplicates from the list
+                If cmbSearchIndex.Items.Contains(searchEntry) Then
+                    cmbSearchIndex.Items.Remove(searchEntry)  ' remove duplicates from the list
                 End If
                 ' The current account moves to the front of the history. Removing it first means
                 ' it appears only once.
-                cmbSearchIndex.Items.Insert(0, Ao)
+                cmbSearchIndex.Items.Insert(0, searchEntry)
             End If
             i = 0
             If cmbSearchIndex.Items.Count > 0 Then
                 Dim file As System.IO.StreamWriter   ' create a file to write to.
                 ' False overwrites the file, so it holds only the history written at this unload.
                 file = New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\" & Me.Name & "index99.txt", False)
-                Dim OS As String
-                For Each OS In cmbSearchIndex.Items
+                Dim savedEntry As String
+                For Each savedEntry In cmbSearchIndex.Items
                     ' Empty entries are skipped. A Nothing item also compares as empty here.
-                    If OS > "" Then
-                        file.WriteLine(OS)   ' write to the file  ,the values in the accountsID combo box.
+                    If savedEntry > "" Then
+                        file.WriteLine(savedEntry)   ' write to the file  ,the values in the accountsID combo box.
                     End If
                     i = i + 1
                     ' The counter includes skipped entries, so at most the first 25 items are
