@@ -278,7 +278,7 @@ Partial Public Class inv_item_status_page
         If dsOrdersCache.Tables.Count = 0 Then Exit Sub
 
         Dim BuildQty As Integer, PurchaseQty As Integer
-        Dim Buildqtyx As Integer, CustOrderCount As Integer
+        Dim customerBuildQty As Integer, CustOrderCount As Integer
 
         If RadioStockOrders.IsChecked Then
             ' Columns mapped as Hidden are left out when the grid generates its columns.
@@ -317,7 +317,7 @@ Partial Public Class inv_item_status_page
 
             For r = 0 To dsOrdersCache.Tables(0).Rows.Count - 1
                 If dsOrdersCache.Tables(0).Rows(r).Item("BuildBuy") = "Build" Then
-                    Buildqtyx += dsOrdersCache.Tables(0).Rows(r).Item("OrderQty")
+                    customerBuildQty += dsOrdersCache.Tables(0).Rows(r).Item("OrderQty")
                 ElseIf dsOrdersCache.Tables(0).Rows(r).Item("BuildBuy") = "Buy" Then
                     PurchaseQty += dsOrdersCache.Tables(0).Rows(r).Item("OrderQty")
                 End If
@@ -341,7 +341,7 @@ Partial Public Class inv_item_status_page
             dsOrdersCache.Tables(0).Columns("ReSetCostsOnOrderComp").ColumnMapping = MappingType.Hidden
 
             dgvOnOrder.DataSource = dsOrdersCache.Tables(0)
-            txtCaptionText.Text = "Total Orderlines: " + dsOrdersCache.Tables(0).Rows.Count.ToString + "    Purchase Qty: " + PurchaseQty.ToString + "    Build Qty: " + Buildqtyx.ToString + "    Total Qty: " + (Buildqtyx + PurchaseQty).ToString
+            txtCaptionText.Text = "Total Orderlines: " + dsOrdersCache.Tables(0).Rows.Count.ToString + "    Purchase Qty: " + PurchaseQty.ToString + "    Build Qty: " + customerBuildQty.ToString + "    Total Qty: " + (customerBuildQty + PurchaseQty).ToString
 
         ElseIf RadioViewCompletedOrders.IsChecked Then
             Dim BuildQtyC As Integer, PurchaseQtyC As Integer
