@@ -465,25 +465,25 @@ Partial Public Class inv_item_status_page
     End Sub
 
     Private Sub PrintLog()
-        Dim magDoc As New System.Drawing.Printing.PrintDocument
-        magDoc.DefaultPageSettings.Landscape = True
-        magDoc.DocumentName = "Item Transaction Log"
+        Dim logDoc As New System.Drawing.Printing.PrintDocument
+        logDoc.DefaultPageSettings.Landscape = True
+        logDoc.DocumentName = "Item Transaction Log"
 
         ' A new PrintDocument is created on each call, so the handler is attached only once per
         ' print run.
-        AddHandler magDoc.PrintPage, AddressOf Log_PrintPage
+        AddHandler logDoc.PrintPage, AddressOf Log_PrintPage
 
-        Dim prMag As New System.Windows.Forms.PrintDialog
-        prMag.Document = magDoc
+        Dim logPrintDialog As New System.Windows.Forms.PrintDialog
+        logPrintDialog.Document = logDoc
 
-        Dim r As System.Windows.Forms.DialogResult = prMag.ShowDialog()
+        Dim r As System.Windows.Forms.DialogResult = logPrintDialog.ShowDialog()
         If r = System.Windows.Forms.DialogResult.OK Then
             ' lp and pc are reset to 0 before every Print, so a second print does not continue
             ' from the previous run's values.
             lp = 0
             pc = 0
 
-            magDoc.Print()
+            logDoc.Print()
 
         End If
     End Sub
