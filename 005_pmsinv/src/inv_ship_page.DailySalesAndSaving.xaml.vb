@@ -92,14 +92,14 @@ Partial Public Class inv_ship_page   ' procedures continued
         End Try
     End Sub
     Private Sub PrintShipping()
-        Dim assyS As New System.Drawing.Printing.PrintDocument()
+        Dim shipmentsDoc As New System.Drawing.Printing.PrintDocument()
 
-        assyS.DefaultPageSettings.Landscape = True
-        assyS.DocumentName = "Shipments"
-        AddHandler assyS.PrintPage, AddressOf assyS_PrintPage
+        shipmentsDoc.DefaultPageSettings.Landscape = True
+        shipmentsDoc.DocumentName = "Shipments"
+        AddHandler shipmentsDoc.PrintPage, AddressOf shipments_PrintPage
         Dim printDlg As PrintDialog
         printDlg = New PrintDialog
-        printDlg.Document = assyS
+        printDlg.Document = shipmentsDoc
         Dim result As DialogResult = printDlg.ShowDialog()
         If result = DialogResult.OK Then
             ' The PrintPage handler continues from row lp and numbers pages from pc across calls.
@@ -107,11 +107,11 @@ Partial Public Class inv_ship_page   ' procedures continued
             ' last row.
             lp = 0
             pc = 0
-            assyS.Print()
+            shipmentsDoc.Print()
         End If
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub shipments_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
 
             ' With no rows the handler draws nothing and HasMorePages keeps its default of False,
