@@ -367,7 +367,7 @@ Partial Public Class inv_item_status_page
 
         vResult = Forms.MessageBox.Show("Remove child item?", Title, MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
         ' 1 is DialogResult.OK. Cancel returns 2 and leaves the child in place.
-        If vResult = 1 Then
+        If vResult = Forms.DialogResult.OK Then
 
             Try
 
