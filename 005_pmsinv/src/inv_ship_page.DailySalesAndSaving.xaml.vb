@@ -117,9 +117,9 @@ Partial Public Class inv_ship_page   ' procedures continued
             ' With no rows the handler draws nothing and HasMorePages keeps its default of False,
             ' so the job ends after one blank page.
             If dgvDailySales.Rows.Count = 0 Then Exit Sub
-            Dim font1 As New Font("Times New Roman", 14, FontStyle.Bold)
-            Dim font12 As New Font("Arial", 10)
-            Dim font10 As New Font("Arial", 7)
+            Dim titleFont As New Font("Times New Roman", 14, FontStyle.Bold)
+            Dim textFont As New Font("Arial", 10)
+            Dim smallFont As New Font("Arial", 7)
             Dim charWidth As Single
             charWidth = e.MarginBounds.Left
             Dim charHeight As Single
@@ -127,19 +127,19 @@ Partial Public Class inv_ship_page   ' procedures continued
             Dim topHeight As Single
             topHeight = e.MarginBounds.Top
             Dim lineCount As Single ' Used to keep track of the line count
-            charHeight = font10.GetHeight(e.Graphics)
-            lineHeight = font12.GetHeight(e.Graphics)
-            e.Graphics.DrawString(My.Settings.AccountName, font1, Brushes.Black, charWidth, topHeight)
+            charHeight = smallFont.GetHeight(e.Graphics)
+            lineHeight = textFont.GetHeight(e.Graphics)
+            e.Graphics.DrawString(My.Settings.AccountName, titleFont, Brushes.Black, charWidth, topHeight)
             topHeight += lineHeight
             topHeight += lineHeight
-            e.Graphics.DrawString("Shipments On:  " & wfdateTimePicker.Value.ToLongDateString, font12, Brushes.Black, charWidth, topHeight)
+            e.Graphics.DrawString("Shipments On:  " & wfdateTimePicker.Value.ToLongDateString, textFont, Brushes.Black, charWidth, topHeight)
             topHeight += lineHeight
             topHeight += charHeight
             If chkAllCustomers.IsChecked Then
-                e.Graphics.DrawString("All Customers", font10, Brushes.Black, charWidth, topHeight)
+                e.Graphics.DrawString("All Customers", smallFont, Brushes.Black, charWidth, topHeight)
             Else
                 Dim selectedRowCount = cmbAccountIDs.SelectedIndex
-                e.Graphics.DrawString("Customer: " + dtIndex.Rows(selectedRowCount).Item("AccountName"), font10, Brushes.Black, charWidth, topHeight)
+                e.Graphics.DrawString("Customer: " + dtIndex.Rows(selectedRowCount).Item("AccountName"), smallFont, Brushes.Black, charWidth, topHeight)
             End If
             topHeight += charHeight
             Dim pointTopLeft As New System.Drawing.Point(e.MarginBounds.Left, topHeight)
@@ -168,7 +168,7 @@ Partial Public Class inv_ship_page   ' procedures continued
                 ' print page bounds, using the calculated cell size
                 If dgvDailySales.Columns.Item(i).Visible Then
                     Dim cellRectangle As New RectangleF(charWidth, topHeight, cellWidth, charHeight)
-                    e.Graphics.DrawString(dgvDailySales.Columns.Item(i).HeaderText.ToString, font10, Brushes.Black, cellRectangle, stringAlignment)
+                    e.Graphics.DrawString(dgvDailySales.Columns.Item(i).HeaderText.ToString, smallFont, Brushes.Black, cellRectangle, stringAlignment)
                     charWidth = charWidth + cellWidth
                 End If
             Next
@@ -197,13 +197,13 @@ Partial Public Class inv_ship_page   ' procedures continued
                         ' DateTime cells are parsed back from their formatted text so they print
                         ' as a short date without the time.
                         If dgvDailySales.Rows(lp).Cells(x).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgvDailySales.Rows(lp).Cells(x).FormattedValue) <> "" Then ' check for date type
-                            e.Graphics.DrawString(Date.Parse(dgvDailySales.Rows(lp).Cells(x).FormattedValue.ToString).ToShortDateString, font10, Brushes.Black, cellRectangle, stringAlignment)
+                            e.Graphics.DrawString(Date.Parse(dgvDailySales.Rows(lp).Cells(x).FormattedValue.ToString).ToShortDateString, smallFont, Brushes.Black, cellRectangle, stringAlignment)
                         Else
                             ' The current cell value is used to create the 
                             ' next cell text
                             Dim cellText As String
                             cellText = dgvDailySales.Rows(lp).Cells(x).FormattedValue.ToString
-                            e.Graphics.DrawString(cellText, font10, Brushes.Black, cellRectangle, stringAlignment)
+                            e.Graphics.DrawString(cellText, smallFont, Brushes.Black, cellRectangle, stringAlignment)
                         End If
                         ' The width of the cell just printed is added to 
                         ' the left part of the next cell printed
@@ -231,12 +231,12 @@ Partial Public Class inv_ship_page   ' procedures continued
             pointTopRight = New System.Drawing.Point(e.MarginBounds.Right, e.MarginBounds.Bottom - 15)
             e.Graphics.DrawLine(Pens.Black, pointTopLeft, pointTopRight)
             pc = pc + 1
-            e.Graphics.DrawString("Page: " + pc.ToString(), font10, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
-            e.Graphics.DrawString("Date Printed: " + Now.ToString & "    Printed By:  " & My.Settings.UserName, font10, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
+            e.Graphics.DrawString("Page: " + pc.ToString(), smallFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
+            e.Graphics.DrawString("Date Printed: " + Now.ToString & "    Printed By:  " & My.Settings.UserName, smallFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
             stringAlignment.Dispose()
-            font1.Dispose()
-            font12.Dispose()
-            font10.Dispose()
+            titleFont.Dispose()
+            textFont.Dispose()
+            smallFont.Dispose()
         Catch ex As Exception
             Dim strError As String = Me.Title + " , Error  - unable to print details   "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
