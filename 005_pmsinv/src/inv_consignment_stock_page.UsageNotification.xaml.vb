@@ -135,19 +135,19 @@ Partial Public Class inv_consignment_stock_page
 
     End Function
     Private Sub SN_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
-        Dim f10B As New Font("Times New Roman", 14, FontStyle.Bold)
+        Dim titleFont As New Font("Times New Roman", 14, FontStyle.Bold)
         Dim f10 As New Font("Arial", 10)
-        Dim f8 As New Font("Arial", 7)
+        Dim smallFont As New Font("Arial", 7)
         Dim f7 As New Font("Arial", 7)
 
         Dim lm As Single = e.MarginBounds.Left
         Dim tm As Single = e.MarginBounds.Top
 
-        Dim hgt As Single = f8.GetHeight(e.Graphics)
+        Dim hgt As Single = smallFont.GetHeight(e.Graphics)
 
         Dim vgt As Single = f10.GetHeight(e.Graphics)
         'company address
-        e.Graphics.DrawString(My.Settings.AccountName, f10B, Brushes.Black, lm, tm)
+        e.Graphics.DrawString(My.Settings.AccountName, titleFont, Brushes.Black, lm, tm)
         ' Half the printable width plus 65. With margins at 100 and 750 this is 390, so the
         ' logo is drawn from x = 440.
         Dim wdt As Single = (e.MarginBounds.Right - e.MarginBounds.Left) / 2
@@ -180,18 +180,18 @@ Partial Public Class inv_consignment_stock_page
         tm = tm + hgt
         Dim strCmc As String
         strCmc = Me.dtcmpAdr.Rows(cmpSales)(1)
-        e.Graphics.DrawString(strCmc, f8, Brushes.Black, lm, tm)
+        e.Graphics.DrawString(strCmc, smallFont, Brushes.Black, lm, tm)
         tm = tm + hgt
         strCmc = Me.dtcmpAdr.Rows(cmpSales)(2)
-        e.Graphics.DrawString(strCmc, f8, Brushes.Black, lm, tm)
+        e.Graphics.DrawString(strCmc, smallFont, Brushes.Black, lm, tm)
         tm = tm + hgt
         strCmc = Me.dtcmpAdr.Rows(cmpSales)(3) + "  " + Me.dtcmpAdr.Rows(cmpSales)(4)
-        e.Graphics.DrawString(strCmc, f8, Brushes.Black, lm, tm)
+        e.Graphics.DrawString(strCmc, smallFont, Brushes.Black, lm, tm)
         'postcode
         tm = tm + hgt
         If Me.dtcmpAdr.Rows(cmpSales)(5) > "" Then
             strCmc = Me.dtcmpAdr.Rows(cmpSales)(5)
-            e.Graphics.DrawString(strCmc, f8, Brushes.Black, lm, tm)
+            e.Graphics.DrawString(strCmc, smallFont, Brushes.Black, lm, tm)
             tm = tm + hgt
 
         End If
@@ -201,26 +201,26 @@ Partial Public Class inv_consignment_stock_page
             ' The company fax is printed only on the phone line, so a fax without a phone
             ' number is not shown.
             strCmc = Me.dtcmpAdr.Rows(cmpSales)(6) + "     " + Me.dtcmpAdr.Rows(cmpSales)(8)
-            e.Graphics.DrawString(strCmc, f8, Brushes.Black, lm, tm)
+            e.Graphics.DrawString(strCmc, smallFont, Brushes.Black, lm, tm)
             tm = tm + hgt
         End If
         'company email
         If Me.dtcmpAdr.Rows(cmpSales)(7) > "" Then
             strCmc = Me.dtcmpAdr.Rows(cmpSales)(7)
-            e.Graphics.DrawString(strCmc, f8, Brushes.Black, lm, tm)
+            e.Graphics.DrawString(strCmc, smallFont, Brushes.Black, lm, tm)
             tm = tm + hgt
         End If
 
         If Me.dtcmpAdr.Rows(cmpSales)(9) > "" Then
             strCmc = Me.dtcmpAdr.Rows(cmpSales)(9)
-            e.Graphics.DrawString(strCmc, f8, Brushes.Black, lm, tm)
+            e.Graphics.DrawString(strCmc, smallFont, Brushes.Black, lm, tm)
             tm = tm + hgt
         End If
 
         tm = tm + hgt
         e.Graphics.DrawString("Consignment Receipt " + SalesOrderID, f10, Brushes.Black, lm, tm)
         tm = tm + vgt
-        e.Graphics.DrawString("Date:  " & Now.ToShortDateString & "    Customer Ref." & Me.txtReference.Text, f8, Brushes.Black, lm, tm)
+        e.Graphics.DrawString("Date:  " & Now.ToShortDateString & "    Customer Ref." & Me.txtReference.Text, smallFont, Brushes.Black, lm, tm)
 
         tm = tm + vgt
         Dim pFm, pTo As Point
@@ -239,14 +239,14 @@ Partial Public Class inv_consignment_stock_page
         ' The address-type selection is used directly as the row index into dtCadr, so the
         ' combo items must be in the same order as the dtCadr rows.
         ii = Me.cmbAddressType.SelectedIndex
-        e.Graphics.DrawString(Me.dtCadr.Rows(ii)(1), f8, Brushes.Black, lm, tm)
+        e.Graphics.DrawString(Me.dtCadr.Rows(ii)(1), smallFont, Brushes.Black, lm, tm)
 
         tm = tm + hgt
-        e.Graphics.DrawString(Me.dtCadr.Rows(ii)(2), f8, Brushes.Black, lm, tm)
+        e.Graphics.DrawString(Me.dtCadr.Rows(ii)(2), smallFont, Brushes.Black, lm, tm)
         tm = tm + hgt
-        e.Graphics.DrawString(Me.dtCadr.Rows(ii)(3) + "  " + Me.dtCadr.Rows(ii)(4), f8, Brushes.Black, lm, tm)
+        e.Graphics.DrawString(Me.dtCadr.Rows(ii)(3) + "  " + Me.dtCadr.Rows(ii)(4), smallFont, Brushes.Black, lm, tm)
         tm = tm + hgt
-        e.Graphics.DrawString(Me.dtCadr.Rows(ii)(5), f8, Brushes.Black, lm, tm)
+        e.Graphics.DrawString(Me.dtCadr.Rows(ii)(5), smallFont, Brushes.Black, lm, tm)
         tm = tm + hgt
         tm = tm + hgt
 
@@ -256,7 +256,7 @@ Partial Public Class inv_consignment_stock_page
         ' The customer fax is only shown together with the phone number.
         If Me.dtCadr.Rows(ii)(8) > "" Then fx = "fax:  " + Me.dtCadr.Rows(ii)(8)
         If Me.dtCadr.Rows(ii)(6) > "" Then
-            e.Graphics.DrawString("tel: " + Me.dtCadr.Rows(ii)(6) + "    " + fx, f8, Brushes.Black, lm, tm)
+            e.Graphics.DrawString("tel: " + Me.dtCadr.Rows(ii)(6) + "    " + fx, smallFont, Brushes.Black, lm, tm)
             blksp = 1
         End If
         ' The line advances only when something was drawn, so missing contact fields leave no
@@ -265,14 +265,14 @@ Partial Public Class inv_consignment_stock_page
         'email
         blksp = 0
         If Me.dtCadr.Rows(ii)(7) > "" Then
-            e.Graphics.DrawString("email: " + Me.dtCadr.Rows(ii)(7), f8, Brushes.Black, lm, tm)
+            e.Graphics.DrawString("email: " + Me.dtCadr.Rows(ii)(7), smallFont, Brushes.Black, lm, tm)
             blksp = 1
         End If
         If blksp >= 1 Then tm = tm + hgt
         'contact
         blksp = 0
         If Me.dtCadr.Rows(ii)(9) > "" Then
-            e.Graphics.DrawString("contact: " + Me.dtCadr.Rows(ii)(9), f8, Brushes.Black, lm, tm)
+            e.Graphics.DrawString("contact: " + Me.dtCadr.Rows(ii)(9), smallFont, Brushes.Black, lm, tm)
             blksp = 1
         End If
 
@@ -292,15 +292,15 @@ Partial Public Class inv_consignment_stock_page
         column = e.MarginBounds.Right - e.MarginBounds.Left
         column = column / 5
 
-        e.Graphics.DrawString("Order Ref", f8, Brushes.Black, lm, tm)
+        e.Graphics.DrawString("Order Ref", smallFont, Brushes.Black, lm, tm)
         lm = lm + column - 20
-        e.Graphics.DrawString("Contract No", f8, Brushes.Black, lm, tm)
+        e.Graphics.DrawString("Contract No", smallFont, Brushes.Black, lm, tm)
         lm = lm + column
-        e.Graphics.DrawString("ItemNumber", f8, Brushes.Black, lm, tm)
+        e.Graphics.DrawString("ItemNumber", smallFont, Brushes.Black, lm, tm)
         lm = lm + column
-        e.Graphics.DrawString("Description", f8, Brushes.Black, lm, tm)
+        e.Graphics.DrawString("Description", smallFont, Brushes.Black, lm, tm)
         lm = lm + column + 60
-        e.Graphics.DrawString("Qty Used", f8, Brushes.Black, lm, tm)
+        e.Graphics.DrawString("Qty Used", smallFont, Brushes.Black, lm, tm)
         lm = lm + CInt(column / 2)
         tm = tm + vgt
 
@@ -332,21 +332,21 @@ Partial Public Class inv_consignment_stock_page
                 ' so long values are cut rather than wrapped into the next row.
                 Dim r As New RectangleF(lm, tm, column, hgt)
 
-                e.Graphics.DrawString(dtStatus.Rows(lp)("WorkOrderID"), f8, Brushes.Black, r, fmt)
+                e.Graphics.DrawString(dtStatus.Rows(lp)("WorkOrderID"), smallFont, Brushes.Black, r, fmt)
                 lm = lm + r.Width - 20
                 r.X = lm
-                e.Graphics.DrawString(dtStatus.Rows(lp)("ContractNo"), f8, Brushes.Black, r, fmt)
+                e.Graphics.DrawString(dtStatus.Rows(lp)("ContractNo"), smallFont, Brushes.Black, r, fmt)
                 lm = lm + r.Width
                 r.X = lm
-                e.Graphics.DrawString(dtStatus.Rows(lp)("ItemNumber"), f8, Brushes.Black, r, fmt)
+                e.Graphics.DrawString(dtStatus.Rows(lp)("ItemNumber"), smallFont, Brushes.Black, r, fmt)
                 lm = lm + r.Width
                 r.X = lm
                 r.Width = r.Width + 60
-                e.Graphics.DrawString(dtStatus.Rows(lp)("Description"), f8, Brushes.Black, r, fmt)
+                e.Graphics.DrawString(dtStatus.Rows(lp)("Description"), smallFont, Brushes.Black, r, fmt)
                 lm = lm + r.Width
                 r.X = lm
 
-                e.Graphics.DrawString(dtStatus.Rows(lp)("Used").ToString, f8, Brushes.Black, lm, tm)
+                e.Graphics.DrawString(dtStatus.Rows(lp)("Used").ToString, smallFont, Brushes.Black, lm, tm)
                 lm = lm + CInt(column / 2)
                 lm = e.MarginBounds.Left
                 tm = tm + vgt
@@ -395,13 +395,13 @@ Partial Public Class inv_consignment_stock_page
         ' The page number counts PrintPage calls since the reset in printSN.
         pc = pc + 1
 
-        e.Graphics.DrawString("Page: " + pc.ToString, f8, Brushes.Black, e.MarginBounds.Right - 40, e.MarginBounds.Bottom)
+        e.Graphics.DrawString("Page: " + pc.ToString, smallFont, Brushes.Black, e.MarginBounds.Right - 40, e.MarginBounds.Bottom)
         fmt.Dispose()
         penPr.Dispose()
         pen.Dispose()
-        f10B.Dispose()
+        titleFont.Dispose()
         f10.Dispose()
-        f8.Dispose()
+        smallFont.Dispose()
         f7.Dispose()
 
     End Sub
