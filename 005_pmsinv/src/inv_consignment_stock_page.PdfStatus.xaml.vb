@@ -89,9 +89,9 @@ Partial Public Class inv_consignment_stock_page
             s10b.Font = New System.Drawing.Font("Arial", 10.0F, System.Drawing.FontStyle.Regular)
             s10b.Brush = New System.Drawing.SolidBrush(System.Drawing.Color.DarkBlue)
 
-            Dim s12b As New Style()
-            s12b.Font = New System.Drawing.Font("Arial", 8.0F)
-            s12b.Brush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
+            Dim s8 As New Style()
+            s8.Font = New System.Drawing.Font("Arial", 8.0F)
+            s8.Brush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
 
             Dim s7b As New Style()
             s7b.Font = New System.Drawing.Font("Arial", 7.0F, System.Drawing.FontStyle.Bold)
@@ -134,7 +134,7 @@ Partial Public Class inv_consignment_stock_page
                 End If
             End If
 
-            text.Style = s12b
+            text.Style = s8
             text.AddContent(vbCr)
             text.AddContent(dtcmpAdr.Rows(cmpSales).Item(1))
             text.AddContent(vbCr)
@@ -165,7 +165,7 @@ Partial Public Class inv_consignment_stock_page
             text.AddContent("Consignment Stock Status  -   Warehouse: " & dtIndex.Rows(cmbSearchIndex.SelectedIndex).Item("PlantName"), s10b)
             text.AddContent(vbCr)
             text.AddContent(vbCr)
-            text.AddContent("Date: " & Now.ToShortDateString, s12b)
+            text.AddContent("Date: " & Now.ToShortDateString, s8)
 
             text.Width = 570
             text.Measure(pg.Graphics)
@@ -177,7 +177,7 @@ Partial Public Class inv_consignment_stock_page
             pg.Graphics.DrawRoundRect(20, 175, 570, 30, 5, 5, PaintMode.StrokeAndFill)
             text = New Siberix.Drawing.Layout.Text.Text
             text.Interval = 2.0!
-            text.Style = s12b
+            text.Style = s8
             text.AddContent("Customer:   " & custNm, s10b)
             text.AddContent(vbCr)
 
@@ -194,8 +194,8 @@ Partial Public Class inv_consignment_stock_page
             pg.Graphics.DrawRoundRect(20, 205, 570, 100, 5, 5, PaintMode.StrokeAndFill)
             text = New Siberix.Drawing.Layout.Text.Text
             text.Interval = 2.0!
-            text.Style = s12b
-            text.AddContent("", s12b)
+            text.Style = s8
+            text.AddContent("", s8)
             text.AddContent(vbCr)
             ' The selected combo index is used directly as a row index, so dtCadr rows must be in
             ' the same order as the address type items.
@@ -278,7 +278,7 @@ Partial Public Class inv_consignment_stock_page
                     cell.WidthPercentage = 10
                     cell.BackColor = System.Drawing.Color.FromArgb(250, 250, 250)
                     text = cell.AddText
-                    text.Style = s12b
+                    text.Style = s8
                     text.AddContent("ItemNumber")
                     cell.VerticalAlignment = 1
 
@@ -287,7 +287,7 @@ Partial Public Class inv_consignment_stock_page
                     cell.WidthPercentage = 10
                     cell.BackColor = System.Drawing.Color.FromArgb(250, 250, 250)
                     text = cell.AddText
-                    text.Style = s12b
+                    text.Style = s8
                     text.AddContent("Description")
                     cell.VerticalAlignment = 1
 
@@ -296,7 +296,7 @@ Partial Public Class inv_consignment_stock_page
                     cell.WidthPercentage = 10
                     cell.BackColor = System.Drawing.Color.FromArgb(250, 250, 250)
                     text = cell.AddText
-                    text.Style = s12b
+                    text.Style = s8
                     text.AddContent("Location")
                     cell.VerticalAlignment = 1
 
@@ -306,7 +306,7 @@ Partial Public Class inv_consignment_stock_page
                     cell.WidthPercentage = 5
                     cell.BackColor = System.Drawing.Color.FromArgb(250, 250, 250)
                     text = cell.AddText
-                    text.Style = s12b
+                    text.Style = s8
                     text.AddContent("Qty")
                     cell.VerticalAlignment = 1
 
@@ -315,7 +315,7 @@ Partial Public Class inv_consignment_stock_page
                     cell.WidthPercentage = 10
                     cell.BackColor = System.Drawing.Color.FromArgb(250, 250, 250)
                     text = cell.AddText
-                    text.Style = s12b
+                    text.Style = s8
                     text.AddContent("Lot Reference")
                     cell.VerticalAlignment = 1
 
@@ -330,7 +330,7 @@ Partial Public Class inv_consignment_stock_page
                 cell.WidthPercentage = 10
                 cell.BackColor = System.Drawing.Color.White
                 text = cell.AddText
-                text.Style = s12b
+                text.Style = s8
                 text.AddContent(dtStatus.Rows(ctr1)("ItemNumber"))
                 text.Alignment = 0
 
@@ -339,7 +339,7 @@ Partial Public Class inv_consignment_stock_page
                 cell.WidthPercentage = 10
                 cell.BackColor = System.Drawing.Color.White
                 text = cell.AddText
-                text.Style = s12b
+                text.Style = s8
                 text.AddContent(dtStatus.Rows(ctr1)("Description"))
                 text.Alignment = 0
 
@@ -349,7 +349,7 @@ Partial Public Class inv_consignment_stock_page
                 cell.WidthPercentage = 10
                 cell.BackColor = System.Drawing.Color.White
                 text = cell.AddText
-                text.Style = s12b
+                text.Style = s8
                 text.AddContent(dtStatus.Rows(ctr1)("Location"))
                 text.Alignment = 0
 
@@ -358,7 +358,7 @@ Partial Public Class inv_consignment_stock_page
                 cell.WidthPercentage = 5
                 cell.BackColor = System.Drawing.Color.White
                 text = cell.AddText
-                text.Style = s12b
+                text.Style = s8
                 text.AddContent(dtStatus.Rows(ctr1)("Qty").ToString)
                 ' Quantity is right-aligned, while the text columns are left-aligned.
                 text.Alignment = 1
@@ -368,7 +368,7 @@ Partial Public Class inv_consignment_stock_page
                 cell.WidthPercentage = 10
                 cell.BackColor = System.Drawing.Color.White
                 text = cell.AddText
-                text.Style = s12b
+                text.Style = s8
                 text.AddContent(CStr(dtStatus.Rows(ctr1)("LotReference")))
                 text.Alignment = 1
 
