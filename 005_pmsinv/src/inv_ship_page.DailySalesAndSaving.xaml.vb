@@ -120,32 +120,32 @@ Partial Public Class inv_ship_page   ' procedures continued
             Dim titleFont As New Font("Times New Roman", 14, FontStyle.Bold)
             Dim textFont As New Font("Arial", 10)
             Dim smallFont As New Font("Arial", 7)
-            Dim charWidth As Single
-            charWidth = e.MarginBounds.Left
+            Dim xPos As Single
+            xPos = e.MarginBounds.Left
             Dim charHeight As Single
             Dim lineHeight As Single
-            Dim topHeight As Single
-            topHeight = e.MarginBounds.Top
+            Dim yPos As Single
+            yPos = e.MarginBounds.Top
             Dim lineCount As Single ' Used to keep track of the line count
             charHeight = smallFont.GetHeight(e.Graphics)
             lineHeight = textFont.GetHeight(e.Graphics)
-            e.Graphics.DrawString(My.Settings.AccountName, titleFont, Brushes.Black, charWidth, topHeight)
-            topHeight += lineHeight
-            topHeight += lineHeight
-            e.Graphics.DrawString("Shipments On:  " & wfdateTimePicker.Value.ToLongDateString, textFont, Brushes.Black, charWidth, topHeight)
-            topHeight += lineHeight
-            topHeight += charHeight
+            e.Graphics.DrawString(My.Settings.AccountName, titleFont, Brushes.Black, xPos, yPos)
+            yPos += lineHeight
+            yPos += lineHeight
+            e.Graphics.DrawString("Shipments On:  " & wfdateTimePicker.Value.ToLongDateString, textFont, Brushes.Black, xPos, yPos)
+            yPos += lineHeight
+            yPos += charHeight
             If chkAllCustomers.IsChecked Then
-                e.Graphics.DrawString("All Customers", smallFont, Brushes.Black, charWidth, topHeight)
+                e.Graphics.DrawString("All Customers", smallFont, Brushes.Black, xPos, yPos)
             Else
                 Dim selectedRowCount = cmbAccountIDs.SelectedIndex
-                e.Graphics.DrawString("Customer: " + dtIndex.Rows(selectedRowCount).Item("AccountName"), smallFont, Brushes.Black, charWidth, topHeight)
+                e.Graphics.DrawString("Customer: " + dtIndex.Rows(selectedRowCount).Item("AccountName"), smallFont, Brushes.Black, xPos, yPos)
             End If
-            topHeight += charHeight
-            Dim pointTopLeft As New System.Drawing.Point(e.MarginBounds.Left, topHeight)
-            Dim pointTopRight As New System.Drawing.Point(e.MarginBounds.Right, topHeight)
+            yPos += charHeight
+            Dim pointTopLeft As New System.Drawing.Point(e.MarginBounds.Left, yPos)
+            Dim pointTopRight As New System.Drawing.Point(e.MarginBounds.Right, yPos)
             e.Graphics.DrawLine(Pens.Black, pointTopLeft, pointTopRight)
-            topHeight += charHeight
+            yPos += charHeight
             ' Implement a for loop to calculate number of visible columns
             Dim numberVisibleColumns As Integer
             For j As Integer = 0 To dgvDailySales.Columns.Count - 1
@@ -167,17 +167,17 @@ Partial Public Class inv_ship_page   ' procedures continued
                 ' For the visible columns, place the text in the right part of the
                 ' print page bounds, using the calculated cell size
                 If dgvDailySales.Columns.Item(i).Visible Then
-                    Dim cellRectangle As New RectangleF(charWidth, topHeight, cellWidth, charHeight)
+                    Dim cellRectangle As New RectangleF(xPos, yPos, cellWidth, charHeight)
                     e.Graphics.DrawString(dgvDailySales.Columns.Item(i).HeaderText.ToString, smallFont, Brushes.Black, cellRectangle, stringAlignment)
-                    charWidth = charWidth + cellWidth
+                    xPos = xPos + cellWidth
                 End If
             Next
-            topHeight += lineHeight
-            charWidth = e.MarginBounds.Left
+            yPos += lineHeight
+            xPos = e.MarginBounds.Left
             Dim printRows As Integer
             ' Calculate how many rows of the datagridview will fit on the page
             ' For each row, print the values of the cells in the row
-            printRows = (e.MarginBounds.Bottom - 25 - topHeight) / (charHeight + charHeight)
+            printRows = (e.MarginBounds.Bottom - 25 - yPos) / (charHeight + charHeight)
             lineCount = 0
             While lineCount < printRows
                 If lp = dgvDailySales.Rows.Count Then
@@ -187,7 +187,7 @@ Partial Public Class inv_ship_page   ' procedures continued
                 For x As Integer = 0 To dgvDailySales.Columns.Count - 1
                     If dgvDailySales.Columns.Item(x).Visible Then
                         ' The cell rectangle is used to calculate a location
-                        Dim cellRectangle As New RectangleF(charWidth, topHeight, cellWidth, charHeight)
+                        Dim cellRectangle As New RectangleF(xPos, yPos, cellWidth, charHeight)
                         ' For the first cells in the row, use "..." as necessary 
                         If x < dgvDailySales.Columns.Count - 1 Then
                             stringAlignment.Trimming = StringTrimming.EllipsisCharacter
@@ -207,13 +207,13 @@ Partial Public Class inv_ship_page   ' procedures continued
                         End If
                         ' The width of the cell just printed is added to 
                         ' the left part of the next cell printed
-                        charWidth = charWidth + cellRectangle.Width
+                        xPos = xPos + cellRectangle.Width
                     End If
                 Next
                 ' New line and restore X coordinate to start position
-                topHeight = topHeight + charHeight
-                topHeight = topHeight + charHeight
-                charWidth = e.MarginBounds.Left
+                yPos = yPos + charHeight
+                yPos = yPos + charHeight
+                xPos = e.MarginBounds.Left
                 lineCount = lineCount + 1
                 lp = lp + 1
             End While
