@@ -154,12 +154,12 @@ Partial Public Class inv_consignment_stock_page
     ''' Prints dgvHistory in landscape after the print dialog. The page state is reset only when the
     ''' user confirms.
     ''' </summary>
-    Private Sub dataGridView1Print()
+    Private Sub historyPrint()
         Dim docToPrint As New Printing.PrintDocument
 
         docToPrint.DefaultPageSettings.Landscape = True
         docToPrint.DocumentName = Me.Title
-        AddHandler docToPrint.PrintPage, AddressOf dataGridView1_PrintPage
+        AddHandler docToPrint.PrintPage, AddressOf history_PrintPage
         Dim pd As New System.Windows.Forms.PrintDialog()
 
         pd.Document = docToPrint
@@ -182,7 +182,7 @@ Partial Public Class inv_consignment_stock_page
     ''' Prints the visible columns of dgvHistory under their header text, with the same paging rules
     ''' as reserv_PrintPage.
     ''' </summary>
-    Private Sub dataGridView1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub history_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Dim pagetitlefont = New Font("Times New Roman", 14, FontStyle.Bold)
             Dim pagetextfont = New Font("Arial", 10)

@@ -590,7 +590,7 @@ Partial Public Class inv_consignment_stock_page
             printheader2 = "Warehouse: " & cmbSearchIndex.Text
             standardPrint(True)
         ElseIf xItm.Name.ToString = "TabPageHistory" Then
-            dataGridView1Print()
+            historyPrint()
 
         End If
     End Sub
