@@ -14,7 +14,7 @@ Partial Public Class inv_consignment_stock_page
     ''' Prints one page of dtPrint per call, starting at row lp and skipping columns whose
     ''' ColumnMapping is Hidden.
     ''' </summary>
-    Private Sub reserv_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub standard_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             ' An empty table leaves HasMorePages False, so the job ends after one blank page.
             If dtPrint.Rows.Count = 0 Then Exit Sub
@@ -180,7 +180,7 @@ Partial Public Class inv_consignment_stock_page
 
     ''' <summary>
     ''' Prints the visible columns of dgvHistory under their header text, with the same paging rules
-    ''' as reserv_PrintPage.
+    ''' as standard_PrintPage.
     ''' </summary>
     Private Sub history_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try

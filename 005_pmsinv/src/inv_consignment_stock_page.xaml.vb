@@ -601,7 +601,7 @@ Partial Public Class inv_consignment_stock_page
         xDoc.DocumentName = printheader
         ' A new PrintDocument is made on every call, so this handler is attached only once per
         ' print run.
-        AddHandler xDoc.PrintPage, AddressOf reserv_PrintPage
+        AddHandler xDoc.PrintPage, AddressOf standard_PrintPage
         Dim xDialog As New System.Windows.Forms.PrintDialog
         xDialog.Document = xDoc
         Dim result As System.Windows.Forms.DialogResult = xDialog.ShowDialog
