@@ -170,26 +170,26 @@ Partial Public Class inv_item_status_page
     Private Sub AssyValue()
 
         Dim intf As Integer = 0
-        Dim intm As Integer
-        Dim cc As Double
+        Dim selectedRow As Integer
+        Dim childItemsCost As Double
 
         For intf = 0 To dsAssy.Tables(1).Rows.Count - 1
             ' Unit values are rounded to 2 places in the dataset before summing, so the total
             ' matches the N2 figures in the grid. Decimal.Round rounds halves to even: Qty 3
             ' at 2.345 becomes 3 x 2.34 = 7.02.
             dsAssy.Tables(1).Rows(intf).Item("UnitValue") = Decimal.Round(CDec(dsAssy.Tables(1).Rows(intf).Item("UnitValue")), 2)
-            cc = cc + (dsAssy.Tables(1).Rows(intf).Item("Qty") * dsAssy.Tables(1).Rows(intf).Item("UnitValue"))
+            childItemsCost = childItemsCost + (dsAssy.Tables(1).Rows(intf).Item("Qty") * dsAssy.Tables(1).Rows(intf).Item("UnitValue"))
         Next
 
-        intm = -1
+        selectedRow = -1
         If (dgvChildItems.SelectedRows.Count > 0) Then
-            intm = dgvChildItems.SelectedRows(0).Index()
+            selectedRow = dgvChildItems.SelectedRows(0).Index()
         End If
 
-        ' With no row selected, intm stays -1 and the label reads "Row 0 of N".
-        lblChildItemsIndex.Text = "Row " & (intm + 1).ToString & " of " & dsAssy.Tables(1).Rows.Count.ToString
+        ' With no row selected, selectedRow stays -1 and the label reads "Row 0 of N".
+        lblChildItemsIndex.Text = "Row " & (selectedRow + 1).ToString & " of " & dsAssy.Tables(1).Rows.Count.ToString
 
-        txtCaptionText.Text = "Child Items Cost: " & My.Settings.CurrencySymbol & " " & cc.ToString("N2")
+        txtCaptionText.Text = "Child Items Cost: " & My.Settings.CurrencySymbol & " " & childItemsCost.ToString("N2")
     End Sub
 
 
