@@ -22,7 +22,7 @@ Partial Public Class inv_item_status_page
         ' that table's rows in the same order.
         Dim currentRow = dgvOnOrder.SelectedRows(0).Index
         Dim i = 0
-        Dim tabT = 0
+        Dim orderSourceID = 0
         Dim ReSetCostsOnOrderComp = False
         Try
             ' With no orders loaded there is nothing to open.
@@ -34,11 +34,11 @@ Partial Public Class inv_item_status_page
             ' is used with source 0.
             If RadioStockOrders.IsChecked Then
                 i = 1
-                tabT = 1
+                orderSourceID = 1
                 ReSetCostsOnOrderComp = dsOrdersCache.Tables(i).Rows(currentRow).Item("ReSetCostsOnOrderComp")
             ElseIf RadioCustomerOrders.IsChecked Then
                 i = 0
-                tabT = 2
+                orderSourceID = 2
                 ReSetCostsOnOrderComp = dsOrdersCache.Tables(i).Rows(currentRow).Item("ReSetCostsOnOrderComp")
             ElseIf RadioViewCompletedOrders.IsChecked Then
                 i = 2
@@ -46,7 +46,7 @@ Partial Public Class inv_item_status_page
             If i = 2 Then Exit Sub
             Using formdlg As New frmproCompletedDLG
             formdlg.dsAttributesCache = dsAttributesCache.Copy()
-            formdlg.ItemOrderSourceID = tabT
+            formdlg.ItemOrderSourceID = orderSourceID
             formdlg.ReSetCostsOnOrderComp = ReSetCostsOnOrderComp
             formdlg.UserID = My.Settings.UserID
             formdlg.UserS = m_UserS
