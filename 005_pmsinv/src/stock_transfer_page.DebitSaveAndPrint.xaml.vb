@@ -215,7 +215,7 @@ Partial Public Class stock_transfer_page
                 ' This has its own Try so that a failed log entry is only reported and does not
                 ' show the transfer itself as unsaved.
                 Try
-                    serverVersion.documentLogInsert(strDocReference, strFilePath, "stock_dc", My.Settings.UserID, CStr(My.Computer.Name), strDocType)
+                    serverVersion.documentLogInsert(strDocReference, strFilePath, "stock_dc", My.Settings.UserID, My.Computer.Name, strDocType)
                 Catch ex As Exception
                     Dim strHead As String = Me.Title & " , " & "Error  - unable to save document log entry "
                     ErrorMsgWrite.WriteMsg(strHead, ex.Message, True)

@@ -206,7 +206,7 @@ Partial Public Class stock_transfer_page
             ' this can be done at poerating system level
             Dim loadtxt As New StreamReader(My.Application.Info.DirectoryPath & "\" & Me.Name & "dr_index99.txt", True)
             Do While loadtxt.Peek <> -1
-                cmbItemNoDebits.Items.Add(CType(loadtxt.ReadLine, String))
+                cmbItemNoDebits.Items.Add(loadtxt.ReadLine)
             Loop
             loadtxt.Close()
         Catch ex As Exception
@@ -224,7 +224,7 @@ Partial Public Class stock_transfer_page
             ' cmbItemNoImport, one item per line.
             Dim loadtxt As New StreamReader(My.Application.Info.DirectoryPath & "\" & Me.Name & "cr_index99.txt", True)
             Do While loadtxt.Peek <> -1
-                cmbItemNoImport.Items.Add(CType(loadtxt.ReadLine, String))
+                cmbItemNoImport.Items.Add(loadtxt.ReadLine)
             Loop
             loadtxt.Close()
         Catch ex As Exception
