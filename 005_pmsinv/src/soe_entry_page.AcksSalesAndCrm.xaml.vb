@@ -99,7 +99,7 @@ Partial Public Class soe_entry_page
 
             ' MessageBox.Show returns a DialogResult, held here as its numeric text. 1 is OK, so
             ' Cancel or closing the box leaves the order untouched.
-            If StartOption = 1 Then
+            If StartOption = System.Windows.Forms.DialogResult.OK Then
 
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
@@ -628,7 +628,7 @@ Partial Public Class soe_entry_page
         Dim strAnswer As String = System.Windows.Forms.MessageBox.Show("Delete reference?",
                                                   Me.Title, System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Question)
 
-        If strAnswer = 1 Then
+        If strAnswer = System.Windows.Forms.DialogResult.OK Then
 
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 

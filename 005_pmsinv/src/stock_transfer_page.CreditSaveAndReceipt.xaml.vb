@@ -51,7 +51,7 @@ Partial Public Class stock_transfer_page
         End If
         strResult = MsgBox("Save stock receipt preview", MsgBoxStyle.OkCancel, Title)
         ' MsgBox returns 1 for OK; any other answer cancels the save.
-        If strResult <> 1 Then Exit Sub
+        If strResult <> MsgBoxResult.Ok Then Exit Sub
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Dim stringValue As String
         ' Pending edits are committed before validation and the error check.
