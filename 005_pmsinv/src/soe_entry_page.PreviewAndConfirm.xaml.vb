@@ -31,9 +31,9 @@ Partial Public Class soe_entry_page
             Dim ds As DataSet
             Dim dei As Integer
 
-            Dim delta As rem_gen.IInventoryForm = Activator.GetObject(GetType(rem_gen.IInventoryForm), locationURI)
+            Dim oInventory As rem_gen.IInventoryForm = Activator.GetObject(GetType(rem_gen.IInventoryForm), locationURI)
             ds = New DataSet
-            ds = delta.getItemStock(itemno, 1, My.Settings.UserID, m_UserS).Copy
+            ds = oInventory.getItemStock(itemno, 1, My.Settings.UserID, m_UserS).Copy
             If (ds.Tables.Count = 0) Then
                 Return 0
             End If
@@ -526,7 +526,7 @@ out:
         Try
             Dim idx As Integer
             Dim dt1 As rem_gen.dtDSParameters
-            Dim delta As IorderEntry = Activator.GetObject(GetType(IorderEntry), locationURI)
+            Dim oOrderEntry As IorderEntry = Activator.GetObject(GetType(IorderEntry), locationURI)
             ' The old list is cleared before the account check, so an empty selection leaves the
             ' grid empty.
             dtQuotationsIndex.Clear()
@@ -536,7 +536,7 @@ out:
             idx = cmbAccountIDs.SelectedIndex
             If idx < 0 Then Exit Sub
             ' The quotation list is loaded per selected account, with both dates set to now.
-            dtQuotationsIndex = delta.load_quote_index(dt1, 99, 1, dtIndex.Rows(idx)("AccountID"), My.Settings.UserID, m_UserS).Copy 'All statii
+            dtQuotationsIndex = oOrderEntry.load_quote_index(dt1, 99, 1, dtIndex.Rows(idx)("AccountID"), My.Settings.UserID, m_UserS).Copy 'All statii
             dgvQuotationIndex.DataSource = dtQuotationsIndex
             ' These columns must exist in the returned table; a missing one throws and is logged.
             dgvQuotationIndex.Columns("StatusID").Visible = False
