@@ -15,7 +15,7 @@ Partial Public Class pur_sro_print_page
         Dim Ty As Single = e.MarginBounds.Top
         Dim nHe As Single = fnItem.GetHeight(e.Graphics)
         Dim nHe2 As Single = fnHeader.GetHeight(e.Graphics)
-        Dim dy As Integer
+        Dim dRow As Integer
         Dim iacc As Integer
         Dim ix3 As Integer
         Dim ix4 As Single
@@ -24,7 +24,7 @@ Partial Public Class pur_sro_print_page
         ' Row indexes into dtBadr for the invoice and delivery addresses, which are printed side
         ' by side.
         iacc = semail.cinvoice
-        dy = semail.cdelivery
+        dRow = semail.cdelivery
         e.Graphics.DrawString(My.Settings.AccountName, fnt, Brushes.Black, Lx, Ty)
 
         ' Half the printable width. It is used as the x position of the right-hand column.
@@ -62,61 +62,61 @@ Partial Public Class pur_sro_print_page
         Ty = Ty + nHe
 
         e.Graphics.DrawString(semail.dtBadr.Rows(iacc)(1), fnItem, Brushes.Black, Lx, Ty)
-        e.Graphics.DrawString(semail.dtBadr.Rows(dy)(1), fnItem, Brushes.Black, aX, Ty)
+        e.Graphics.DrawString(semail.dtBadr.Rows(dRow)(1), fnItem, Brushes.Black, aX, Ty)
         Ty = Ty + nHe
         e.Graphics.DrawString(semail.dtBadr.Rows(iacc)(2), fnItem, Brushes.Black, Lx, Ty)
-        e.Graphics.DrawString(semail.dtBadr.Rows(dy)(2), fnItem, Brushes.Black, aX, Ty)
+        e.Graphics.DrawString(semail.dtBadr.Rows(dRow)(2), fnItem, Brushes.Black, aX, Ty)
         Ty = Ty + nHe
         e.Graphics.DrawString(semail.dtBadr.Rows(iacc)(3) + "   " + semail.dtBadr.Rows(iacc)(4), fnItem, Brushes.Black, Lx, Ty)
-        e.Graphics.DrawString(semail.dtBadr.Rows(dy)(3) + "   " + semail.dtBadr.Rows(dy)(4), fnItem, Brushes.Black, aX, Ty)
+        e.Graphics.DrawString(semail.dtBadr.Rows(dRow)(3) + "   " + semail.dtBadr.Rows(dRow)(4), fnItem, Brushes.Black, aX, Ty)
 
 
         Ty = Ty + nHe
         e.Graphics.DrawString(semail.dtBadr.Rows(iacc)(5), fnItem, Brushes.Black, Lx, Ty)
-        e.Graphics.DrawString(semail.dtBadr.Rows(dy)(5), fnItem, Brushes.Black, aX, Ty)
+        e.Graphics.DrawString(semail.dtBadr.Rows(dRow)(5), fnItem, Brushes.Black, aX, Ty)
         Ty = Ty + nHe
         Ty = Ty + nHe
-        Dim IZ As Integer
-        IZ = 0
+        Dim extra As Integer
+        extra = 0
         If semail.dtBadr.Rows(iacc)(6) > "" Then
             e.Graphics.DrawString(semail.dtBadr.Rows(iacc)(6) + "   " + semail.dtBadr.Rows(iacc)(8), fnItem, Brushes.Black, Lx, Ty)
-            IZ = 1
+            extra = 1
         Else
             e.Graphics.DrawString(semail.dtBadr.Rows(iacc)(8), fnItem, Brushes.Black, Lx, Ty)
-            IZ = 1
+            extra = 1
         End If
-        If semail.dtBadr.Rows(dy)(6) > "" Then
-            e.Graphics.DrawString(semail.dtBadr.Rows(dy)(6) + "   " + semail.dtBadr.Rows(dy)(8), fnItem, Brushes.Black, aX, Ty)
-            IZ = IZ + 1
+        If semail.dtBadr.Rows(dRow)(6) > "" Then
+            e.Graphics.DrawString(semail.dtBadr.Rows(dRow)(6) + "   " + semail.dtBadr.Rows(dRow)(8), fnItem, Brushes.Black, aX, Ty)
+            extra = extra + 1
         Else
-            e.Graphics.DrawString(semail.dtBadr.Rows(dy)(8), fnItem, Brushes.Black, aX, Ty)
-            IZ = IZ + 1
+            e.Graphics.DrawString(semail.dtBadr.Rows(dRow)(8), fnItem, Brushes.Black, aX, Ty)
+            extra = extra + 1
         End If
-        If IZ >= 1 Then
+        If extra >= 1 Then
             Ty = Ty + nHe
         End If
-        IZ = 0
+        extra = 0
         If semail.dtBadr.Rows(iacc)(7) > "" Then
             e.Graphics.DrawString(semail.dtBadr.Rows(iacc)(7), fnItem, Brushes.Black, Lx, Ty)
-            IZ = 1
+            extra = 1
         End If
-        If semail.dtBadr.Rows(dy)(7) > "" Then
-            e.Graphics.DrawString(semail.dtBadr.Rows(dy)(7), fnItem, Brushes.Black, aX, Ty)
-            IZ = IZ + 1
+        If semail.dtBadr.Rows(dRow)(7) > "" Then
+            e.Graphics.DrawString(semail.dtBadr.Rows(dRow)(7), fnItem, Brushes.Black, aX, Ty)
+            extra = extra + 1
         End If
-        If IZ >= 1 Then
+        If extra >= 1 Then
             Ty = Ty + nHe
         End If
-        IZ = 0
+        extra = 0
         If semail.dtBadr.Rows(iacc)(9) > "" Then
             e.Graphics.DrawString(semail.dtBadr.Rows(iacc)(9), fnItem, Brushes.Black, Lx, Ty)
-            IZ = 1
+            extra = 1
         End If
-        If semail.dtBadr.Rows(dy)(9) > "" Then
-            e.Graphics.DrawString(semail.dtBadr.Rows(dy)(9), fnItem, Brushes.Black, aX, Ty)
-            IZ = IZ + 1
+        If semail.dtBadr.Rows(dRow)(9) > "" Then
+            e.Graphics.DrawString(semail.dtBadr.Rows(dRow)(9), fnItem, Brushes.Black, aX, Ty)
+            extra = extra + 1
         End If
-        If IZ >= 1 Then
+        If extra >= 1 Then
             Ty = Ty + nHe
         End If
 
