@@ -36,7 +36,6 @@ Partial Public Class pur_backorders_print_page
         ' This is half the margin width. The delivery column uses it as its x, and the logo is
         ' drawn 185 units to the right of it.
         icentre = (e.MarginBounds.Right - e.MarginBounds.Left) / 2
-        icentre = icentre
         iend = icentre + 185
 
         Dim account As New DataTable
