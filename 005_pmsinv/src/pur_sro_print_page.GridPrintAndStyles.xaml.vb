@@ -10,7 +10,7 @@ Partial Public Class pur_sro_print_page
 
         Try
 
-            Dim intRows As Single
+            Dim headerLineHeight As Single
             Dim myFont As New Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)
             Dim printFont2 As New System.Drawing.Font("Arial", 10)
             Dim printFont As New System.Drawing.Font("Arial", 7)
@@ -22,7 +22,7 @@ Partial Public Class pur_sro_print_page
             Dim intCols As Single
 
             intY = printFont.GetHeight(e.Graphics)
-            intRows = printFont2.GetHeight(e.Graphics)
+            headerLineHeight = printFont2.GetHeight(e.Graphics)
 
             Dim i As Integer
             Dim intVisColumns As Integer
@@ -30,20 +30,20 @@ Partial Public Class pur_sro_print_page
 
             ' print text header values now
             e.Graphics.DrawString(My.Settings.AccountName, myFont, Brushes.Black, printX, printY)
-            printY += intRows
-            printY += intRows
+            printY += headerLineHeight
+            printY += headerLineHeight
 
             ' SelectedItem must be a TabItem, because DirectCast throws for any other item and for
             ' no selection, and that throw ends the page in the Catch.
             Dim ti As TabItem = DirectCast(TabControl1.SelectedItem, TabItem)
             e.Graphics.DrawString(Title.ToString, printFont2, System.Drawing.Brushes.Black, printX, printY)
-            printY += intRows
+            printY += headerLineHeight
             printY += intY
             e.Graphics.DrawString(ti.Header.ToString, printFont, Brushes.Black, printX, printY)
-            printY += intRows
+            printY += headerLineHeight
             e.Graphics.DrawString("account:  " & cmbAccountIDs.Text, printFont, Brushes.Black, printX, printY)
 
-            printY += intRows
+            printY += headerLineHeight
             Dim hLine_start As System.Drawing.Point = New Point(e.MarginBounds.Left, printY)
             Dim hLine_end As System.Drawing.Point = New Point(e.MarginBounds.Right, printY)
             e.Graphics.DrawLine(Pens.Black, hLine_start, hLine_end)
@@ -71,7 +71,7 @@ Partial Public Class pur_sro_print_page
                 End If
             Next
 
-            printY += intRows
+            printY += headerLineHeight
 
             printX = e.MarginBounds.Left
 
@@ -195,7 +195,7 @@ Partial Public Class pur_sro_print_page
 
         Try
 
-            Dim intRows As Single
+            Dim headerLineHeight As Single
             Dim myFont As New Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)
             Dim printFont2 As New System.Drawing.Font("Arial", 10)
             Dim printFont As New System.Drawing.Font("Arial", 7)
@@ -207,7 +207,7 @@ Partial Public Class pur_sro_print_page
             Dim intCols As Single
 
             intY = printFont.GetHeight(e.Graphics)
-            intRows = printFont2.GetHeight(e.Graphics)
+            headerLineHeight = printFont2.GetHeight(e.Graphics)
 
             Dim i As Integer
             Dim intVisColumns As Integer
@@ -215,16 +215,16 @@ Partial Public Class pur_sro_print_page
 
             ' print text header values now
             e.Graphics.DrawString(My.Settings.AccountName, myFont, Brushes.Black, printX, printY)
-            printY += intRows
-            printY += intRows
+            printY += headerLineHeight
+            printY += headerLineHeight
 
             Dim ti As TabItem = DirectCast(TabControl1.SelectedItem, TabItem)
 
             e.Graphics.DrawString(Title.ToString, printFont2, System.Drawing.Brushes.Black, printX, printY)
-            printY += intRows ' skip a line
+            printY += headerLineHeight ' skip a line
             printY += intY
             e.Graphics.DrawString(ti.Header.ToString, printFont, Brushes.Black, printX, printY)
-            printY += intRows
+            printY += headerLineHeight
             ' IsChecked is a nullable Boolean, and a Nothing value compares as not True, so an
             ' indeterminate box prints the selected account.
             If chkViewAllSuppliers.IsChecked = True Then
@@ -233,10 +233,10 @@ Partial Public Class pur_sro_print_page
                 e.Graphics.DrawString("account:  " & cmbAccountIDs.Text, printFont, Brushes.Black, printX, printY)
             End If
 
-            printY += intRows ' skip a line
+            printY += headerLineHeight ' skip a line
             e.Graphics.DrawString("status: " & txtCaptionText.Text, printFont, System.Drawing.Brushes.Black, printX, printY)
 
-            printY += intRows
+            printY += headerLineHeight
             Dim hLine_start As System.Drawing.Point = New Point(e.MarginBounds.Left, printY)
             Dim hLine_end As System.Drawing.Point = New Point(e.MarginBounds.Right, printY)
             e.Graphics.DrawLine(Pens.Black, hLine_start, hLine_end)
@@ -262,7 +262,7 @@ Partial Public Class pur_sro_print_page
                 End If
             Next
 
-            printY += intRows
+            printY += headerLineHeight
 
             printX = e.MarginBounds.Left
 
