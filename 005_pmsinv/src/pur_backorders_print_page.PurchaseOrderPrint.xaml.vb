@@ -218,13 +218,13 @@ Partial Public Class pur_backorders_print_page
         e.Graphics.DrawLine(myPn2, p3, p4)
         ypos += LineHEA7
 
-        Dim AcodeChk As Boolean = False
+        Dim blnContracts As Boolean = False
         Dim i As Integer
         ' The ContractNo column appears when any row in the whole order has one. Every page then
         ' has the same columns.
         For i = 0 To dtPreview.Rows.Count - 1
             If dtPreview.Rows(i)("ContractNo") > "" Then
-                AcodeChk = True
+                blnContracts = True
                 Exit For
             End If
         Next
@@ -232,7 +232,7 @@ Partial Public Class pur_backorders_print_page
         ' Column step is the margin width split into 9 parts with ContractNo or 8 without.
         ' Example: width 650 gives 72 or 81, since the result is stored as an Integer.
         Dim incre As Integer = e.MarginBounds.Right - e.MarginBounds.Left
-        If AcodeChk = True Then
+        If blnContracts = True Then
             incre = incre / 9
         Else
             incre = incre / 8
@@ -242,7 +242,7 @@ Partial Public Class pur_backorders_print_page
         e.Graphics.DrawString("Order No", fontA7, Brushes.Black, xpos, ypos)
         xpos = xpos + incre
 
-        If AcodeChk = True Then
+        If blnContracts = True Then
             e.Graphics.DrawString("ContractNo", fontA7, Brushes.Black, xpos, ypos)
             xpos = xpos + incre + 10
         End If
@@ -286,7 +286,7 @@ Partial Public Class pur_backorders_print_page
             e.Graphics.DrawString(dtPreview.Rows(lp)("PurchaseOrder"), fontA7, Brushes.Black, xpos, ypos)
             xpos = xpos + incre
 
-            If AcodeChk = True Then
+            If blnContracts = True Then
                 e.Graphics.DrawString(dtPreview.Rows(lp)("ContractNo"), fontA7, Brushes.Black, xpos, ypos)
                 xpos = xpos + incre + 10
             End If

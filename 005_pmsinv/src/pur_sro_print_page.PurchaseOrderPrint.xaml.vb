@@ -192,7 +192,7 @@ Partial Public Class pur_sro_print_page
 
         Ty = Ty + nHe
 
-        Dim bShow As Boolean = False
+        Dim isContractNoUsed As Boolean = False
         Dim i As Integer
 
 
@@ -200,7 +200,7 @@ Partial Public Class pur_sro_print_page
         ' columns stay in the same place on all pages.
         For i = 0 To dtPreview.Rows.Count - 1
             If dtPreview.Rows(i)("ContractNo") > "" Then
-                bShow = True
+                isContractNoUsed = True
                 Exit For
             End If
         Next
@@ -209,7 +209,7 @@ Partial Public Class pur_sro_print_page
         ' with the ContractNo column, or 650/8 ≈ 81 without it.
         ix3 = e.MarginBounds.Right - e.MarginBounds.Left
 
-        If bShow = True Then
+        If isContractNoUsed = True Then
             ix3 = ix3 / 9
         Else
             ix3 = ix3 / 8
@@ -217,7 +217,7 @@ Partial Public Class pur_sro_print_page
 
         e.Graphics.DrawString("Order No", fnItem, Brushes.Black, Lx, Ty)
         Lx = Lx + ix3
-        If bShow = True Then
+        If isContractNoUsed = True Then
             e.Graphics.DrawString("ContractNo", fnItem, Brushes.Black, Lx, Ty)
             Lx = Lx + ix3 + 10
         End If
@@ -255,7 +255,7 @@ Partial Public Class pur_sro_print_page
             e.Graphics.DrawString(dtPreview.Rows(lp)("PurchaseOrder"), fnItem, Brushes.Black, Lx, Ty)
             Lx = Lx + ix3
 
-            If bShow = True Then
+            If isContractNoUsed = True Then
                 e.Graphics.DrawString(dtPreview.Rows(lp)("ContractNo"), fnItem, Brushes.Black, Lx, Ty)
                 Lx = Lx + ix3 + 10
             End If

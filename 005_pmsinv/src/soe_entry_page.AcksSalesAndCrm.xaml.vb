@@ -444,7 +444,7 @@ Partial Public Class soe_entry_page
                     dgvTxtColinvoiceNo.FillWeight = 80
                     .Columns.Add(dgvTxtColinvoiceNo)
 
-                    Dim blnc As Boolean = False
+                    Dim blnContracts As Boolean = False
                     Dim mCNo As String = ""
 
                     ' The column Names set above are what the totals loop reads. Each
@@ -462,12 +462,12 @@ Partial Public Class soe_entry_page
                         ' Any non-empty contract number compares greater than the empty string.
                         ' ContractNo is hidden only when no row has one.
                         If dgvOrderHistory.Rows(i).Cells("ContractNo").Value > "" Then
-                            blnc = True
+                            blnContracts = True
                         End If
 
                     Next
 
-                    If blnc = False Then
+                    If blnContracts = False Then
                         dgvOrderHistory.Columns("ContractNo").Visible() = False
                     End If
 
