@@ -150,8 +150,8 @@ Partial Public Class stock_transfer_page
             '  print the note or save it 
             If cmbPrintAcrobatDebit.SelectedIndex = 0 Then
                 ' print reprt 
-                Dim intPrintNote As Boolean = printSN()
-                If intPrintNote = False Then
+                Dim blnPrinted As Boolean = printSN()
+                If blnPrinted = False Then
                     Exit Sub
                 End If
                 ' A printed note is logged under its transfer reference, because it has no file
@@ -161,8 +161,8 @@ Partial Public Class stock_transfer_page
                 strDocType = "print"
             ElseIf cmbPrintAcrobatDebit.SelectedIndex = 1 Then
                 ' print acrobat
-                Dim intPrintNote As Boolean = SaveAsPDF()
-                If intPrintNote = False Then
+                Dim blnPdfSaved As Boolean = SaveAsPDF()
+                If blnPdfSaved = False Then
                     Exit Sub
                 End If
                 strDocReference = lblPDFfilename.Text
@@ -170,12 +170,12 @@ Partial Public Class stock_transfer_page
                 strDocType = "pdf"
             ElseIf cmbPrintAcrobatDebit.SelectedIndex = 2 Then
                 '  print both 
-                Dim intPrintNote As Boolean = printSN()
-                If intPrintNote = False Then
+                Dim blnPrinted As Boolean = printSN()
+                If blnPrinted = False Then
                     Exit Sub
                 End If
-                Dim intPrintPdf As Boolean = SaveAsPDF()
-                If intPrintPdf = False Then
+                Dim blnPdfSaved As Boolean = SaveAsPDF()
+                If blnPdfSaved = False Then
                     Exit Sub
                 End If
                 ' When both outputs are made, only the PDF is written to the document log.
