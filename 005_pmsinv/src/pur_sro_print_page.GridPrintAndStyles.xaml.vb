@@ -17,11 +17,11 @@ Partial Public Class pur_sro_print_page
             Dim printX As Single = e.MarginBounds.Left
 
             Dim printY As Single = e.MarginBounds.Top
-            Dim intY As Single
+            Dim lineHeight As Single
             Dim RowsPerPage As Single
             Dim intCols As Single
 
-            intY = printFont.GetHeight(e.Graphics)
+            lineHeight = printFont.GetHeight(e.Graphics)
             headerLineHeight = printFont2.GetHeight(e.Graphics)
 
             Dim i As Integer
@@ -38,7 +38,7 @@ Partial Public Class pur_sro_print_page
             Dim ti As TabItem = DirectCast(TabControl1.SelectedItem, TabItem)
             e.Graphics.DrawString(Title.ToString, printFont2, System.Drawing.Brushes.Black, printX, printY)
             printY += headerLineHeight
-            printY += intY
+            printY += lineHeight
             e.Graphics.DrawString(ti.Header.ToString, printFont, Brushes.Black, printX, printY)
             printY += headerLineHeight
             e.Graphics.DrawString("account:  " & cmbAccountIDs.Text, printFont, Brushes.Black, printX, printY)
@@ -47,7 +47,7 @@ Partial Public Class pur_sro_print_page
             Dim hLine_start As System.Drawing.Point = New Point(e.MarginBounds.Left, printY)
             Dim hLine_end As System.Drawing.Point = New Point(e.MarginBounds.Right, printY)
             e.Graphics.DrawLine(Pens.Black, hLine_start, hLine_end)
-            printY += intY
+            printY += lineHeight
 
             For i = 0 To Me.dgvPreview.Columns.Count - 1
                 If dgvPreview.Columns(i).Visible Then
@@ -79,7 +79,7 @@ Partial Public Class pur_sro_print_page
             Dim strFormat As New StringFormat
 
             ' calculate the number of rows to print
-            RowsPerPage = CInt((e.MarginBounds.Bottom - 25 - printY) / (intY + intY))
+            RowsPerPage = CInt((e.MarginBounds.Bottom - 25 - printY) / (lineHeight + lineHeight))
 
             ' go through each row of the page
             Dim q As Integer = 0
@@ -95,7 +95,7 @@ Partial Public Class pur_sro_print_page
                 For i = 0 To Me.dgvPreview.Columns.Count - 1
 
                     If dgvPreview.Columns(i).Visible Then
-                        Dim rect As New RectangleF(printX, printY, intCellWidth, intY)
+                        Dim rect As New RectangleF(printX, printY, intCellWidth, lineHeight)
 
                         ' The index is tested against the last column overall, not the last
                         ' visible one, so untrimmed text applies only when that final column is
@@ -126,8 +126,8 @@ Partial Public Class pur_sro_print_page
 
                 Next
 
-                printY += intY
-                printY += intY
+                printY += lineHeight
+                printY += lineHeight
 
                 printX = e.MarginBounds.Left
                 q += 1
@@ -202,11 +202,11 @@ Partial Public Class pur_sro_print_page
             Dim printX As Single = e.MarginBounds.Left
 
             Dim printY As Single = e.MarginBounds.Top
-            Dim intY As Single
+            Dim lineHeight As Single
             Dim RowsPerPage As Single
             Dim intCols As Single
 
-            intY = printFont.GetHeight(e.Graphics)
+            lineHeight = printFont.GetHeight(e.Graphics)
             headerLineHeight = printFont2.GetHeight(e.Graphics)
 
             Dim i As Integer
@@ -222,7 +222,7 @@ Partial Public Class pur_sro_print_page
 
             e.Graphics.DrawString(Title.ToString, printFont2, System.Drawing.Brushes.Black, printX, printY)
             printY += headerLineHeight ' skip a line
-            printY += intY
+            printY += lineHeight
             e.Graphics.DrawString(ti.Header.ToString, printFont, Brushes.Black, printX, printY)
             printY += headerLineHeight
             ' IsChecked is a nullable Boolean, and a Nothing value compares as not True, so an
@@ -240,7 +240,7 @@ Partial Public Class pur_sro_print_page
             Dim hLine_start As System.Drawing.Point = New Point(e.MarginBounds.Left, printY)
             Dim hLine_end As System.Drawing.Point = New Point(e.MarginBounds.Right, printY)
             e.Graphics.DrawLine(Pens.Black, hLine_start, hLine_end)
-            printY += intY
+            printY += lineHeight
 
             For i = 0 To Me.dgvCurrent.Columns.Count - 1
                 If dgvCurrent.Columns(i).Visible Then
@@ -270,7 +270,7 @@ Partial Public Class pur_sro_print_page
             Dim strFormat As New StringFormat
 
             ' calculate the number of rows to print
-            RowsPerPage = CInt((e.MarginBounds.Bottom - 25 - printY) / (intY + intY))
+            RowsPerPage = CInt((e.MarginBounds.Bottom - 25 - printY) / (lineHeight + lineHeight))
 
             ' go through each row of the page
             Dim q As Integer = 0
@@ -286,7 +286,7 @@ Partial Public Class pur_sro_print_page
                 For i = 0 To Me.dgvCurrent.Columns.Count - 1
 
                     If dgvCurrent.Columns(i).Visible Then
-                        Dim rect As New RectangleF(printX, printY, intCellWidth, intY)
+                        Dim rect As New RectangleF(printX, printY, intCellWidth, lineHeight)
 
                         If i < dgvCurrent.Columns.Count - 1 Then
                             strFormat.Trimming = StringTrimming.EllipsisCharacter
@@ -314,8 +314,8 @@ Partial Public Class pur_sro_print_page
 
                 Next
 
-                printY += intY
-                printY += intY
+                printY += lineHeight
+                printY += lineHeight
 
                 printX = e.MarginBounds.Left
                 q += 1
