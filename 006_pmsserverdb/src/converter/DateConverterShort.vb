@@ -18,7 +18,7 @@ Public Class DateConverterShort
         ' TryParse also uses the current culture. Text that does not parse is handed back
         ' unchanged as a string.
         If (DateTime.TryParse(strDate, returnDate)) Then
-            Return CType(returnDate, DateTime)
+            Return returnDate
         End If
         Return value
     End Function
