@@ -13,9 +13,9 @@ Public Class FormattingConverter
     ''' </summary>
     Public Function Convert(ByVal value As Object, ByVal targetType As System.Type, ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
         If Not (parameter = Nothing) Then
-            Dim p1 As String = parameter.ToString()
-            If Not String.IsNullOrEmpty(p1) Then
-                Return String.Format(culture, p1, New Object() {value})
+            Dim strParam As String = parameter.ToString()
+            If Not String.IsNullOrEmpty(strParam) Then
+                Return String.Format(culture, strParam, New Object() {value})
             End If
         End If
         ' Without a usable format, the plain ToString of the value is shown.
