@@ -4,13 +4,11 @@ Public Class IndexSearch
 ''' none, it shows a message and returns -1.
 ''' </summary>
 Public Shared Function indexSearch(ByVal FindString As String, ByVal dtIndexTable As System.Data.DataTable, ByVal OldPos As Integer, ByVal MatchCol As Integer) As Integer
-    Dim returnPos As Integer = -1
     Dim findTableString As String
     ' An empty search keeps the caller's position.
     If FindString = "" Then
         MsgBox("Enter a Search Value.", MsgBoxStyle.Exclamation, "Find")
-        returnPos = OldPos
-        Return returnPos
+        Return OldPos
     End If
     Dim LenFindString As Integer = FindString.Length
     For i As Integer = 0 To dtIndexTable.Rows.Count - 1
@@ -23,8 +21,7 @@ Public Shared Function indexSearch(ByVal FindString As String, ByVal dtIndexTabl
             Return i
         End If
     Next
-    returnPos = -1
     MsgBox("Record not found ", MsgBoxStyle.Exclamation, "Find")
-    Return returnPos
+    Return -1
 End Function
 End Class
