@@ -11,7 +11,6 @@ Public Shared Function InPutValues(ByVal finddate As Date, ByVal hhmm As String)
     Dim day1 As Integer
     Dim hour1 As Integer
     Dim min1 As Integer
-    Dim checkDate As Date
 
     ' Any other length leaves hour and minute at zero, which gives midnight.
     Select Case hhmm.Length
@@ -26,8 +25,7 @@ Public Shared Function InPutValues(ByVal finddate As Date, ByVal hhmm As String)
     year1 = finddate.Year
     month1 = finddate.Month
     day1 = finddate.Day
-    checkDate = New DateTime(year1, month1, day1, hour1, min1, 0)
 
-    Return checkDate
+    Return New DateTime(year1, month1, day1, hour1, min1, 0)
 End Function
 End Class
