@@ -45,9 +45,7 @@ Public Class CopyToClipBoard
             Next
 
         Catch ex As Exception
-            Dim msg As String
-            msg = "Copy to clipboard , Error  - unable to copy file"
-            ErrorMsgWrite.WriteMsg(msg, ex.Message)
+            ErrorMsgWrite.WriteMsg("Copy to clipboard , Error  - unable to copy file", ex.Message)
         End Try
 
         ' After an error, the text built so far is still returned.
@@ -75,9 +73,7 @@ Public Class CopyToClipBoard
             sb.Append(vbCrLf)
 
         Catch ex As Exception
-            Dim msg As String
-            msg = "Copy to clipboard , Error  - unable to copy template"
-            ErrorMsgWrite.WriteMsg(msg, ex.Message)
+            ErrorMsgWrite.WriteMsg("Copy to clipboard , Error  - unable to copy template", ex.Message)
         End Try
 
         Return sb.ToString

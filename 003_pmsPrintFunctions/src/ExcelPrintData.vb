@@ -58,9 +58,7 @@ Public Class ExcelPrintData
             excelApp.Visible = True
 
         Catch ex As Exception
-            Dim msg As String
-            msg = "Copy to Excel , Error  - unable to copy data"
-            ErrorMsgWrite.WriteMsg(msg, ex.Message)
+            ErrorMsgWrite.WriteMsg("Copy to Excel , Error  - unable to copy data", ex.Message)
         End Try
 
     End Sub
@@ -84,9 +82,7 @@ Public Class ExcelPrintData
             excelApp.Visible = True
 
         Catch ex As Exception
-            Dim msg As String
-            msg = "Copy to Excel , Error  - unable to create template"
-            ErrorMsgWrite.WriteMsg(msg, ex.Message)
+            ErrorMsgWrite.WriteMsg("Copy to Excel , Error  - unable to create template", ex.Message)
         End Try
 
     End Sub

@@ -44,9 +44,7 @@ Public Class SaveDataTable
         Next
 
         Catch ex As Exception
-            Dim msg As String
-            msg = "SaveDatatable , Error  - unable to save file"
-            ErrorMsgWrite.WriteMsg(msg, ex.Message)
+            ErrorMsgWrite.WriteMsg("SaveDatatable , Error  - unable to save file", ex.Message)
         Finally
             If (Not writer Is Nothing) Then
                 ' This runs even after an error, so a partial file may remain.
