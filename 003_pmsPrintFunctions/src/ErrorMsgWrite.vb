@@ -6,8 +6,7 @@ Public Shared Function WriteMsg(ByVal Msg As String, ByVal SystemErrorMsg As Str
         Try
             ' The log is appended to in the current working directory, so its location follows the
             ' process's folder.
-            Dim s As String = System.Environment.CurrentDirectory & "\SharedFunctions-ErrorMsgs.txt"
-            Dim sw As StreamWriter = New StreamWriter(s, True)
+            Dim sw As StreamWriter = New StreamWriter(System.Environment.CurrentDirectory & "\SharedFunctions-ErrorMsgs.txt", True)
 
             sw.WriteLine()
             sw.WriteLine(System.Environment.MachineName.ToString & _
