@@ -32,9 +32,7 @@ Public Shared Function isInt(ByVal source As String) As Boolean
     For I = 0 To source.Length - 1
         newChar = source.Substring(I, 1)
         Dim integerRegex As New Regex("[0123456789]")
-        Dim testMatch As Match
-        testMatch = integerRegex.Match(newChar)
-        If testMatch.Success = False Then
+        If integerRegex.Match(newChar).Success = False Then
             Return False
         End If
     Next
