@@ -30,17 +30,17 @@ Public Shared Function SortTable(ByVal dtIndexTable As System.Data.DataTable, By
     Else
         sortSelect = sortingcolName & " DESC"
     End If
-    Dim dw1 As DataTable = dtIndexTable.Clone
+    Dim dtSorted As DataTable = dtIndexTable.Clone
 
     Dim rows() As DataRow = dtIndexTable.Select("", sortSelect)
     Dim dr As DataRow
     For Each dr In rows
-        dw1.ImportRow(dr)
+        dtSorted.ImportRow(dr)
     Next
-    If tableName IsNot Nothing Then dw1.TableName = tableName
+    If tableName IsNot Nothing Then dtSorted.TableName = tableName
             ' Imported rows keep their states until this call, which marks them all Unchanged.
-            dw1.AcceptChanges()
-    Return dw1
+            dtSorted.AcceptChanges()
+    Return dtSorted
 End Function
 ''' <summary>
 ''' Unlike SortTable, an empty table is still copied, and SortColName is used as the sort expression
@@ -53,13 +53,13 @@ Public Shared Function SortTableColName(ByVal dtIndexTable As System.Data.DataTa
     Else
         sortSelect = SortColName & " DESC"
     End If
-    Dim dw1 As DataTable = dtIndexTable.Clone
+    Dim dtSorted As DataTable = dtIndexTable.Clone
     Dim rows() As DataRow = dtIndexTable.Select("", sortSelect)
     Dim dr As DataRow
     For Each dr In rows
-        dw1.ImportRow(dr)
+        dtSorted.ImportRow(dr)
     Next
-    dw1.AcceptChanges()
-    Return dw1
+    dtSorted.AcceptChanges()
+    Return dtSorted
 End Function
 End Class
