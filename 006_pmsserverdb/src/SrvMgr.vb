@@ -61,82 +61,54 @@ Public Class SrvMgr
 
     End Sub
     Function glTypeStatus(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Iaccounts_rpt.glTypeStatus
-        Dim dSet As DataSet
-        dSet = accRptDB.glTypeStatus(sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
-        Return dSet
+        Return accRptDB.glTypeStatus(sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
     End Function
     Function jrTrendsload(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Iaccounts_rpt.jrTrendsload
-        Dim Journaltrends As DataTable
-        Journaltrends = accRptDB.trends(sAd.fromDate, sAd.tillDate, sAd.strEntity, sAd.AccountID, sAd.intEntity, UserID, userS)
-        Return Journaltrends
+        Return accRptDB.trends(sAd.fromDate, sAd.tillDate, sAd.strEntity, sAd.AccountID, sAd.intEntity, UserID, userS)
     End Function
     Function loadPlantDirectJobCosts(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Iaccounts_rpt.loadPlantDirectJobCosts
-        Dim dt As DataTable
-        dt = accRptDB.PlantDirectCostsLoad(sAd.intEntity, sAd.fromDate, sAd.tillDate, UserID, userS)
-        Return dt
+        Return accRptDB.PlantDirectCostsLoad(sAd.intEntity, sAd.fromDate, sAd.tillDate, UserID, userS)
     End Function
     Function cjTransLoad(ByVal gl As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Iaccounts_rpt.cjTransLoad
 
         Return accRptDB.cjTransLoad(gl.strEntity, gl.fromDate, gl.tillDate, UserID, userS)
     End Function
     Function rptBD(ByVal sAd As glExtTransactionsdata, UserID As Integer, userS As String) As DataSet Implements Iaccounts_rpt.rptBD
-        Dim dSet As DataSet
-        dSet = accRptDB.rptBD(sAd.fromDate, sAd.tillDate, UserID, userS)
-        Return dSet
+        Return accRptDB.rptBD(sAd.fromDate, sAd.tillDate, UserID, userS)
     End Function
     Function loadItemTaxCodeMapping(ByVal TaxCodeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Iaccounts_rpt.loadItemTaxCodeMapping
         Return accRptDB.rptTxInv(TaxCodeID, UserID, userS)
     End Function
     Function rptTx(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Iaccounts_rpt.rptTx
-        Dim dt As DataTable
-        dt = accRptDB.rptTx(sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
-        Return dt
+        Return accRptDB.rptTx(sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
     End Function
     Function glStatus(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Iaccounts_rpt.glStatus
-        Dim dSet As DataSet
-        dSet = accRptDB.glStatus(sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
-        Return dSet
+        Return accRptDB.glStatus(sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
     End Function
     Function prlPreviewload(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Iaccounts_rpt.prlPreviewload
-        Dim dSet As DataSet
-        dSet = accRptDB.prlPreviewload(UserID, userS)
-        Return dSet
+        Return accRptDB.prlPreviewload(UserID, userS)
     End Function
     Function trialBalSheet(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Iaccounts_rpt.trialBalSheet
-        Dim dSet As DataSet
-        dSet = accRptDB.trialBalSheet(UserID, userS)
-        Return dSet
+        Return accRptDB.trialBalSheet(UserID, userS)
     End Function
     Function trialBalSheetLedgerPost1(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Iaccounts_rpt.trialBalSheetLedgerPost1
-        Dim dSet As DataSet
-        dSet = accRptDB.trialBalSheetLedgerPost(UserID, userS)
-        Return dSet
+        Return accRptDB.trialBalSheetLedgerPost(UserID, userS)
     End Function
     Function glAccountsTrends(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Iaccounts_rpt.glAccountsTrends
-        Dim dSet As DataSet
-        dSet = accRptDB.accountTrend(sAd.fromDate, sAd.tillDate, sAd.AccountID, UserID, userS)
-        Return dSet
+        Return accRptDB.accountTrend(sAd.fromDate, sAd.tillDate, sAd.AccountID, UserID, userS)
     End Function
     Function loadBalSheet(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Iaccounts_rpt.loadBalSheet
-        Dim dSet As DataSet
-        dSet = accRptDB.loadBalSheet(UserID, userS)
-        Return dSet
+        Return accRptDB.loadBalSheet(UserID, userS)
 
     End Function
     Function tradingPreview(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Iaccounts_rpt.tradingPreview
-        Dim dSet As DataSet
-        dSet = accRptDB.tradingPreviewLoad(UserID, userS)
-        Return dSet
+        Return accRptDB.tradingPreviewLoad(UserID, userS)
     End Function
     Function rptTxDetail(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Iaccounts_rpt.rptTxDetail
-        Dim dt As DataTable
-        dt = accRptDB.rptTxDetail(sAd.fromDate, sAd.tillDate, sAd.intEntity, sAd.strEntity, sAd.intEntity2, UserID, userS)
-        Return dt
+        Return accRptDB.rptTxDetail(sAd.fromDate, sAd.tillDate, sAd.intEntity, sAd.strEntity, sAd.intEntity2, UserID, userS)
     End Function
     Function AgeingInvoicesLoad(ByVal AccountID As Integer, ByVal Journal As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Iaccounts_rpt.AgeingInvoicesLoad
-        Dim dt As DataTable
-        dt = accRptDB.AgeingInvoicesLoad(AccountID, Journal, UserID, userS)
-        Return dt
+        Return accRptDB.AgeingInvoicesLoad(AccountID, Journal, UserID, userS)
     End Function
     Sub delete(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) Implements Iaddresses.delete
         AddressDB.delete(sAd.intEntity, UserID, userS)
@@ -149,19 +121,13 @@ Public Class SrvMgr
         AddressDB.update(sAd.GeneralPurpose.Rows(0)("AddressID"), sAd.GeneralPurpose.Rows(0).Item(1), sAd.GeneralPurpose.Rows(0).Item(2), sAd.GeneralPurpose.Rows(0).Item(3), sAd.GeneralPurpose.Rows(0).Item(4), sAd.GeneralPurpose.Rows(0).Item(5), sAd.GeneralPurpose.Rows(0).Item(6), sAd.GeneralPurpose.Rows(0).Item(7), sAd.GeneralPurpose.Rows(0).Item(8), sAd.GeneralPurpose.Rows(0).Item(9), UserID, userS)
     End Sub
     Function load(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Iaddresses.load
-        Dim dt As DataTable
-        dt = AddressDB.load(sAd.EntityType, sAd.AccountID, UserID, userS)
-        Return dt
+        Return AddressDB.load(sAd.EntityType, sAd.AccountID, UserID, userS)
     End Function
     Function loadID(ByVal AddressID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Iaddresses.loadID
-        Dim dt As DataTable
-        dt = AddressDB.byID(AddressID, UserID, userS)
-        Return dt
+        Return AddressDB.byID(AddressID, UserID, userS)
     End Function
     Function loadList(ByVal sourceID As Integer, ByVal AdrTypeID As Integer, ByVal EntityStatusID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Iaddresses.loadList
-        Dim dt As DataTable
-        dt = AddressDB.loadList(sourceID, AdrTypeID, EntityStatusID, UserID, userS)
-        Return dt
+        Return AddressDB.loadList(sourceID, AdrTypeID, EntityStatusID, UserID, userS)
 
     End Function
     Sub insertTypeAttribute(ByVal UserID As Integer, ByVal userS As String, ByVal NewAttribute As String, ByVal tableName As String, ByVal AttributeTypeID As Integer, ByVal AttributeCode As String, ByVal Value As String, ByVal Code As String) Implements Iadministration.insertTypeAttribute
@@ -171,19 +137,13 @@ Public Class SrvMgr
         Return AddressDB.types(UserID, userS)
     End Function
     Function loadItemTypeClass(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Iadministration.loadItemTypeClass
-        Dim ds As DataSet
-        ds = InvBaseDB.attributes(UserID, userS)
-        Return ds
+        Return InvBaseDB.attributes(UserID, userS)
     End Function
     Function loadSuppAttributes(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Iadministration.loadSuppAttributes
-        Dim ds As DataSet
-        ds = suAdminDB.loadAttributes(UserID, userS)
-        Return ds
+        Return suAdminDB.loadAttributes(UserID, userS)
     End Function
     Function oeAttributesload(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Iadministration.oeAttributesload
-        Dim ds As DataSet
-        ds = oeDB.oeAttributes(UserID, userS)
-        Return ds
+        Return oeDB.oeAttributes(UserID, userS)
     End Function
     Sub removeTypeAttribute(ByVal AttributeTypeID As Integer, ByVal Attribute As String, ByVal UserID As Integer, ByVal userS As String) Implements Iadministration.removeTypeAttribute
         AdminDB.attribDel(AttributeTypeID, Attribute, UserID, userS)
@@ -201,9 +161,7 @@ Public Class SrvMgr
         
     End Sub
     Function loadChildItems(ByVal ItemNumber As String, ByVal ShowChildCosts As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Ibom.loadChildItems
-        Dim dt As DataTable
-        dt = bmDB.Assy(ItemNumber, ShowChildCosts, UserID, userS)
-        Return dt
+        Return bmDB.Assy(ItemNumber, ShowChildCosts, UserID, userS)
     End Function
     Sub pcDelete(ByVal ItemNumber As String, ByVal ChildItem As String, ByVal UserID As Integer, ByVal userS As String) Implements Ibom.pcDelete
         bmDB.pcDelete(ItemNumber, ChildItem, UserID, userS)
@@ -219,14 +177,10 @@ Public Class SrvMgr
     End Sub
 
     Function loadParentItems(ByVal ItemNumber As String, ByVal LevelsID As Integer, ByVal UserID As Integer, ByVal UserS As String) As DataTable Implements Ibom.loadParentItems
-        Dim dt As DataTable
-        dt = bmDB.AssyNos(ItemNumber, LevelsID, UserID, UserS)
-        Return dt
+        Return bmDB.AssyNos(ItemNumber, LevelsID, UserID, UserS)
     End Function
     Function loadChildIndex(ByVal Child As String, ByVal ChildItem As String, ByVal LevelsID As Integer, ByVal Direction As Integer, ByVal SelectedColumn As Integer, ByVal Search As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Ibom.loadChildIndex
-        Dim dt As DataTable
-        dt = bmDB.childIndex(Child, ChildItem, LevelsID, Direction, SelectedColumn, Search)
-        Return dt
+        Return bmDB.childIndex(Child, ChildItem, LevelsID, Direction, SelectedColumn, Search)
 
     End Function
     Sub gjTrnLoad(ByVal transactionID As Integer, ByVal ds As DataSet, ByVal pl As String, ByVal Notes As String, ByVal UserID As Integer, ByVal userS As String) Implements IcJgJ.gjTrnLoad
@@ -242,25 +196,17 @@ Public Class SrvMgr
 
     End Sub
     Function GJTrnID(ByVal Template As Integer, ByVal UserID As Integer, ByVal userS As String) As Integer Implements IcJgJ.GJTrnID
-        Dim ID As Integer
-        ID = cjDB.gjrTransactionNo(Template, UserID, userS)
-        Return ID
+        Return cjDB.gjrTransactionNo(Template, UserID, userS)
     End Function
     Function cjTrnsLoad(ByVal sAd As glExtTransactionsdata, UserID As Integer, userS As String) As DataTable Implements IcJgJ.cjTrnsLoad
-        Dim dt As DataTable
-        dt = cjDB.loadCJR(sAd.AccountID, sAd.fromDate, sAd.tillDate, UserID, userS)
-        Return dt
+        Return cjDB.loadCJR(sAd.AccountID, sAd.fromDate, sAd.tillDate, UserID, userS)
 
     End Function
     Function gjTrnsLoad(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IcJgJ.gjTrnsLoad
-        Dim dSet As DataSet
-        dSet = cjDB.loadGJR(sAd.fromDate, sAd.tillDate, UserID, userS)
-        Return dSet
+        Return cjDB.loadGJR(sAd.fromDate, sAd.tillDate, UserID, userS)
     End Function
     Function loadCJRrecon(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IcJgJ.loadCJRrecon
-        Dim dSet As DataSet
-        dSet = cjDB.loadCJRrecon(sAd.AccountID, sAd.fromDate, sAd.tillDate, UserID, userS)
-        Return dSet
+        Return cjDB.loadCJRrecon(sAd.AccountID, sAd.fromDate, sAd.tillDate, UserID, userS)
     End Function
     Sub gjTemplateInsert(ByVal dttransaction As DataTable, ByVal tempName As String, ByVal transactionID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IcJgJ.gjTemplateInsert
         cjDB.gjTemplateInsert(dttransaction, tempName, transactionID, UserID, userS)
@@ -311,9 +257,7 @@ Public Class SrvMgr
         cpDB.insertLogo(itemImagedata.intEntity, itemImagedata.ItemImage, itemImagedata.fileSize, UserID, userS)
     End Sub
     Function loadLogo(ByVal itemImagedata As itemImageData, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IBse.loadLogo
-        Dim dt As DataTable
-        dt = cpDB.Logo(itemImagedata.intEntity, UserID, userS)
-        Return dt
+        Return cpDB.Logo(itemImagedata.intEntity, UserID, userS)
 
     End Function
     Sub deleteTaxCode(ByVal TaxCodeID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IBse.deleteTaxCode
@@ -327,9 +271,7 @@ Public Class SrvMgr
 
     End Sub
     Function loadTxCodes(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IBse.loadTxCodes
-        Dim dt As DataTable
-        dt = cpDB.loadTxCodes(UserID, userS)
-        Return dt
+        Return cpDB.loadTxCodes(UserID, userS)
     End Function
 
     Sub updateTaxCode(ByVal TaxCodeID As Integer, ByVal TaxRate As Decimal, ByVal TaxCode As String, ByVal TaxDescription As String, ByVal TaxType As Integer, ByVal TaxShipping As Integer, ByVal Accum As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IBse.updateTaxCode
@@ -361,9 +303,7 @@ Public Class SrvMgr
         
     End Sub
     Function loadDocsSent(ByVal gl As glExtTransactionsdata, ByVal UserID As Integer, userS As String) As DataTable Implements IBse.loadDocsSent
-        Dim dt As DataTable
-        dt = cpDB.loadDocsSent(gl.fromDate, gl.tillDate, gl.intEntity, gl.intEntity2, UserID, userS)
-        Return dt
+        Return cpDB.loadDocsSent(gl.fromDate, gl.tillDate, gl.intEntity, gl.intEntity2, UserID, userS)
 
     End Function
     Function insertCurrency(ByVal Currency As String, ByVal CurrencySymbol As String, ByVal BaseCurrency As String, ByVal ConversionRate As String, ByVal UserID As Integer, ByVal userS As String) As Integer _
@@ -378,9 +318,7 @@ Public Class SrvMgr
         curDB.Delete(CurrencyID, UserID, userS)
     End Sub
     Function verifyAccountName(ByVal accName As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IadminCustomer.verifyAccountName
-        Dim dt As DataTable
-        dt = cuAdminDB.verifyName(accName, UserID, userS)
-        Return dt
+        Return cuAdminDB.verifyName(accName, UserID, userS)
     End Function
     Sub deleteContract(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) Implements IadminCustomer.deleteContract
         cuAdminDB.deleteContract(sAd.AccountID, sAd.intEntity, sAd.strEntity, UserID, userS)
@@ -402,27 +340,19 @@ Public Class SrvMgr
 
     End Sub
     Function loadContracts(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IadminCustomer.loadContracts
-        Dim dt As DataTable
-        dt = cuAdminDB.Contracts(sAd.AccountID, sAd.strEntity, UserID, userS)
-        Return dt
+        Return cuAdminDB.Contracts(sAd.AccountID, sAd.strEntity, UserID, userS)
         
     End Function
     Function indexFind(ByVal Column As Integer, ByVal searchString As String, ByVal Direction As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IadminCustomer.indexFind
-        Dim dt As DataTable
-        dt = cuAdminDB.recordFind(Column, searchString, UserID, userS)
-        Return dt
+        Return cuAdminDB.recordFind(Column, searchString, UserID, userS)
         
     End Function
     Function indexNext(ByVal ValueString As String, ByVal Direction As Integer, ByVal column As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IadminCustomer.indexNext
-        Dim dt As DataTable
-        dt = cuAdminDB.loadIndexSeamless(Direction, column, ValueString, UserID, userS)
-        Return dt
+        Return cuAdminDB.loadIndexSeamless(Direction, column, ValueString, UserID, userS)
 
     End Function
     Function Attributes(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IadminCustomer.Attributes
-        Dim dSet As DataSet
-        dSet = cuAdminDB.attributes(UserID, userS)
-        Return dSet
+        Return cuAdminDB.attributes(UserID, userS)
       
     End Function
     Sub updateContract(ByVal sAd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) Implements IadminCustomer.updateContract
@@ -444,43 +374,29 @@ Public Class SrvMgr
         
     End Sub
     Function verifyContractNo(ByVal ContractNo As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IadminCustomer.verifyContractNo
-        Dim dt As DataTable
-        dt = cuAdminDB.contractTest(ContractNo, UserID, userS)
-        Return dt
+        Return cuAdminDB.contractTest(ContractNo, UserID, userS)
         
     End Function
     Function indexFull(ByVal StatusID As Integer, ByVal bal As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IcustReports.indexFull
-        Dim dt As DataTable
-        dt = curptDB.indexFull(StatusID, bal, UserID, userS)
-        Return dt
+        Return curptDB.indexFull(StatusID, bal, UserID, userS)
     End Function
     Function rptAttributes(ByVal rp As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IcustReports.rptAttributes
-        Dim dt As DataTable
-        dt = curptDB.loadAttributeSale(rp.strEntity, rp.Date1, rp.Date2, rp.AccountID, UserID, userS)
-        Return dt
+        Return curptDB.loadAttributeSale(rp.strEntity, rp.Date1, rp.Date2, rp.AccountID, UserID, userS)
     End Function
     Function rptInv(ByVal rp As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IcustReports.rptInv
 
-        Dim dt As DataTable
-        dt = curptDB.rptInv(rp.Date1, rp.Date2, rp.AccountID, UserID, userS)
-        Return dt
+        Return curptDB.rptInv(rp.Date1, rp.Date2, rp.AccountID, UserID, userS)
 
     End Function
     Function indexRptByBalance(ByVal Balance As Decimal, ByVal Prefix As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IcustReports.indexRptByBalance
-        Dim dSet As DataSet
-        dSet = curptDB.indexRptByBalance(Balance, Prefix, UserID, userS)
-        Return dSet
+        Return curptDB.indexRptByBalance(Balance, Prefix, UserID, userS)
     End Function
     Function getJournalReference(ByVal UserID As Integer, ByVal userS As String) As Integer Implements IglAccountsform.getJournalReference
-        Dim JournalReference As Integer
-        JournalReference = GLAccDB.getJournalReference(UserID, userS)
-        Return JournalReference
+        Return GLAccDB.getJournalReference(UserID, userS)
     End Function
 
     Function loadGLTypeandCurrency(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IglAccountsform.loadGLTypeandCurrency
-        Dim dSet As DataSet
-        dSet = GLAccDB.loadAttributes(UserID, userS)
-        Return dSet
+        Return GLAccDB.loadAttributes(UserID, userS)
 
     End Function
 
@@ -491,26 +407,18 @@ Public Class SrvMgr
         GLAccDB.insertNewAccountNo(sAd.AccountID, sAd.ItemNumber, sAd.EntityType, UserID, UserS)
     End Sub
     Function loadAccountBalance(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal UserS As String) As DataTable Implements IglAccountsform.loadAccountBalance
-        Dim dt As DataTable
-        dt = GLAccDB.loadLedgerBalance(sAd.AccountID, UserID, UserS)
-        Return dt
+        Return GLAccDB.loadLedgerBalance(sAd.AccountID, UserID, UserS)
     End Function
 
     Function loadAccountTransactions(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IglAccountsform.loadAccountTransactions
-        Dim dSet As DataSet
-        dSet = GLAccDB.loadLedgerLog(sAd.AccountID, sAd.fromDate, sAd.tillDate, UserID, userS)
-        Return dSet
+        Return GLAccDB.loadLedgerLog(sAd.AccountID, sAd.fromDate, sAd.tillDate, UserID, userS)
     End Function
 
     Function loadGLdefaults(ByVal UserID As Integer, ByVal UserS As String) As DataSet Implements IglAccountsform.loadGLdefaults
-        Dim ds As DataSet
-        ds = GLAccDB.loadGLDefaults(UserID, UserS)
-        Return ds
+        Return GLAccDB.loadGLDefaults(UserID, UserS)
     End Function
     Function loadAccountIndex1(ByVal ShowBal As Integer, ByVal UserID As Integer, ByVal UserS As String) As DataTable Implements IglAccountsform.loadAccountIndex1
-        Dim dt As DataTable
-        dt = GLAccDB.loadAccountIndex(ShowBal, UserID, UserS)
-        Return dt
+        Return GLAccDB.loadAccountIndex(ShowBal, UserID, UserS)
     End Function
 
     Sub removeGldefault(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal UserS As String) Implements IglAccountsform.removeGldefault
@@ -521,9 +429,7 @@ Public Class SrvMgr
         GLAccDB.updateGLAccount(sAd.AccountID, sAd.strEntity, sAd.EntityType, sAd.intEntity, UserID, UserS)
     End Sub
     Function verifyGLAccountDefault(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal UserS As String) As DataTable Implements IglAccountsform.verifyGLAccountDefault
-        Dim dt As DataTable
-        dt = GLAccDB.verifyGLDefault(sAd.strEntity, UserID, UserS)
-        Return dt
+        Return GLAccDB.verifyGLDefault(sAd.strEntity, UserID, UserS)
     End Function
     Sub InvoiceUpdate(ByVal sAd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) Implements Isj.InvoiceUpdate
 
@@ -606,9 +512,7 @@ Public Class SrvMgr
 
     End Function
     Function getBalanceOnly(ByVal AccountID As Integer, ByVal ledger As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IglCombinedLedgers.getBalanceOnly
-        Dim dt As DataTable
-        dt = sjDB.getBalanceOnly(AccountID, ledger, UserID, userS)
-        Return dt
+        Return sjDB.getBalanceOnly(AccountID, ledger, UserID, userS)
 
     End Function
     Function loadAdditionalTaxesBalance(ByVal AccountID As Integer, ByVal LedgerID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Isl_pl_AdditionalTaxes.loadAdditionalTaxesBalance
@@ -626,15 +530,11 @@ Public Class SrvMgr
         InvImportDB.insertNewItemDatatable(dt, UserID, userS)
     End Sub
     Function searchIndex(ByVal AttributeID As Integer, ByVal ItemString As String, ByVal wht As String, ByVal NextItem As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IInventoryForm.searchIndex
-        Dim dt As DataTable
-        dt = InvBaseDB.ItemSearch(AttributeID, ItemString, wht, NextItem, UserID, userS)
-        Return dt
+        Return InvBaseDB.ItemSearch(AttributeID, ItemString, wht, NextItem, UserID, userS)
 
     End Function
     Function loadDetails(ByVal ItemNumber As String, ByVal IsConsignmentLocation As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IInventoryForm.loadDetails
-        Dim dSet As DataSet
-        dSet = InvBaseDB.Details(ItemNumber, IsConsignmentLocation, UserID, userS)
-        Return dSet
+        Return InvBaseDB.Details(ItemNumber, IsConsignmentLocation, UserID, userS)
 
     End Function
     Sub updateDetails(ByVal ItemNo As String, ByVal Itemdesc As String, ByVal SupplierDesc As String, ByVal BuildBuy As Integer, ByVal UnitDesc As String, ByVal Weight As Decimal, ByVal ReOrderLevel As Integer, ByVal ReOrderQty As Integer, ByVal BaseUnit As Integer, _
@@ -643,9 +543,7 @@ Public Class SrvMgr
         
     End Sub
     Function stockAnalysis(ByVal ItemNumber As String, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IInventoryForm.stockAnalysis
-        Dim dSet As DataSet
-        dSet = InvBaseDB.StockAnalysis(ItemNumber, UserID, userS)
-        Return dSet
+        Return InvBaseDB.StockAnalysis(ItemNumber, UserID, userS)
         
     End Function
     Sub updateStockAnalysis(ByVal ItemNumber As String, ByVal ItemDescription As String, ByVal SupplierDescription As String, ByVal ItemClassID As Integer, ByVal ItemTypeID As Integer, ByVal ItemMaterialID As Integer, ByVal Discontinued As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IInventoryForm.updateStockAnalysis
@@ -653,9 +551,7 @@ Public Class SrvMgr
         
     End Sub
     Function loadvBuild(ByVal ItemNumber As String, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IInventoryForm.loadvBuild
-        Dim dSet As DataSet
-        dSet = InvBaseDB.BuildSupply(ItemNumber, UserID, userS)
-        Return dSet
+        Return InvBaseDB.BuildSupply(ItemNumber, UserID, userS)
 
     End Function
     Sub updatevBuild(ByVal ItemNumber As String, ByVal ItemDescription As String, ByVal SupplierDescription As String, ByVal BuildDetails As String, ByVal BuildProcessID As String, ByVal LeadTime As Integer, ByVal ResetCosts As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IInventoryForm.updatevBuild
@@ -663,36 +559,26 @@ Public Class SrvMgr
 
     End Sub
     Function loadMov(ByVal gl As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IInventoryForm.loadMov
-        Dim dt As DataTable
-        dt = InvBaseDB.loadInvTrans(gl.ItemNumber, gl.fromDate, UserID, userS)
-        Return dt
+        Return InvBaseDB.loadInvTrans(gl.ItemNumber, gl.fromDate, UserID, userS)
 
     End Function
     Function loadOrders(ByVal ItemNumber As String, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IInventoryForm.loadOrders
-        Dim dSet As DataSet
-        dSet = InvBaseDB.ViewOrders(ItemNumber, UserID, userS)
-        Return dSet
+        Return InvBaseDB.ViewOrders(ItemNumber, UserID, userS)
 
     End Function
     Function loadImage(ByVal iFd As itemImageData, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IInventoryForm.loadImage
-        Dim dt As DataTable
-        dt = InvBaseDB.Image(iFd.ItemNumber, UserID, userS)
-        Return dt
+        Return InvBaseDB.Image(iFd.ItemNumber, UserID, userS)
     End Function
     Sub deleteItem(ByVal ItemNumber As String, ByVal UserID As Integer, ByVal userS As String) Implements IInventoryForm.deleteItem
         InvBaseDB.deleteItem(ItemNumber, UserID, userS)
         
     End Sub
     Function loadUsage(ByVal gl As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IInventoryForm.loadUsage
-        Dim dt As DataTable
-        dt = InvBaseDB.Usage(gl.ItemNumber, gl.fromDate, gl.tillDate, UserID, userS)
-        Return dt
+        Return InvBaseDB.Usage(gl.ItemNumber, gl.fromDate, gl.tillDate, UserID, userS)
 
     End Function
     Function loadCosts(ByVal ItemNumber As String, ByVal SingleItemToggle As String, ByVal SearchID As Integer, ByVal SearchAttribute As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IInventoryForm.loadCosts
-        Dim dt As DataTable
-        dt = InvBaseDB.BuildFixedLoad(ItemNumber, SingleItemToggle, SearchID, SearchAttribute, UserID, userS)
-        Return dt
+        Return InvBaseDB.BuildFixedLoad(ItemNumber, SingleItemToggle, SearchID, SearchAttribute, UserID, userS)
 
     End Function
     Sub insertCosts(ByVal ItemNo As String, ByVal UnitValue As String, ByVal Units As String, ByVal CostTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IInventoryForm.insertCosts
@@ -709,15 +595,11 @@ Public Class SrvMgr
         
     End Sub
     Function loadLocations(ByVal UserID As Integer, ByVal userS As String, ByVal ItemNumber As String, ByVal InvBuffer As Integer, ByVal IsConsignmentLocation As Integer, ByVal StoreID As Integer, Optional ByVal StockTakeAllLocations As Integer = 0) As DataTable Implements IInventoryForm.loadLocations
-        Dim dt As DataTable
-        dt = InvBaseDB.Locations(UserID, userS, ItemNumber, InvBuffer, IsConsignmentLocation, StoreID, StockTakeAllLocations)
-        Return dt
+        Return InvBaseDB.Locations(UserID, userS, ItemNumber, InvBuffer, IsConsignmentLocation, StoreID, StockTakeAllLocations)
 
     End Function
     Function loadAltSuppliers(ByVal ItemNumber As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IpurchasingOrders.loadAltSuppliers
-        Dim dt As DataTable
-        dt = InvBaseDB.AlternateSupplier(ItemNumber, UserID, userS)
-        Return dt
+        Return InvBaseDB.AlternateSupplier(ItemNumber, UserID, userS)
     End Function
     Sub updateSupp(ByVal TransactionID As Integer, ByVal LeadTime As Integer, ByVal UnitPricePurch As String, ByVal ShipMethodID As Integer, ByVal MinQty As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IinvStkReOrder.updateSupp
         InvBaseDB.UpdateInvSupplier(TransactionID, LeadTime, UnitPricePurch, ShipMethodID, MinQty, UserID, userS)
@@ -735,14 +617,10 @@ Public Class SrvMgr
         
     End Sub
     Function loadPrices(ByVal ItemNumber As String, ByVal SingleItem As String, ByVal ItemTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IInventoryForm.loadPrices
-        Dim dt As DataTable
-        dt = InvBaseDB.SPload(ItemNumber, SingleItem, ItemTypeID, UserID, userS)
-        Return dt
+        Return InvBaseDB.SPload(ItemNumber, SingleItem, ItemTypeID, UserID, userS)
     End Function
     Function loadItemCatalog(ByVal ItemTypeID As Integer, ByVal PriceTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IInventoryForm.loadItemCatalog
-        Dim dt As DataTable
-        dt = InvBaseDB.CatalogLoad(ItemTypeID, PriceTypeID, UserID, userS)
-        Return dt
+        Return InvBaseDB.CatalogLoad(ItemTypeID, PriceTypeID, UserID, userS)
 
 
     End Function
@@ -780,9 +658,7 @@ Public Class SrvMgr
     End Sub
 
     Function Count(ByVal itd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IInventoryForm.Count
-        Dim dt As DataTable
-        dt = InvBaseDB.Count(itd.fromDate, itd.tillDate, itd.intEntity, UserID, userS)
-        Return dt
+        Return InvBaseDB.Count(itd.fromDate, itd.tillDate, itd.intEntity, UserID, userS)
         
     End Function
     Sub StockTrnDatatable(ByVal dt As dtDSParameters, ByVal UserID As Integer, ByVal UserS As String) Implements IInventoryForm.StockTrnDatatable
@@ -795,9 +671,7 @@ Public Class SrvMgr
     End Sub
 
     Function LocationsRptByCategory(ByVal TypeID As Integer, ByVal Val As Integer, ByVal All As Integer, ByVal UserID As Integer, ByVal UserS As String) As DataTable Implements IInventoryForm.LocationsRptByCategory
-        Dim dt As DataTable
-        dt = InvBaseDB.LocationsRptByCategory(TypeID, Val, All, UserID, UserS)
-        Return dt
+        Return InvBaseDB.LocationsRptByCategory(TypeID, Val, All, UserID, UserS)
     End Function
     Sub SPInsertBulk(ByVal ds As DataTable, ByVal UserID As Integer, ByVal userS As String) Implements IInventoryForm.SPInsertBulk
         InvBaseDB.SPInsertBulk(ds, UserID, userS)
@@ -815,50 +689,34 @@ Public Class SrvMgr
 
     End Function
     Function Valuation(ByVal filterBy As String, ByVal valMethod As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IinvReports.Valuation
-        Dim dt As DataTable
-        dt = InvRptDB.loadVal(filterBy, valMethod, UserID, userS)
-        Return dt
+        Return InvRptDB.loadVal(filterBy, valMethod, UserID, userS)
     End Function
     Function Attributes(ByVal typeclassmatID As Integer, ByVal TypeClassMat As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IinvReports.Attributes
-        Dim dt As DataTable
-        dt = InvRptDB.loadAttrib(typeclassmatID, TypeClassMat, UserID, userS)
-        Return dt
+        Return InvRptDB.loadAttrib(typeclassmatID, TypeClassMat, UserID, userS)
        
     End Function
     Function reOrder(ByVal CategoryID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IinvReports.reOrder
-        Dim dt As DataTable
-        dt = InvRptDB.loadRestk(CategoryID, UserID, userS)
-        Return dt
+        Return InvRptDB.loadRestk(CategoryID, UserID, userS)
 
     End Function
     Function Usage(ByVal itd As dtDSParameters, ByVal rpttype As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IinvReports.Usage
-        Dim dt As DataTable
-        dt = InvRptDB.loadUsage(itd.Date1, itd.Date2, rpttype, UserID, userS)
-        Return dt
+        Return InvRptDB.loadUsage(itd.Date1, itd.Date2, rpttype, UserID, userS)
 
     End Function
     Function assyIndex(ByVal CategoryID As Integer, ByVal LevelsID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IinvReports.assyIndex
-        Dim dt As DataTable
-        dt = InvRptDB.assyNos(CategoryID, LevelsID, UserID, userS)
-        Return dt
+        Return InvRptDB.assyNos(CategoryID, LevelsID, UserID, userS)
     End Function
     Function loadDebitCredit(ByVal itd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IinvReports.loadDebitCredit
-        Dim dt As DataTable
-        dt = InvRptDB.loadDebitCredit(itd.Date1, itd.Date2, UserID, userS)
-        Return dt
+        Return InvRptDB.loadDebitCredit(itd.Date1, itd.Date2, UserID, userS)
 
 
     End Function
     Function loadStockTransferLog(ByVal itd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IinvReports.loadStockTransferLog
-        Dim dt As DataTable
-        dt = InvRptDB.loadTransferLog(itd.Date1, itd.Date2, itd.AccountID, itd.strEntity, itd.strEntity2, UserID, userS)
-        Return dt
+        Return InvRptDB.loadTransferLog(itd.Date1, itd.Date2, itd.AccountID, itd.strEntity, itd.strEntity2, UserID, userS)
 
     End Function
     Function purchase(ByVal AccountID As Integer, ByVal LocationTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IinvStkReOrder.purchase
-        Dim dt As DataTable
-        dt = InvSRODB.sroLoad(AccountID, LocationTypeID, UserID, userS)
-        Return dt
+        Return InvSRODB.sroLoad(AccountID, LocationTypeID, UserID, userS)
 
 
     End Function
@@ -867,9 +725,7 @@ Public Class SrvMgr
 
     End Sub
     Function build(ByVal LocationTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IinvStkReOrder.build
-        Dim dt As DataTable
-        dt = InvSRODB.sroLoadBuild(LocationTypeID, UserID, userS)
-        Return dt
+        Return InvSRODB.sroLoadBuild(LocationTypeID, UserID, userS)
     End Function
     Sub insertTrn(ByVal ItemNo As String, ByVal dc As String, ByVal Qty As Integer, ByVal StoreLocation As String, ByVal TransactionTypeID As Integer, ByVal UserS As String, ByVal Reference As String, ByVal SetOpeningValue As Integer, ByVal OpeningValue As String, ByVal UserID As Integer) Implements IInventoryForm.insertTrn
         InvTrnDB.Sins(ItemNo, dc, Qty, StoreLocation, TransactionTypeID, UserS, Reference, SetOpeningValue, OpeningValue, UserID)
@@ -884,9 +740,7 @@ Public Class SrvMgr
         
     End Sub
     Function verifyItemNumber(ByVal ItemNumber As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IitemIndex.verifyItemNumber
-        Dim dt As DataTable
-        dt = IndexDB.Iin_ver(ItemNumber, UserID, userS)
-        Return dt
+        Return IndexDB.Iin_ver(ItemNumber, UserID, userS)
 
     End Function
 
@@ -918,9 +772,7 @@ Public Class SrvMgr
         Return dt
     End Function
     Function Planned(ByVal oblelio As plantWRCdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements ImsReOrderAdmin.Planned
-        Dim dt As DataTable
-        dt = masDB.forecast(oblelio.Date1, oblelio.Date2, UserID, userS)
-        Return dt
+        Return masDB.forecast(oblelio.Date1, oblelio.Date2, UserID, userS)
     End Function
     Sub InsertPln(ByVal dtds As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) Implements ImsReOrderAdmin.InsertPln
         masDB.insert(dtds.GeneralPurpose, UserID, userS)
@@ -933,9 +785,7 @@ Public Class SrvMgr
         masDB.update(dtds.GeneralPurpose, UserID, userS)
     End Sub
     Function itemPln(ByVal YearID As Integer, ByVal ItemNumber As String, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements ImsReOrderAdmin.itemPln
-        Dim dSet As DataSet
-        dSet = masDB.forecastItem(YearID, ItemNumber, UserID, userS)
-        Return dSet
+        Return masDB.forecastItem(YearID, ItemNumber, UserID, userS)
     End Function
 
     Function commitmentsStock(ByVal UserID As Integer, ByVal UserS As String) As DataTable Implements ImsReOrderAdmin.commitmentsStock
@@ -946,20 +796,14 @@ Public Class SrvMgr
     End Function
 
     Function loadPrePaidTrnReport(ByVal itd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IorderEntry.loadPrePaidTrnReport
-        Dim ds As DataSet
-        ds = oeDB.loadPrePaidTrnReport(itd.Date1, itd.Date2, itd.AccountID, UserID, userS)
-        Return ds
+        Return oeDB.loadPrePaidTrnReport(itd.Date1, itd.Date2, itd.AccountID, UserID, userS)
     End Function
     Function oeContractTest(ByVal AccountID As Integer, ByVal ItemNo As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IorderEntry.oeContractTest
-        Dim dt As DataTable
-        dt = oeDB.ContractTest(AccountID, ItemNo, UserID, userS)
-        Return dt
+        Return oeDB.ContractTest(AccountID, ItemNo, UserID, userS)
 
     End Function
     Function oeAckOrdersload(ByVal AccountID As Integer, ByVal rpttype As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IorderEntry.oeAckOrdersload
-        Dim dt As DataTable
-        dt = oeDB.loadAcknowledgedOrders(AccountID, rpttype, UserID, userS)
-        Return dt
+        Return oeDB.loadAcknowledgedOrders(AccountID, rpttype, UserID, userS)
 
     End Function
     Sub oeAckOrdersUpdate(ByVal oblelio As plantWRCdata, ByVal UserID As Integer, ByVal userS As String) Implements IorderEntry.oeAckOrdersUpdate
@@ -988,9 +832,7 @@ Public Class SrvMgr
 
     End Sub
     Function oeQuotationIDget(ByVal UserID As Integer, ByVal userS As String) As Integer Implements IorderEntry.oeQuotationIDget
-        Dim n As Integer
-        n = oeDB.createQuoNo(UserID, userS)
-        Return n
+        Return oeDB.createQuoNo(UserID, userS)
 
     End Function
 
@@ -999,24 +841,18 @@ Public Class SrvMgr
 
     End Sub
     Function loadConsHistory(ByVal itd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IorderEntry.loadConsHistory
-        Dim dt As DataTable
-        dt = oeDB.loadConsHistory(itd.Date1, itd.Date2, itd.AccountID, itd.intEntity, UserID, userS)
-        Return dt
+        Return oeDB.loadConsHistory(itd.Date1, itd.Date2, itd.AccountID, itd.intEntity, UserID, userS)
     End Function
     Sub ContactLogUpdate(ByVal TransactionID As Integer, ByVal DelUpdateIns As Integer, ByVal AccountID As Integer, ByVal Description As String, ByVal Contact As String, ByVal UserID As Integer, ByVal userS As String) Implements IorderEntry.ContactLogUpdate
         oeDB.ContactLogUpdate(TransactionID, DelUpdateIns, AccountID, Description, Contact, UserID, userS)
 
     End Sub
     Function loadContactLog(ByVal itd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IorderEntry.loadContactLog
-        Dim dt As DataTable
-        dt = oeDB.loadContactLog(itd.Date1, itd.Date2, itd.AccountID, UserID, userS)
-        Return dt
+        Return oeDB.loadContactLog(itd.Date1, itd.Date2, itd.AccountID, UserID, userS)
         
     End Function
     Function loadSalesTrends(ByVal itd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IorderEntry.loadSalesTrends
-        Dim dt As DataTable
-        dt = oeDB.loadSalesTrends(itd.Date1, itd.Date2, itd.AccountID, itd.intEntity, itd.strEntity, UserID, userS)
-        Return dt
+        Return oeDB.loadSalesTrends(itd.Date1, itd.Date2, itd.AccountID, itd.intEntity, itd.strEntity, UserID, userS)
 
     End Function
     Sub insertQuotation(ByVal dtRecords As DataTable, ByVal AccountID As Integer, ByVal ShipMethodID As Integer, ByVal AddressID As Integer, ByVal QuotationID As Integer, ByVal QuotationName As String, ByVal StatusID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IorderEntry.insertQuotation
@@ -1029,16 +865,12 @@ Public Class SrvMgr
 
     End Sub
     Function load_quote_index(ByVal itd As dtDSParameters, ByVal filterID As Integer, ByVal SourceID As Integer, ByVal AccountID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IorderEntry.load_quote_index
-        Dim dt As DataTable
-        dt = oeDB.load_quote_index(itd.Date1, itd.Date2, filterID, SourceID, AccountID, UserID, userS)
-        Return dt
+        Return oeDB.load_quote_index(itd.Date1, itd.Date2, filterID, SourceID, AccountID, UserID, userS)
 
 
     End Function
     Function load_quote_items(ByVal QuotationID As Integer, ByVal SourceID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IorderEntry.load_quote_items
-        Dim dt As DataTable
-        dt = oeDB.load_quote_items(QuotationID, SourceID, UserID, userS)
-        Return dt
+        Return oeDB.load_quote_items(QuotationID, SourceID, UserID, userS)
     End Function
     Sub updateQuoteName(ByVal QuotationID As Integer, ByVal QuotationName As String, ByVal StatusID As Integer, ByVal Delete As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IorderEntry.updateQuoteName
         oeDB.updateQuoteName(QuotationID, QuotationName, StatusID, Delete, UserID, userS)
@@ -1058,16 +890,12 @@ Public Class SrvMgr
 
     End Sub
     Function loadCurrentWorkOrderIndex(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IplanningUpdates.loadCurrentWorkOrderIndex
-        Dim dSet As DataSet
-        dSet = PlnUpdatesDB.loadCurrentWOIndex(UserID, userS)
-        Return dSet
+        Return PlnUpdatesDB.loadCurrentWOIndex(UserID, userS)
 
 
     End Function
     Function loadArchivedWorkOrderIndex(ByVal gl As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IplanningUpdates.loadArchivedWorkOrderIndex
-        Dim dSet As DataSet
-        dSet = PlnUpdatesDB.loadARwoIndex(gl.fromDate, gl.tillDate, UserID, userS)
-        Return dSet
+        Return PlnUpdatesDB.loadARwoIndex(gl.fromDate, gl.tillDate, UserID, userS)
 
     End Function
     Function loadWorkOrderLines(ByVal WorkOrderID As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IplanningUpdates.loadWorkOrderLines
@@ -1103,9 +931,7 @@ Public Class SrvMgr
 
     End Sub
     Function InvoiceGrossProfitload(ByVal gl As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IreportsPlanning.InvoiceGrossProfitload
-        Dim dt As DataTable
-        dt = PlnReportsDB.loadInvoiceGrossProfit(gl.fromDate, gl.tillDate, UserID, userS)
-        Return dt
+        Return PlnReportsDB.loadInvoiceGrossProfit(gl.fromDate, gl.tillDate, UserID, userS)
 
     End Function
     Sub JobNoUpdateBuildBuy(ByVal JobNo As String, ByVal BuildBuy As Integer, ByVal UserID As Integer, ByVal UserS As String) Implements IplanningUpdates.JobNoUpdateBuildBuy
@@ -1122,9 +948,7 @@ Public Class SrvMgr
     End Function
 
     Function loadPlantIndex(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IPlant.loadPlantIndex
-        Dim dt As DataTable
-        dt = PlantSetUpDB.loadPlantIndex(UserID, userS)
-        Return dt
+        Return PlantSetUpDB.loadPlantIndex(UserID, userS)
 
 
     End Function
@@ -1133,9 +957,7 @@ Public Class SrvMgr
 
     End Sub
     Function newPlantinsert(ByVal PlantName As String, ByVal PlantTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As Integer Implements IPlant.newPlantinsert
-        Dim PlantID As Integer
-        PlantID = PlantSetUpDB.insertNewPlant(PlantName, PlantTypeID, UserID, userS)
-        Return PlantID
+        Return PlantSetUpDB.insertNewPlant(PlantName, PlantTypeID, UserID, userS)
     End Function
     Sub PlantDetailsupdate(ByVal PlantID As Integer, ByVal PlantName As String, ByVal ParentPlantID As Integer, ByVal ParentPlantName As String, ByVal PlantTypeID As String, ByVal notes As String, ByVal labourrate As String, ByVal labourratelastupdated As Date, ByVal plantexpensesrate As String,
     ByVal expensesratelastupdated As Date, ByVal ConsignmentStore As Integer, ByVal ConsignmentCustomer As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IPlant.PlantDetailsupdate
@@ -1151,76 +973,50 @@ Public Class SrvMgr
 
 
     Function proRpt(ByVal CategoryID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IreportsPlanning.proRpt
-        Dim dt As DataTable
-        dt = PlnReportsDB.proRpt(CategoryID, UserID, userS)
-        Return dt
+        Return PlnReportsDB.proRpt(CategoryID, UserID, userS)
     End Function
     Function ProdDiscrepanciesByItemload(ByVal ItemNumber As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IreportsPlanning.ProdDiscrepanciesByItemload
-        Dim dt As DataTable
-        dt = PlnReportsDB.loadDiscrepancyByItemNumber(ItemNumber, UserID, userS)
-        Return dt
+        Return PlnReportsDB.loadDiscrepancyByItemNumber(ItemNumber, UserID, userS)
 
     End Function
     Function ProdDiscrepanciesByTypeload(ByVal DiscrepancyTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IreportsPlanning.ProdDiscrepanciesByTypeload
-        Dim dt As DataTable
-        dt = PlnReportsDB.loadDiscrepancyByType(DiscrepancyTypeID, UserID, userS)
-        Return dt
+        Return PlnReportsDB.loadDiscrepancyByType(DiscrepancyTypeID, UserID, userS)
 
     End Function
     Function PurchasingPeriodload(ByVal rp As dtDSParameters, ByVal AccountID As Integer, ByVal rpttype As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IreportsPlanning.PurchasingPeriodload
-        Dim dt As DataTable
-        dt = PlnReportsDB.loadPeriodPurchasing(rp.Date1, rp.Date2, AccountID, rpttype, UserID, userS)
-        Return dt
+        Return PlnReportsDB.loadPeriodPurchasing(rp.Date1, rp.Date2, AccountID, rpttype, UserID, userS)
 
     End Function
     Function PeriodOrdersReceivedload(ByVal rp As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IreportsPlanning.PeriodOrdersReceivedload
-        Dim dSet As DataSet
-        dSet = PlnReportsDB.loadPeriodOrdersReceived(rp.Date1, rp.Date2, rp.AccountID, rp.strEntity, UserID, userS)
-        Return dSet
+        Return PlnReportsDB.loadPeriodOrdersReceived(rp.Date1, rp.Date2, rp.AccountID, rp.strEntity, UserID, userS)
 
     End Function
     Function ProdLatenessByCurrentDate(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IreportsPlanning.ProdLatenessByCurrentDate
-        Dim dt As DataTable
-        dt = PlnReportsDB.LateNessByCurrentDateload(UserID, userS)
-        Return dt
+        Return PlnReportsDB.LateNessByCurrentDateload(UserID, userS)
 
 
     End Function
     Function ProdOrdersCompletedLoad(ByVal gl As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IreportsPlanning.ProdOrdersCompletedLoad
-        Dim dt As DataTable
-        dt = PlnReportsDB.loadOrdersCompleted(gl.fromDate, gl.tillDate, UserID, userS)
-        Return dt
+        Return PlnReportsDB.loadOrdersCompleted(gl.fromDate, gl.tillDate, UserID, userS)
     End Function
     Function ProductionReportCustomerBackOrder(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IreportsPlanning.ProductionReportCustomerBackOrder
-        Dim dt As DataTable
-        dt = PlnReportsDB.assyRemaining(UserID, userS)
-        Return dt
+        Return PlnReportsDB.assyRemaining(UserID, userS)
     End Function
     Function loadSalesSC(ByVal rp As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IreportsPlanning.loadSalesSC
-        Dim dSet As DataSet
-        dSet = PlnReportsDB.loadSalesSC(rp.Date1, rp.Date2, rp.AccountID, UserID, userS)
-        Return dSet
+        Return PlnReportsDB.loadSalesSC(rp.Date1, rp.Date2, rp.AccountID, UserID, userS)
     End Function
     Function loadPeriodRJ(ByVal gl As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IreportsPlanning.loadPeriodRJ
-        Dim dSet As DataSet
-        dSet = PlnReportsDB.loadPeriodRJ(gl.fromDate, gl.tillDate, gl.intEntity, gl.intEntity2, UserID, userS)
-        Return dSet
+        Return PlnReportsDB.loadPeriodRJ(gl.fromDate, gl.tillDate, gl.intEntity, gl.intEntity2, UserID, userS)
     End Function
     Function loadPeriodBC(ByVal gl As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IreportsPlanning.loadPeriodBC
-        Dim dSet As DataSet
-        dSet = PlnReportsDB.loadPeriodBC(gl.fromDate, gl.tillDate, UserID, userS)
-        Return dSet
+        Return PlnReportsDB.loadPeriodBC(gl.fromDate, gl.tillDate, UserID, userS)
 
     End Function
     Function loadPeriodBCcode(ByVal gl As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IreportsPlanning.loadPeriodBCcode
-        Dim dSet As DataSet
-        dSet = PlnReportsDB.loadPeriodBCcode(gl.fromDate, gl.tillDate, UserID, userS)
-        Return dSet
+        Return PlnReportsDB.loadPeriodBCcode(gl.fromDate, gl.tillDate, UserID, userS)
     End Function
     Function RptRawMaterialDemand(ByVal gl As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IreportsPlanning.RptRawMaterialDemand
-        Dim dt As DataTable
-        dt = PlnReportsDB.RptRawMaterialDemand(gl.fromDate, gl.tillDate, UserID, userS)
-        Return dt
+        Return PlnReportsDB.RptRawMaterialDemand(gl.fromDate, gl.tillDate, UserID, userS)
     End Function
     Function SalesPeriodload(ByVal rp As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IreportsPlanning.SalesPeriodload
         Dim dSet As DataSet
@@ -1229,25 +1025,17 @@ Public Class SrvMgr
         Return dSet
     End Function
     Function InvoiceTrns(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Ipj.InvoiceTrns
-        Dim dt As DataTable
-        dt = pjDB.InvoicesLoad(sAd.fromDate, sAd.tillDate, UserID, userS)
-        Return dt
+        Return pjDB.InvoicesLoad(sAd.fromDate, sAd.tillDate, UserID, userS)
     End Function
     Function loadDeliveryDetails(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Ipj.loadDeliveryDetails
-        Dim dt As DataTable
-        dt = pjDB.loadDelivery(sAd.AccountID, sAd.strEntity, UserID, userS)
-        Return dt
+        Return pjDB.loadDelivery(sAd.AccountID, sAd.strEntity, UserID, userS)
     End Function
     Function loadOsInvoices(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Ipj.loadOsInvoices
-        Dim dSet As DataSet
-        dSet = pjDB.osInvoicesLoad(sAd.AccountID, sAd.intEntity, UserID, userS)
-        Return dSet
+        Return pjDB.osInvoicesLoad(sAd.AccountID, sAd.intEntity, UserID, userS)
 
     End Function
     Function loadAccountBalanceLogSu(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IplBalanceLogload.loadAccountBalanceLogSu
-        Dim dSet As DataSet
-        dSet = pjDB.loadLedgerLogSu(sAd.AccountID, sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
-        Return dSet
+        Return pjDB.loadLedgerLogSu(sAd.AccountID, sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
 
     End Function
     Function purchaseInvoiceUnique(ByVal InvoiceNo As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Ipj.purchaseInvoiceUnique
@@ -1259,9 +1047,7 @@ Public Class SrvMgr
     End Function
 
     Function OrderLinesload(ByVal AccountID As Integer, ByVal StatusID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IpurchasingOrders.OrderLinesload
-        Dim dt As DataTable
-        dt = poDB.loadOrderLines(AccountID, StatusID, UserID, userS)
-        Return dt
+        Return poDB.loadOrderLines(AccountID, StatusID, UserID, userS)
     End Function
     Sub OrderLinedelete(ByVal JobNo As String, ByVal UserID As Integer, ByVal userS As String) Implements IpurchasingOrders.OrderLinedelete
         poDB.deleteOrderLine(JobNo, UserID, userS)
@@ -1275,17 +1061,13 @@ Public Class SrvMgr
     End Sub
 
     Function loadrjJournaldetails(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IreturnsJournal.loadrjJournaldetails
-        Dim dt As DataTable
-        dt = rjDB.rjLoad(sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
-        Return dt
+        Return rjDB.rjLoad(sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
     End Function
     Sub rjJournalItemsInsert(ByVal sAd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) Implements IreturnsJournal.rjJournalItemsInsert
         rjDB.ItemsInsert(sAd.GeneralPurpose, sAd.strEntity, sAd.AccountID, sAd.intEntity, sAd.intEntity2, UserID, userS)
     End Sub
     Function loadrjItemDetails(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IreturnsJournal.loadrjItemDetails
-        Dim dt As DataTable
-        dt = rjDB.ItemsLoad(sAd.AccountID, sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
-        Return dt
+        Return rjDB.ItemsLoad(sAd.AccountID, sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
     End Function
     Function InvoiceLines(ByVal InvoiceNo As String, ByVal AccountID As Integer, ByVal Ledger As String, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Isj.InvoiceLines
         Dim ds As DataSet
@@ -1294,15 +1076,11 @@ Public Class SrvMgr
         Return ds
     End Function
     Function Invoices(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Isj.Invoices
-        Dim dt As DataTable
-        dt = sjDB.salesjournalInvoicesLoad(sAd.fromDate, sAd.tillDate, UserID, userS)
-        Return dt
+        Return sjDB.salesjournalInvoicesLoad(sAd.fromDate, sAd.tillDate, UserID, userS)
 
     End Function
     Function loadAccountBalanceLogCu(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IslBalanceLogload.loadAccountBalanceLogCu
-        Dim dSet As DataSet
-        dSet = sjDB.loadLedgerLogCu(sAd.AccountID, sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
-        Return dSet
+        Return sjDB.loadLedgerLogCu(sAd.AccountID, sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
 
     End Function
     Sub addCodesModify(ByVal SourceID As Integer, ByVal AccountID As Integer, ByVal CodeID As Integer, ByVal ID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements Isj.addCodesModify
@@ -1310,9 +1088,7 @@ Public Class SrvMgr
     End Sub
 
     Function loadShippingRefs(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Isj.loadShippingRefs
-        Dim dt As DataTable
-        dt = sjDB.loadShippingRefs(UserID, userS)
-        Return dt
+        Return sjDB.loadShippingRefs(UserID, userS)
     End Function
     Function loadShippingRefDetails(ByVal ShippingRefNo As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Isj.loadShippingRefDetails
         Dim dt As DataTable
@@ -1322,18 +1098,14 @@ Public Class SrvMgr
 
     End Function
     Function osInvoicesLoad(ByVal AccountID As Integer, ByVal tilldays As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Isj.osInvoicesLoad
-        Dim dSet As DataSet
-        dSet = sjDB.osInvoicesLoad(AccountID, tilldays, UserID, userS)
-        Return dSet
+        Return sjDB.osInvoicesLoad(AccountID, tilldays, UserID, userS)
 
     End Function
     Sub updateShipMethodID(ByVal SalesOrderRef As String, ByVal ShipMethodID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements Ishipping.updateShipMethodID
         ShippingDB.updateShipMethodID(SalesOrderRef, ShipMethodID, UserID, userS)
     End Sub
     Function vPick(ByVal JobNo As String, ByVal ItemNumber As String, ByVal Qty As Integer, ByVal UserID As Integer, ByVal userS As String) As Integer Implements Ishipping.vPick
-        Dim num As Integer
-        num = ShippingDB.vPick(JobNo, ItemNumber, Qty, UserID, userS)
-        Return num
+        Return ShippingDB.vPick(JobNo, ItemNumber, Qty, UserID, userS)
     End Function
     Function shippinggetRefNo(ByVal AccountID As Integer, ByVal UserID As Integer, ByVal userS As String) As String Implements Ishipping.shippinggetRefNo
         Dim str As String = ""
@@ -1346,14 +1118,10 @@ Public Class SrvMgr
 
     End Sub
     Function OrderLines(ByVal SalesOrderRef As String, ByVal ShowAllOrders As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Ishipping.OrderLines
-        Dim dt As DataTable
-        dt = ShippingDB.loadShipping(SalesOrderRef, ShowAllOrders, UserID, userS)
-        Return dt
+        Return ShippingDB.loadShipping(SalesOrderRef, ShowAllOrders, UserID, userS)
     End Function
     Function SalesOrders(ByVal AccountID As Integer, ByVal ForwardWindow As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Ishipping.SalesOrders
-        Dim dt As DataTable
-        dt = ShippingDB.SalesOrders(AccountID, ForwardWindow, UserID, userS)
-        Return dt
+        Return ShippingDB.SalesOrders(AccountID, ForwardWindow, UserID, userS)
 
     End Function
     Sub updateRef(ByVal ItemNumber As String, ByVal Location As String, ByVal Reference As String, ByVal UserID As Integer, ByVal userS As String) Implements IStores.updateRef
@@ -1361,21 +1129,15 @@ Public Class SrvMgr
 
     End Sub
     Function verifyStoreLocation(ByVal ItemNumber As String, ByVal Location As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IStores.verifyStoreLocation
-        Dim dt As DataTable
-        dt = StorDB.verifyLocation(ItemNumber, Location, UserID, userS)
-        Return dt
+        Return StorDB.verifyLocation(ItemNumber, Location, UserID, userS)
 
     End Function
     Function loadNoLocations(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IStores.loadNoLocations
-        Dim dt As DataTable
-        dt = StorDB.NoLocations(UserID, userS)
-        Return dt
+        Return StorDB.NoLocations(UserID, userS)
 
     End Function
     Function storesLocationIndexload(ByVal ItemNumber As String, ByVal Search As Boolean, ByVal StartValue As String, ByVal Direction As Integer, ByVal findWhat As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IStores.storesLocationIndexload
-        Dim dt As DataTable
-        dt = StorDB.getLocationIndex(ItemNumber, Search, StartValue, Direction, findWhat, UserID, userS)
-        Return dt
+        Return StorDB.getLocationIndex(ItemNumber, Search, StartValue, Direction, findWhat, UserID, userS)
 
 
     End Function
@@ -1397,32 +1159,24 @@ Public Class SrvMgr
 
     End Sub
     Function indexFind1(ByVal Column As Integer, ByVal searchString As String, ByVal Direction As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IadminSupplier.indexFind
-        Dim dt As DataTable
-        dt = suAdminDB.recordFind(Column, searchString, UserID, userS)
-        Return dt
+        Return suAdminDB.recordFind(Column, searchString, UserID, userS)
     End Function
     Function indexNext1(ByVal ValueString As String, ByVal Direction As Integer, ByVal column As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IadminSupplier.indexNext
-        Dim dt As DataTable
-        dt = suAdminDB.loadIndexSeamless(Direction, column, ValueString, UserID, userS)
-        Return dt
+        Return suAdminDB.loadIndexSeamless(Direction, column, ValueString, UserID, userS)
     End Function
     Sub updateRecord(ByVal sAd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) Implements IadminSupplier.updateRecord
         suAdminDB.updateAttributes(sAd.AccountID, sAd.GeneralPurpose.Rows(0).Item("AccountName"), sAd.GeneralPurpose.Rows(0).Item("SupplierStatusID"), sAd.GeneralPurpose.Rows(0).Item("SupplierTypeID"), sAd.GeneralPurpose.Rows(0).Item("CreditLimit"), sAd.GeneralPurpose.Rows(0).Item("ShipMethodID"), sAd.GeneralPurpose.Rows(0).Item("TaxNo"), sAd.GeneralPurpose.Rows(0).Item("TaxCodeID"), sAd.GeneralPurpose.Rows(0).Item("RegionID"), UserID, userS)
 
     End Sub
     Function checkPrimarySupplier(ByVal ItemNumber As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IadminSupplier.checkPrimarySupplier
-        Dim dt As DataTable
-        dt = suAdminDB.checkPrimarySupplier(ItemNumber, UserID, userS)
-        Return dt
+        Return suAdminDB.checkPrimarySupplier(ItemNumber, UserID, userS)
     End Function
     Function insertRecord(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As glExtTransactionsdata Implements IadminSupplier.insertRecord
         sAd.AccountID = suAdminDB.insertRecord(sAd.ItemNumber, sAd.EntityType, sAd.CurrencyID, sAd.intEntity, sAd.intEntity2, sAd.intEntity3, sAd.intEntity4, UserID, userS)
         Return sAd
     End Function
     Function verifyName(ByVal accName As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IadminSupplier.verifyName
-        Dim dt As DataTable
-        dt = suAdminDB.verifyName(accName, UserID, userS)
-        Return dt
+        Return suAdminDB.verifyName(accName, UserID, userS)
 
     End Function
     Sub importAccounts1(ByVal dt As DataTable, ByVal UserID As Integer, ByVal userS As String) Implements IadminSupplier.importAccounts
@@ -1430,32 +1184,22 @@ Public Class SrvMgr
 
     End Sub
     Function getAttributes(ByVal AccountID As Integer, ByVal ledger As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IadminSupplier.getAttributes
-        Dim dt As DataTable
-        dt = suAdminDB.getAttributes(AccountID, ledger, UserID, userS)
-        Return dt
+        Return suAdminDB.getAttributes(AccountID, ledger, UserID, userS)
 
     End Function
     Function indexFull(ByVal showBal As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IsuppReports.indexFull
-        Dim dt As DataTable
-        dt = suRptDB.loadIndexFull(showBal, UserID, userS)
-        Return dt
+        Return suRptDB.loadIndexFull(showBal, UserID, userS)
 
     End Function
     Function purchasesAttribute(ByVal sad As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IsuppReports.purchasesAttribute
-        Dim dt As DataTable
-        dt = suRptDB.rptByAttribute(sad.strEntity, sad.fromDate, sad.tillDate, sad.AccountID, UserID, userS)
-        Return dt
+        Return suRptDB.rptByAttribute(sad.strEntity, sad.fromDate, sad.tillDate, sad.AccountID, UserID, userS)
     End Function
     Function indexRptByBalance1(ByVal Balance As Decimal, ByVal Prefix As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IsuppReports.indexRptByBalance
-        Dim dSet As DataSet
-        dSet = suRptDB.indexRptByBalance(Balance, Prefix, UserID, userS)
-        Return dSet
+        Return suRptDB.indexRptByBalance(Balance, Prefix, UserID, userS)
     End Function
 
     Function loadUserIndex(ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IUserMgt.loadUserIndex
-        Dim dt As DataTable
-        dt = UserFormDB.loadUserIndex(UserID, userS)
-        Return dt
+        Return UserFormDB.loadUserIndex(UserID, userS)
 
     End Function
     Sub removeUser(ByVal UserID As Integer, ByVal UserIDSender As Integer, ByVal userS As String) Implements IUserMgt.RemoveUser
@@ -1473,9 +1217,7 @@ Public Class SrvMgr
     End Sub
 
     Public Function verifyUser(ByVal Ln As Login) As DataTable Implements ILogInVerifyUser.verifyUser
-        Dim dt As DataTable
-        dt = UserLoginDB.verifyUser(Ln.DomainName, Ln.DomainUserName, Ln.MachineName, Ln.Application, Ln.UserName, Ln.UserS)
-        Return dt
+        Return UserLoginDB.verifyUser(Ln.DomainName, Ln.DomainUserName, Ln.MachineName, Ln.Application, Ln.UserName, Ln.UserS)
 
     End Function
     Public Function loadPermissions(ByVal Login As Login) As DataSet Implements ILoadPermissions.loadPermissions
@@ -1496,9 +1238,7 @@ Public Class SrvMgr
     
     End Sub
     Function PlantEquipAttributeDetails(ByVal AttributeID As Integer, ByVal AttributeName As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IPlantEquip.PlantEquipAttributeDetails
-        Dim dt As DataTable
-        dt = PlantEquipmentDB.loadEquipmentAttributeDetails(AttributeID, AttributeName)
-        Return dt
+        Return PlantEquipmentDB.loadEquipmentAttributeDetails(AttributeID, AttributeName)
     
     End Function
     Sub PlantEquipImageinsert(ByVal oblelio As oblelioImageData, ByVal UserID As Integer, ByVal userS As String) Implements IPlantEquip.PlantEquipImageinsert
@@ -1506,19 +1246,13 @@ Public Class SrvMgr
         PlantEquipmentDB.insertNewEquipmentImage(oblelio.intEntity, oblelio.ItemImage, oblelio.fileSize, oblelio.strEntity)
     End Sub
     Function PlantEquipIndexload(ByVal AttributeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IPlantEquip.PlantEquipIndexload
-        Dim dt As DataTable
-        dt = PlantEquipmentDB.loadEquipmentIndex(AttributeID, UserID, userS)
-        Return dt
+        Return PlantEquipmentDB.loadEquipmentIndex(AttributeID, UserID, userS)
     End Function
     Function PlantEquipNewRefInsert(ByVal NewEquipRef As String, ByVal NewEquipName As String, ByVal NewEquipTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As Integer Implements IPlantEquip.PlantEquipNewRefInsert
-        Dim EquipID As Integer
-        EquipID = PlantEquipmentDB.insertNewEquipReference(NewEquipRef, NewEquipName, NewEquipTypeID)
-        Return EquipID
+        Return PlantEquipmentDB.insertNewEquipReference(NewEquipRef, NewEquipName, NewEquipTypeID)
     End Function
     Function loadEquipmentRefDetails(ByVal EquipID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IPlantEquip.loadEquipmentRefDetails
-        Dim dt As DataTable
-        dt = PlantEquipmentDB.loadEquipmentRefDetails(EquipID, UserID, userS)
-        Return dt
+        Return PlantEquipmentDB.loadEquipmentRefDetails(EquipID, UserID, userS)
 
 
     End Function
