@@ -629,7 +629,7 @@ Public Class InvBaseDB
         Dim sqlconn As New SqlClient.SqlConnection(My.Settings.currentDBstr)
         Dim sqlcomm As New SqlClient.SqlCommand("inv_sp_insert", sqlconn)
         sqlcomm.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 50).Value = ItemNo
-        sqlcomm.Parameters.Add("@UnitPrice", SqlDbType.Decimal, 50).Value = CDec(UnitPrice)
+        sqlcomm.Parameters.Add("@UnitPrice", SqlDbType.Decimal, 50).Value = UnitPrice
         sqlcomm.Parameters.Add("@PriceTypeID", SqlDbType.Int, 10).Value = PriceTypeID
         sqlcomm.Parameters.Add("@LeadTime", SqlDbType.Int, 10).Value = LeadTime
         sqlcomm.Parameters.Add("@QtyBreak", SqlDbType.Int, 10).Value = QtyBreak
@@ -693,7 +693,7 @@ Public Class InvBaseDB
         Dim sqlconn As New SqlClient.SqlConnection(My.Settings.currentDBstr)
         Dim sqlcomm As New SqlClient.SqlCommand("inv_sp_update", sqlconn)
         sqlcomm.Parameters.Add("@PriceBreakID", SqlDbType.BigInt, 50).Value = PriceBreakID
-        sqlcomm.Parameters.Add("@UnitPrice", SqlDbType.Decimal, 19).Value = CDec(UnitPrice)
+        sqlcomm.Parameters.Add("@UnitPrice", SqlDbType.Decimal, 19).Value = UnitPrice
         sqlcomm.Parameters.Add("@PriceTypeID", SqlDbType.Int, 10).Value = PriceTypeID
         sqlcomm.Parameters.Add("@LeadTime", SqlDbType.Int, 10).Value = LeadTime
         sqlcomm.Parameters.Add("@QtyBreak", SqlDbType.Int, 10).Value = QtyBreak
