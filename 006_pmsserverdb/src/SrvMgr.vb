@@ -505,10 +505,8 @@ Public Class SrvMgr
 
     End Sub
     Function loadAdditionalTaxes(ByVal AccountID As Integer, ByVal LedgerID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Isl_pl_AdditionalTaxes.loadAdditionalTaxes
-        Dim dt As DataTable
 
-        dt = sjDB.loadAdditionalTaxes(AccountID, LedgerID, UserID, userS)
-        Return dt
+        Return sjDB.loadAdditionalTaxes(AccountID, LedgerID, UserID, userS)
 
     End Function
     Function getBalanceOnly(ByVal AccountID As Integer, ByVal ledger As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IglCombinedLedgers.getBalanceOnly
@@ -516,10 +514,8 @@ Public Class SrvMgr
 
     End Function
     Function loadAdditionalTaxesBalance(ByVal AccountID As Integer, ByVal LedgerID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Isl_pl_AdditionalTaxes.loadAdditionalTaxesBalance
-        Dim ds As DataSet
 
-        ds = sjDB.loadAdditionalTaxesBalance(AccountID, LedgerID, UserID, userS)
-        Return ds
+        Return sjDB.loadAdditionalTaxesBalance(AccountID, LedgerID, UserID, userS)
 
 
     End Function
@@ -789,10 +785,8 @@ Public Class SrvMgr
     End Function
 
     Function commitmentsStock(ByVal UserID As Integer, ByVal UserS As String) As DataTable Implements ImsReOrderAdmin.commitmentsStock
-        Dim dt As DataTable
 
-        dt = masDB.commitmentsStock(UserID, UserS)
-        Return dt
+        Return masDB.commitmentsStock(UserID, UserS)
     End Function
 
     Function loadPrePaidTrnReport(ByVal itd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IorderEntry.loadPrePaidTrnReport
@@ -816,9 +810,7 @@ Public Class SrvMgr
 
     End Sub
     Function oeWorkOrderget(ByVal AccountID As Integer, ByVal UserID As Integer, ByVal userS As String) As String Implements IorderEntry.oeWorkOrderget
-        Dim str As String = ""
-        str = oeDB.GetWorkOrder(AccountID, UserID, userS)
-        Return str
+        Return oeDB.GetWorkOrder(AccountID, UserID, userS)
 
 
     End Function
@@ -1019,10 +1011,8 @@ Public Class SrvMgr
         Return PlnReportsDB.RptRawMaterialDemand(gl.fromDate, gl.tillDate, UserID, userS)
     End Function
     Function SalesPeriodload(ByVal rp As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IreportsPlanning.SalesPeriodload
-        Dim dSet As DataSet
 
-        dSet = PlnReportsDB.loadPeriodSales(rp.Date1, rp.Date2, rp.AccountID, rp.intEntity, UserID, userS)
-        Return dSet
+        Return PlnReportsDB.loadPeriodSales(rp.Date1, rp.Date2, rp.AccountID, rp.intEntity, UserID, userS)
     End Function
     Function InvoiceTrns(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Ipj.InvoiceTrns
         Return pjDB.InvoicesLoad(sAd.fromDate, sAd.tillDate, UserID, userS)
@@ -1039,10 +1029,8 @@ Public Class SrvMgr
 
     End Function
     Function purchaseInvoiceUnique(ByVal InvoiceNo As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Ipj.purchaseInvoiceUnique
-        Dim dt As DataTable
 
-        dt = pjDB.purchaseInvoiceUnique(InvoiceNo, UserID, userS)
-        Return dt
+        Return pjDB.purchaseInvoiceUnique(InvoiceNo, UserID, userS)
 
     End Function
 
@@ -1070,10 +1058,8 @@ Public Class SrvMgr
         Return rjDB.ItemsLoad(sAd.AccountID, sAd.fromDate, sAd.tillDate, sAd.intEntity, UserID, userS)
     End Function
     Function InvoiceLines(ByVal InvoiceNo As String, ByVal AccountID As Integer, ByVal Ledger As String, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Isj.InvoiceLines
-        Dim ds As DataSet
 
-        ds = sjDB.InvoiceLinesInvoiceNo(InvoiceNo, AccountID, Ledger, UserID, userS)
-        Return ds
+        Return sjDB.InvoiceLinesInvoiceNo(InvoiceNo, AccountID, Ledger, UserID, userS)
     End Function
     Function Invoices(ByVal sAd As glExtTransactionsdata, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Isj.Invoices
         Return sjDB.salesjournalInvoicesLoad(sAd.fromDate, sAd.tillDate, UserID, userS)
@@ -1091,10 +1077,8 @@ Public Class SrvMgr
         Return sjDB.loadShippingRefs(UserID, userS)
     End Function
     Function loadShippingRefDetails(ByVal ShippingRefNo As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements Isj.loadShippingRefDetails
-        Dim dt As DataTable
 
-        dt = sjDB.loadShippingRefDetails(ShippingRefNo, UserID, userS)
-        Return dt
+        Return sjDB.loadShippingRefDetails(ShippingRefNo, UserID, userS)
 
     End Function
     Function osInvoicesLoad(ByVal AccountID As Integer, ByVal tilldays As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements Isj.osInvoicesLoad
@@ -1108,9 +1092,7 @@ Public Class SrvMgr
         Return ShippingDB.vPick(JobNo, ItemNumber, Qty, UserID, userS)
     End Function
     Function shippinggetRefNo(ByVal AccountID As Integer, ByVal UserID As Integer, ByVal userS As String) As String Implements Ishipping.shippinggetRefNo
-        Dim str As String = ""
-        str = ShippingDB.getShippingRefNo(AccountID, UserID, userS)
-        Return str
+        Return ShippingDB.getShippingRefNo(AccountID, UserID, userS)
 
     End Function
     Sub updateShipping(ByVal itd As dtDSParameters, ByVal UserID As Integer, ByVal userS As String) Implements Ishipping.updateShipping
@@ -1258,10 +1240,8 @@ Public Class SrvMgr
     End Function
 
     Function loadAttributesOBLELIO(ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IadministrationOBLELIO.loadAttributesOBLELIO
-        Dim dSet As DataSet
 
-        dSet = WorkCentresDB.attributes(UserID, userS)
-        Return dSet
+        Return WorkCentresDB.attributes(UserID, userS)
 
     End Function
     Sub insertAttribute(ByVal UserID As Integer, ByVal userS As String, ByVal NewAttribute As String, ByVal tableName As String, ByVal AttributeTypeID As Integer, ByVal AttributeCode As String, ByVal Value As String, ByVal Code As String) Implements IadministrationOBLELIO.insertAttribute
