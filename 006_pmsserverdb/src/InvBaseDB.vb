@@ -638,8 +638,7 @@ Public Class InvBaseDB
             sqlconn.Open()
             ' If the procedure returns no row, ExecuteScalar gives Nothing and CInt turns that
             ' into 0. A NULL value fails the conversion and is reported as Database Error 19.
-            Dim maxid As Integer = CInt(sqlcomm.ExecuteScalar())
-            Return maxid
+            Return CInt(sqlcomm.ExecuteScalar())
         Catch ex As Exception
             Dim Msg As String = "InvBaseDB , Database Error 19"
             ErrorMsgWrite.WriteMsg(Msg, ex.Message, False)

@@ -209,8 +209,7 @@ Public Class ShippingDB
         selectCmd.CommandType = CommandType.Text
         Try
             cnnection.Open()
-            Dim Qtya As Integer = CInt(selectCmd.ExecuteScalar())
-            Return Qtya
+            Return CInt(selectCmd.ExecuteScalar())
         Catch ex As Exception
             Dim mess As String = "ShippingDB , Database Error 6"
             Call ErrorMsgWrite.WriteMsg(mess, ex.Message, False)
