@@ -350,21 +350,21 @@ Public Class TransactionsDB
         Next
 
         Try
-            Dim str As SqlClient.SqlDataAdapter
+            Dim adp As SqlClient.SqlDataAdapter
             Dim cmdTrn As SqlClient.SqlCommand
 
 
-            str = New SqlClient.SqlDataAdapter
+            adp = New SqlClient.SqlDataAdapter
 
             cmdTrn = New SqlClient.SqlCommand("gl_jr_postupdate", pmsConn, tr)
             cmdTrn.Parameters.Add("@TransactionID", SqlDbType.Int, 50, "TransactionID")
             cmdTrn.Parameters.Add("@jrn", SqlDbType.VarChar, 50).Value = JournalName
 
             cmdTrn.CommandType = CommandType.StoredProcedure
-            str.UpdateCommand = cmdTrn
+            adp.UpdateCommand = cmdTrn
 
 
-            str.Update(dttransactions)
+            adp.Update(dttransactions)
         Catch ex As Exception
             tr.Rollback()
             pmsConn.Close()
@@ -389,11 +389,11 @@ Public Class TransactionsDB
         Next
 
         Try
-            Dim str As SqlClient.SqlDataAdapter
+            Dim adp As SqlClient.SqlDataAdapter
             Dim cmdTrn As SqlClient.SqlCommand
 
 
-            str = New SqlClient.SqlDataAdapter
+            adp = New SqlClient.SqlDataAdapter
 
             cmdTrn = New SqlClient.SqlCommand("pl_ledgerAmtPaid_update", pmsConn, tr)
             cmdTrn.Parameters.Add("@TransactionID", SqlDbType.Int, 50, "TransactionID")
@@ -404,10 +404,10 @@ Public Class TransactionsDB
             cmdTrn.Parameters.Add("@Journal", SqlDbType.VarChar, 50, "JournalName")
 
             cmdTrn.CommandType = CommandType.StoredProcedure
-            str.UpdateCommand = cmdTrn
+            adp.UpdateCommand = cmdTrn
 
 
-            str.Update(dttransactions)
+            adp.Update(dttransactions)
         Catch ex As Exception
             tr.Rollback()
             pmsConn.Close()
@@ -503,7 +503,7 @@ Public Class TransactionsDB
             dt.Rows(count)(0) = dt.Rows(count)(0)
         Next
         Try
-            Dim str As New SqlClient.SqlDataAdapter
+            Dim adp As New SqlClient.SqlDataAdapter
             Dim cmd As SqlClient.SqlCommand
             cmd = New SqlClient.SqlCommand("gl_tx_trn_insert", pmsConn, tr)
 
@@ -516,8 +516,8 @@ Public Class TransactionsDB
             cmd.Parameters.Add("@CurrencyID", SqlDbType.Int, 10, "CurrencyID")
             cmd.Parameters.Add("@AccountID", SqlDbType.Int, 50, "AccountID")
             cmd.CommandType = CommandType.StoredProcedure
-            str.UpdateCommand = cmd
-            str.Update(dt)
+            adp.UpdateCommand = cmd
+            adp.Update(dt)
         Catch ex As Exception
             tr.Rollback()
             pmsConn.Close()
