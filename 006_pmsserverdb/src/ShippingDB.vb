@@ -116,48 +116,47 @@ Public Class ShippingDB
     ''' </summary>
     Public Shared Sub shipLines(ByVal dtShippingOp As DataTable, ByVal TransactionTypeID As Integer, ByVal ShipmentCharges As String, ByVal ShippingRefNo As String, ByVal AccountID As Integer, ByVal ShipMethodID As Integer, ByVal UserID As Integer, ByVal userS As String)
 
-        Dim exst As Integer
-        ' The loop counter is named ex, so the exception variable below is ex1.
-        Dim ex As Integer
+        Dim rowsAffected As Integer
+        Dim i As Integer
 
         dtShippingOp.AcceptChanges()
         Dim cnnection As New SqlClient.SqlConnection(My.Settings.currentDBStr)
         cnnection.Open()
         Dim sqlTran As SqlTransaction = cnnection.BeginTransaction()
         Try
-            For ex = 0 To dtShippingOp.Rows.Count - 1
+            For i = 0 To dtShippingOp.Rows.Count - 1
                 ' A new command is built per row, and each one is enlisted in the same
                 ' transaction.
                 Dim selectCmd As New SqlClient.SqlCommand("shipping_update", cnnection, sqlTran)
 
                 selectCmd.Parameters.Add("@AccountID", SqlDbType.Int, 50).Value = AccountID
-                selectCmd.Parameters.Add("@WorkOrderID", SqlDbType.VarChar, 50).Value = dtShippingOp.Rows(ex).Item("WorkOrderID")
+                selectCmd.Parameters.Add("@WorkOrderID", SqlDbType.VarChar, 50).Value = dtShippingOp.Rows(i).Item("WorkOrderID")
                 selectCmd.Parameters.Add("@ShippingRefNo", SqlDbType.VarChar, 50).Value = ShippingRefNo
                 selectCmd.Parameters.Add("@ShipMethodID", SqlDbType.Int, 10).Value = ShipMethodID
-                selectCmd.Parameters.Add("@ShipQty", SqlDbType.Int, 10).Value = dtShippingOp.Rows(ex).Item("StockQty")
+                selectCmd.Parameters.Add("@ShipQty", SqlDbType.Int, 10).Value = dtShippingOp.Rows(i).Item("StockQty")
                 selectCmd.Parameters.Add("@ShipmentCharges", SqlDbType.VarChar, 50).Value = ShipmentCharges
-                selectCmd.Parameters.Add("@Location", SqlDbType.VarChar, 50).Value = dtShippingOp.Rows(ex).Item("Location")
-                selectCmd.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 50).Value = dtShippingOp.Rows(ex).Item("ItemNumber")
+                selectCmd.Parameters.Add("@Location", SqlDbType.VarChar, 50).Value = dtShippingOp.Rows(i).Item("Location")
+                selectCmd.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 50).Value = dtShippingOp.Rows(i).Item("ItemNumber")
                 selectCmd.Parameters.Add("@TransactionTypeID", SqlDbType.Int, 50).Value = TransactionTypeID
                 selectCmd.Parameters.Add("@UserID", SqlDbType.Int, 50).Value = UserID
                 selectCmd.CommandType = CommandType.StoredProcedure
 
-                exst = selectCmd.ExecuteNonQuery()
+                rowsAffected = selectCmd.ExecuteNonQuery()
                 ' A result of -1 is treated as the line not existing. The throw lands in the Catch
                 ' below, rolls back every line shipped so far, and is rewrapped as Database Error
                 ' 4.
-                If exst = -1 Then
+                If rowsAffected = -1 Then
                     Throw New ServerException("ShippingDB , Database Error 4  - Ship lines do not exist")
                 End If
             Next
             ' Commit happens only after every row has succeeded.
             sqlTran.Commit()
-        Catch ex1 As Exception
+        Catch ex As Exception
             sqlTran.Rollback()
             Dim mess As String = "ShippingDB , Database Error 4 "
-            Call ErrorMsgWrite.WriteMsg(mess, ex1.Message, False)
+            Call ErrorMsgWrite.WriteMsg(mess, ex.Message, False)
             ' throw server exception
-            Throw New ServerException(mess, ex1, 0)
+            Throw New ServerException(mess, ex, 0)
         Finally
             If cnnection IsNot Nothing Then
                 cnnection.Close()
