@@ -81,14 +81,14 @@ Public Class IndexDB
                 ' the searched column's order. If 41 items sort at or before it, the rows are numbered 41,
                 ' 42, 43 and so on. Later rows are not looked up; each one is the first row's
                 ' position plus its index.
-                Dim objectItemNumber As Integer = cmd1.ExecuteScalar()
-                Dim Total As New SqlCommand("Select count(ItemNumber) from inv_in", con)
-                Total.CommandType = CommandType.Text
+                Dim firstRowNumber As Integer = cmd1.ExecuteScalar()
+                Dim cmdCount As New SqlCommand("Select count(ItemNumber) from inv_in", con)
+                cmdCount.CommandType = CommandType.Text
                 ' This is the total over the whole table, not over the procedure's result or the
                 ' category. Every row gets the same value.
-                Dim Count As Integer = Total.ExecuteScalar()
+                Dim Count As Integer = cmdCount.ExecuteScalar()
                 For i As Integer = 0 To rs.Rows.Count - 1
-                    rs.Rows(i)("Row") = objectItemNumber + i
+                    rs.Rows(i)("Row") = firstRowNumber + i
                     rs.Rows(i)("Count") = Count
                 Next
                 ' Marks the added Row and Count values as unchanged, so they do not show up as
@@ -134,12 +134,12 @@ Public Class IndexDB
                 cmd1.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 50).Value = rs.Rows(0)("ItemNumber")
                 cmd1.CommandType = CommandType.Text
                 con.Open()
-                Dim objectItemNumber As Integer = cmd1.ExecuteScalar
-                Dim Total As New SqlCommand("Select count(ItemNumber) from inv_in", con)
-                Total.CommandType = CommandType.Text
-                Dim Count As Integer = Total.ExecuteScalar
+                Dim firstRowNumber As Integer = cmd1.ExecuteScalar
+                Dim cmdCount As New SqlCommand("Select count(ItemNumber) from inv_in", con)
+                cmdCount.CommandType = CommandType.Text
+                Dim Count As Integer = cmdCount.ExecuteScalar
                 For i As Integer = 0 To rs.Rows.Count - 1
-                    rs.Rows(i)("Row") = objectItemNumber + i
+                    rs.Rows(i)("Row") = firstRowNumber + i
                     rs.Rows(i)("Count") = Count
                 Next
                 rs.AcceptChanges()
@@ -183,12 +183,12 @@ Public Class IndexDB
                 cmd1.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 50).Value = rs.Rows(0)("ItemNumber")
                 cmd1.CommandType = CommandType.Text
                 con.Open()
-                Dim objectItemNumber As Integer = cmd1.ExecuteScalar
-                Dim Total As New SqlCommand("Select count(ItemNumber) from inv_in", con)
-                Total.CommandType = CommandType.Text
-                Dim Count As Integer = Total.ExecuteScalar
+                Dim firstRowNumber As Integer = cmd1.ExecuteScalar
+                Dim cmdCount As New SqlCommand("Select count(ItemNumber) from inv_in", con)
+                cmdCount.CommandType = CommandType.Text
+                Dim Count As Integer = cmdCount.ExecuteScalar
                 For i As Integer = 0 To rs.Rows.Count - 1
-                    rs.Rows(i)("Row") = objectItemNumber + i
+                    rs.Rows(i)("Row") = firstRowNumber + i
                     rs.Rows(i)("Count") = Count
                 Next
                 rs.AcceptChanges()
@@ -232,12 +232,12 @@ Public Class IndexDB
                 cmd1.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 50).Value = rs.Rows(0)("ItemNumber")
                 cmd1.CommandType = CommandType.Text
                 con.Open()
-                Dim objectItemNumber As Integer = cmd1.ExecuteScalar
-                Dim Total As New SqlCommand("Select count(ItemNumber) from inv_in", con)
-                Total.CommandType = CommandType.Text
-                Dim Count As Integer = Total.ExecuteScalar
+                Dim firstRowNumber As Integer = cmd1.ExecuteScalar
+                Dim cmdCount As New SqlCommand("Select count(ItemNumber) from inv_in", con)
+                cmdCount.CommandType = CommandType.Text
+                Dim Count As Integer = cmdCount.ExecuteScalar
                 For i As Integer = 0 To rs.Rows.Count - 1
-                    rs.Rows(i)("Row") = objectItemNumber + i
+                    rs.Rows(i)("Row") = firstRowNumber + i
                     rs.Rows(i)("Count") = Count
                 Next
                 rs.AcceptChanges()
