@@ -456,15 +456,15 @@ Public Class cpDB
             ' The windows run from today at 00:00:00, and from yesterday at 00:00:00 to 23:59:59.
             ' A run at 14:30 on day D sends D 00:00:00, then D-1 00:00:00 to D-1 23:59:59.
             Dim todayFrom As New Date(Now.Year, Now.Month, Now.Day, 0, 0, 0)
-            Dim yesterdayFrom As Date = Now.AddDays(-1)
-            Dim yesterdayFromString As New Date(yesterdayFrom.Year, yesterdayFrom.Month, yesterdayFrom.Day, 0, 0, 0)
-            Dim yesterdayTill As New Date(yesterdayFrom.Year, yesterdayFrom.Month, yesterdayFrom.Day, 23, 59, 59)
+            Dim yesterday As Date = Now.AddDays(-1)
+            Dim yesterdayFrom As New Date(yesterday.Year, yesterday.Month, yesterday.Day, 0, 0, 0)
+            Dim yesterdayTill As New Date(yesterday.Year, yesterday.Month, yesterday.Day, 23, 59, 59)
             Dim cn As New SqlClient.SqlConnection(My.Settings.currentDBStr)
             Dim dad As New SqlClient.SqlDataAdapter
             Dim cmd As New SqlClient.SqlCommand("cp_act_sum", cn)
             cmd.Parameters.Add("@ShippingWindow", SqlDbType.Int, 50).Value = ShippingWindow
             cmd.Parameters.Add("@todayFrom", SqlDbType.DateTime, 50).Value = todayFrom
-            cmd.Parameters.Add("@yesterdayFrom", SqlDbType.DateTime, 50).Value = yesterdayFromString
+            cmd.Parameters.Add("@yesterdayFrom", SqlDbType.DateTime, 50).Value = yesterdayFrom
             cmd.Parameters.Add("@yesterdayTill", SqlDbType.DateTime, 50).Value = yesterdayTill
             cmd.CommandType = CommandType.StoredProcedure
             dad.SelectCommand = cmd
