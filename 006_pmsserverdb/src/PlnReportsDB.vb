@@ -69,7 +69,7 @@ Public Class PlnReportsDB
             tempStr = "rpt_period_sales_load2"
         End If
 
-        Dim Table As New DataSet
+        Dim ds As New DataSet
         Dim sqlConnection1 As New SqlConnection(My.Settings.currentDBStr)
         Dim sqlcmd As SqlCommand
         Dim da As New SqlDataAdapter
@@ -83,7 +83,7 @@ Public Class PlnReportsDB
         da.SelectCommand = sqlcmd
         Try
             ' A DataSet takes every result set the procedure returns, as Table, Table1 and so on.
-            da.Fill(Table)
+            da.Fill(ds)
         Catch ex As Exception
             Dim erMsg As String = " PlnReportsDB , Database Error 3 "
             ErrorMsgWrite.WriteMsg(erMsg, ex.Message, False)
@@ -91,7 +91,7 @@ Public Class PlnReportsDB
         Finally
             If Not sqlConnection1 Is Nothing Then sqlConnection1.Close()
         End Try
-        Return Table
+        Return ds
     End Function
     '--117
     Public Shared Function loadPeriodPurchasing(ByVal from As Date, ByVal Till As Date, ByVal AccountID As Integer, ByVal rpttype As String, ByVal UserID As Integer, ByVal userS As String) As DataTable
