@@ -325,7 +325,7 @@ Public Class PlnReportsDB
     '--128
     Public Shared Function loadPeriodRJ(ByVal from As Date, ByVal Till As Date, ByVal BackOrder As Integer, _
                                         ByVal byItem As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet
-        Dim Table As New DataSet
+        Dim ds As New DataSet
         Dim tempstr As String = ""
         ' BackOrder picks the query and byItem picks detail or summary; only 0 and 1 are handled
         ' for each.
@@ -373,7 +373,7 @@ Public Class PlnReportsDB
         sqlcmd.CommandType = CommandType.Text
         da.SelectCommand = sqlcmd
         Try
-            da.Fill(Table)
+            da.Fill(ds)
         Catch ex As Exception
             Dim erMsg As String = " PlnReportsDB , Database Error 12 "
             ErrorMsgWrite.WriteMsg(erMsg, ex.Message, False)
@@ -381,11 +381,11 @@ Public Class PlnReportsDB
         Finally
             If Not sqlConnection1 Is Nothing Then sqlConnection1.Close()
         End Try
-        Return Table
+        Return ds
     End Function
     '--129
     Public Shared Function loadPeriodBC(ByVal from As Date, ByVal Till As Date, ByVal UserID As Integer, ByVal userS As String) As DataSet
-        Dim Table As New DataSet
+        Dim ds As New DataSet
         ' Inner joins drop any back charge whose item or code has no matching row. Rows come
         ' oldest transaction first, unlike the reject log, which is newest first.
         Dim tempstr As String = "Select rj.DateRaised as Date,rj.JobNo,ty.Code,rj.ItemNumber,inv.ItemDesc as Description,rj.Qty,rj.Unit,rj.UnitCost " & _
@@ -403,7 +403,7 @@ Public Class PlnReportsDB
         sqlcmd.CommandType = CommandType.Text
         da.SelectCommand = sqlcmd
         Try
-            da.Fill(Table)
+            da.Fill(ds)
         Catch ex As Exception
             Dim erMsg As String = " PlnReportsDB , Database Error 13 "
             ErrorMsgWrite.WriteMsg(erMsg, ex.Message, False)
@@ -411,11 +411,11 @@ Public Class PlnReportsDB
         Finally
             If Not sqlConnection1 Is Nothing Then sqlConnection1.Close()
         End Try
-        Return Table
+        Return ds
     End Function
     '--133
     Public Shared Function loadPeriodBCcode(ByVal from As Date, ByVal Till As Date, ByVal UserID As Integer, ByVal userS As String) As DataSet
-        Dim Table As New DataSet
+        Dim ds As New DataSet
         ' Amount multiplies quantity, unit and unit cost, so Qty 2, Unit 3, UnitCost 1.50 gives
         ' 9.00. A NULL in any factor drops that line from the sum, and a code with only such lines
         ' gives NULL.
@@ -434,7 +434,7 @@ Public Class PlnReportsDB
         sqlcmd.CommandType = CommandType.Text
         da.SelectCommand = sqlcmd
         Try
-            da.Fill(Table)
+            da.Fill(ds)
         Catch ex As Exception
             Dim erMsg As String = " PlnReportsDB , Database Error 13 "
             ErrorMsgWrite.WriteMsg(erMsg, ex.Message, False)
@@ -442,7 +442,7 @@ Public Class PlnReportsDB
         Finally
             If Not sqlConnection1 Is Nothing Then sqlConnection1.Close()
         End Try
-        Return Table
+        Return ds
     End Function
     '--134
     Public Shared Function RptRawMaterialDemand(ByVal from As Date, ByVal Till As Date, ByVal UserID As Integer, ByVal userS As String) As DataTable
