@@ -1168,7 +1168,7 @@ Public Class InvBaseDB
         sqlstrg = " Select sum(LocStock) as SF from inv_sf where ItemNumber=@ItemNumber " + sqlCriteria + " Select sum(Qtya) as SR from inv_sa where ItemNumber=@ItemNumber " + sqlCriteria
 
         Dim sqlDA1 As New SqlClient.SqlDataAdapter
-        Dim dt As New DataSet
+        Dim ds As New DataSet
         Dim sqlConn As New SqlClient.SqlConnection(My.Settings.currentDBstr)
         Dim sqlComm As New SqlClient.SqlCommand(sqlstrg, sqlConn)
         sqlComm.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 50).Value = ItemNumber
@@ -1177,7 +1177,7 @@ Public Class InvBaseDB
         sqlDA1.SelectCommand = sqlComm
 
         Try
-            sqlDA1.Fill(dt)
+            sqlDA1.Fill(ds)
         Catch ex As Exception
             Dim Msg As String = "InvBaseDB , Database Error 38"
             ErrorMsgWrite.WriteMsg(Msg, ex.Message, False)
@@ -1187,6 +1187,6 @@ Public Class InvBaseDB
                 sqlConn.Close()
             End If
         End Try
-        Return dt
+        Return ds
     End Function
 End Class

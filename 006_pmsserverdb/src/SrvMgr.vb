@@ -669,8 +669,8 @@ Public Class SrvMgr
     Function LocationsRptByCategory(ByVal TypeID As Integer, ByVal Val As Integer, ByVal All As Integer, ByVal UserID As Integer, ByVal UserS As String) As DataTable Implements IInventoryForm.LocationsRptByCategory
         Return InvBaseDB.LocationsRptByCategory(TypeID, Val, All, UserID, UserS)
     End Function
-    Sub SPInsertBulk(ByVal ds As DataTable, ByVal UserID As Integer, ByVal userS As String) Implements IInventoryForm.SPInsertBulk
-        InvBaseDB.SPInsertBulk(ds, UserID, userS)
+    Sub SPInsertBulk(ByVal dt As DataTable, ByVal UserID As Integer, ByVal userS As String) Implements IInventoryForm.SPInsertBulk
+        InvBaseDB.SPInsertBulk(dt, UserID, userS)
             
     End Sub
     Sub overwriteItemStock(ByVal ItemNumber As String, ByVal qty As Integer, ByVal location As String, ByVal TransactionTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) Implements IInventoryForm.overwriteItemStock

@@ -212,9 +212,9 @@ Public Class StorDB
         ' The procedure name is sent as a text batch. SQL Server runs a procedure named as the
         ' first statement of a batch.
         Dim dad As New SqlDataAdapter("inv_no_locations", dbConn)
-        Dim ds As New DataTable
+        Dim dt As New DataTable
         Try
-            dad.Fill(ds)
+            dad.Fill(dt)
 
         Catch ex As Exception
             Dim msg As String = "StorDB , Database Error 6"
@@ -226,7 +226,7 @@ Public Class StorDB
 
             End If
         End Try
-        Return ds
+        Return dt
     End Function
 
     Public Shared Sub ReferenceUpdate(ByVal ItemNumber As String, ByVal Location As String, ByVal Reference As String, ByVal UserID As Integer, ByVal userS As String)
