@@ -39,7 +39,7 @@ Public Class Window1
 
         Try
             ' load database names
-            If loadInvStat99() = False Then Exit Sub
+            If loadDatabaseNames() = False Then Exit Sub
             ' get last used position
             Try
                 Dim regKey As RegistryKey
@@ -135,7 +135,7 @@ Public Class Window1
 
     End Sub
 
-    Private Function loadInvStat99() As Boolean
+    Private Function loadDatabaseNames() As Boolean
 
         'Add databases names into Combo box
         ' Read database names file 
@@ -245,7 +245,7 @@ Public Class Window1
     End Function
 
     Private Sub loadDB()
-        ' With nothing selected the first entry is used. loadInvStat99 has already ensured the
+        ' With nothing selected the first entry is used. loadDatabaseNames has already ensured the
         ' list is not empty.
         If cmbDBfile.SelectedIndex < 0 Then
             cmbDBfile.SelectedIndex = 0
