@@ -24,12 +24,12 @@ Public Class Window1
         InitializeComponent()
 
         'get screen size
-        Dim x As Double = SystemParameters.WorkArea.Height
-        Dim y As Double = SystemParameters.WorkArea.Width
+        Dim workAreaHeight As Double = SystemParameters.WorkArea.Height
+        Dim workAreaWidth As Double = SystemParameters.WorkArea.Width
         ' The window is centred in the work area, which excludes the taskbar. A 1040 high work
         ' area and a 320 high window give a Top of 360.
-        Me.Top = (x - Me.Height) / 2
-        Me.Left = (y - Me.Width) / 2
+        Me.Top = (workAreaHeight - Me.Height) / 2
+        Me.Left = (workAreaWidth - Me.Width) / 2
     End Sub
 
     Private Sub Page_Loaded(ByVal sender As System.Object, ByVal e As System.EventArgs)
