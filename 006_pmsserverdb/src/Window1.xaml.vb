@@ -454,14 +454,14 @@ Public Class Window1
 
 
     Private Sub btnFilePath_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim FilePath As New System.Windows.Forms.FolderBrowserDialog()
+        Dim fbd As New System.Windows.Forms.FolderBrowserDialog()
         Try
 
             ' see if location still exists
-            If My.Computer.FileSystem.DirectoryExists(filepathbk) Then FilePath.SelectedPath = filepathbk
+            If My.Computer.FileSystem.DirectoryExists(filepathbk) Then fbd.SelectedPath = filepathbk
 
-            If FilePath.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                filepathbk = FilePath.SelectedPath
+            If fbd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                filepathbk = fbd.SelectedPath
                 ' save backup path in the registry
 
                 Try
