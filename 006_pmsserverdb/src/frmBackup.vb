@@ -19,7 +19,7 @@ Public Class frmBackup
     ''' This is a System.Timers.Timer, separate from the designer's Timer1, and it drives the
     ''' scheduled backups.
     ''' </summary>
-    Dim t As New Timers.Timer
+    Dim backupTimer As New Timers.Timer
     ''' <summary>
     ''' Must be set before the form loads, since Load copies it into the restore box and every
     ''' database name is built from it as currentPath\dbName.mdf.
@@ -84,8 +84,8 @@ Public Class frmBackup
         lblTimerStatus.Text = "Stopped"
         ' SynchronizingObject makes Elapsed run on the UI thread, so backupDatabase can touch
         ' controls from there.
-        t.SynchronizingObject = Me
-        AddHandler t.Elapsed, AddressOf timerFired
+        backupTimer.SynchronizingObject = Me
+        AddHandler backupTimer.Elapsed, AddressOf timerFired
         ' Must stay within the designer range of 1 to 23, or assigning it throws.
         numTimer.Value = 12
 
@@ -391,8 +391,8 @@ Public Class frmBackup
     Private Sub frmBackup_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         'save form settings
         saveIndexes()
-        t.Enabled = False
-        t.Dispose()
+        backupTimer.Enabled = False
+        backupTimer.Dispose()
 
     End Sub
     ''' <summary>
@@ -493,8 +493,8 @@ Public Class frmBackup
     ''' The first scheduled backup runs after a full interval, not at start.
     ''' </summary>
     Private Sub cmdTimerStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTimerStart.Click
-        t.Interval = timerInteval()
-        t.Enabled = True
+        backupTimer.Interval = timerInteval()
+        backupTimer.Enabled = True
         lblTimerStatus.Text = "Started " & Now.ToString
 
     End Sub
@@ -506,7 +506,7 @@ Public Class frmBackup
     End Function
 
     Private Sub cmdTimerStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTimerStop.Click
-        t.Enabled = False
+        backupTimer.Enabled = False
         lblTimerStatus.Text = "Stopped"
     End Sub
 
