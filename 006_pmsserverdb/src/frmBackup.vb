@@ -159,14 +159,14 @@ Public Class frmBackup
 
             Cursor.Current = Cursors.WaitCursor
 
-            Dim dt As Date
+            Dim expiryDate As Date
 
             Dim bkDeviceItem As BackupDeviceItem
 
 
             Try
 
-                Dim s As String
+                Dim filenamebk As String
                 Dim bk As Backup
                 ' connects using db app configured connectstring, normally tcp ipaddr
                 Dim sqlConnection As New Microsoft.Data.SqlClient.SqlConnection(My.Settings.currentDBStr.ToString & "TrustServerCertificate=True;")
@@ -180,7 +180,7 @@ Public Class frmBackup
                 bk.Database = currentPath & "\" & dbName & ".mdf"
 
 
-                s = ""
+                filenamebk = ""
 
                 ' create backup file
 
@@ -188,16 +188,16 @@ Public Class frmBackup
                     ' The name is dbName-Year-MonthShort-Day-Hour-Minute.Bak with no zero padding,
                     ' e.g. hour 9 minute 5 gives "-9-5". Two backups in the same minute share a
                     ' name, and the second replaces the first.
-                    s = filepathbk & "\" & dbName & "-" & Now.Year.ToString & "-" & glPeriods.returnMonthNameShort(Now.Month).ToString & "-" &
+                    filenamebk = filepathbk & "\" & dbName & "-" & Now.Year.ToString & "-" & glPeriods.returnMonthNameShort(Now.Month).ToString & "-" &
                     Now.Day.ToString & "-" & Now.Hour.ToString & "-" & Now.Minute.ToString & ".Bak"
                 ElseIf chkOverWriteFile.Checked = True Then
                     ' Overwrite mode uses one fixed file name, so each backup replaces the
                     ' previous one.
-                    s = filepathbk & "\" & dbName & ".Bak"
+                    filenamebk = filepathbk & "\" & dbName & ".Bak"
                 End If
 
 
-                bkDeviceItem = New BackupDeviceItem(s, DeviceType.File)
+                bkDeviceItem = New BackupDeviceItem(filenamebk, DeviceType.File)
 
 
                 'Add the device
@@ -215,8 +215,8 @@ Public Class frmBackup
                 ' The date is rebuilt without milliseconds. The set expires five minutes later,
                 ' and the server checks expiry before overwriting with Initialize, so a repeat to
                 ' the same file inside that window can be rejected.
-                dt = New Date(Now.Year, Now.Month, Now.Day, Now.Hour, Now.Minute, Now.Second)
-                bk.ExpirationDate = dt.AddMinutes(5)
+                expiryDate = New Date(Now.Year, Now.Month, Now.Day, Now.Hour, Now.Minute, Now.Second)
+                bk.ExpirationDate = expiryDate.AddMinutes(5)
 
 
                 ' Progress events come every 10 percent.
