@@ -79,7 +79,7 @@ Public Class frmBackup
 
         ' This connects to the server while the form loads; the text stays blank after the label
         ' when that fails.
-        lbllastBackup.Text = "Last Backup :" & lastdDBBackup()
+        lbllastBackup.Text = "Last Backup :" & lastDBBackup()
 
         lblTimerStatus.Text = "Stopped"
         ' SynchronizingObject makes Elapsed run on the UI thread, so backupDatabase can touch
@@ -110,7 +110,7 @@ Public Class frmBackup
 
     End Sub
 
-    Private Function lastdDBBackup() As String
+    Private Function lastDBBackup() As String
         'return last database backup date
         Dim s As String
         Dim db As Database
@@ -493,12 +493,12 @@ Public Class frmBackup
     ''' The first scheduled backup runs after a full interval, not at start.
     ''' </summary>
     Private Sub cmdTimerStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTimerStart.Click
-        backupTimer.Interval = timerInteval()
+        backupTimer.Interval = timerInterval()
         backupTimer.Enabled = True
         lblTimerStatus.Text = "Started " & Now.ToString
 
     End Sub
-    Private Function timerInteval() As Long
+    Private Function timerInterval() As Long
 
         ' Converts hours to milliseconds, e.g. 12 gives 12 * 60 * 60 * 1000 = 43,200,000; the
         ' maximum of 23 gives 82,800,000, which still fits in an Integer.
