@@ -15,7 +15,7 @@ Public Class frmHelpDLG
         Me.Left = CInt((Windows.Forms.Screen.PrimaryScreen.Bounds.Width - Me.Width) / 2)
         Me.Top = CInt((Windows.Forms.Screen.PrimaryScreen.Bounds.Height - Me.Height) / 2)
 
-        loadInvStat99()
+        loadAddressHistory()
 
         Try
             ' The configured manual address is added only when the history file gave no entries. A
@@ -38,7 +38,7 @@ Public Class frmHelpDLG
         comboEnter = 1
     End Sub
 
-    Private Function loadInvStat99() As Boolean
+    Private Function loadAddressHistory() As Boolean
         Dim line As String
 
         Try
