@@ -44,14 +44,14 @@ Public Class frmHelpDLG
         Try
             ' Each line of the history file becomes one address entry; a missing file is logged
             ' and the list stays as it was.
-            Dim secFile As New System.IO.StreamReader(My.Application.Info.DirectoryPath & "\oblelio_hlp99.txt", True)
+            Dim historyFile As New System.IO.StreamReader(My.Application.Info.DirectoryPath & "\oblelio_hlp99.txt", True)
             ToolStripComboBoxAddress.BeginUpdate()
-            Do While secFile.Peek <> -1
-                line = secFile.ReadLine()
+            Do While historyFile.Peek <> -1
+                line = historyFile.ReadLine()
                 ToolStripComboBoxAddress.Items.Add(line)
             Loop
             ToolStripComboBoxAddress.EndUpdate()
-            secFile.Close()
+            historyFile.Close()
 
         Catch e As Exception
             ErrorMsgWrite.WriteMsg(Me.Text & " , Error  - Unable to read saved values ", e.Message, False)
@@ -191,14 +191,14 @@ Public Class frmHelpDLG
         Try
             ' False overwrites the file, so it always holds exactly the current list; write errors
             ' are ignored and the history is not saved.
-            Dim secFile As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\oblelio_hlp99.txt", False)
+            Dim historyFile As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\oblelio_hlp99.txt", False)
             Dim strLine As String
 
             For Each strLine In ToolStripComboBoxAddress.Items
-                secFile.WriteLine(strLine)
+                historyFile.WriteLine(strLine)
             Next
 
-            secFile.Close()
+            historyFile.Close()
         Catch e As Exception
         End Try
     End Sub
