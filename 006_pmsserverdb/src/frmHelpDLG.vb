@@ -110,12 +110,12 @@ Public Class frmHelpDLG
         Try
             comboEnter = 0
             Dim i As Integer
-            Dim a As String = WebBrowser1.Url.ToString
+            Dim url As String = WebBrowser1.Url.ToString
 
             ToolStripComboBoxAddress.BeginUpdate()
             ' The page just shown goes first, so the list is ordered newest first and index 0
             ' matches the browser.
-            ToolStripComboBoxAddress.Items.Insert(0, a)
+            ToolStripComboBoxAddress.Items.Insert(0, url)
             ' Only one entry is dropped, so the list stays at 50 at most only because one entry is
             ' added per navigation.
             If ToolStripComboBoxAddress.Items.Count > 50 Then
@@ -125,7 +125,7 @@ Public Class frmHelpDLG
             ' Walk backwards so RemoveAt does not shift entries not yet checked; index 0 is kept
             ' and older copies of the same address go.
             For i = ToolStripComboBoxAddress.Items.Count - 1 To 0 Step -1
-                If ToolStripComboBoxAddress.Items.Item(i) = a And i > 0 Then
+                If ToolStripComboBoxAddress.Items.Item(i) = url And i > 0 Then
                     ToolStripComboBoxAddress.Items.RemoveAt(i)
                 End If
             Next
