@@ -14,11 +14,11 @@ Public Class frmAbout
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        Dim s As String
-        s = "http://" & Me.LinkLabel1.Text
+        Dim url As String
+        url = "http://" & Me.LinkLabel1.Text
         Me.LinkLabel1.LinkVisited = True
         Try
-            Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(s)
+            Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(url)
             If p IsNot Nothing Then p.Dispose()
         Catch ex As Exception
             System.Windows.Forms.Cursor.Current = Cursors.Default
