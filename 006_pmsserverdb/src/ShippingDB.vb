@@ -92,9 +92,8 @@ Public Class ShippingDB
 
         Try
             cnnection.Open()
-            Dim rtStr As String = selectCmd.ExecuteScalar.ToString
+            Return selectCmd.ExecuteScalar.ToString
 
-            Return rtStr
         Catch ex As Exception
             Dim mess As String = "ShippingDB , Database Error 3"
             Call ErrorMsgWrite.WriteMsg(mess, ex.Message, False)

@@ -678,10 +678,8 @@ Public Class SrvMgr
 
     End Sub
     Function getItemStock(ByVal ItemNumber As String, ByVal LocationTypeID As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet Implements IInventoryForm.getItemStock
-        Dim dSet As DataSet
-        dSet = InvBaseDB.getItemStock(ItemNumber, LocationTypeID, UserID, userS)
+        Return InvBaseDB.getItemStock(ItemNumber, LocationTypeID, UserID, userS)
 
-        Return dSet
 
     End Function
     Function Valuation(ByVal filterBy As String, ByVal valMethod As String, ByVal UserID As Integer, ByVal userS As String) As DataTable Implements IinvReports.Valuation
