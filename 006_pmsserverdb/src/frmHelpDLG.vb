@@ -184,10 +184,10 @@ Public Class frmHelpDLG
 
     Private Sub frmHelpDLG_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         WebBrowser1.Dispose()
-        closeIndex()
+        saveAddressHistory()
     End Sub
 
-    Private Sub closeIndex()
+    Private Sub saveAddressHistory()
         Try
             ' False overwrites the file, so it always holds exactly the current list; write errors
             ' are ignored and the history is not saved.
@@ -227,7 +227,7 @@ Public Class frmHelpDLG
         ' Clearing also empties the saved file at once, not just at close.
         comboEnter = 0
         ToolStripComboBoxAddress.Items.Clear()
-        closeIndex()
+        saveAddressHistory()
         comboEnter = 1
     End Sub
 
