@@ -390,7 +390,7 @@ Public Class frmBackup
 
     Private Sub frmBackup_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         'save form settings
-        saveIndexes()
+        saveBackupSettings()
         backupTimer.Enabled = False
         backupTimer.Dispose()
 
@@ -400,7 +400,7 @@ Public Class frmBackup
     ''' Try, so a failure in one does not skip the other, and errors are ignored so closing never
     ''' fails.
     ''' </summary>
-    Private Sub saveIndexes()
+    Private Sub saveBackupSettings()
         ' save individual form settings
 
         Try
