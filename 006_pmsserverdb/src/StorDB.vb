@@ -9,7 +9,7 @@ Imports rem_gen
 Public Class StorDB
     Public Shared Function verifyLocation(ByVal ItemNumber As String, ByVal Location As String, ByVal UserID As Integer, ByVal userS As String) As DataTable
         'check for a valid location against the item being selected
-        Dim jobsDT As New System.Data.DataTable
+        Dim dtLocations As New System.Data.DataTable
         Dim dbConn As New System.Data.SqlClient.SqlConnection(My.Settings.currentDBStr)
         Try
 
@@ -24,7 +24,7 @@ Public Class StorDB
             da.SelectCommand = command
             ' Fill opens the closed connection itself and closes it again, so the Finally block
             ' only covers an exception raised before Fill returns.
-            da.Fill(jobsDT)
+            da.Fill(dtLocations)
 
         Catch ex As Exception
             Dim msg As String = "StorDB , Database Error 1"
@@ -36,12 +36,12 @@ Public Class StorDB
 
             End If
         End Try
-        Return jobsDT
+        Return dtLocations
 
     End Function
 
     Public Shared Function strLocation(ByVal ItemNumber As String, ByVal SearchString As String, ByVal findWhat As String, ByVal UserID As Integer, ByVal userS As String) As DataTable
-        Dim jobsDT As New System.Data.DataTable
+        Dim dtLocations As New System.Data.DataTable
         Dim dbConn As New System.Data.SqlClient.SqlConnection(My.Settings.currentDBStr)
         Try
 
@@ -54,7 +54,7 @@ Public Class StorDB
 
             command.CommandType = CommandType.StoredProcedure
             da.SelectCommand = command
-            da.Fill(jobsDT)
+            da.Fill(dtLocations)
 
         Catch ex As Exception
             Dim msg As String = "StorDB , Database Error 2"
@@ -66,12 +66,12 @@ Public Class StorDB
 
             End If
         End Try
-        Return jobsDT
+        Return dtLocations
 
     End Function
 
     Public Shared Function indexSeamless(ByVal ItemNumber As String, ByVal Location As String, ByVal Direction As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable
-        Dim jobsDT As New System.Data.DataTable
+        Dim dtLocations As New System.Data.DataTable
         Dim dbConn As New System.Data.SqlClient.SqlConnection(My.Settings.currentDBStr)
         Try
 
@@ -84,7 +84,7 @@ Public Class StorDB
 
             command.CommandType = CommandType.StoredProcedure
             da.SelectCommand = command
-            da.Fill(jobsDT)
+            da.Fill(dtLocations)
 
         Catch ex As Exception
             Dim msg As String = "StorDB , Database Error 3"
@@ -96,7 +96,7 @@ Public Class StorDB
 
             End If
         End Try
-        Return jobsDT
+        Return dtLocations
 
     End Function
 
@@ -105,14 +105,14 @@ Public Class StorDB
     ''' Otherwise the index steps from StartValue in Direction and findWhat is ignored.
     ''' </summary>
     Public Shared Function getLocationIndex(ByVal ItemNumber As String, ByVal Search As Boolean, ByVal StartValue As String, ByVal Direction As Integer, ByVal findWhat As String, ByVal UserID As Integer, ByVal userS As String) As DataTable
-        Dim jobDt As DataTable
+        Dim dtLocations As DataTable
         If Search Then
             ' Returns a copy, so the caller never holds the table that the helper filled.
-            jobDt = strLocation(ItemNumber, StartValue, findWhat, UserID, userS).Copy
-            Return jobDt
+            dtLocations = strLocation(ItemNumber, StartValue, findWhat, UserID, userS).Copy
+            Return dtLocations
         Else
-            jobDt = indexSeamless(ItemNumber, StartValue, Direction, UserID, userS).Copy
-            Return jobDt
+            dtLocations = indexSeamless(ItemNumber, StartValue, Direction, UserID, userS).Copy
+            Return dtLocations
         End If
     End Function
 
