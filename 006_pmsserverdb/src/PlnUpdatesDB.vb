@@ -67,7 +67,7 @@ Public Class PlnUpdatesDB
         Return ds
     End Function
     Public Shared Function loadCurrentWOStatus(ByVal WorkOrderID As String, ByVal UserID As Integer, ByVal userS As String) As DataTable
-        Dim PrintTable As New Data.DataTable
+        Dim dt As New Data.DataTable
 
         Dim Conn As New SqlClient.SqlConnection(My.Settings.currentDBStr)
 
@@ -79,7 +79,7 @@ Public Class PlnUpdatesDB
 
 
         Try
-            da.Fill(PrintTable)
+            da.Fill(dt)
         Catch ex As Exception
             Dim msg As String = "PlnUpdatesDB , Database Error 3 "
             Call WriteMsg(msg, ex.Message, False)
@@ -91,12 +91,12 @@ Public Class PlnUpdatesDB
         End Try
 
 
-        Return PrintTable
+        Return dt
 
 
     End Function
     Public Shared Function loadStockOrderAllocations(ByVal ItemNumber As String, ByVal UserID As Integer, ByVal userS As String) As DataTable
-        Dim PrintTable As New Data.DataTable
+        Dim dt As New Data.DataTable
 
         Dim Conn As New SqlClient.SqlConnection(My.Settings.currentDBStr)
 
@@ -108,7 +108,7 @@ Public Class PlnUpdatesDB
 
 
         Try
-            da.Fill(PrintTable)
+            da.Fill(dt)
         Catch ex As Exception
             Dim msg As String = "PlnUpdatesDB , Database Error 4 "
             Call WriteMsg(msg, ex.Message, False)
@@ -120,7 +120,7 @@ Public Class PlnUpdatesDB
         End Try
 
 
-        Return PrintTable
+        Return dt
 
 
     End Function
@@ -460,7 +460,7 @@ Public Class PlnUpdatesDB
     ''' Returns the raw material lines for ItemNumber, scaled by the procedure to OrderQty.
     ''' </summary>
     Public Shared Function loadWorkOrderSubAssembly(ByVal ItemNumber As String, ByVal OrderQty As Integer, ByVal UserID As Integer, ByVal UserS As String) As DataTable
-        Dim PrintTable As New DataTable
+        Dim dt As New DataTable
 
         Dim Conn As New SqlClient.SqlConnection(My.Settings.currentDBStr)
 
@@ -474,7 +474,7 @@ Public Class PlnUpdatesDB
 
 
         Try
-            da.Fill(PrintTable)
+            da.Fill(dt)
         Catch ex As Exception
             Dim msg As String = "PlnUpdatesDB , Database Error 14 "
             Call WriteMsg(msg, ex.Message, False)
@@ -486,7 +486,7 @@ Public Class PlnUpdatesDB
         End Try
 
 
-        Return PrintTable
+        Return dt
     End Function
 
     ''' <summary>
