@@ -9,13 +9,13 @@ Public Class sjDB
     'Loads all shipping numbers that have not been invoiced yet
     Public Shared Function loadShippingRefs(ByVal UserID As Integer, ByVal userS As String) As DataTable
         Dim conn As New SqlClient.SqlConnection(My.Settings.currentDBStr)
-        Dim cmd As SqlClient.SqlDataAdapter
+        Dim da As SqlClient.SqlDataAdapter
         ' The procedure name runs as a plain text batch with no parameters, because this
         ' constructor leaves CommandType as Text.
-        cmd = New SqlClient.SqlDataAdapter("gl_shippingref_load", conn)
+        da = New SqlClient.SqlDataAdapter("gl_shippingref_load", conn)
         Dim t As New DataTable
         Try
-            cmd.Fill(t)
+            da.Fill(t)
         Catch e As Exception
             ' The failure is logged first, then raised as a ServerException with the original
             ' exception passed along. The number in the text identifies which method failed.
