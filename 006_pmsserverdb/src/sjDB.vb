@@ -13,9 +13,9 @@ Public Class sjDB
         ' The procedure name runs as a plain text batch with no parameters, because this
         ' constructor leaves CommandType as Text.
         da = New SqlClient.SqlDataAdapter("gl_shippingref_load", conn)
-        Dim t As New DataTable
+        Dim dt As New DataTable
         Try
-            da.Fill(t)
+            da.Fill(dt)
         Catch e As Exception
             ' The failure is logged first, then raised as a ServerException with the original
             ' exception passed along. The number in the text identifies which method failed.
@@ -27,7 +27,7 @@ Public Class sjDB
             ' it, and a second Close does nothing.
             If conn IsNot Nothing Then conn.Close()
         End Try
-        Return t
+        Return dt
     End Function
     'Loads invoice details using just the shipping ref that is connected to the order.
     Public Shared Function loadShippingRefDetails(ByVal ShippingrefNo As String, ByVal UserID As Integer, ByVal userS As String) As DataTable
@@ -39,12 +39,12 @@ Public Class sjDB
         cmd.Parameters.Add("@ShippingRefNo", SqlDbType.VarChar, 50).Value = ShippingrefNo
         cmd.CommandType = CommandType.StoredProcedure
         da.SelectCommand = cmd
-        Dim t As New DataTable
+        Dim dt As New DataTable
         Try
-            da.Fill(t)
+            da.Fill(dt)
             ' Returning inside Try still runs Finally, so the connection is closed before the
             ' caller gets the table.
-            Return t
+            Return dt
         Catch e As Exception
             Dim errStr As String = "sjDB , Database Error 2 "
             ErrorMsgWrite.WriteMsg(errStr, e.Message, False)
@@ -70,9 +70,9 @@ Public Class sjDB
         cmd.CommandType = CommandType.StoredProcedure
         da.SelectCommand = cmd
         ' Filling a DataSet adds one table for each result set the procedure returns.
-        Dim t As New DataSet
+        Dim ds As New DataSet
         Try
-            da.Fill(t)
+            da.Fill(ds)
         Catch e As Exception
             Dim errStr As String = "sjDB , Database Error 3 "
             ErrorMsgWrite.WriteMsg(errStr, e.Message, False)
@@ -80,21 +80,21 @@ Public Class sjDB
         Finally
             If conn IsNot Nothing Then conn.Close()
         End Try
-        Return t
+        Return ds
     End Function
     'Loads invoices for Manage Sales Journal Transactions window.
     Public Shared Function salesjournalInvoicesLoad(ByVal fromDate As Date, ByVal tillDate As Date, ByVal UserID As Integer, ByVal userS As String) As DataTable
         Dim conn As New SqlClient.SqlConnection(My.Settings.currentDBStr)
         Dim cmd As SqlClient.SqlCommand
         Dim da As New SqlClient.SqlDataAdapter
-        Dim t As New DataTable
+        Dim dt As New DataTable
         cmd = New SqlClient.SqlCommand("sj_invoices_load", conn)
         cmd.Parameters.Add("@fromDate", SqlDbType.DateTime, 50).Value = fromDate
         cmd.Parameters.Add("@tillDate", SqlDbType.DateTime, 50).Value = tillDate
         cmd.CommandType = CommandType.StoredProcedure
         da.SelectCommand = cmd
         Try
-            da.Fill(t)
+            da.Fill(dt)
         Catch e As Exception
             Dim errStr As String = "sjDB , Database Error 4 "
             ErrorMsgWrite.WriteMsg(errStr, e.Message, False)
@@ -102,12 +102,12 @@ Public Class sjDB
         Finally
             If conn IsNot Nothing Then conn.Close()
         End Try
-        Return t
+        Return dt
     End Function
     'Loads all invoices post and invoced (s/os/bo).
     '[sj_os_invoices_load]
     Public Shared Function osInvoicesLoad(ByVal AccountID As Integer, ByVal tillDays As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet
-        Dim oSet As New DataSet
+        Dim ds As New DataSet
         Dim oConn As New SqlClient.SqlConnection(My.Settings.currentDBStr)
         Try
             Dim cmd As SqlClient.SqlCommand
@@ -117,7 +117,7 @@ Public Class sjDB
             cmd.Parameters.Add("@tillDays", SqlDbType.Int, 10).Value = tillDays
             cmd.CommandType = CommandType.StoredProcedure
             da.SelectCommand = cmd
-            da.Fill(oSet)
+            da.Fill(ds)
         Catch ex As Exception
             Dim errStr As String = "sjDB , Database Error 6 "
             ErrorMsgWrite.WriteMsg(errStr, ex.Message, False)
@@ -125,7 +125,7 @@ Public Class sjDB
         Finally
             If oConn IsNot Nothing Then oConn.Close()
         End Try
-        Return oSet
+        Return ds
     End Function
 
     'Load ledger log + balance
@@ -143,9 +143,9 @@ Public Class sjDB
         cmd.CommandType = CommandType.StoredProcedure
         da.SelectCommand = cmd
 
-        Dim set1 As New DataSet
+        Dim ds As New DataSet
         Try
-            da.Fill(set1)
+            da.Fill(ds)
         Catch e As Exception
             Dim errStr As String = "sjDB , Database Error 7 "
             ErrorMsgWrite.WriteMsg(errStr, e.Message, False)
@@ -153,7 +153,7 @@ Public Class sjDB
         Finally
             If con IsNot Nothing Then con.Close()
         End Try
-        Return set1
+        Return ds
     End Function
     'Loads the balance
     Public Shared Function getBalanceOnly(ByVal AccountID As Integer, ByVal ledger As Integer, ByVal UserID As Integer, ByVal userS As String) As DataTable
@@ -167,8 +167,8 @@ Public Class sjDB
             "where AccountID=@AccountID"
 
         End If
-        Dim t4 As DataTable
-        t4 = New DataTable
+        Dim dt As DataTable
+        dt = New DataTable
         Dim conn As New SqlClient.SqlConnection(My.Settings.currentDBStr)
         Dim da As New SqlClient.SqlDataAdapter
         Dim cmd As SqlClient.SqlCommand
@@ -179,8 +179,8 @@ Public Class sjDB
         cmd.CommandType = CommandType.Text
         da.SelectCommand = cmd
         Try
-            da.Fill(t4)
-            Return t4
+            da.Fill(dt)
+            Return dt
 
         Catch e As Exception
             Dim errStr As String = "sjDB , Database Error 7a "
@@ -209,10 +209,10 @@ Public Class sjDB
 
         cmd.CommandType = CommandType.Text
         da.SelectCommand = cmd
-        Dim t As New DataTable
+        Dim dt As New DataTable
         Try
-            da.Fill(t)
-            Return t
+            da.Fill(dt)
+            Return dt
         Catch e As Exception
             Dim errStr As String = "sjDB , Database Error 8.5 "
             ErrorMsgWrite.WriteMsg(errStr, e.Message, False)
@@ -258,10 +258,10 @@ Public Class sjDB
         cmd.Parameters.Add("@LedgerID", SqlDbType.Int, 50).Value = LedgerID
         cmd.CommandType = CommandType.Text
         da.SelectCommand = cmd
-        Dim t As New DataSet
+        Dim ds As New DataSet
         Try
-            da.Fill(t)
-            Return t
+            da.Fill(ds)
+            Return ds
         Catch e As Exception
             Dim errStr As String = "sjDB , Database Error 8.5 "
             ErrorMsgWrite.WriteMsg(errStr, e.Message, False)
