@@ -155,11 +155,11 @@ Public Class frmUpdateDB
                 ' This re-attaches currentPath\dbName.mdf under dbName. Single-file attach builds
                 ' a new log, so only the .mdf has to exist. A failed attach is logged, and the
                 ' script still runs.
-                Dim pdb As SqlCommand = New SqlCommand("sp_attach_single_file_db", connection)
-                pdb.CommandType = CommandType.StoredProcedure
-                pdb.Parameters.Add("@dbname", SqlDbType.NVarChar).Value = dbName
-                pdb.Parameters.Add("@physname", SqlDbType.NVarChar).Value = currentPath & "\" & dbName & ".mdf"
-                pdb.ExecuteNonQuery()
+                Dim cmdAttach As SqlCommand = New SqlCommand("sp_attach_single_file_db", connection)
+                cmdAttach.CommandType = CommandType.StoredProcedure
+                cmdAttach.Parameters.Add("@dbname", SqlDbType.NVarChar).Value = dbName
+                cmdAttach.Parameters.Add("@physname", SqlDbType.NVarChar).Value = currentPath & "\" & dbName & ".mdf"
+                cmdAttach.ExecuteNonQuery()
 
             Catch ex As SmoException
                 Dim message As String = Me.Text & " ,  Unable to attach target database"
