@@ -176,7 +176,7 @@ Public Class curptDB
     ''' </summary>
     Public Shared Function indexRptByBalance(ByVal Balance As Decimal, ByVal Prefix As Integer, ByVal UserID As Integer, ByVal userS As String) As DataSet
         Const pname As String = "curptDB , Database Error  4"
-        Dim currTable As New DataSet
+        Dim ds As New DataSet
         Dim myConnection As New SqlConnection(My.Settings.currentDBStr)
         Dim myAdapter As New SqlDataAdapter
         Dim myCommand As New SqlCommand("cu_rpt_all_bal", myConnection)
@@ -187,7 +187,7 @@ Public Class curptDB
         myAdapter.SelectCommand = myCommand
 
         Try
-            myAdapter.Fill(currTable)
+            myAdapter.Fill(ds)
         Catch ex As Exception
             Dim pm As String, sm As String
             pm = pname
@@ -199,7 +199,7 @@ Public Class curptDB
                 myConnection.Close()
             End If
         End Try
-        Return currTable
+        Return ds
 
     End Function
 
