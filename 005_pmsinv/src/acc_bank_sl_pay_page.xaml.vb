@@ -1014,7 +1014,7 @@ Public Class acc_bank_sl_pay_page
         txtDiscountPercentage.Background = Brushes.White
         Dim Paid As Decimal
         Dim PaidOK As Decimal = txtInvoicePaidValue.Text
-        Dim discount As String
+        Dim result As String
         Dim disc As Decimal
         Dim totalPaid As Decimal
         Dim totalDiscount As Decimal
@@ -1041,10 +1041,10 @@ Public Class acc_bank_sl_pay_page
         ' user is offered only the remainder. For example, with 500.00 received and 450.00
         ' already allocated, entering 80 offers 50.0000.
         If Paid + PaidOK > CDec(txtTotalPayment.Text) Then
-            discount = System.Windows.Forms.MessageBox.Show("Insufficient Payment - Pay Balance ?   " & Format(CDec(txtTotalPayment.Text) - Paid, "####.0000"), "Customer Payments", System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Question)
+            result = System.Windows.Forms.MessageBox.Show("Insufficient Payment - Pay Balance ?   " & Format(CDec(txtTotalPayment.Text) - Paid, "####.0000"), "Customer Payments", System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Question)
             ' DialogResult.Cancel has the value 2. The result is held in a String and compared
             ' through implicit conversion.
-            If discount = 2 Then
+            If result = 2 Then
                 Exit Sub
             End If
             PaidOK = CDec(txtTotalPayment.Text) - Paid
@@ -1065,8 +1065,8 @@ Public Class acc_bank_sl_pay_page
 
         ' A discount larger than the payment is only warned about, not blocked.
         If disc > PaidOK Then
-            discount = System.Windows.Forms.MessageBox.Show("Discount greater then payment.", "Customer Payments", System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Asterisk)
-            If discount = 2 Then
+            result = System.Windows.Forms.MessageBox.Show("Discount greater then payment.", "Customer Payments", System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Asterisk)
+            If result = 2 Then
                 Exit Sub
             End If
         End If
@@ -1523,21 +1523,21 @@ Public Class acc_bank_sl_pay_page
     ''' </summary>
     Private Sub saveIndexes()
         Try
-            Dim fileName As String
+            Dim searchValue As String
             Dim i As Integer
             Dim rowx As Integer
-            fileName = "0"
+            searchValue = "0"
             rowx = cmbAccountIDs.SelectedIndex
             If rowx >= 0 Then
                 If chkSearchBy.IsChecked = False Then
-                    fileName = dtIndex.Rows(rowx).Item("AccountID")
+                    searchValue = dtIndex.Rows(rowx).Item("AccountID")
                 ElseIf chkSearchBy.IsChecked = True Then
-                    fileName = dtIndex.Rows(rowx).Item("AccountName")
+                    searchValue = dtIndex.Rows(rowx).Item("AccountName")
                 End If
-                If cmbSearchIndex.Items.Contains(fileName) Then
-                    cmbSearchIndex.Items.Remove(fileName)
+                If cmbSearchIndex.Items.Contains(searchValue) Then
+                    cmbSearchIndex.Items.Remove(searchValue)
                 End If
-                cmbSearchIndex.Items.Insert(0, fileName)
+                cmbSearchIndex.Items.Insert(0, searchValue)
             End If
 
             i = 0
