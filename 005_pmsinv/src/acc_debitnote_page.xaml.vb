@@ -111,9 +111,9 @@ Partial Public Class acc_debitnote_page
         End Try
 
         'search value
-        Dim string99 As String = "0"
+        Dim searchValue As String = "0"
         If cmbSearchIndex.Items.Count > 0 Then
-            string99 = cmbSearchIndex.Items.Item(0).ToString
+            searchValue = cmbSearchIndex.Items.Item(0).ToString
         End If
 
         ' The first search runs once, 300 ms after load. The tick sets lf to 1 first, so selection
@@ -126,7 +126,7 @@ Partial Public Class acc_debitnote_page
         AddHandler timer.Tick, Sub(ss, ee)
                                    timer.IsEnabled = False
                                    lf = 1
-                                   findIndex(string99)
+                                   findIndex(searchValue)
                                End Sub
         timer.IsEnabled = True
 
@@ -2380,20 +2380,20 @@ Partial Public Class acc_debitnote_page
         'Saving parameters
         Try
             Dim i As Integer
-            Dim value99 As String = "0"
+            Dim searchValue As String = "0"
 
             i = cmbAccountIDs.SelectedIndex
             If i >= 0 Then
                 If chkSearchBy.IsChecked = False Then
-                    value99 = dtIndex.Rows(i).Item("AccountID")
+                    searchValue = dtIndex.Rows(i).Item("AccountID")
                 ElseIf chkSearchBy.IsChecked = True Then
-                    value99 = dtIndex.Rows(i).Item("AccountName")
+                    searchValue = dtIndex.Rows(i).Item("AccountName")
                 End If
 
-                If cmbSearchIndex.Items.Contains(value99) Then
-                    cmbSearchIndex.Items.Remove(value99)
+                If cmbSearchIndex.Items.Contains(searchValue) Then
+                    cmbSearchIndex.Items.Remove(searchValue)
                 End If
-                cmbSearchIndex.Items.Insert(0, value99)
+                cmbSearchIndex.Items.Insert(0, searchValue)
 
             End If
 
@@ -2401,9 +2401,9 @@ Partial Public Class acc_debitnote_page
             If cmbSearchIndex.Items.Count > 0 Then
                 Dim file As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\" & Name & "index99.txt", False)
 
-                For Each value99 In cmbSearchIndex.Items
-                    If value99 > "" Then
-                        file.WriteLine(value99)
+                For Each searchValue In cmbSearchIndex.Items
+                    If searchValue > "" Then
+                        file.WriteLine(searchValue)
                     End If
                     i = i + 1
                     If i = 25 Then
