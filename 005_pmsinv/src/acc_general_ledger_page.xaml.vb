@@ -580,7 +580,7 @@ Partial Public Class acc_general_ledger_page
         If i < 0 Then
             Exit Function
         End If
-        Dim elb As DataTable = New DataTable
+        Dim dtBalance As DataTable = New DataTable
         Try
             Dim ot As rem_gen.IglAccountsform
             ot = DirectCast(System.Activator.GetObject(GetType(rem_gen.IglAccountsform), locationURI), rem_gen.IglAccountsform)
@@ -589,11 +589,11 @@ Partial Public Class acc_general_ledger_page
 
             dtJour.AccountID = dtIndex.Rows(i).Item("AccountID")
 
-            elb = ot.loadAccountBalance(dtJour, My.Settings.UserID, m_UserS).Copy
+            dtBalance = ot.loadAccountBalance(dtJour, My.Settings.UserID, m_UserS).Copy
 
             ' N2 shows two decimals with group separators. For example, 1234.5 shows as 1,234.50.
-            lblBalance.Text = "Balance   " + elb.Rows(0).Item("BalancePrefix") + "  " + My.Settings.CurrencySymbol + "  " + (CDec(elb.Rows(0).Item("Balance"))).ToString("N2")
-            Return CDec(elb.Rows(0).Item("Balance"))
+            lblBalance.Text = "Balance   " + dtBalance.Rows(0).Item("BalancePrefix") + "  " + My.Settings.CurrencySymbol + "  " + (CDec(dtBalance.Rows(0).Item("Balance"))).ToString("N2")
+            Return CDec(dtBalance.Rows(0).Item("Balance"))
 
         Catch ex As Exception
             Dim s As String = Title + ",  Error - unable to load account balance "
