@@ -1044,7 +1044,7 @@ Public Class acc_bank_sl_pay_page
             result = System.Windows.Forms.MessageBox.Show("Insufficient Payment - Pay Balance ?   " & Format(CDec(txtTotalPayment.Text) - Paid, "####.0000"), "Customer Payments", System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Question)
             ' DialogResult.Cancel has the value 2. The result is held in a String and compared
             ' through implicit conversion.
-            If result = 2 Then
+            If result = System.Windows.Forms.DialogResult.Cancel Then
                 Exit Sub
             End If
             PaidOK = CDec(txtTotalPayment.Text) - Paid
@@ -1066,7 +1066,7 @@ Public Class acc_bank_sl_pay_page
         ' A discount larger than the payment is only warned about, not blocked.
         If disc > PaidOK Then
             result = System.Windows.Forms.MessageBox.Show("Discount greater then payment.", "Customer Payments", System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Asterisk)
-            If result = 2 Then
+            If result = System.Windows.Forms.DialogResult.Cancel Then
                 Exit Sub
             End If
         End If
@@ -1234,7 +1234,7 @@ Public Class acc_bank_sl_pay_page
         cl = System.Windows.Forms.MessageBox.Show("Post Payment to Journal?", "Customer Payments", System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Question)
         ' A MessageBox result of 1 is DialogResult.OK. Any other answer leaves the allocation
         ' untouched.
-        If cl = 1 Then
+        If cl = System.Windows.Forms.DialogResult.OK Then
             ' txtCaptionText doubles as the page's payment state. The text values "Preview",
             ' "Payment", "ReversePayment", "UseBalance" and "Payment Saved" are compared
             ' literally throughout, so renaming a caption changes behaviour.
@@ -1268,7 +1268,7 @@ Public Class acc_bank_sl_pay_page
             Dim result As String
             If Paid = 0 Then
                 result = System.Windows.Forms.MessageBox.Show("No invoices were selected", "Customer Payments", System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Question)
-                If result = 2 Then
+                If result = System.Windows.Forms.DialogResult.Cancel Then
                     Exit Sub
                 End If
             End If
@@ -1280,13 +1280,13 @@ Public Class acc_bank_sl_pay_page
             End If
             If Paid < CDec(txtTotalPayment.Text) Then
                 result = System.Windows.Forms.MessageBox.Show("Invoices paid less than payment value.", "Customer Payments", System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Question)
-                If result = 2 Then
+                If result = System.Windows.Forms.DialogResult.Cancel Then
                     Exit Sub
                 End If
             End If
             If Paid < discount Then
                 result = System.Windows.Forms.MessageBox.Show("Invoices paid less than discount.", "Customer Payments", System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Asterisk)
-                If result = 2 Then
+                If result = System.Windows.Forms.DialogResult.Cancel Then
                     Exit Sub
                 End If
             End If
