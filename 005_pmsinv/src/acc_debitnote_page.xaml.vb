@@ -1593,7 +1593,7 @@ Partial Public Class acc_debitnote_page
 
         Dim result As String = Forms.MessageBox.Show("Save debit note details?", Title, MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
         ' DialogResult.OK has the value 1; any other answer cancels.
-        If result <> 1 Then
+        If result <> Forms.DialogResult.OK Then
             Exit Sub
         Else
             txtNotes.Background = Media.Brushes.White
@@ -2085,7 +2085,7 @@ Partial Public Class acc_debitnote_page
 
         Dim result As String = Forms.MessageBox.Show("Save preview ? ", Title, MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
 
-        If result = 1 Then
+        If result = Forms.DialogResult.OK Then
 
             Dim i As Integer = cmbAccountIDs.SelectedIndex
             If i < 0 Then Exit Sub
