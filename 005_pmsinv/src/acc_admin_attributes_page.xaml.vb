@@ -423,7 +423,7 @@ Class acc_admin_attributes_page
         ' Only the OK result, whose value is 1, continues. Cancel or closing the box leaves the
         ' data unchanged.
         i = CType(MessageBox.Show("Update Value?", Title, MessageBoxButton.OKCancel, MessageBoxImage.Question), String)
-        If i <> 1 Then Return
+        If i <> MessageBoxResult.OK Then Return
 
         Try
             If Me.txtSelectedItem.Text = "" Then
@@ -498,7 +498,7 @@ Class acc_admin_attributes_page
 
         ' The same OK value of 1 is required here, so delete also needs explicit confirmation.
         i = CType(MsgBox("Delete Attribute?", MsgBoxStyle.OkCancel, Me.Title), String)
-        If i <> 1 Then Return
+        If i <> MsgBoxResult.Ok Then Return
 
         Try
 
