@@ -781,7 +781,7 @@ Partial Public Class acc_bank_exp_page
         Dim Answer As String
         Answer = MsgBox("Delete Template?", MsgBoxStyle.OkCancel, Me.Title)
         ' MsgBoxResult.OK is 1. Cancel returns 2 and skips the delete.
-        If Answer = 1 Then
+        If Answer = MsgBoxResult.Ok Then
             Try
                 Dim jnrl As IcJgJ
                 jnrl = Activator.GetObject(GetType(IcJgJ), locationURI)
