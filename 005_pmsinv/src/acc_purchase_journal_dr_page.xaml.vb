@@ -55,7 +55,7 @@ Partial Public Class acc_purchase_journal_dr_page
 
     Private Sub mnuConnect_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim conn = New frmAdmin
-        If conn.ShowDialog() = 1 Then
+        If conn.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
         End If
         conn.Dispose()
     End Sub
