@@ -767,7 +767,7 @@ Partial Public Class acc_bank_exp_page
         Try
             Dim jnrl As IcJgJ
             jnrl = Activator.GetObject(GetType(IcJgJ), locationURI)
-            Return jnrl.GJTrnID(CType(Template, Integer), My.Settings.UserID, m_UserS)
+            Return jnrl.GJTrnID(Template, My.Settings.UserID, m_UserS)
 
         Catch ex As Exception
             Dim errorMsg As String = Me.Title & " Unable to get transaction ID."
@@ -785,12 +785,12 @@ Partial Public Class acc_bank_exp_page
             Try
                 Dim jnrl As IcJgJ
                 jnrl = Activator.GetObject(GetType(IcJgJ), locationURI)
-                jnrl.deleteTemplate(2, dtTempIndex.Rows(CType(cmbTemplate.SelectedIndex, Integer)).Item("TransactionNo"), My.Settings.UserID, m_UserS)
+                jnrl.deleteTemplate(2, dtTempIndex.Rows(cmbTemplate.SelectedIndex).Item("TransactionNo"), My.Settings.UserID, m_UserS)
                 ' These remove the same position from the combo and from dtTempIndex. Combo index
                 ' i must keep pointing at row i, which supplies the TransactionNo.
                 lf = 0
                 Dim cindx As Integer = cmbTemplate.SelectedIndex
-                cmbTemplate.Items.RemoveAt(CType(cindx, Integer))
+                cmbTemplate.Items.RemoveAt(cindx)
                 dtTempIndex.Rows.RemoveAt(cindx)
                 lf = 1
             Catch ex As Exception
@@ -840,7 +840,7 @@ Partial Public Class acc_bank_exp_page
             jsrw = Activator.GetObject(GetType(IcJgJ), locationURI)
             ' A new table replaces dtPreview, so any unsaved rows are discarded and later edits
             ' apply to the template's rows.
-            dtPreview = jsrw.loadGJTemplate(2, dtTempIndex.Rows(CType(cmbTemplate.SelectedIndex, Integer)).Item("TransactionNo"), My.Settings.UserID, m_UserS).Copy
+            dtPreview = jsrw.loadGJTemplate(2, dtTempIndex.Rows(cmbTemplate.SelectedIndex).Item("TransactionNo"), My.Settings.UserID, m_UserS).Copy
             For dtRow As Integer = 0 To dtPreview.Rows.Count - 1
                 ' The tax stored with a template is not used. It is recalculated from Value and
                 ' TaxRate using the same tax-inclusive formula as modifyPreview, so 230 at 15%
