@@ -233,7 +233,7 @@ Class acc_admin_attributes_page
         e.Handled = True
 
     End Sub
-    Private Function adminGLAttributesert(ByVal Attribute As String, ByVal Type As String, ByVal CodeID1 As Integer, _
+    Private Function adminGLAttributeInsert(ByVal Attribute As String, ByVal Type As String, ByVal CodeID1 As Integer, _
                                             ByVal CodeID2 As Integer) As Boolean
         Try
             Me.Cursor = Cursors.Wait
@@ -398,7 +398,7 @@ Class acc_admin_attributes_page
                         Return
                     End If
                 Next
-                If adminGLAttributesert(Me.txtSelectedItem.Text, "gl_defaults", 0, 0) = False Then Return
+                If adminGLAttributeInsert(Me.txtSelectedItem.Text, "gl_defaults", 0, 0) = False Then Return
 
             End If
             ' Reloading from the server makes the new entry appear with the ID the server
