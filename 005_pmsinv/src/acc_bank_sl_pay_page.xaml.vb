@@ -1074,9 +1074,9 @@ Public Class acc_bank_sl_pay_page
             txtInvoicePaidValue.Text = CDec(txtTotalPayment.Text) - Paid
             ' An invoice already allocated in this session is accumulated into its existing
             ' dtTotals row instead of getting a second row.
-            If adjustdtSuppInvoicesPaidIfPreviouslyPaid(disc, PaidOK) Then
+            If adjustdtCustInvoicesPaidIfPreviouslyPaid(disc, PaidOK) Then
             Else
-                addTodtSuppInvoicesPaid(disc, PaidOK)
+                addTodtCustInvoicesPaid(disc, PaidOK)
             End If
             For i = 0 To dtTotals.Rows.Count - 1
                 totalPaid = CDec(dtTotals.Rows(i).Item("TotalPaid") + totalPaid)
@@ -1110,9 +1110,9 @@ Public Class acc_bank_sl_pay_page
     ''' <summary>
     ''' Finds the dtTotals row for the selected invoice's TransactionID and adds this payment
     ''' and discount to it, rounding to 4 places. It returns False when the invoice has not yet
-    ''' been allocated, leaving the row to be created by addTodtSuppInvoicesPaid.
+    ''' been allocated, leaving the row to be created by addTodtCustInvoicesPaid.
     ''' </summary>
-    Private Function adjustdtSuppInvoicesPaidIfPreviouslyPaid(discount As Decimal, amtPaid As Decimal) As Boolean
+    Private Function adjustdtCustInvoicesPaidIfPreviouslyPaid(discount As Decimal, amtPaid As Decimal) As Boolean
         Dim cntr As Integer = 0
         Dim Sjr As Integer = dgvPreview.SelectedRows(0).Cells("TransactionID").Value
         For cntr = 0 To dtTotals.Rows.Count - 1
@@ -1136,7 +1136,7 @@ Public Class acc_bank_sl_pay_page
     ''' Creates the dtTotals row for a newly allocated invoice. It is inserted at index 0 so the
     ''' newest allocation is shown and selected first in cmbInvoices.
     ''' </summary>
-    Private Function addTodtSuppInvoicesPaid(discount As Decimal, amtPaid As Decimal) As Boolean
+    Private Function addTodtCustInvoicesPaid(discount As Decimal, amtPaid As Decimal) As Boolean
         Dim Sjr As Integer = dgvPreview.SelectedRows(0).Cells("TransactionID").Value
         Dim rowS As DataRow
         rowS = dtTotals.NewRow
