@@ -414,7 +414,7 @@ Class acc_admin_attributes_page
     End Sub
 
     Private Sub btnUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim i As String
+        Dim answer As String
         If My.Settings.UserType <> 2 Then
             MessageBox.Show("You do not have permission for this action", Title, MessageBoxButton.OK, MessageBoxImage.Information)
             Return
@@ -422,8 +422,8 @@ Class acc_admin_attributes_page
 
         ' Only the OK result, whose value is 1, continues. Cancel or closing the box leaves the
         ' data unchanged.
-        i = CType(MessageBox.Show("Update Value?", Title, MessageBoxButton.OKCancel, MessageBoxImage.Question), String)
-        If i <> MessageBoxResult.OK Then Return
+        answer = CType(MessageBox.Show("Update Value?", Title, MessageBoxButton.OKCancel, MessageBoxImage.Question), String)
+        If answer <> MessageBoxResult.OK Then Return
 
         Try
             If Me.txtSelectedItem.Text = "" Then
@@ -490,15 +490,15 @@ Class acc_admin_attributes_page
     End Sub
 
     Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim i As String
+        Dim answer As String
         If My.Settings.UserType <> 2 Then
             MessageBox.Show("You do not have permission for this action", Title, MessageBoxButton.OK, MessageBoxImage.Information)
             Return
         End If
 
         ' The same OK value of 1 is required here, so delete also needs explicit confirmation.
-        i = CType(MsgBox("Delete Attribute?", MsgBoxStyle.OkCancel, Me.Title), String)
-        If i <> MsgBoxResult.Ok Then Return
+        answer = CType(MsgBox("Delete Attribute?", MsgBoxStyle.OkCancel, Me.Title), String)
+        If answer <> MsgBoxResult.Ok Then Return
 
         Try
 
