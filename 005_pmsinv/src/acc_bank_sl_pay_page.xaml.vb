@@ -527,15 +527,15 @@ Public Class acc_bank_sl_pay_page
 
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-            Dim glObject As rem_gen.IadminCustomer = CType(Activator.GetObject(GetType(rem_gen.IadminCustomer), locationURI), rem_gen.IadminCustomer)
+            Dim adminCustomer As rem_gen.IadminCustomer = CType(Activator.GetObject(GetType(rem_gen.IadminCustomer), locationURI), rem_gen.IadminCustomer)
             Dim dtSearch As New DataTable
             Dim i As Integer
             i = cmbAccountIDs.SelectedIndex
             If i < 0 Then Exit Function
             If chkSearchBy.IsChecked = False Then
-                dtSearch = glObject.indexNext(dtIndex.Rows(i).Item("AccountID"), dir, 0, My.Settings.UserID, m_UserS).Copy
+                dtSearch = adminCustomer.indexNext(dtIndex.Rows(i).Item("AccountID"), dir, 0, My.Settings.UserID, m_UserS).Copy
             ElseIf chkSearchBy.IsChecked = True Then
-                dtSearch = glObject.indexNext(dtIndex.Rows(i).Item("AccountName"), dir, 1, My.Settings.UserID, m_UserS).Copy
+                dtSearch = adminCustomer.indexNext(dtIndex.Rows(i).Item("AccountName"), dir, 1, My.Settings.UserID, m_UserS).Copy
             End If
             If dtSearch.Rows.Count > 0 Then
                 ' lf is set to 0 while the account list is rebuilt, so SelectionChanged does
@@ -620,17 +620,17 @@ Public Class acc_bank_sl_pay_page
     Private Sub findIndex(FindString As String)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         Try
-            Dim glObject As rem_gen.IadminCustomer = CType(Activator.GetObject(GetType(rem_gen.IadminCustomer), locationURI), rem_gen.IadminCustomer)
+            Dim adminCustomer As rem_gen.IadminCustomer = CType(Activator.GetObject(GetType(rem_gen.IadminCustomer), locationURI), rem_gen.IadminCustomer)
             Dim dt As New DataTable
             If chkSearchBy.IsChecked = True Then
-                dt = glObject.indexFind(1, FindString, 1, My.Settings.UserID, m_UserS).Copy
+                dt = adminCustomer.indexFind(1, FindString, 1, My.Settings.UserID, m_UserS).Copy
             ElseIf chkSearchBy.IsChecked = False Then
                 Dim idValue As Long
                 If Not Long.TryParse(FindString, idValue) Then
                     System.Windows.Forms.MessageBox.Show("Value must be a whole number", "Index Search", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk)
                     Exit Sub
                 End If
-                dt = glObject.indexFind(0, FindString, 1, My.Settings.UserID, m_UserS).Copy
+                dt = adminCustomer.indexFind(0, FindString, 1, My.Settings.UserID, m_UserS).Copy
             End If
             If dt.Rows.Count > 0 Then
                 dtIndex.Clear()
@@ -1230,11 +1230,11 @@ Public Class acc_bank_sl_pay_page
             System.Windows.Forms.MessageBox.Show("Clear previous transaction", "Customer Payments", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk)
             Exit Sub
         End If
-        Dim cl As String
-        cl = System.Windows.Forms.MessageBox.Show("Post Payment to Journal?", "Customer Payments", System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Question)
+        Dim answer As String
+        answer = System.Windows.Forms.MessageBox.Show("Post Payment to Journal?", "Customer Payments", System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Question)
         ' A MessageBox result of 1 is DialogResult.OK. Any other answer leaves the allocation
         ' untouched.
-        If cl = System.Windows.Forms.DialogResult.OK Then
+        If answer = System.Windows.Forms.DialogResult.OK Then
             ' txtCaptionText doubles as the page's payment state. The text values "Preview",
             ' "Payment", "ReversePayment", "UseBalance" and "Payment Saved" are compared
             ' literally throughout, so renaming a caption changes behaviour.
