@@ -554,7 +554,7 @@ Partial Public Class acc_bank_pl_pay_page
 
         Try
             Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
-            Dim ABSforms As rem_gen.IadminSupplier = CType(Activator.GetObject(GetType(rem_gen.IadminSupplier), locationURI), rem_gen.IadminSupplier)
+            Dim adminSupplier As rem_gen.IadminSupplier = CType(Activator.GetObject(GetType(rem_gen.IadminSupplier), locationURI), rem_gen.IadminSupplier)
 
             Dim dtData As New DataTable
             Dim idx As Integer
@@ -570,9 +570,9 @@ Partial Public Class acc_bank_pl_pay_page
                 idx = cmbAccountIDs.Items.Count - 1
             End If
             If chkSearchBy.IsChecked = False Then
-                dtData = ABSforms.indexNext(dtIndex.Rows(idx).Item("AccountID"), dir, 0, My.Settings.UserID, m_UserS).Copy
+                dtData = adminSupplier.indexNext(dtIndex.Rows(idx).Item("AccountID"), dir, 0, My.Settings.UserID, m_UserS).Copy
             ElseIf chkSearchBy.IsChecked = True Then
-                dtData = ABSforms.indexNext(dtIndex.Rows(idx).Item("AccountName"), dir, 1, My.Settings.UserID, m_UserS).Copy
+                dtData = adminSupplier.indexNext(dtIndex.Rows(idx).Item("AccountName"), dir, 1, My.Settings.UserID, m_UserS).Copy
             End If
 
             If dtData.Rows.Count > 0 Then
@@ -663,20 +663,20 @@ Partial Public Class acc_bank_pl_pay_page
 
         Try
 
-            Dim ABSforms As rem_gen.IadminSupplier = CType(Activator.GetObject(GetType(rem_gen.IadminSupplier), locationURI), rem_gen.IadminSupplier)
+            Dim adminSupplier As rem_gen.IadminSupplier = CType(Activator.GetObject(GetType(rem_gen.IadminSupplier), locationURI), rem_gen.IadminSupplier)
 
             Dim dtData As New DataTable
             Dim i As Integer
 
             If chkSearchBy.IsChecked = True Then
-                dtData = ABSforms.indexFind(1, FindString, 1, My.Settings.UserID, m_UserS).Copy
+                dtData = adminSupplier.indexFind(1, FindString, 1, My.Settings.UserID, m_UserS).Copy
             ElseIf chkSearchBy.IsChecked = False Then
                 ' ID search needs a number. Name search passes any text.
                 If Not IsNumeric(FindString) Then
                     Windows.Forms.MessageBox.Show("Value must be a whole number", "Index Search", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
                     Exit Sub
                 End If
-                dtData = ABSforms.indexFind(0, FindString, 1, My.Settings.UserID, m_UserS).Copy
+                dtData = adminSupplier.indexFind(0, FindString, 1, My.Settings.UserID, m_UserS).Copy
             End If
 
             If dtData.Rows.Count > 0 Then
@@ -918,7 +918,7 @@ Partial Public Class acc_bank_pl_pay_page
         Try
             dsInvoices.Clear()
             Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
-            Dim HDAforms As rem_gen.Ipj = CType(Activator.GetObject(GetType(rem_gen.Ipj), locationURI), rem_gen.Ipj)
+            Dim purchaseJournal As rem_gen.Ipj = CType(Activator.GetObject(GetType(rem_gen.Ipj), locationURI), rem_gen.Ipj)
             i = cmbAccountIDs.SelectedIndex
             If i < 0 Then Exit Function
             Dim glExtTrans As New rem_gen.glExtTransactionsdata
@@ -939,7 +939,7 @@ Partial Public Class acc_bank_pl_pay_page
             ' The ageing filter is 0, 30, 60 or 90 days, taken from the checked radio button.
             glExtTrans.intEntity = invoicedays
             glExtTrans.AccountID = dtIndex.Rows(i).Item("AccountID")
-            dsInvoices = HDAforms.loadOsInvoices(glExtTrans, My.Settings.UserID, m_UserS).Copy
+            dsInvoices = purchaseJournal.loadOsInvoices(glExtTrans, My.Settings.UserID, m_UserS).Copy
 
             If dsInvoices.Tables.Count = 0 Then Return False
             ' The hidden ColumnMapping keeps TransactionID out of column mapping, while the grid
