@@ -149,12 +149,12 @@ Partial Public Class acc_gl_main_post_page
     Private Sub trialBalSheetLedgerPost()
         Try
 
-            Dim MyIBse As Iaccounts_rpt = CType(Activator.GetObject(GetType(Iaccounts_rpt), locationURI), rem_gen.Iaccounts_rpt)
+            Dim accountsRpt As Iaccounts_rpt = CType(Activator.GetObject(GetType(Iaccounts_rpt), locationURI), rem_gen.Iaccounts_rpt)
             Dim dsJr As New DataSet
 
             ' The result must hold at least two tables: table 0 goes to lvJr and table 1 to lv1.
             ' With fewer tables, the error is reported through the catch below.
-            dsJr = MyIBse.trialBalSheetLedgerPost1(My.Settings.UserID, m_UserS).Copy
+            dsJr = accountsRpt.trialBalSheetLedgerPost1(My.Settings.UserID, m_UserS).Copy
 
             ' The DataContext is cleared first because Items.Clear throws while ItemsSource is
             ' bound. Emptying the context leaves the binding with no source, so the clear is
