@@ -392,7 +392,7 @@ Partial Public Class acc_main_page
             dtChartData = dk.AgeingInvoicesLoad(AccountID, 99, My.Settings.UserID, m_UserS).Copy
 
             Dim measure As DataColumn = Nothing
-            Dim seriess As New List(Of DataColumn)()
+            Dim series As New List(Of DataColumn)()
 
             ' The "Days" column becomes the category axis and every other column becomes a series,
             ' in column order. If no column is named "Days", measure is passed as Nothing.
@@ -400,11 +400,11 @@ Partial Public Class acc_main_page
                 If col.ColumnName = "Days" Then
                     measure = col
                 Else
-                    seriess.Add(col)
+                    series.Add(col)
                 End If
             Next
 
-            Dim dataSource As IChartDataSource = New DataTableDataSource(dtChartData, DataOrientation.Columns, measure, seriess, "{0}")
+            Dim dataSource As IChartDataSource = New DataTableDataSource(dtChartData, DataOrientation.Columns, measure, series, "{0}")
             m_ChartControl.Charts(0).LoadData(dataSource, False, True)
 
             ' Layout settings are applied after LoadData and before Draw, so the drawn chart
