@@ -540,12 +540,12 @@ Partial Public Class acc_bank_main_page
         Dim myData As New rem_gen.glExtTransactionsdata
         ' The placeholder row sends AccountID 0.
         myData.AccountID = dtGLBankFilter.Rows(cmbBankAccount.SelectedIndex)("AccountID")
-        Dim dtTransIndex1 As New DataTable
-        dtTransIndex1 = remObject.loadAccountBalance(myData, My.Settings.UserID, m_UserS).Copy
-        If dtTransIndex1.Rows.Count = 1 Then
+        Dim dtBalance As New DataTable
+        dtBalance = remObject.loadAccountBalance(myData, My.Settings.UserID, m_UserS).Copy
+        If dtBalance.Rows.Count = 1 Then
             ' E.g. prefix "Dr", symbol "$" and balance 1234.5 give "Account Balance: Dr $
             ' 1,234.50"; N2 uses the current culture's separators.
-            lblBalance.Text = "Account Balance: " + dtTransIndex1.Rows(0)("BalancePrefix") + " " + My.Settings.CurrencySymbol + " " + CDec(dtTransIndex1.Rows(0)("Balance")).ToString("N2")
+            lblBalance.Text = "Account Balance: " + dtBalance.Rows(0)("BalancePrefix") + " " + My.Settings.CurrencySymbol + " " + CDec(dtBalance.Rows(0)("Balance")).ToString("N2")
         Else
             lblBalance.Text = "Account Balance:  Not Available"
         End If
