@@ -341,12 +341,12 @@ Partial Public Class acc_creditnote_page
         rightmargin = rightmargin + 65
         Dim logoleft As Single
         logoleft = rightmargin + 75
-        Dim dt1 As New DataTable
+        Dim dtLogo As New DataTable
         Dim bse1 As New Bse
-        dt1 = bse1.loadLogo(My.Settings.AccountID, My.Settings.UserID, m_UserS).Copy
-        If dt1.Rows.Count > 0 Then
-            If Not IsDBNull(dt1.Rows(0).Item("Logo")) Then
-                Dim logoBytes As Byte() = DirectCast(dt1.Rows(0).Item("Logo"), Byte())
+        dtLogo = bse1.loadLogo(My.Settings.AccountID, My.Settings.UserID, m_UserS).Copy
+        If dtLogo.Rows.Count > 0 Then
+            If Not IsDBNull(dtLogo.Rows(0).Item("Logo")) Then
+                Dim logoBytes As Byte() = DirectCast(dtLogo.Rows(0).Item("Logo"), Byte())
 
                 ' Image.FromStream needs its stream to stay open while the image is in use, so the
                 ' MemoryStream is left open until the image has been drawn.
