@@ -247,7 +247,7 @@ Public Class frmPlantSetUp
                 ' After the removal the binding manager has moved, so rebind the toolbar and
                 ' reload the notes for the new position.
                 indexBind()
-                lf()
+                loadPlantDetails()
                 txtPlantName.Focus()
 
             Catch ex As Exception
@@ -259,7 +259,7 @@ Public Class frmPlantSetUp
 
     End Sub
 
-    Private Sub lf()
+    Private Sub loadPlantDetails()
         Dim Plantregister As Integer
 
         Try
@@ -368,7 +368,7 @@ Public Class frmPlantSetUp
             'go to last plant (newly created)
             bmbPlantIndex.Position = (dtpltCache.Rows.Count - 1)
             indexBind()
-            lf()
+            loadPlantDetails()
             defaultFormSetUp()
             ' Clear the OK left from validation so that a modally shown form stays open after a
             ' create.
@@ -498,7 +498,7 @@ Public Class frmPlantSetUp
         ' remote call.
         If Me.TabControlPlantDetails.SelectedTab.Name = "TabPagePlantDetails" Then
             'Plant information details
-            lf()
+            loadPlantDetails()
         End If
     End Sub
 
