@@ -34,7 +34,7 @@ Public Class frmSelectSuppGLAccountDialog
 
         ' The recent numbers are loaded before the saved AccID is put in the box, and findIndex
         ' then looks that account up.
-        Call loadInvStat99()
+        Call loadRecentSearches()
 
         Try
             Dim regKey As Microsoft.Win32.RegistryKey
@@ -70,7 +70,7 @@ Public Class frmSelectSuppGLAccountDialog
         toolTip.SetToolTip(Me.RadioName, "Scroll by AccountName when highlighted")
     End Sub
 
-    Private Function loadInvStat99() As Boolean
+    Private Function loadRecentSearches() As Boolean
         Try
             Dim sr As New System.IO.StreamReader(My.Application.Info.DirectoryPath & "\gl_su_index99.txt", True)
             Dim s As String
@@ -87,7 +87,7 @@ Public Class frmSelectSuppGLAccountDialog
             Dim strError As String = Me.Text & " , Error  - " & "Unable to read saved values "
 
             Call ErrorMsgWrite.WriteMsg(strError, ex.Message, False)
-            loadInvStat99 = False
+            loadRecentSearches = False
             Exit Function
         End Try
 
