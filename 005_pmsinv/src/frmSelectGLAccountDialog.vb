@@ -86,13 +86,13 @@ Public Class frmSelectGLAccountDialog
         Try
             ' Recently used account numbers, one per line. A missing or unreadable file is logged
             ' and the combo starts empty.
-            Dim staticReader99 As New System.IO.StreamReader(My.Application.Info.DirectoryPath & "\gl_acc_index99.txt", True)
+            Dim historyReader As New System.IO.StreamReader(My.Application.Info.DirectoryPath & "\gl_acc_index99.txt", True)
             Me.cmbAccountID.BeginUpdate()
-            Do While staticReader99.Peek <> -1
-                Me.cmbAccountID.Items.Add(staticReader99.ReadLine)
+            Do While historyReader.Peek <> -1
+                Me.cmbAccountID.Items.Add(historyReader.ReadLine)
             Loop
             Me.cmbAccountID.EndUpdate()
-            staticReader99.Close()
+            historyReader.Close()
         Catch ex As Exception
             Dim strError As String = Me.Text & " , Error  - Unable to read saved values "
             ErrorMsgWrite.WriteMsg(strError, ex.Message, False)
@@ -274,14 +274,14 @@ Public Class frmSelectGLAccountDialog
         Try
             ' With an empty list the file is left as it was, not truncated.
             If Me.cmbAccountID.Items.Count > 0 Then
-                Dim staticWriter99 As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\gl_acc_index99.txt", False)
+                Dim historyWriter As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\gl_acc_index99.txt", False)
                 Dim anyString As String
                 For Each anyString In Me.cmbAccountID.Items
                     If anyString > "" Then
-                        staticWriter99.WriteLine(anyString)
+                        historyWriter.WriteLine(anyString)
                     End If
                 Next
-                staticWriter99.Close()
+                historyWriter.Close()
             End If
         Catch ex As Exception
 
