@@ -336,7 +336,7 @@ Partial Public Class import_item_locs_page
             ' changing only binding.DataSource.
             binding.DataSource = dtRecords
             dgv1.DataSource = binding
-            setCaptionttext()
+            setCaptionText()
 
         Catch ex As Exception
             Dim strMsg As String = Title & " , Error  - unable to set table schema details."
@@ -425,7 +425,7 @@ Partial Public Class import_item_locs_page
             ' key are named after the page name.
             If My.Computer.FileSystem.FileExists(My.Application.Info.DirectoryPath & "\" & Me.Name & ".xml") Then
                 dtRecords.ReadXml(My.Application.Info.DirectoryPath & "\" & Me.Name & ".xml")
-                setCaptionttext()
+                setCaptionText()
             End If
         Catch ex As Exception
             Dim strMsg As String = "Refresh , Error  - unable to read saved preview file"
@@ -476,10 +476,10 @@ Partial Public Class import_item_locs_page
         If nr > 0 AndAlso nr <= dgv1.Rows.Count Then
             dgv1.FirstDisplayedScrollingRowIndex = nr - 1
             dgv1.CurrentCell = dgv1.Rows(nr - 1).Cells(0)
-            setCaptionttext()
+            setCaptionText()
         End If
     End Sub
-    Private Sub setCaptionttext()
+    Private Sub setCaptionText()
         Try
             lblEmailStatus.Text = "Status: New"
             '= Get the count of errors
@@ -675,7 +675,7 @@ Partial Public Class import_item_locs_page
         ' committed and checked.
         dtRecords.AcceptChanges()
         validate()
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
     Private Sub btnValidateAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -786,7 +786,7 @@ Partial Public Class import_item_locs_page
             Return False
         End Try
         dtRecords.AcceptChanges()
-        setCaptionttext()
+        setCaptionText()
         Return True
     End Function
     Private Sub btnModifyWarehouse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -812,13 +812,13 @@ Partial Public Class import_item_locs_page
     End Sub
 
     Private Sub dgv1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dgv1.Click
-        setCaptionttext()
+        setCaptionText()
     End Sub
     Private Sub btnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If dgv1.SelectedRows.Count > 0 Then
             If dgv1.SelectedRows.Item(0).Index < (dgv1.Rows.Count - 1) Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex + 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
     End Sub
@@ -826,14 +826,14 @@ Partial Public Class import_item_locs_page
         If dgv1.SelectedRows.Count > 0 Then
             If dgv1.SelectedRows.Item(0).Index > 0 Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex - 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
 
     End Sub
     Private Sub btnClearAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         dtRecords.Clear()
-        setCaptionttext()
+        setCaptionText()
 
     End Sub
     Private Sub btnRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -843,7 +843,7 @@ Partial Public Class import_item_locs_page
         If dgv1.SelectedRows.Item(0).IsNewRow Then Exit Sub
         dgv1.Rows.RemoveAt(dgv1.SelectedRows.Item(0).Index)
         dtRecords.AcceptChanges()
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
     '= New item std entry techniques
@@ -981,7 +981,7 @@ Partial Public Class import_item_locs_page
             dtRecords.Rows.InsertAt(dr, 0)
             dtRecords.AcceptChanges()
             dgv1.CurrentCell = dgv1.Rows(0).Cells(0)
-            setCaptionttext()
+            setCaptionText()
         Catch ex As Exception
             Dim strMsg As String = Title & " , Error  - unable to load single item."
             WriteMsg(strMsg, ex.Message, True)
@@ -989,7 +989,7 @@ Partial Public Class import_item_locs_page
     End Sub
     Private Sub dgv1_Sorted(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgv1.Sorted
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        setCaptionttext()
+        setCaptionText()
     End Sub
     Private Sub dataGridView1_DefaultValuesNeeded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles dgv1.DefaultValuesNeeded
         Dim index As Integer = cmbWarehouses.SelectedIndex
@@ -1044,7 +1044,7 @@ Partial Public Class import_item_locs_page
             End Try
             lblEmailStatus.Text = "Saved"
         End If
-        setCaptionttext()
+        setCaptionText()
     End Sub
 #End Region
 #Region "Cleanup"
@@ -1113,7 +1113,7 @@ Partial Public Class import_item_locs_page
                 ' Validate clears the errors.
                 dtRecords.Rows(i).SetColumnError("Location", "No stock location")
             Next
-            setCaptionttext()
+            setCaptionText()
         Catch ex As Exception
             Dim strMsg As String = Title & " , Error  - unable to load data."
             WriteMsg(strMsg, ex.Message, True)

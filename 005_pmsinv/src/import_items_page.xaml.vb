@@ -476,7 +476,7 @@ Partial Public Class import_items_page
                 dgv1.DataSource = Me.binding
 
             End With
-            setCaptionttext()
+            setCaptionText()
         Catch myerror As Exception
             Dim myMsgHeader As String = Me.Title & " , Error  - unable to set table schema details."
             ErrorMsgWrite.WriteMsg(myMsgHeader, myerror.Message, True)
@@ -607,7 +607,7 @@ Partial Public Class import_items_page
             ' element leaves both behind.
             If My.Computer.FileSystem.FileExists(My.Application.Info.DirectoryPath & "\" & Me.Name & ".xml") Then
                 dtRecords.ReadXml(My.Application.Info.DirectoryPath & "\" & Me.Name & ".xml")
-                setCaptionttext()
+                setCaptionText()
             End If
         Catch myerror As Exception
             Dim myMsgHeader As String = Me.Title & ", Error  - unable to read saved preview file"
@@ -662,10 +662,10 @@ Partial Public Class import_items_page
         If rowNumber > dgv1.Rows.Count Then Exit Sub
         dgv1.FirstDisplayedScrollingRowIndex = rowNumber - 1
         dgv1.CurrentCell = dgv1.Rows(rowNumber - 1).Cells(0)
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
-    Private Sub setCaptionttext()
+    Private Sub setCaptionText()
         Dim i As Integer
         Dim rowNo As Integer
 
@@ -1362,9 +1362,9 @@ Partial Public Class import_items_page
 
         End Try
 
-        ' setCaptionttext recounts every error total from the rows' column errors, so the counters
+        ' setCaptionText recounts every error total from the rows' column errors, so the counters
         ' incremented in the loop above are replaced here.
-        setCaptionttext()
+        setCaptionText()
         Return True
 
     End Function
@@ -1388,11 +1388,11 @@ Partial Public Class import_items_page
     End Sub
 
     Private Sub dgv1_Sorted(sender As System.Object, e As System.EventArgs) Handles dgv1.Sorted
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
     Private Sub dgv1_Click(sender As System.Object, e As System.EventArgs) Handles dgv1.Click
-        setCaptionttext()
+        setCaptionText()
 
     End Sub
 
@@ -1402,7 +1402,7 @@ Partial Public Class import_items_page
             ' Rows.Count includes the empty new-row line at the end, so Next can move onto it.
             If dgv1.SelectedRows(0).Index < dgv1.Rows.Count - 1 Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex + 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
 
@@ -1411,7 +1411,7 @@ Partial Public Class import_items_page
         If dgv1.SelectedRows.Count > 0 Then
             If dgv1.SelectedRows(0).Index > 0 Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex - 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
 
@@ -1419,7 +1419,7 @@ Partial Public Class import_items_page
     End Sub
     Private Sub btnClearAll_Click(sender As System.Object, e As System.EventArgs)
         dtRecords.Clear()
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
     Private Sub btnRemove_Click(sender As System.Object, e As System.EventArgs)
@@ -1429,7 +1429,7 @@ Partial Public Class import_items_page
         ' drops it from dtRecords so the count and caption update at once.
         dgv1.Rows.RemoveAt(dgv1.SelectedRows(0).Index)
         dtRecords.AcceptChanges()
-        setCaptionttext()
+        setCaptionText()
 
     End Sub
 
@@ -1545,7 +1545,7 @@ Partial Public Class import_items_page
             dtRecords.AcceptChanges()
 
             dgv1.CurrentCell = dgv1.Rows(0).Cells(0)
-            setCaptionttext()
+            setCaptionText()
 
         Catch myerror As System.Exception
             Dim myMsgHeader As String = Me.Title & " , Error  - unable to load single item."
@@ -1636,7 +1636,7 @@ Partial Public Class import_items_page
 
 
         End If
-        setCaptionttext()
+        setCaptionText()
 
     End Sub
 

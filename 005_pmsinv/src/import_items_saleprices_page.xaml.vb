@@ -397,7 +397,7 @@ Partial Public Class import_items_saleprices_page
                 dgv1.DataSource = binding
             End With
 
-            setCaptionttext()
+            setCaptionText()
         Catch ex As Exception
             Dim strMsg As String = Me.Title & " , Error  - unable to set table schema details."
             WriteMsg(strMsg, ex.Message, True)
@@ -475,7 +475,7 @@ Partial Public Class import_items_saleprices_page
         Try
             If My.Computer.FileSystem.FileExists(My.Application.Info.DirectoryPath & "\" & Me.Name & ".xml") Then
                 dtRecords.ReadXml(My.Application.Info.DirectoryPath & "\" & Me.Name & ".xml")
-                setCaptionttext()
+                setCaptionText()
             End If
         Catch ex As Exception
             Dim strMsg As String = "Refresh , Error  - unable to read saved preview file"
@@ -531,13 +531,13 @@ Partial Public Class import_items_saleprices_page
             If selrow > 0 AndAlso selrow <= dgv1.Rows.Count Then
                 dgv1.FirstDisplayedScrollingRowIndex = selrow - 1
                 dgv1.CurrentCell = dgv1.Rows(selrow - 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
 
     End Sub
 
-    Private Sub setCaptionttext()
+    Private Sub setCaptionText()
         ' sets the caption top left
         ' error count
         ' row count x of y
@@ -792,7 +792,7 @@ Partial Public Class import_items_saleprices_page
         dtRecords.AcceptChanges()
 
         validate()
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
     Private Sub btnValidateAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -918,7 +918,7 @@ Partial Public Class import_items_saleprices_page
 
         ' push any changes back to the datatable
         dtRecords.AcceptChanges()
-        setCaptionttext()
+        setCaptionText()
         Return True
     End Function
     Private Sub btnTemplateExcel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -941,7 +941,7 @@ Partial Public Class import_items_saleprices_page
 
     Private Sub dgv1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgv1.Click
         ' display current product by UoM
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
     Private Sub btnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -950,7 +950,7 @@ Partial Public Class import_items_saleprices_page
             If dgv1.SelectedRows(0).Index < dgv1.Rows.Count - 1 Then
                 ' Rows.Count includes the new-row line, so Next can move onto it.
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex + 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
     End Sub
@@ -959,14 +959,14 @@ Partial Public Class import_items_saleprices_page
         If dgv1.SelectedRows.Count > 0 Then ' error checking
             If dgv1.SelectedRows(0).Index > 0 Then ' increment down the index
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex - 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
     End Sub
 
     Private Sub btnClearAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         dtRecords.Clear()
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
     Private Sub btnRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -976,7 +976,7 @@ Partial Public Class import_items_saleprices_page
         ' Removing the grid row removed its bound DataRow, and AcceptChanges then drops it from
         ' dtRecords for good.
         dtRecords.AcceptChanges()
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
     ''' <summary>
@@ -1132,7 +1132,7 @@ Partial Public Class import_items_saleprices_page
             dtRecords.AcceptChanges()
             dgv1.CurrentCell = dgv1.Rows(0).Cells(0)
 
-            setCaptionttext()
+            setCaptionText()
         Catch ex As Exception
             Dim strMsg As String = Me.Title & " , Error  - unable to load single item."
             WriteMsg(strMsg, ex.Message, True)
@@ -1142,7 +1142,7 @@ Partial Public Class import_items_saleprices_page
 
     Private Sub dgv1_Sorted(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgv1.Sorted
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
     ''' <summary>
@@ -1218,7 +1218,7 @@ Partial Public Class import_items_saleprices_page
             End Try
             lblEmailStatus.Text = "Saved"
         End If ' ans datasave
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
 #End Region
