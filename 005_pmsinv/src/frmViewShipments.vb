@@ -619,8 +619,8 @@ Public Class frmViewShipments
                 e.HasMorePages = False
             End If
 
-            pt1 = New Point(e.MarginBounds.Left, CInt(e.MarginBounds.Bottom - 15))
-            pt2 = New Point(e.MarginBounds.Right, CInt(e.MarginBounds.Bottom - 15))
+            pt1 = New Point(e.MarginBounds.Left, e.MarginBounds.Bottom - 15)
+            pt2 = New Point(e.MarginBounds.Right, e.MarginBounds.Bottom - 15)
             e.Graphics.DrawLine(Pens.Black, pt1, pt2)
             pc = pc + 1
             ' pc counts pages of the current job only.

@@ -238,7 +238,7 @@ Public Class inv_locations_edit_dlg
             Next
 
             Dim ColWidth As Integer
-            ColWidth = CInt(e.MarginBounds.Right - e.MarginBounds.Left)
+            ColWidth = e.MarginBounds.Right - e.MarginBounds.Left
             ' Each visible column gets an equal share of the printable width. With a width of 650
             ' and 7 visible columns, 650 / 7 = 92.86, which rounds to 93. If no column is visible
             ' the division gives infinity, CInt throws, and the catch logs the error.

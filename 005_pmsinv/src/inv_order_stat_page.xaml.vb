@@ -487,15 +487,15 @@ Partial Public Class inv_order_stat_page
             'page number
             pc = pc + 1
             e.Graphics.DrawString("Page: " & pc.ToString, font, System.Drawing.Brushes.Black, _
-                                        CInt(e.MarginBounds.Right - 50), _
-                                        CInt(e.MarginBounds.Bottom))
+                                        e.MarginBounds.Right - 50, _
+                                        e.MarginBounds.Bottom)
 
 
             e.Graphics.DrawString("Date Printed: " & Now() & _
                 "  Printed by: " & My.Settings.UserName(), _
                                 font, System.Drawing.Brushes.Black, _
-                                CInt(e.MarginBounds.Left), _
-                                CInt(e.MarginBounds.Bottom))
+                                e.MarginBounds.Left, _
+                                e.MarginBounds.Bottom)
             format.Dispose()
             printTitleFont.Dispose()
             headerFont.Dispose()
