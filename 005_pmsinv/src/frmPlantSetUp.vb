@@ -227,7 +227,7 @@ Public Class frmPlantSetUp
         If plantregister < 0 Then Exit Sub
 
         ' MsgBox returns 1 for OK.
-        If Delete = 1 Then
+        If Delete = MsgBoxResult.Ok Then
             Try
                 ' Only UserType 2 may delete, even with the form permission.
                 If My.Settings.UserType <> 2 Then

@@ -125,7 +125,7 @@ Public Class frmSIJglPostDLG
 
         ' MsgBoxResult.OK is 1. Any other answer returns without posting.
         Dim mbox As String = MsgBox("Post to General Ledger?", MsgBoxStyle.OkCancel, Me.Text)
-        If mbox <> 1 Then Return
+        If mbox <> MsgBoxResult.Ok Then Return
         If Ledger = "sj" Then
             sijPost()
         ElseIf Ledger = "pj" Then

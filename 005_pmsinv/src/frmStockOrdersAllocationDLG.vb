@@ -97,7 +97,7 @@ Public Class frmStockOrdersAllocationDLG
         If CurrentRow < 0 Then Exit Sub
         Dim intState As String = MessageBox.Show("Allocate JobNo  to Stock JobNo " + dtOrderLines.Rows(CurrentRow).Item("JobNo") + " ?", "JobNo: " & PurchaseOrder, MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
         ' 1 is DialogResult.OK; Cancel leaves everything unchanged.
-        If intState = 1 Then
+        If intState = Windows.Forms.DialogResult.OK Then
             ' Any row can be selected, not only marked ones, so the quantity rule is checked again
             ' here.
             If dtOrderLines.Rows(CurrentRow).Item("OrderQty") - dtOrderLines.Rows(CurrentRow).Item("Allocated") >= OrderQty Then

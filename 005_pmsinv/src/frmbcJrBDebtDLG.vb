@@ -50,7 +50,7 @@ Public Class frmbcJrBDebtDLG
         End If
 
         ' MsgBoxResult.Ok is 1, so Cancel in the prompt leaves the dialog open and posts nothing.
-        If queryReturn = 1 Then
+        If queryReturn = MsgBoxResult.Ok Then
             If Not verifyDecimal.valid(Me.txtValue.Text) Then
                 Me.ErrorProvider1.SetError(Me.txtValue, "Value must be in a ##.00 format")
                 Exit Sub

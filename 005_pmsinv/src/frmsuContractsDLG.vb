@@ -648,7 +648,7 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
         Dim MsgText As String
         MsgText = MsgBox("Ok to delete contract?", MsgBoxStyle.OkCancel, Me.Text)
         ' MsgBox returns MsgBoxResult; Ok is 1, and Cancel (2) skips the delete.
-        If MsgText = 1 Then
+        If MsgText = MsgBoxResult.Ok Then
             Cursor.Current = Cursors.WaitCursor
 
             Dim index As Integer = bmbSelectContract.Position()
@@ -1155,7 +1155,7 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
     Private Sub cmdSaveImport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSaveNewItems.Click
         Dim MsgText As String
         MsgText = MsgBox("Save new price data?", MsgBoxStyle.OkCancel, Me.Text)
-        If MsgText = 1 Then
+        If MsgText = MsgBoxResult.Ok Then
             ' Any SetColumnError from the checks above makes HasErrors true, so the whole import
             ' is refused until the bad rows are removed.
             If dtRecords.HasErrors Then
@@ -1256,7 +1256,7 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
         If Per.verifyPermission("SADMINC2") = False Then Exit Sub
         Dim MsgText As String
         MsgText = MsgBox("Delete all existing contracts?", MsgBoxStyle.OkCancel, Me.Text)
-        If MsgText = 1 Then
+        If MsgText = MsgBoxResult.Ok Then
             Cursor.Current = Cursors.WaitCursor
 
             Try

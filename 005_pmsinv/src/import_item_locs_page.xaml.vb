@@ -1027,7 +1027,7 @@ Partial Public Class import_item_locs_page
         Dim result As String = MessageBox.Show("Save new item-location details?", Title, MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
         ' DialogResult.OK has the value 1; the result is compared after conversion through the
         ' string.
-        If result = 1 Then
+        If result = DialogResult.OK Then
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             Try
                 dtRecords.AcceptChanges()
@@ -1062,7 +1062,7 @@ Partial Public Class import_item_locs_page
             ' was.
             Dim result As String = MessageBox.Show("Save preview?", Title, MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
             ' DialogResult.Cancel has the value 2.
-            If result = 2 Then
+            If result = DialogResult.Cancel Then
                 dtRecords.Clear()
             End If
             dtRecords.WriteXml(My.Application.Info.DirectoryPath & "\" & Me.Name & ".xml", XmlWriteMode.WriteSchema)

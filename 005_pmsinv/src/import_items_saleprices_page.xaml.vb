@@ -1197,7 +1197,7 @@ Partial Public Class import_items_saleprices_page
         Dim ans As String = CType(System.Windows.Forms.MessageBox.Show("Save new item-prices?", Me.Title, System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Question), String)
         ' The DialogResult was turned into its number as a string, where OK is 1 and Cancel is 2,
         ' so "1" here means OK.
-        If ans = 1 Then
+        If ans = System.Windows.Forms.DialogResult.OK Then
             ' do insert into database queries
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             Try
@@ -1237,7 +1237,7 @@ Partial Public Class import_items_saleprices_page
             Dim ans As String = CStr(System.Windows.Forms.MessageBox.Show("Save preview?", Me.Title, System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Question))
             ' Cancel (2) empties the table, so the file written below holds no rows and the next
             ' load starts blank. OK keeps the rows for readData.
-            If ans = 2 Then
+            If ans = System.Windows.Forms.DialogResult.Cancel Then
                 dtRecords.Clear()
             End If
         End If

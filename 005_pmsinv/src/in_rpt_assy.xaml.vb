@@ -592,7 +592,7 @@ Public Partial Class in_rpt_assy
         If dgvItems.SelectedRows.Count = 0 Then Exit Sub
         Dim msgres As String = CInt(System.Windows.Forms.MessageBox.Show("Remove child item?", Me.Title, Windows.Forms.MessageBoxButtons.OKCancel, Windows.Forms.MessageBoxIcon.Question))
         ' The dialog result is compared by its numeric value, and OK is 1.
-        If msgres = 1 Then
+        If msgres = System.Windows.Forms.DialogResult.OK Then
             Try
                 Dim pmsRemoting As Ibom = Activator.GetObject(GetType(rem_gen.Ibom), locationURI)
                 ' The server delete runs before the local removal, so if it throws, the grid and

@@ -721,7 +721,7 @@ Public Class inv_locations_edit_dlg
         ' Deletes an item - location
         Dim mrs As String = MsgBox("Delete Item - Location ? ", MsgBoxStyle.OkCancel, Me.Title)
         ' MsgBox returns 1 for OK. Cancel, or closing the box, exits here.
-        If mrs <> 1 Then
+        If mrs <> MsgBoxResult.Ok Then
             Exit Sub
         End If
 
