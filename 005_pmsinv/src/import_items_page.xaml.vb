@@ -579,11 +579,11 @@ Partial Public Class import_items_page
             ' Activator.GetObject only builds a .NET Remoting proxy for locationURI. An
             ' unreachable server surfaces as an exception at the first method call, handled by the
             ' Catch below.
-            Dim iItemXP As Iadministration = Activator.GetObject(GetType(Iadministration), locationURI)
+            Dim srvAdmin As Iadministration = Activator.GetObject(GetType(Iadministration), locationURI)
             ' Copy gives a local DataSet that replaces the cache. The cache keeps the server's
             ' table order, and this page reads tables 0 (ItemType), 1 (ItemClass), 2
             ' (ItemMaterial) and 6 (Levels) by position.
-            dsAttributesCache = iItemXP.loadItemTypeClass(My.Settings.UserID, m_UserS).Copy
+            dsAttributesCache = srvAdmin.loadItemTypeClass(My.Settings.UserID, m_UserS).Copy
 
             'save local attibutes file.
             Try
@@ -633,14 +633,14 @@ Partial Public Class import_items_page
         'refresh local attributes file with those stored in the database
         'file stores attributes for inv item records.
         Try
-            Dim iItemXP As Iadministration = Activator.GetObject(GetType(Iadministration), locationURI)
+            Dim srvAdmin As Iadministration = Activator.GetObject(GetType(Iadministration), locationURI)
 
-            Dim ds01 As New DataSet
-            ds01 = iItemXP.loadItemTypeClass(My.Settings.UserID, m_UserS).Copy
+            Dim dsAttributes As New DataSet
+            dsAttributes = srvAdmin.loadItemTypeClass(My.Settings.UserID, m_UserS).Copy
 
             'save local attibutes file.
             Try
-                ds01.WriteXml(My.Application.Info.DirectoryPath & "\" & "inv_attributes.xml", XmlWriteMode.WriteSchema)
+                dsAttributes.WriteXml(My.Application.Info.DirectoryPath & "\" & "inv_attributes.xml", XmlWriteMode.WriteSchema)
             Catch ex As Exception
                 ErrorMsgWrite.WriteMsg("Refresh , Error  - unable to save attributes locally  ", ex.Message, True)
             End Try
@@ -1072,7 +1072,7 @@ Partial Public Class import_items_page
         Dim clyID As Integer
         Dim strDefaultItmMat As String
         Dim itmmatID As Integer
-        Dim iv02 As IitemIndex
+        Dim srvItemIndex As IitemIndex
 
         MatError = 0
         categoryError = 0
@@ -1133,7 +1133,7 @@ Partial Public Class import_items_page
             levelID = dsAttributesCache.Tables(6).Rows(currentID).Item("LevelsID")
 
             'initialize item entry
-            iv02 = Activator.GetObject(GetType(IitemIndex), locationURI)
+            srvItemIndex = Activator.GetObject(GetType(IitemIndex), locationURI)
             dts = New DataTable
 
             'update default values
@@ -1292,7 +1292,7 @@ Partial Public Class import_items_page
                         ' There is one server call per row with a parent. A missing parent, a
                         ' parent with LevelsID above 0, or a non-whole ChildQty under an assembly
                         ' parent each set an error.
-                        dts = iv02.verifyItemNumber(dr.Item("ParentItem"), My.Settings.UserID, m_UserS).Copy
+                        dts = srvItemIndex.verifyItemNumber(dr.Item("ParentItem"), My.Settings.UserID, m_UserS).Copy
                         If dts.Rows.Count = 0 Then
                             dr.SetColumnError("ParentItem", "Parent Item not verified") 'Item does not exist  add error message to current datarow
                         ElseIf dts.Rows.Count = 1 And dts.Rows(0).Item("LevelsID") > 0 Then
@@ -1314,7 +1314,7 @@ Partial Public Class import_items_page
                 ' the number is already saved.
                 If dr.Item("ItemNumber") > "" Then
                     dts.Clear()
-                    dts = iv02.verifyItemNumber(dr.Item("ItemNumber"), My.Settings.UserID, m_UserS).Copy
+                    dts = srvItemIndex.verifyItemNumber(dr.Item("ItemNumber"), My.Settings.UserID, m_UserS).Copy
                     If dts.Rows.Count = 1 Then 'this means Number  exists
                         dr.SetColumnError("ItemNumber", "Duplicate Number") 'Item exists add error message to current datarow
                     End If
@@ -1457,7 +1457,7 @@ Partial Public Class import_items_page
         Dim dr As DataRow
         Dim dt As DataTable
         Dim i As Integer
-        Dim iv02 As IitemIndex
+        Dim srvItemIndex As IitemIndex
         Dim currentID As Integer
         Dim currentDL As DrawLog
         Dim ctrlx As Integer
@@ -1484,10 +1484,10 @@ Partial Public Class import_items_page
 
             'do item selection - check if item is aleady loaded
 
-            iv02 = Activator.GetObject(GetType(IitemIndex), locationURI)
+            srvItemIndex = Activator.GetObject(GetType(IitemIndex), locationURI)
             dt = New DataTable
             'verify if item id is already in invItems table
-            dt = iv02.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
+            dt = srvItemIndex.verifyItemNumber(txtNewItem.Text, My.Settings.UserID, m_UserS).Copy
 
             ' One row from the server means the number already exists there.
             If dt.Rows.Count = 1 Then 'item number already exists
@@ -1616,11 +1616,11 @@ Partial Public Class import_items_page
                 ' validate.
                 dtRecords.AcceptChanges()
 
-                Dim iajItems As IinventoryImport = Activator.GetObject(GetType(IinventoryImport), locationURI)
+                Dim srvInventoryImport As IinventoryImport = Activator.GetObject(GetType(IinventoryImport), locationURI)
 
                 ' The whole table goes to the server in one call. On failure the error is logged
                 ' and the rows stay in the preview; they also stay after a successful save.
-                iajItems.insertNewItems(dtRecords, My.Settings.UserID, m_UserS)
+                srvInventoryImport.insertNewItems(dtRecords, My.Settings.UserID, m_UserS)
 
                 Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
 
