@@ -339,11 +339,11 @@ Public Class frmViewDeliveries
 
             TitleTop += textLineHeight
 
-            Dim TableHea As New Point(e.MarginBounds.Left, TitleTop)
-            Dim TableHea2 As New Point(e.MarginBounds.Right, TitleTop)
+            Dim headerLineLeft As New Point(e.MarginBounds.Left, TitleTop)
+            Dim headerLineRight As New Point(e.MarginBounds.Right, TitleTop)
             Dim FieldLeft As Integer = (e.MarginBounds.Left)
 
-            e.Graphics.DrawLine(Pens.Black, TableHea, TableHea2)
+            e.Graphics.DrawLine(Pens.Black, headerLineLeft, headerLineRight)
             TitleTop += TextLineHeightRG
             ' Header positions must step by exactly the same amounts as the row loop below (-10,
             ' +50, -50 and so on), or headings drift from their columns. Columns not listed here
@@ -505,10 +505,10 @@ Public Class frmViewDeliveries
             Else
                 e.HasMorePages = False
             End If
-            Dim lef As New Point(e.MarginBounds.Left, e.MarginBounds.Bottom - 15)
-            Dim lefe As New Point(e.MarginBounds.Right, e.MarginBounds.Bottom - 15)
+            Dim footerLineLeft As New Point(e.MarginBounds.Left, e.MarginBounds.Bottom - 15)
+            Dim footerLineRight As New Point(e.MarginBounds.Right, e.MarginBounds.Bottom - 15)
 
-            e.Graphics.DrawLine(Pens.Black, lef, lefe)
+            e.Graphics.DrawLine(Pens.Black, footerLineLeft, footerLineRight)
 
             ' pc is raised before drawing, so the first page reads "Page: 1".
             pc += 1
