@@ -426,16 +426,16 @@ Public Class frmViewShipments
 
     Private Sub PrintShipping()
 
-        Dim assyS As New Printing.PrintDocument
-        assyS.DefaultPageSettings.Landscape = True
-        assyS.DocumentName = "Shipping"
+        Dim printDoc As New Printing.PrintDocument
+        printDoc.DefaultPageSettings.Landscape = True
+        printDoc.DocumentName = "Shipping"
 
         ' Assign PrintPage event handler.
-        AddHandler assyS.PrintPage, New System.Drawing.Printing.PrintPageEventHandler(AddressOf assyS_PrintPage)
+        AddHandler printDoc.PrintPage, New System.Drawing.Printing.PrintPageEventHandler(AddressOf printDoc_PrintPage)
 
         ' Create instance of PrintDialog
         Dim ppvDialog As New PrintDialog
-        ppvDialog.Document = assyS
+        ppvDialog.Document = printDoc
         Dim result As DialogResult
         ' Obtain user's desired printing options.
         result = ppvDialog.ShowDialog()
@@ -443,12 +443,12 @@ Public Class frmViewShipments
             ' Set current print position to zero.
             lp = 0
             pc = 0
-            assyS.Print()
+            printDoc.Print()
         End If
     End Sub
     Dim lp As Integer ''current row in the print data
     Dim pc As Integer
-    Private Sub assyS_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Dim data1 As New DataTable
             ' This prints whatever table the grid is currently bound to.

@@ -141,13 +141,13 @@ Partial Public Class import_items_page
     Private Sub AssemblyStatus()
         ' Designated printing routine - datatable printed on landscape sheets.
 
-        Dim assyS As New PrintDocument
-        assyS.DefaultPageSettings.Landscape = True
-        assyS.DocumentName = Me.Title
-        AddHandler assyS.PrintPage, AddressOf Me.assyS_PrintPage
+        Dim printDoc As New PrintDocument
+        printDoc.DefaultPageSettings.Landscape = True
+        printDoc.DocumentName = Me.Title
+        AddHandler printDoc.PrintPage, AddressOf Me.printDoc_PrintPage
 
         Dim d As New Windows.Forms.PrintDialog
-        d.Document = assyS
+        d.Document = printDoc
 
         Dim result As Windows.Forms.DialogResult = d.ShowDialog()
 
@@ -157,11 +157,11 @@ Partial Public Class import_items_page
             lp = 0
             pc = 0
 
-            assyS.Print()
+            printDoc.Print()
         End If
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
 
         Try

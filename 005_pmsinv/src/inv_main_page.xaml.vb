@@ -127,22 +127,22 @@ Public Class inv_main_page
 
     Private Sub AssemblyStatus()
 
-        Dim assyS As New PrintDocument()
-        assyS.DefaultPageSettings.Landscape = False
+        Dim printDoc As New PrintDocument()
+        printDoc.DefaultPageSettings.Landscape = False
         Dim m_selectedTab As TabItem = CType(TabControl1.SelectedItem, TabItem)
-        assyS.DocumentName = m_selectedTab.Header.ToString
-        AddHandler assyS.PrintPage, AddressOf assyS_PrintPage
+        printDoc.DocumentName = m_selectedTab.Header.ToString
+        AddHandler printDoc.PrintPage, AddressOf printDoc_PrintPage
         Dim printDialog As New System.Windows.Forms.PrintDialog()
-        printDialog.Document = assyS
+        printDialog.Document = printDoc
         Dim result As DialogResult = printDialog.ShowDialog()
         If result = DialogResult.OK Then
             lp = 0
             pc = 0
-            assyS.Print()
+            printDoc.Print()
         End If
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Dim font16 As New Font("Times New Roman", 14, FontStyle.Bold)
             Dim font12 As New Font("Arial", 10, FontStyle.Regular)
