@@ -163,7 +163,7 @@ Public Class frmSelectSuppGLAccountDialog
     End Function
 
     Private Sub findIndex(ByVal fromIndex As Boolean)
-        Dim strError As String = ""
+        Dim searchValue As String = ""
         Cursor.Current = Cursors.WaitCursor
         Dim dt As DataTable
 
@@ -178,7 +178,7 @@ Public Class frmSelectSuppGLAccountDialog
             ' radio buttons, so setFc must run after any radio change before the next search. On
             ' Load neither box is painted yet, so the first search is by number.
             If txtAccountName.BackColor = Color.Cornsilk Then
-                strError = txtAccountName.Text
+                searchValue = txtAccountName.Text
                 whichIndex = 1
                 dt = objSupplier.indexFind(1, txtAccountName.Text, 1, My.Settings.UserID, m_UserS).Copy
             Else
@@ -188,7 +188,7 @@ Public Class frmSelectSuppGLAccountDialog
                     Exit Sub
                 End If
 
-                strError = cmbAccountID.Text
+                searchValue = cmbAccountID.Text
                 whichIndex = 0
                 dt = objSupplier.indexFind(0, cmbAccountID.Text, 1, My.Settings.UserID, m_UserS).Copy
             End If
@@ -206,9 +206,9 @@ Public Class frmSelectSuppGLAccountDialog
                 ' This keeps a most-recent-first list of found numbers with no duplicates. With 25
                 ' entries nothing is dropped and the insert makes 26; at 26 the last entry is
                 ' dropped before the insert, so the list stays at 26.
-                Dim a As String = dtIndex.Rows(0).Item("AccountID").ToString
+                Dim foundAccountID As String = dtIndex.Rows(0).Item("AccountID").ToString
                 For i = cmbAccountID.Items.Count - 1 To 0 Step -1
-                    If cmbAccountID.Items(i).ToString = a Then
+                    If cmbAccountID.Items(i).ToString = foundAccountID Then
                         cmbAccountID.Items.RemoveAt(i)
                     End If
                 Next
@@ -232,9 +232,9 @@ Public Class frmSelectSuppGLAccountDialog
                 lf = 1
             End If
         Catch ex As Exception
-            Dim ed As String = Me.Text & " , Error  - " & "unable to find value "
+            Dim strError As String = Me.Text & " , Error  - " & "unable to find value "
 
-            ErrorMsgWrite.WriteMsg(ed, ex.Message, True)
+            ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
         End Try
     End Sub
 
