@@ -318,10 +318,10 @@ Public Class frmViewShipments
                     Exit Sub
                 End If
                 liUnID = dtDailySales.Rows.IndexOf(CType(Me.BindingContext(dgDailySales.DataSource, dgDailySales.DataMember).Current, DataRowView).Row)
-                Dim laddy As New Addresses
+                Dim objAddresses As New Addresses
                 ' AddressID is hidden in the grid but still read from the table here. An address
                 ' lookup with no rows throws on Rows(0), and the catch reports it.
-                Me.txtDeliveryAddress.Text = CStr(laddy.loadAddressID(CInt(dtDailySales.Rows(liUnID).Item("AddressID")), My.Settings.UserID, m_UserS).Rows(0).Item("FullAdd"))
+                Me.txtDeliveryAddress.Text = CStr(objAddresses.loadAddressID(CInt(dtDailySales.Rows(liUnID).Item("AddressID")), My.Settings.UserID, m_UserS).Rows(0).Item("FullAdd"))
                 lblSelectLoc.Text = "Delivery Address - Work OrderID: " + dtDailySales.Rows(liUnID).Item("WorkOrderID")
             End If
         Catch ex As Exception

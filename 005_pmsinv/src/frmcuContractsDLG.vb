@@ -865,14 +865,14 @@ Public Class frmcuContractsDLG
                     Dim objConn As New System.Data.OleDb.OleDbConnection(ConnectionString)
                     ' Any "]" is stripped so the sheet name cannot close the bracketed identifier
                     ' early. The appended "$" addresses the whole worksheet.
-                    Dim komm As New System.Data.OleDb.OleDbDataAdapter("Select * from [" + Me.txtWorkSheetName.Text.Replace("]", "") + "$]", ConnectionString)
+                    Dim excelAdapter As New System.Data.OleDb.OleDbDataAdapter("Select * from [" + Me.txtWorkSheetName.Text.Replace("]", "") + "$]", ConnectionString)
                     objConn.Open()
                     Try
                         ' Fill matches sheet columns to dtRecords columns by header name. Headers must
                         ' therefore read ContractNo, ItemNumber, Description, UnitPrice, MinQty to
                         ' land in the existing columns. Any other header is added to the table as a
                         ' new column.
-                        komm.Fill(Me.dtRecords)
+                        excelAdapter.Fill(Me.dtRecords)
                     Finally
                         objConn.Close()
                     End Try

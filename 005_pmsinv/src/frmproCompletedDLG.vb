@@ -503,13 +503,13 @@ Public Class frmproCompletedDLG
                 Dim srvInv As rem_gen.IplanningUpdates = _
                     DirectCast(Activator.GetObject(GetType(rem_gen.IplanningUpdates), locationURI), rem_gen.IplanningUpdates)
 
-                Dim opi2 As New rem_gen.plantWRCdata
+                Dim ackDateUpdate As New rem_gen.plantWRCdata
 
-                opi2.JobNo = JobNo
+                ackDateUpdate.JobNo = JobNo
                 ' The date and the hhmm text are combined into one value. The same combination is
                 ' stored in ReturnAckDate for the caller.
-                opi2.Date1 = cmbDate.InPutValues(DateTimeNewAckDate.Value, txtNewAckTimeRequired.Text)
-                srvInv.WorkOrderAckDateupdate(opi2, My.Settings.UserID, m_UserS)
+                ackDateUpdate.Date1 = cmbDate.InPutValues(DateTimeNewAckDate.Value, txtNewAckTimeRequired.Text)
+                srvInv.WorkOrderAckDateupdate(ackDateUpdate, My.Settings.UserID, m_UserS)
 
                 ReturnAckDate = cmbDate.InPutValues(DateTimeNewAckDate.Value, txtNewAckTimeRequired.Text)
 

@@ -44,8 +44,8 @@ Partial Public Class glGetData
         Return dtl.loadAdditionalTaxesBalance(AccountID, LedgerID, UserID, UserS)
     End Function
     Public Function getBalanceOnly(ByVal AccountID As Integer, ByVal ledger As Integer, ByVal UserID As Integer, ByVal UserS As String) As DataTable
-        Dim blncLd As rem_gen.IglCombinedLedgers = DirectCast(Activator.GetObject(GetType(rem_gen.IglCombinedLedgers), locationURI), rem_gen.IglCombinedLedgers)
-        Return blncLd.getBalanceOnly(AccountID, ledger, UserID, UserS)
+        Dim srvLedgers As rem_gen.IglCombinedLedgers = DirectCast(Activator.GetObject(GetType(rem_gen.IglCombinedLedgers), locationURI), rem_gen.IglCombinedLedgers)
+        Return srvLedgers.getBalanceOnly(AccountID, ledger, UserID, UserS)
     End Function
 
 End Class

@@ -1486,18 +1486,18 @@ Partial Public Class inv_order_stat_page
 
 
         If dgvRecords.SelectedRows.Count > 0 Then
-            Dim mInt As Integer = CInt(dgvRecords.SelectedRows(0).Index.ToString)
+            Dim selectedRow As Integer = CInt(dgvRecords.SelectedRows(0).Index.ToString)
             'save currently selected row
             Try
                 Dim pkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
                 If Not pkey Is Nothing Then
-                    pkey.SetValue("row", mInt)
+                    pkey.SetValue("row", selectedRow)
                     pkey.Close()
                 Else
                     Dim parentKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
                     Dim nkey As Microsoft.Win32.RegistryKey = parentKey.CreateSubKey("Beltevex")
                     Dim nkey1 As Microsoft.Win32.RegistryKey = nkey.CreateSubKey(Me.Name)
-                    nkey1.SetValue("row", mInt)
+                    nkey1.SetValue("row", selectedRow)
                     nkey1.Close()
                     nkey.Close()
                     parentKey.Close()
