@@ -823,10 +823,10 @@ Partial Public Class inv_order_stat_page
             Exit Sub
         End If
 
-        ' Clear keeps the current schema, so datesLines1 can ImportRow into the same table.
+        ' Clear keeps the current schema, so filterLinesByDate can ImportRow into the same table.
         dtRecords2.Clear()
 
-        datesLines1()
+        filterLinesByDate()
 
         dgvRecords.DataSource = dtRecords2
         Dispatcher.BeginInvoke(System.Windows.Threading.DispatcherPriority.Background, New Action(AddressOf dataGridCaptionText))
@@ -849,7 +849,7 @@ Partial Public Class inv_order_stat_page
     ''' which is four calendar days. "Due Later" keeps anything after that. Neither "due" filter has
     ''' a lower bound, so overdue rows also appear.
     ''' </summary>
-    Private Sub datesLines1()
+    Private Sub filterLinesByDate()
         'filter datatable by orders date rising etc
         If cmDateFilter.SelectedIndex = 0 Then
             For Each dr As DataRow In dtRecords.Rows
