@@ -1315,7 +1315,7 @@ Partial Public Class inv_receiving_page
             mypms = CType(Activator.GetObject(GetType(rem_gen.IpurchasingOrders), locationURI), rem_gen.IpurchasingOrders)
             dgvOutstanding.DataSource = mypms.OrderLinesload(dtIndex.Rows(SelectedIndex)("AccountID"), 1, My.Settings.UserID, m_UserS)
             loadLocs()
-            setLinesBind1()
+            showSelectedOutstandingLine()
         Catch ex As Exception
             Dim strError As String = Me.Title & " , Error  - unable to load lines"
             ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
@@ -1328,11 +1328,11 @@ Partial Public Class inv_receiving_page
     ''' </summary>
     Private Sub dgvPrint_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvOutstanding.Click
         loadLocs()
-        setLinesBind1()
+        showSelectedOutstandingLine()
     End Sub
     Private Sub dgvPrint_Sorted(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvOutstanding.Sorted
         loadLocs()
-        setLinesBind1()
+        showSelectedOutstandingLine()
     End Sub
     Private Sub setCaptionText()
         If dgvOutstanding.Rows.Count > 0 Then
@@ -1348,7 +1348,7 @@ Partial Public Class inv_receiving_page
         If dgvOutstanding.SelectedRows.Count > 0 AndAlso dgvOutstanding.SelectedRows(0).Index > 0 Then
             dgvOutstanding.CurrentCell = dgvOutstanding.Rows(dgvOutstanding.CurrentCell.RowIndex - 1).Cells(0)
             loadLocs()
-            setLinesBind1()
+            showSelectedOutstandingLine()
         End If
 
     End Sub
@@ -1362,10 +1362,10 @@ Partial Public Class inv_receiving_page
         If dgvOutstanding.SelectedRows.Count > 0 AndAlso dgvOutstanding.SelectedRows(0).Index < dgvOutstanding.Rows.Count - 1 Then
             dgvOutstanding.CurrentCell = dgvOutstanding.Rows(dgvOutstanding.CurrentCell.RowIndex + 1).Cells(0)
             loadLocs()
-            setLinesBind1()
+            showSelectedOutstandingLine()
         End If
     End Sub
-    Private Sub setLinesBind1()
+    Private Sub showSelectedOutstandingLine()
         Try
             txtQtyReceived.Text = ""
             Dim indexpos As Integer = -1
@@ -1523,7 +1523,7 @@ Partial Public Class inv_receiving_page
             ' line from the bound data.
             dgvOutstanding.Rows.RemoveAt(dgvOutstanding.SelectedRows(0).Index)
             loadLocs()
-            setLinesBind1()
+            showSelectedOutstandingLine()
             'reset background to correct colours
             txtAdviceNoteNo.Background = System.Windows.Media.Brushes.White
             txtQtyReceived.Background = System.Windows.Media.Brushes.White
@@ -1598,7 +1598,7 @@ Partial Public Class inv_receiving_page
             dtPreview.AcceptChanges()
             dgvOutstanding.Rows.RemoveAt(dgvOutstanding.SelectedRows(0).Index)
             loadLocs()
-            setLinesBind1()
+            showSelectedOutstandingLine()
             'reset background to correct colours
             txtAdviceNoteNo.Background = System.Windows.Media.Brushes.White
             txtQtyReceived.Background = System.Windows.Media.Brushes.White
@@ -1658,7 +1658,7 @@ Partial Public Class inv_receiving_page
         If CInt(txtQtyReceived.Text) >= dgvOutstanding.SelectedRows(0).Cells("OrderQty").Value Then
             dgvOutstanding.Rows.RemoveAt(dgvOutstanding.SelectedRows(0).Index)
             loadLocs()
-            setLinesBind1()
+            showSelectedOutstandingLine()
         Else        'reduce the qty in the dgv (datasource) - any manipulationof the dgv manipulates the underlying datasource
             dgvOutstanding.SelectedRows(0).Cells("OrderQty").Value -= CInt(txtQtyReceived.Text)
             moveOrderItemNext()
