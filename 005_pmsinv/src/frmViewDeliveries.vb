@@ -306,11 +306,11 @@ Public Class frmViewDeliveries
     End Sub
     Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
-            Dim TableJ As New DataTable
-            TableJ = CType(dgDailyPurchasing.DataSource, DataTable)
+            Dim dtPrint As New DataTable
+            dtPrint = CType(dgDailyPurchasing.DataSource, DataTable)
             ' An empty table exits before drawing anything, so the job produces one blank page
             ' with no header or footer.
-            If TableJ.Rows.Count = 0& Then Exit Sub
+            If dtPrint.Rows.Count = 0& Then Exit Sub
             Dim TitleTxFont As New Font("Times New Roman", 14, FontStyle.Bold)
             Dim detailsTxFont As New Font("Arial", 10)
             Dim detailssTxFont As New Font("Arial", 7)
@@ -348,7 +348,7 @@ Public Class frmViewDeliveries
             ' Header positions must step by exactly the same amounts as the row loop below (-10,
             ' +50, -50 and so on), or headings drift from their columns. Columns not listed here
             ' are not printed.
-            For Each col As DataColumn In TableJ.Columns
+            For Each col As DataColumn In dtPrint.Columns
                 If col.ColumnName.ToString = "PurchaseOrder" Then
 
                     e.Graphics.DrawString(col.ColumnName.ToString, detailssTxFont, _
@@ -413,77 +413,77 @@ Public Class frmViewDeliveries
             Dim SuppName As String = ""
             Dim currLine = 0
             While currLine < AvailableLines
-                If lp = TableJ.Rows.Count Then
+                If lp = dtPrint.Rows.Count Then
                     Exit While
 
                 Else
-                    For i = 0 To TableJ.Columns.Count - 1
-                        If TableJ.Columns(i).ColumnName.ToString = "PurchaseOrder" Then
-                            e.Graphics.DrawString(TableJ.Rows(lp).Item(i), detailssTxFont, _
+                    For i = 0 To dtPrint.Columns.Count - 1
+                        If dtPrint.Columns(i).ColumnName.ToString = "PurchaseOrder" Then
+                            e.Graphics.DrawString(dtPrint.Rows(lp).Item(i), detailssTxFont, _
                                  System.Drawing.Brushes.Black, TableLeft1, TitleTop)
 
                             TableLeft1 += FieldWidth
-                        ElseIf TableJ.Columns(i).ColumnName.ToString = "DeliveryNote" Then
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "DeliveryNote" Then
                             ' A delivery note repeated from the row above is printed as a ditto
                             ' mark ('').
-                            If CStr(TableJ.Rows(lp).Item(i)) <> containerNo Then
-                                e.Graphics.DrawString(TableJ.Rows(lp).Item(i), detailssTxFont, _
+                            If CStr(dtPrint.Rows(lp).Item(i)) <> containerNo Then
+                                e.Graphics.DrawString(dtPrint.Rows(lp).Item(i), detailssTxFont, _
                                      System.Drawing.Brushes.Black, TableLeft1, TitleTop)
                             Else
                                 e.Graphics.DrawString("''", detailssTxFont, _
                                   System.Drawing.Brushes.Black, TableLeft1, TitleTop)
 
                             End If
-                            containerNo = TableJ.Rows(lp).Item(i)
+                            containerNo = dtPrint.Rows(lp).Item(i)
                             TableLeft1 += FieldWidth - 10
-                        ElseIf TableJ.Columns(i).ColumnName.ToString = "Supplier" And SelectedSupplierID = 0 Then
-                            If SuppName <> TableJ.Rows(lp).Item(i) Then
-                                e.Graphics.DrawString(TableJ.Rows(lp).Item(i), detailssTxFont, _
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "Supplier" And SelectedSupplierID = 0 Then
+                            If SuppName <> dtPrint.Rows(lp).Item(i) Then
+                                e.Graphics.DrawString(dtPrint.Rows(lp).Item(i), detailssTxFont, _
                                      System.Drawing.Brushes.Black, TableLeft1, TitleTop)
                             Else
                                 e.Graphics.DrawString("''", detailssTxFont, _
                                   System.Drawing.Brushes.Black, TableLeft1, TitleTop)
 
                             End If
-                            SuppName = TableJ.Rows(lp).Item(i)
+                            SuppName = dtPrint.Rows(lp).Item(i)
                             TableLeft1 += FieldWidth
 
-                        ElseIf TableJ.Columns(i).ColumnName.ToString = "ItemNumber" Then
-                            e.Graphics.DrawString(TableJ.Rows(lp).Item(i), detailssTxFont, _
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "ItemNumber" Then
+                            e.Graphics.DrawString(dtPrint.Rows(lp).Item(i), detailssTxFont, _
                                  System.Drawing.Brushes.Black, TableLeft1, TitleTop)
 
                             TableLeft1 += FieldWidth
 
-                        ElseIf TableJ.Columns(i).ColumnName.ToString = "ItemDescription" Then
-                            e.Graphics.DrawString(TableJ.Rows(lp).Item(i), detailssTxFont, _
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "ItemDescription" Then
+                            e.Graphics.DrawString(dtPrint.Rows(lp).Item(i), detailssTxFont, _
                                  System.Drawing.Brushes.Black, TableLeft1, TitleTop)
 
                             TableLeft1 += FieldWidth + 50
 
-                        ElseIf TableJ.Columns(i).ColumnName.ToString = "ContractNo" Then
-                            e.Graphics.DrawString(TableJ.Rows(lp).Item(i), detailssTxFont, _
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "ContractNo" Then
+                            e.Graphics.DrawString(dtPrint.Rows(lp).Item(i), detailssTxFont, _
                                  System.Drawing.Brushes.Black, TableLeft1, TitleTop)
 
                             TableLeft1 += FieldWidth
 
-                        ElseIf TableJ.Columns(i).ColumnName.ToString = "QtyReceived" Then
-                            e.Graphics.DrawString(TableJ.Rows(lp).Item(i), detailssTxFont, _
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "QtyReceived" Then
+                            e.Graphics.DrawString(dtPrint.Rows(lp).Item(i), detailssTxFont, _
                                  System.Drawing.Brushes.Black, TableLeft1, TitleTop)
 
                             TableLeft1 += FieldWidth - 50
-                        ElseIf TableJ.Columns(i).ColumnName.ToString = "LotReference" Then
-                            e.Graphics.DrawString(TableJ.Rows(lp).Item(i), detailssTxFont, _
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "LotReference" Then
+                            e.Graphics.DrawString(dtPrint.Rows(lp).Item(i), detailssTxFont, _
                                  System.Drawing.Brushes.Black, TableLeft1, TitleTop)
 
                             TableLeft1 += FieldWidth - 10
-                        ElseIf TableJ.Columns(i).ColumnName.ToString = "StockLocation" Then
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "StockLocation" Then
                             ' DBNull is replaced by an empty string in the bound table itself, so
                             ' the grid row shows the change too.
-                            If IsDBNull(TableJ.Rows(lp).Item(i)) Then
-                                TableJ.Rows(lp).Item(i) = ""
+                            If IsDBNull(dtPrint.Rows(lp).Item(i)) Then
+                                dtPrint.Rows(lp).Item(i) = ""
 
                             End If
-                            e.Graphics.DrawString(TableJ.Rows(lp).Item(i), detailssTxFont, _
+                            e.Graphics.DrawString(dtPrint.Rows(lp).Item(i), detailssTxFont, _
                                  System.Drawing.Brushes.Black, TableLeft1, TitleTop)
 
                             TableLeft1 += FieldWidth
@@ -500,7 +500,7 @@ Public Class frmViewDeliveries
             End While
             ' Setting True makes the print system call this handler again, and printing resumes at
             ' row lp.
-            If lp < TableJ.Rows.Count Then
+            If lp < dtPrint.Rows.Count Then
                 e.HasMorePages = True
             Else
                 e.HasMorePages = False

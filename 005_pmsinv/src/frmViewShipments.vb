@@ -450,12 +450,12 @@ Public Class frmViewShipments
     Dim pc As Integer
     Private Sub printDoc_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
-            Dim data1 As New DataTable
+            Dim dtPrint As New DataTable
             ' This prints whatever table the grid is currently bound to.
-            data1 = CType(Me.dgDailySales.DataSource, DataTable)
+            dtPrint = CType(Me.dgDailySales.DataSource, DataTable)
 
             'If there aren't any transactions there is no need to print
-            If data1.Rows.Count = 0 Then
+            If dtPrint.Rows.Count = 0 Then
                 Exit Sub
             End If
 
@@ -495,7 +495,7 @@ Public Class frmViewShipments
 
             XpointStart = XpointStart + SmallHeight
             'goes through columns and puts them across in C1..Cn
-            For Each dc As DataColumn In data1.Columns
+            For Each dc As DataColumn In dtPrint.Columns
                 If dc.ColumnName.ToString = "ShippingRef" Then
                     e.Graphics.DrawString(dc.ColumnName.ToString, SmallFont, Brushes.Black, XpointLimit, XpointStart)
                     XpointLimit = XpointLimit + (printAreaLength - 10)
@@ -549,58 +549,58 @@ Public Class frmViewShipments
             While print < lpp
                 ' lp carries over between PrintPage calls, so each page resumes at the first row
                 ' not yet printed.
-                If lp = data1.Rows.Count Then
+                If lp = dtPrint.Rows.Count Then
                     Exit While
                 End If
                 ' Fields use the same offsets as the header loop. Columns not named here are
                 ' skipped and take no space.
-                For i = 0 To data1.Columns.Count - 1
-                    If data1.Columns(i).ColumnName.ToString = "ShippingRef" Then
+                For i = 0 To dtPrint.Columns.Count - 1
+                    If dtPrint.Columns(i).ColumnName.ToString = "ShippingRef" Then
                         ' A value equal to the previous row's prints as a ditto mark.
-                        If CurrentWarehouseLID <> data1.Rows(lp).Item(i) Then
-                            e.Graphics.DrawString(CType(data1.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
+                        If CurrentWarehouseLID <> dtPrint.Rows(lp).Item(i) Then
+                            e.Graphics.DrawString(CType(dtPrint.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
                         Else
                             e.Graphics.DrawString("''", SmallFont, Brushes.Black, XpointLimit, XpointStart)
                         End If
-                        CurrentWarehouseLID = CType(data1.Rows(lp).Item(i), String)
+                        CurrentWarehouseLID = CType(dtPrint.Rows(lp).Item(i), String)
                         XpointLimit = XpointLimit + (printAreaLength - 10)
 
                     Else
-                        If data1.Columns(i).ColumnName.ToString = "WorkOrderID" Then
-                            e.Graphics.DrawString(CType(data1.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
+                        If dtPrint.Columns(i).ColumnName.ToString = "WorkOrderID" Then
+                            e.Graphics.DrawString(CType(dtPrint.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
                             XpointLimit = XpointLimit + (printAreaLength - 10)
-                        ElseIf data1.Columns(i).ColumnName.ToString = "Customer" And Me.SelectedCustomerID = 0 Then
-                            If CurrentTypeLID <> data1.Rows(lp).Item(i) Then
-                                e.Graphics.DrawString(CType(data1.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "Customer" And Me.SelectedCustomerID = 0 Then
+                            If CurrentTypeLID <> dtPrint.Rows(lp).Item(i) Then
+                                e.Graphics.DrawString(CType(dtPrint.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
                             Else
                                 e.Graphics.DrawString("''", SmallFont, Brushes.Black, XpointLimit, XpointStart)
                             End If
-                            CurrentTypeLID = CType(data1.Rows(lp).Item(i), String)
+                            CurrentTypeLID = CType(dtPrint.Rows(lp).Item(i), String)
                             XpointLimit = XpointLimit + (printAreaLength + 10)
-                        ElseIf data1.Columns(i).ColumnName.ToString = "ItemNumber" Then
-                            e.Graphics.DrawString(CType(data1.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "ItemNumber" Then
+                            e.Graphics.DrawString(CType(dtPrint.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
                             XpointLimit = XpointLimit + printAreaLength
 
-                        ElseIf data1.Columns(i).ColumnName.ToString = "Description" Then
-                            e.Graphics.DrawString(CType(data1.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "Description" Then
+                            e.Graphics.DrawString(CType(dtPrint.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
                             XpointLimit = XpointLimit + (printAreaLength + 30)
 
-                        ElseIf data1.Columns(i).ColumnName.ToString = "ContractNo" Then
-                            e.Graphics.DrawString(CType(data1.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "ContractNo" Then
+                            e.Graphics.DrawString(CType(dtPrint.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
                             XpointLimit = XpointLimit + printAreaLength
 
-                        ElseIf data1.Columns(i).ColumnName.ToString = "QtyShipped" Then
-                            e.Graphics.DrawString(CType(data1.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "QtyShipped" Then
+                            e.Graphics.DrawString(CType(dtPrint.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
                             XpointLimit = XpointLimit + (printAreaLength - 30)
-                        ElseIf data1.Columns(i).ColumnName.ToString = "ShipMethod" Then
+                        ElseIf dtPrint.Columns(i).ColumnName.ToString = "ShipMethod" Then
 
-                            If CurrentPartStatuslID <> data1.Rows(lp).Item(i) Then
-                                e.Graphics.DrawString(CType(data1.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
+                            If CurrentPartStatuslID <> dtPrint.Rows(lp).Item(i) Then
+                                e.Graphics.DrawString(CType(dtPrint.Rows(lp).Item(i), String), SmallFont, Brushes.Black, XpointLimit, XpointStart)
                             Else
                                 e.Graphics.DrawString("''", SmallFont, Brushes.Black, XpointLimit, XpointStart)
                             End If
 
-                            CurrentPartStatuslID = CType(data1.Rows(lp).Item(i), String)
+                            CurrentPartStatuslID = CType(dtPrint.Rows(lp).Item(i), String)
                         End If
                     End If
                 Next
@@ -613,7 +613,7 @@ Public Class frmViewShipments
             End While
             ' Another PrintPage call follows only while rows remain. An exception before this
             ' point leaves HasMorePages False and ends the job.
-            If lp < data1.Rows.Count Then
+            If lp < dtPrint.Rows.Count Then
                 e.HasMorePages = True
             Else
                 e.HasMorePages = False
