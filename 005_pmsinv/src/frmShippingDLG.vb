@@ -939,16 +939,16 @@ Public Class frmShippingDLG
         top = top + fontFootheight
 
         ' print lines
-        Dim k As Boolean = False
-        Dim k2 As Boolean = False
+        Dim hasContractNo As Boolean = False
+        Dim hasCustRef As Boolean = False
         Dim i As Integer
 
         For i = 0 To dtLines.Rows.Count - 1
 
             ' A ContractNo or CustRef column appears only if at least one line has a value for it.
             ' The PDF table makes the same check so both outputs show the same columns.
-            If dtLines.Rows(i).Item("ContractNo") > "" Then k = True
-            If dtLines.Rows(i).Item("CustRef") > "" Then k2 = True
+            If dtLines.Rows(i).Item("ContractNo") > "" Then hasContractNo = True
+            If dtLines.Rows(i).Item("CustRef") > "" Then hasCustRef = True
 
         Next
 
@@ -959,19 +959,19 @@ Public Class frmShippingDLG
 
         If trnType = "std" Then
             ' markerID, cust ref, receiptqty
-            If k = True And k2 = True Then
+            If hasContractNo = True And hasCustRef = True Then
                 width = width / 8
-            ElseIf k = False And k2 = False Then
+            ElseIf hasContractNo = False And hasCustRef = False Then
                 width = width / 6
-            ElseIf k = True And k2 = False Then
+            ElseIf hasContractNo = True And hasCustRef = False Then
                 width = width / 7
-            ElseIf k = False And k2 = True Then
+            ElseIf hasContractNo = False And hasCustRef = True Then
                 width = width / 7
             End If
         ElseIf trnType = "pos" Then
             ' workorderid, location, receiptqty
 
-            If k = True Then
+            If hasContractNo = True Then
                 width = width / 8
             Else
                 width = width / 7
@@ -989,12 +989,12 @@ Public Class frmShippingDLG
         left = left + (width + 30)
         e.Graphics.DrawString("Description", fontFoot, Brushes.Black, left, top) ' desc
         left = left + (width + 60)
-        If k = True Then
+        If hasContractNo = True Then
             e.Graphics.DrawString("ContractNo", fontFoot, Brushes.Black, left, top)
             left = left + width
         End If
         If trnType = "std" Then
-            If k2 = True Then
+            If hasCustRef = True Then
                 e.Graphics.DrawString("Customer Ref.", fontFoot, Brushes.Black, left, top)
                 left = left + width + 20
             End If
@@ -1012,7 +1012,7 @@ Public Class frmShippingDLG
         top = top + fontDefaultheight
         left = e.MarginBounds.Left
 
-        Dim dummy As String = ""
+        Dim lastCustRef As String = ""
         Dim result As Point
         ' This is the number of line rows that fit above a 75-unit footer reserve. For example,
         ' (1050 - 75 - 400) / 16 = 35.94, and assigning that to the Integer Y rounds it to 36.
@@ -1030,21 +1030,21 @@ Public Class frmShippingDLG
             left = left + (width + 30)
             e.Graphics.DrawString(dtLines.Rows(lp).Item("ItemDescription"), fontFoot, Brushes.Black, left, top) ' desc
             left = left + (width + 60)
-            If k = True Then
+            If hasContractNo = True Then
                 e.Graphics.DrawString(dtLines.Rows(lp).Item("ContractNo"), fontFoot, Brushes.Black, left, top)
                 left = left + width
             End If
             If trnType = "std" Then
-                If k2 = True Then
-                    ' dummy holds the previous line's CustRef. A repeated, non-empty reference is
+                If hasCustRef = True Then
+                    ' lastCustRef holds the previous line's CustRef. A repeated, non-empty reference is
                     ' printed as a ditto mark ('') rather than in full, and an empty one prints
                     ' nothing.
-                    If dtLines.Rows(lp).Item("CustRef") <> dummy Then
+                    If dtLines.Rows(lp).Item("CustRef") <> lastCustRef Then
                         e.Graphics.DrawString(dtLines.Rows(lp).Item("CustRef"), fontFoot, Brushes.Black, left, top) ' custref
                     ElseIf dtLines.Rows(lp).Item("CustRef") > "" Then
                         e.Graphics.DrawString("''", fontFoot, Brushes.Black, left, top) ' custref
                     End If
-                    dummy = dtLines.Rows(lp).Item("CustRef")
+                    lastCustRef = dtLines.Rows(lp).Item("CustRef")
                     left = left + width + 20
                 End If
             ElseIf trnType = "pos" Then
@@ -1448,19 +1448,19 @@ Public Class frmShippingDLG
             End If
 
             ' print lines
-            Dim k As Boolean = False
-            Dim k2 As Boolean = False
+            Dim hasContractNo As Boolean = False
+            Dim hasCustRef As Boolean = False
             Dim i As Integer
             For i = 0 To dtLines.Rows.Count - 1
 
-                If dtLines.Rows(i).Item("ContractNo") > "" Then k = True
-                If dtLines.Rows(i).Item("CustRef") > "" Then k2 = True
+                If dtLines.Rows(i).Item("ContractNo") > "" Then hasContractNo = True
+                If dtLines.Rows(i).Item("CustRef") > "" Then hasCustRef = True
 
             Next
 
             Dim newpage As Boolean = True
             Dim endy As Single = 700, x As Boolean = True
-            Dim dummy As String = ""
+            Dim lastCustRef As String = ""
 
             Dim j As Integer = 0
             Do While j < dtLines.Rows.Count
@@ -1515,7 +1515,7 @@ Public Class frmShippingDLG
                     text.AddContent("Description")
                     cell.VerticalAlignment = VerticalAlignment.MIDDLE
 
-                    If k Then
+                    If hasContractNo Then
 
                         cell = row.AddCell()
 
@@ -1529,7 +1529,7 @@ Public Class frmShippingDLG
                     End If
 
                     If trnType = "std" Then
-                        If k2 Then
+                        If hasCustRef Then
                             cell = row.AddCell()
 
                             cell.WidthPercentage = 10
@@ -1612,7 +1612,7 @@ Public Class frmShippingDLG
                 text.AddContent(dtLines.Rows(j).Item("ItemDescription")) ' desc
                 text.Alignment = TextAlignment.LEFT
 
-                If k Then
+                If hasContractNo Then
 
                     cell = row.AddCell()
                     cell.WidthPercentage = 9
@@ -1625,7 +1625,7 @@ Public Class frmShippingDLG
                 End If
 
                 If trnType = "std" Then
-                    If k2 Then
+                    If hasCustRef Then
                         cell = row.AddCell()
                         cell.WidthPercentage = 10
                         cell.BackColor = Color.White
@@ -1635,14 +1635,14 @@ Public Class frmShippingDLG
 
                         ' This matches the printed note: a repeated, non-empty CustRef becomes '',
                         ' and an empty one becomes a single space so the cell still has content.
-                        If dtLines.Rows(j).Item("CustRef") <> dummy Then
+                        If dtLines.Rows(j).Item("CustRef") <> lastCustRef Then
                             text.AddContent(dtLines.Rows(j).Item("CustRef")) ' custref
                         ElseIf dtLines.Rows(j).Item("CustRef") > "" Then
                             text.AddContent("''")
                         Else
                             text.AddContent(" ")
                         End If
-                        dummy = dtLines.Rows(j).Item("CustRef")
+                        lastCustRef = dtLines.Rows(j).Item("CustRef")
                         text.Alignment = TextAlignment.LEFT
                     End If
                 ElseIf trnType = "pos" Then
