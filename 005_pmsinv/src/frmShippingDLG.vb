@@ -865,40 +865,40 @@ Public Class frmShippingDLG
             e.Graphics.DrawString(semail.dtCadr.Rows(sldelivery).Item(5), fontFoot, Brushes.Black, cols1, top) 'delivery address line 4
             top = top + fontFootheight
             top = top + fontFootheight
-            Dim temp As Integer = 0
+            Dim entriesOnRow As Integer = 0
             If semail.dtCadr.Rows(slmain).Item(6) > "" Then
                 e.Graphics.DrawString(semail.dtCadr.Rows(slmain).Item(6) + "    " + semail.dtCadr.Rows(slmain).Item(8), fontFoot, Brushes.Black, left, top) 'client telephone
-                temp = 1
+                entriesOnRow = 1
             End If
             If semail.dtCadr.Rows(sldelivery).Item(6) > "" Then
                 e.Graphics.DrawString(semail.dtCadr.Rows(sldelivery).Item(6) + "    " + semail.dtCadr.Rows(sldelivery).Item(8), fontFoot, Brushes.Black, cols1, top) 'delivery telephone
-                temp = temp + 1
+                entriesOnRow = entriesOnRow + 1
             End If
-            ' temp counts the entries printed on this row across both columns. The row advances
+            ' entriesOnRow counts the entries printed on this row across both columns. The row advances
             ' only if at least one side printed something, so no blank line is left when neither
             ' address has the value.
-            If temp >= 1 Then top = top + fontFootheight
+            If entriesOnRow >= 1 Then top = top + fontFootheight
 
-            temp = 0
+            entriesOnRow = 0
             If semail.dtCadr.Rows(slmain).Item(7) > "" Then
                 e.Graphics.DrawString(semail.dtCadr.Rows(slmain).Item(7), fontFoot, Brushes.Black, left, top) 'client  email
-                temp = 1
+                entriesOnRow = 1
             End If
             If semail.dtCadr.Rows(sldelivery).Item(7) > "" Then
                 e.Graphics.DrawString(semail.dtCadr.Rows(sldelivery).Item(7), fontFoot, Brushes.Black, cols1, top) 'delivery  email
-                temp = temp + 1
+                entriesOnRow = entriesOnRow + 1
             End If
-            If temp >= 1 Then top = top + fontFootheight
-            temp = 0
+            If entriesOnRow >= 1 Then top = top + fontFootheight
+            entriesOnRow = 0
             If semail.dtCadr.Rows(slmain).Item(9) > "" Then
                 e.Graphics.DrawString(semail.dtCadr.Rows(slmain).Item(9), fontFoot, Brushes.Black, left, top) 'client contact
-                temp = 1
+                entriesOnRow = 1
             End If
             If semail.dtCadr.Rows(sldelivery).Item(9) > "" Then
                 e.Graphics.DrawString(semail.dtCadr.Rows(sldelivery).Item(9), fontFoot, Brushes.Black, cols1, top) ' delivery contact
-                temp = temp + 1
+                entriesOnRow = entriesOnRow + 1
             End If
-            If temp >= 1 Then top = top + fontFootheight * 2
+            If entriesOnRow >= 1 Then top = top + fontFootheight * 2
         Else
             ' one address only
             e.Graphics.DrawString("Delivery Address:   ", fontTitle, Brushes.Black, left, top) 'delivery address
@@ -912,24 +912,24 @@ Public Class frmShippingDLG
             e.Graphics.DrawString(semail.dtCadr.Rows(sldelivery).Item(5), fontFoot, Brushes.Black, left, top) 'delivery address line 4
             top = top + fontFootheight
             top = top + fontFootheight
-            Dim temp As Integer = 0
+            Dim entriesOnRow As Integer = 0
             If semail.dtCadr.Rows(sldelivery).Item(6) > "" Then
                 e.Graphics.DrawString(semail.dtCadr.Rows(sldelivery).Item(6) + "    " + semail.dtCadr.Rows(sldelivery).Item(8), fontFoot, Brushes.Black, left, top) 'delivery telephone
-                temp = temp + 1
+                entriesOnRow = entriesOnRow + 1
             End If
-            If temp >= 1 Then top = top + fontFootheight
-            temp = 0
+            If entriesOnRow >= 1 Then top = top + fontFootheight
+            entriesOnRow = 0
             If semail.dtCadr.Rows(sldelivery).Item(7) > "" Then
                 e.Graphics.DrawString(semail.dtCadr.Rows(sldelivery).Item(7), fontFoot, Brushes.Black, left, top) 'delivery  email
-                temp = temp + 1
+                entriesOnRow = entriesOnRow + 1
             End If
-            If temp >= 1 Then top = top + fontFootheight
-            temp = 0
+            If entriesOnRow >= 1 Then top = top + fontFootheight
+            entriesOnRow = 0
             If semail.dtCadr.Rows(sldelivery).Item(9) > "" Then
                 e.Graphics.DrawString(semail.dtCadr.Rows(sldelivery).Item(9), fontFoot, Brushes.Black, left, top) ' delivery contact
-                temp = temp + 1
+                entriesOnRow = entriesOnRow + 1
             End If
-            If temp >= 1 Then top = top + fontFootheight * 2
+            If entriesOnRow >= 1 Then top = top + fontFootheight * 2
         End If
 
         pnt1 = New Point(e.MarginBounds.Left, top)
