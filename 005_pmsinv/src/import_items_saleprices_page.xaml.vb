@@ -446,9 +446,9 @@ Partial Public Class import_items_saleprices_page
         Try
             ' creates copy in a dataset
             dsAttributesCache.Clear()
-            Dim obj3 As rem_gen.Iadministration
-            obj3 = DirectCast(Activator.GetObject(GetType(rem_gen.Iadministration), locationURI), rem_gen.Iadministration)
-            dsAttributesCache = obj3.loadItemTypeClass(My.Settings.UserID, m_UserS).Copy
+            Dim srvAdmin As rem_gen.Iadministration
+            srvAdmin = DirectCast(Activator.GetObject(GetType(rem_gen.Iadministration), locationURI), rem_gen.Iadministration)
+            dsAttributesCache = srvAdmin.loadItemTypeClass(My.Settings.UserID, m_UserS).Copy
 
             ' write file for item options / categories 
             Try
@@ -498,14 +498,14 @@ Partial Public Class import_items_saleprices_page
     ''' </summary>
     Private Function resetValueRangesDB() As Boolean
         Try
-            Dim obj3 As rem_gen.Iadministration
-            obj3 = DirectCast(Activator.GetObject(GetType(rem_gen.Iadministration), locationURI), rem_gen.Iadministration)
-            Dim dsTmp As New DataSet
-            dsTmp = obj3.loadItemTypeClass(My.Settings.UserID, m_UserS).Copy
+            Dim srvAdmin As rem_gen.Iadministration
+            srvAdmin = DirectCast(Activator.GetObject(GetType(rem_gen.Iadministration), locationURI), rem_gen.Iadministration)
+            Dim dsAttributes As New DataSet
+            dsAttributes = srvAdmin.loadItemTypeClass(My.Settings.UserID, m_UserS).Copy
 
             ' write file for item options / categories 
             Try
-                dsTmp.WriteXml(My.Application.Info.DirectoryPath & "\inv_attributes.xml", XmlWriteMode.WriteSchema)
+                dsAttributes.WriteXml(My.Application.Info.DirectoryPath & "\inv_attributes.xml", XmlWriteMode.WriteSchema)
             Catch ex As Exception
                 Dim strMsg As String = "Refresh , Error  - unable to save attributes locally  "
                 WriteMsg(strMsg, ex.Message, True)
@@ -1203,12 +1203,12 @@ Partial Public Class import_items_saleprices_page
             Try
                 ' inv table - with id as identity in reverse order
                 dtRecords.AcceptChanges()
-                Dim obj3 As rem_gen.IInventoryForm
-                obj3 = CType(Activator.GetObject(GetType(rem_gen.IInventoryForm), locationURI), rem_gen.IInventoryForm)
+                Dim srvInventory As rem_gen.IInventoryForm
+                srvInventory = CType(Activator.GetObject(GetType(rem_gen.IInventoryForm), locationURI), rem_gen.IInventoryForm)
                 dtRecords.AcceptChanges()
                 ' The whole table goes to the server in one call. On failure the status is not set
                 ' to Saved and the rows stay in the grid.
-                obj3.SPInsertBulk(dtRecords, My.Settings.UserID, m_UserS)
+                srvInventory.SPInsertBulk(dtRecords, My.Settings.UserID, m_UserS)
 
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Catch ex As Exception
