@@ -917,27 +917,27 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
 
                 Exit Sub
             End If
-            Dim ActionStatus As Integer = cmbPrimarySupplier.SelectedIndex
-            Dim d_DataEffectiveFrom As Date
+            Dim primarySupplierIndex As Integer = cmbPrimarySupplier.SelectedIndex
+            Dim defaultEffectiveFrom As Date
             Try
                 ' The date text is converted implicitly; blank or unparsable text falls back to
                 ' now.
-                d_DataEffectiveFrom = txtEffectiveFrom.Text
+                defaultEffectiveFrom = txtEffectiveFrom.Text
             Catch
-                d_DataEffectiveFrom = Now
+                defaultEffectiveFrom = Now
             End Try
 
-            Dim action_store_str As String = ""
-            Dim DataEffectiveStatusMRF As Integer
+            Dim defaultStatus As String = ""
+            Dim defaultStatusID As Integer
             If cmbContractStatus.SelectedIndex < 0 Then
                 MsgBox("Contract Status Default must be specified first.")
                 Exit Sub
             Else
-                action_store_str = cmbContractStatus.SelectedItem
+                defaultStatus = cmbContractStatus.SelectedItem
                 If cmbContractStatus.SelectedItem.ToString = "Active" Then
-                    DataEffectiveStatusMRF = 22
+                    defaultStatusID = 22
                 ElseIf cmbContractStatus.SelectedItem.ToString = "InActive" Then
-                    DataEffectiveStatusMRF = 23
+                    defaultStatusID = 23
                 End If
             End If
 
@@ -1094,13 +1094,13 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
                 End If
 
 
-                row("EffectiveFrom") = d_DataEffectiveFrom
+                row("EffectiveFrom") = defaultEffectiveFrom
                 row("EffectiveTill") = ""
-                row("Status") = action_store_str
+                row("Status") = defaultStatus
                 ' StatusID is stored as text here, unlike the integers set in update and insert.
-                row("StatusID") = DataEffectiveStatusMRF.ToString
+                row("StatusID") = defaultStatusID.ToString
                 row("Notes") = ""
-                row("DefaultContract") = ActionStatus
+                row("DefaultContract") = primarySupplierIndex
                 dtTemp.Clear()
                 ' One remote lookup per row. No match marks the row invalid; a match copies the
                 ' item's Units into the row.
