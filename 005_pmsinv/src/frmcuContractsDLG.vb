@@ -831,12 +831,12 @@ Public Class frmcuContractsDLG
                             ' The header line is skipped when its second field is exactly
                             ' "ItemNumber".
                             If dataPacketElement.Groups(2).Value.ToString <> "ItemNumber" Then
-                                Dim y() As Object
+                                Dim rowValues() As Object
                                 ' LoadDataRow fills by column position, not by name, so this array
                                 ' depends on the column order of the table returned by
                                 ' loadContracts. The literal 0 fills the first column, the literal
                                 ' 1 the sixth, and MinQty goes seventh.
-                                y = New Object() {0, _
+                                rowValues = New Object() {0, _
                                                   dataPacketElement.Groups(1).Value.ToString, _
                                                   dataPacketElement.Groups(2).Value.ToString.TrimEnd, _
                                                   dataPacketElement.Groups(3).Value.TrimEnd, _
@@ -844,7 +844,7 @@ Public Class frmcuContractsDLG
                                                   1, _
                                                   dataPacketElement.Groups(5).Value.TrimEnd}
 
-                                Me.dtRecords.LoadDataRow(y, False)
+                                Me.dtRecords.LoadDataRow(rowValues, False)
                             End If
                         Next
                         Try
@@ -885,63 +885,63 @@ Public Class frmcuContractsDLG
                                 GetType(IitemIndex), locationURI), _
                                 IitemIndex)
             Dim dtItemGrid As New DataTable
-            Dim x() As DataRow = Me.dtRecords.Select
-            Dim y1 As DataRow
+            Dim importedRows() As DataRow = Me.dtRecords.Select
+            Dim importedRow As DataRow
             Dim objSrvrId As IadminCustomer
             objSrvrId = CType(Activator.GetObject( _
                             GetType(IadminCustomer), locationURI), _
                             IadminCustomer)
 
 
-            For Each y1 In x
+            For Each importedRow In importedRows
 
                 ' Only Excel rows can hold DBNull here; CSV rows always carry strings. Empty cells
                 ' become "" for text, "1.00" for UnitPrice and "1" for MinQty, so the checks below
                 ' work on strings.
-                If IsDBNull(y1("ContractNo")) Then y1("ContractNo") = ""
-                If IsDBNull(y1("ItemNumber")) Then y1("ItemNumber") = ""
-                If IsDBNull(y1("Description")) Then y1("Description") = ""
-                If IsDBNull(y1("UnitPrice")) Then y1("UnitPrice") = "1.00"
-                If IsDBNull(y1("MinQty")) Then y1("MinQty") = "1"
+                If IsDBNull(importedRow("ContractNo")) Then importedRow("ContractNo") = ""
+                If IsDBNull(importedRow("ItemNumber")) Then importedRow("ItemNumber") = ""
+                If IsDBNull(importedRow("Description")) Then importedRow("Description") = ""
+                If IsDBNull(importedRow("UnitPrice")) Then importedRow("UnitPrice") = "1.00"
+                If IsDBNull(importedRow("MinQty")) Then importedRow("MinQty") = "1"
 
                 ' Imported rows take the lead time from the text box, or 1 when it is blank.
                 If Me.txtLeadtime.Text = "" Then
-                    y1("LeadTime") = 1
+                    importedRow("LeadTime") = 1
                 Else
-                    y1("LeadTime") = Me.txtLeadtime.Text
+                    importedRow("LeadTime") = Me.txtLeadtime.Text
                 End If
-                y1("EffectiveFrom") = expireDate
+                importedRow("EffectiveFrom") = expireDate
                 ' Imported contracts get no end date.
-                y1("EffectiveTill") = ""
-                y1("Status") = Status
-                y1("StatusID") = StatusID.ToString
-                y1("Notes") = ""
+                importedRow("EffectiveTill") = ""
+                importedRow("Status") = Status
+                importedRow("StatusID") = StatusID.ToString
+                importedRow("Notes") = ""
 
                 dtItemGrid.Clear()
                 ' Each preview row costs two remote calls, an item lookup here and a contract
                 ' number check below. A 200-row file therefore makes 400 calls.
                 dtItemGrid = objServerObject.verifyItemNumber( _
-                                CType(y1("ItemNumber"), String), My.Settings.UserID, Me.m_UserS).Copy
+                                CType(importedRow("ItemNumber"), String), My.Settings.UserID, Me.m_UserS).Copy
                 If dtItemGrid.Rows.Count = 0 Then
-                    y1.SetColumnError("ItemNumber", "Item not valid")
+                    importedRow.SetColumnError("ItemNumber", "Item not valid")
                 Else
                     ' The unit comes from the "Units" column of the item lookup and is set only
                     ' for known items.
-                    y1("Unit") = dtItemGrid.Rows(0).Item("Units")
+                    importedRow("Unit") = dtItemGrid.Rows(0).Item("Units")
                 End If
 
                 ' A row keeps only the last message set on a column. When the item is both unknown
                 ' and contains white space, the white-space message is the one shown.
-                If Not SharedFunctions.verifyWhiteSpace.hasNoWhiteSpace(CType(y1("ItemNumber"), String)) Then
-                    y1.SetColumnError("ItemNumber", "White space is not permitted")
+                If Not SharedFunctions.verifyWhiteSpace.hasNoWhiteSpace(CType(importedRow("ItemNumber"), String)) Then
+                    importedRow.SetColumnError("ItemNumber", "White space is not permitted")
                 End If
 
-                If Not SharedFunctions.verifyDecimal.valid(CType(y1("UnitPrice"), String)) Then
-                    y1.SetColumnError("UnitPrice", "Price must be in ##.00 format")
+                If Not SharedFunctions.verifyDecimal.valid(CType(importedRow("UnitPrice"), String)) Then
+                    importedRow.SetColumnError("UnitPrice", "Price must be in ##.00 format")
                 End If
 
-                If Not SharedFunctions.WholeNumber.valid(CType(y1("MinQty"), String)) Then
-                    y1.SetColumnError("MinQty", "Min Qty must be a whole number")
+                If Not SharedFunctions.WholeNumber.valid(CType(importedRow("MinQty"), String)) Then
+                    importedRow.SetColumnError("MinQty", "Min Qty must be a whole number")
                 End If
 
 
@@ -950,22 +950,22 @@ Public Class frmcuContractsDLG
                     dtContract.Clear()
                     ' Existence is checked only against the server. Two rows in the same file with
                     ' the same new ContractNo both pass this check.
-                    dtContract = objSrvrId.verifyContractNo(CType(y1("ContractNo"), String), My.Settings.UserID, Me.m_UserS).Copy
+                    dtContract = objSrvrId.verifyContractNo(CType(importedRow("ContractNo"), String), My.Settings.UserID, Me.m_UserS).Copy
                 Catch ex As Exception
                     Me.DialogResult = Windows.Forms.DialogResult.None
                     Dim message As String = Me.Text + " , Error  - unable to verify new contract "
                     SharedFunctions.ErrorMsgWrite.WriteMsg(message, ex.Message, True)
                     ' A lookup failure marks this row's ContractNo as unverified, and the pass
                     ' continues with the next row.
-                    y1.SetColumnError("ContractNo", "Contract no could not be verified")
+                    importedRow.SetColumnError("ContractNo", "Contract no could not be verified")
                     Continue For
                 End Try
                 If dtContract.Rows.Count > 0 Then
-                    y1.SetColumnError("ContractNo", "Contract no exists")
+                    importedRow.SetColumnError("ContractNo", "Contract no exists")
                 End If
                 ' An empty ContractNo replaces any "exists" message on that column.
-                If y1("ContractNo") = "" Then
-                    y1.SetColumnError("ContractNo", "Contract no must be specified")
+                If importedRow("ContractNo") = "" Then
+                    importedRow.SetColumnError("ContractNo", "Contract no must be specified")
 
                 End If
             Next
