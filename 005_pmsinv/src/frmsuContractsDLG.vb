@@ -984,8 +984,8 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
                             ' order of the table from loadContracts. The leading 0 and the 1 after
                             ' the price fill whatever columns sit in those positions. LoadDataRow
                             ' adds a new row unless the table has a primary key that matches.
-                            Dim o() As Object = {0, mtch.Groups(1).Value.ToString, mtch.Groups(2).Value.ToString.TrimEnd, mtch.Groups(3).Value.TrimEnd, mtch.Groups(4).Value.TrimEnd, 1, mtch.Groups(5).Value.TrimEnd}
-                            dtRecords.LoadDataRow(o, False)
+                            Dim rowValues() As Object = {0, mtch.Groups(1).Value.ToString, mtch.Groups(2).Value.ToString.TrimEnd, mtch.Groups(3).Value.TrimEnd, mtch.Groups(4).Value.TrimEnd, 1, mtch.Groups(5).Value.TrimEnd}
+                            dtRecords.LoadDataRow(rowValues, False)
                         End If
                     Next
                     Try
@@ -1025,8 +1025,8 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
                         ' In the reduced template the header is recognised by the first field, and
                         ' ContractNo is left empty.
                         If mtch.Groups(1).Value.ToString <> "ItemNumber" Then
-                            Dim o() As Object = {0, "", mtch.Groups(1).Value.ToString.TrimEnd, mtch.Groups(2).Value.TrimEnd, mtch.Groups(3).Value.TrimEnd, 1, mtch.Groups(4).Value.TrimEnd}
-                            dtRecords.LoadDataRow(o, False)
+                            Dim rowValues() As Object = {0, "", mtch.Groups(1).Value.ToString.TrimEnd, mtch.Groups(2).Value.TrimEnd, mtch.Groups(3).Value.TrimEnd, 1, mtch.Groups(4).Value.TrimEnd}
+                            dtRecords.LoadDataRow(rowValues, False)
                         End If
                     Next
                     Try
