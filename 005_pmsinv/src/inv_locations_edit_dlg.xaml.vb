@@ -925,13 +925,13 @@ Public Class inv_locations_edit_dlg
 
                 Try
                     'read registry for setting  warehouse index
-                    Dim filelocationMRP As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\InvLoc1", False)
-                    If Not filelocationMRP Is Nothing Then
+                    Dim warehouseKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\InvLoc1", False)
+                    If Not warehouseKey Is Nothing Then
                         ' A missing value reads as 0. Any exception from opening the key or
                         ' applying the stored index is ignored, and the combo keeps its current
                         ' selection.
-                        Dim positionValue As Object = filelocationMRP.GetValue("Position", 0)
-                        filelocationMRP.Close()
+                        Dim positionValue As Object = warehouseKey.GetValue("Position", 0)
+                        warehouseKey.Close()
                         cmbWarehouseIndex.SelectedIndex = CInt(positionValue)
                     End If
                 Catch ex As Exception
@@ -1090,8 +1090,8 @@ Public Class inv_locations_edit_dlg
             ' After AcceptChanges the row's RowState is Unchanged, not Added.
             dtaddstock.AcceptChanges()
 
-            Dim insertPltMatRec As IStores = DirectCast(Activator.GetObject(GetType(IStores), locationURI), IStores)
-            insertPltMatRec.insertLoc(dtaddstock, 0, My.Settings.UserID, m_UserS)
+            Dim locsInsert As IStores = DirectCast(Activator.GetObject(GetType(IStores), locationURI), IStores)
+            locsInsert.insertLoc(dtaddstock, 0, My.Settings.UserID, m_UserS)
             ' The grid is not reloaded here, so the new item-location appears only after the page
             ' is loaded again.
             lblCaptionText.Text = "Saved"
