@@ -69,17 +69,17 @@ Public Class frmViewShipments
         loadPage()
     End Sub
     Private Sub RadioSelectCustomer_click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioSelectCustomer.Click
-        Dim Assy_details As New frmSelectCustGLAccountDialog
-        Assy_details.UserID = m_UserID
-        Assy_details.UserS = m_UserS
-        Assy_details.ShowDialog()
+        Dim frmSelectCustomer As New frmSelectCustGLAccountDialog
+        frmSelectCustomer.UserID = m_UserID
+        frmSelectCustomer.UserS = m_UserS
+        frmSelectCustomer.ShowDialog()
         ' On Cancel the previous customer and grid stay as they were.
-        If Assy_details.DialogResult = Windows.Forms.DialogResult.OK Then
-            lblselectedCustomerName.Text = Assy_details.AccountID.ToString & " : " & Assy_details.AccountName
-            SelectedCustomerID = Assy_details.AccountID
+        If frmSelectCustomer.DialogResult = Windows.Forms.DialogResult.OK Then
+            lblselectedCustomerName.Text = frmSelectCustomer.AccountID.ToString & " : " & frmSelectCustomer.AccountName
+            SelectedCustomerID = frmSelectCustomer.AccountID
             loadPage()
         End If
-        Assy_details.Dispose()
+        frmSelectCustomer.Dispose()
     End Sub
 
     Private Sub DateTimeDailySales_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DateTimeDailySales.ValueChanged
