@@ -1305,10 +1305,10 @@ My.Settings.ConnectPort.ToString + "/SrvMgr"
     End Sub
 
     Private Sub HelpToolStripButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpToolStripButton.Click
-        Dim InvPrices As New frmHelpDLG
-        InvPrices.Show()
+        Dim frmHelp As New frmHelpDLG
+        frmHelp.Show()
         ' As an owned form, the help window is minimised and closed together with this dialog.
-        AddOwnedForm(InvPrices)
+        AddOwnedForm(frmHelp)
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
