@@ -387,23 +387,23 @@ Public Class frmSelectGLAccountDialog
     End Sub
 
     Private Sub cmdSaveIndexAsFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSaveIndexAsFile.Click
-        Dim frmOEIndex As New frmGeneralLedgerIndex
+        Dim frmGLIndex As New frmGeneralLedgerIndex
         ' Copies are passed so the browse window cannot change this dialog's tables.
-        frmOEIndex.dtTypes = dsGLAttributesCache.Tables(0).Copy()
-        frmOEIndex.dtGLIndex = dtIndex.Copy()
-        frmOEIndex.ShowDialog()
-        If frmOEIndex.DialogResult = Windows.Forms.DialogResult.OK Then
+        frmGLIndex.dtTypes = dsGLAttributesCache.Tables(0).Copy()
+        frmGLIndex.dtGLIndex = dtIndex.Copy()
+        frmGLIndex.ShowDialog()
+        If frmGLIndex.DialogResult = Windows.Forms.DialogResult.OK Then
             If Not Me.RadioNumber.Checked Then
                 Me.RadioNumber.Checked = True
                 Me.IndexSort()
             End If
-            Me.AccountID = frmOEIndex.AccountID
-            Me.AccountName = frmOEIndex.AccountName
+            Me.AccountID = frmGLIndex.AccountID
+            Me.AccountName = frmGLIndex.AccountName
             ' AccountID is an Integer, so this call goes to the Integer overload, a lookup by ID,
             ' not to the search overload.
-            Me.findIndex(frmOEIndex.AccountID)
+            Me.findIndex(frmGLIndex.AccountID)
         End If
-        frmOEIndex.Dispose()
+        frmGLIndex.Dispose()
     End Sub
     ''' <summary>
     ''' Linear lookup by exact AccountID. If the ID is absent, the position and display stay as they
