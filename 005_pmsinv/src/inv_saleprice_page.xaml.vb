@@ -967,9 +967,9 @@ Partial Public Class inv_saleprice_page
             doc.Info.Creator = "PMS Inventory and Production Systems (www.rendabex-systems.com)"
 
             ' Create text styles
-            Dim TNRB5x5d As New Layout.Style()
-            TNRB5x5d.Font = New Font("Times New Roman", 16, System.Drawing.FontStyle.Bold)
-            TNRB5x5d.Brush = New SolidBrush(Color.Black)
+            Dim TimesRomanBold As New Layout.Style()
+            TimesRomanBold.Font = New Font("Times New Roman", 16, System.Drawing.FontStyle.Bold)
+            TimesRomanBold.Brush = New SolidBrush(Color.Black)
 
             Dim Arial5 As New Layout.Style()
             Arial5.Font = New Font("Arial", 10, System.Drawing.FontStyle.Regular)
@@ -1002,7 +1002,7 @@ Partial Public Class inv_saleprice_page
             pg.Graphics.DrawRoundRect(20, 35, 570, 140, 5, 5, 2)
 
             txt = New Layout.Text.Text()
-            txt.Style = TNRB5x5d
+            txt.Style = TimesRomanBold
             txt.AddContent(My.Settings.AccountName & Chr(13))
 
             Dim tbl As New DataTable
