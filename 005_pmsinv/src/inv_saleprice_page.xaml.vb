@@ -944,7 +944,7 @@ Partial Public Class inv_saleprice_page
 
     Private Function PriceListPDF() As Boolean
         Dim bg As MemoryStream = Nothing
-        Dim Logoist As System.Drawing.Image = Nothing
+        Dim logoImage As System.Drawing.Image = Nothing
 
         Try
 
@@ -1014,8 +1014,8 @@ Partial Public Class inv_saleprice_page
                 bg = New MemoryStream(aBytes)
 
                 bg.Position = 0
-                Logoist = System.Drawing.Image.FromStream(bg)
-                pg.Graphics.DrawImage(Logoist, 75, 385, 45, Logoist.Width, Logoist.Height)
+                logoImage = System.Drawing.Image.FromStream(bg)
+                pg.Graphics.DrawImage(logoImage, 75, 385, 45, logoImage.Width, logoImage.Height)
             End If
 
             txt.Style = Arial2
@@ -1361,7 +1361,7 @@ Partial Public Class inv_saleprice_page
             WriteMsg(strM, ex.Message, True)
             Return False
         Finally
-            If Logoist IsNot Nothing Then Logoist.Dispose()
+            If logoImage IsNot Nothing Then logoImage.Dispose()
             If bg IsNot Nothing Then bg.Dispose()
         End Try
 
