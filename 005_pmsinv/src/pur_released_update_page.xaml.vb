@@ -55,7 +55,7 @@ Partial Public Class pur_released_update_page
     Private Sub Page_Loaded(ByVal sender As Object, ByVal e As System.EventArgs)
         statBarSettings()
         Try
-            loadOEStat99()
+            loadSearchHistory()
             setdgvPrint_style()
             Try
                 Dim rKey As Microsoft.Win32.RegistryKey
@@ -302,7 +302,7 @@ Partial Public Class pur_released_update_page
         End Try
 
     End Sub
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
         Try
             ' One history entry per line, in a file named after the page in the application
             ' folder. A missing file is logged and the page loads without history.

@@ -65,7 +65,7 @@ Partial Public Class su_admin_page
         statBarSettings()
         detailsSectionLoad()
         setdgvContracts_style()
-        loadOEStat99()
+        loadSearchHistory()
 
         Try
             ' detailsSectionLoad already ran above. This second call makes no server round trip,
@@ -88,7 +88,7 @@ Partial Public Class su_admin_page
             End Try
 
             Dim DefaultValue As String = "0"
-            ' loadOEStat99 has already filled the history, so the most recent search is repeated.
+            ' loadSearchHistory has already filled the history, so the most recent search is repeated.
             ' With no history the search runs for "0".
             If cmbSearchIndex.Items.Count > 0 Then DefaultValue = cmbSearchIndex.Items(0).ToString
             ' Before this point lf is 0, its default, so tab and combo selection handlers do
@@ -194,7 +194,7 @@ Partial Public Class su_admin_page
 
 #Region "Supplier Details"
 
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
         Try
             Dim sr As New StreamReader(My.Application.Info.DirectoryPath & "\" & Me.Name & "index99.txt", True)
             ' The history file holds one search entry per line, most recent first, as written by
