@@ -42,7 +42,7 @@ Partial Public Class plant_assets_admin_page
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         ' The search history is filled first so that its first entry can be searched once the
         ' index is loaded.
-        loadInvStat99()
+        loadSearchHistory()
         Dim srchtext As String
         Try
             ' Must run before setdgvIndex_Style, because the grid's Type column takes its choices
@@ -278,7 +278,7 @@ Partial Public Class plant_assets_admin_page
         End Try
     End Sub
     '---------------------------------------------------------------------------
-    Private Function loadInvStat99() As Boolean
+    Private Function loadSearchHistory() As Boolean
         'load parts from file
         Try
             Dim sr As StreamReader = New StreamReader(My.Application.Info.DirectoryPath + "\" + Me.Name + "index99" + ".txt", True)
@@ -983,7 +983,7 @@ Partial Public Class plant_assets_admin_page
             lexpr = 0
             If cmbSearchIndex.Items.Count > 0 Then 'get last account searched for
                 Dim sline As String
-                ' Same file that loadInvStat99 reads. It is named after the page, kept beside the
+                ' Same file that loadSearchHistory reads. It is named after the page, kept beside the
                 ' executable and rewritten in full each time.
                 Dim sw3 As StreamWriter = New StreamWriter(My.Application.Info.DirectoryPath + "\" + Me.Name + "index99" + ".txt", False)
                 For Each sline In cmbSearchIndex.Items
