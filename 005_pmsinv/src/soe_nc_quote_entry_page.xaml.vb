@@ -55,7 +55,7 @@ Public Class soe_nc_quote_entry_page
             ' sequence must run only once per page instance.
             statBarSettings()
             loadoeAttributes()
-            loadOEStat99()
+            loadItemHistory()
             tableSchemas()
             nc_load_quote_index()
             lf = 1
@@ -160,7 +160,7 @@ Public Class soe_nc_quote_entry_page
         End Try
     End Sub
 
-    Private Sub loadOEStat99()
+    Private Sub loadItemHistory()
         ' load dropdown box with last book status entries not saved by user
         Dim sFileName As String
         Dim sr As IO.StreamReader
