@@ -434,10 +434,10 @@ Public Class soe_nc_quote_entry_page
         AddHandler printdoc.PrintPage, AddressOf dgvPreviewPrint_PrintPage
         printdoc.DefaultPageSettings.Landscape = True
         printdoc.DocumentName = Me.Title
-        Dim abc As New System.Windows.Forms.PrintDialog
-        abc.Document = printdoc
+        Dim printDlg As New System.Windows.Forms.PrintDialog
+        printDlg.Document = printdoc
         Dim boxResult As DialogResult
-        boxResult = abc.ShowDialog()
+        boxResult = printDlg.ShowDialog()
         If boxResult = Windows.Forms.DialogResult.OK Then
             ' lp (next grid row to print) and pc (page count) are fields because PrintPage is
             ' called once per page and must carry them across calls. They are reset here so each
