@@ -743,19 +743,19 @@ Partial Public Class pur_released_update_page
                 currencySymbol = dtIndex.Rows(i)("CurrencySymbol")
             End If
             dgv1.DataSource = pord.OrderLinesload(accountID, 1, My.Settings.UserID, m_UserS)
-            Dim _temp As Decimal, boolContract As Boolean = False
+            Dim commitmentValue As Decimal, boolContract As Boolean = False
             ' The ContractNo column is shown only if at least one loaded line has a contract
             ' number.
             For intRowCount As Integer = 0 To dgv1.Rows.Count - 1
                 If dgv1.Rows(intRowCount).Cells("ContractNo").Value > "" Then boolContract = True
-                _temp = _temp + (dgv1.Rows(intRowCount).Cells("OrderQty").Value * dgv1.Rows(intRowCount).Cells("UnitPrice").Value)
+                commitmentValue = commitmentValue + (dgv1.Rows(intRowCount).Cells("OrderQty").Value * dgv1.Rows(intRowCount).Cells("UnitPrice").Value)
             Next
             If boolContract = True Then
                 dgv1.Columns("ContractNo").Visible = True
             Else
                 dgv1.Columns("ContractNo").Visible = False
             End If
-            txtCaptionText.Text = "Commitment Value: " & currencySymbol & " " & _temp.ToString("N2") & "   Order Lines: " & dgv1.Rows.Count.ToString
+            txtCaptionText.Text = "Commitment Value: " & currencySymbol & " " & commitmentValue.ToString("N2") & "   Order Lines: " & dgv1.Rows.Count.ToString
             LoadTextBoxes()
         Catch ex As Exception
             Dim errorDetail As String = Me.Title & " , Error  - unable to load order lines to print "
