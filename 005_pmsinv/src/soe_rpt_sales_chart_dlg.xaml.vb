@@ -482,7 +482,7 @@ Public Sub SetControlFillProperties()
 
         Try
 
-            Dim RentalObject As rem_gen.IorderEntry = DirectCast(Activator.GetObject(GetType(rem_gen.IorderEntry), locationURI), rem_gen.IorderEntry)
+            Dim orderEntry As rem_gen.IorderEntry = DirectCast(Activator.GetObject(GetType(rem_gen.IorderEntry), locationURI), rem_gen.IorderEntry)
 
             dtChartData.Clear()
 
@@ -498,7 +498,7 @@ Public Sub SetControlFillProperties()
 
             ' Copy gives the page its own table with the same structure and rows, independent of
             ' the one returned by the remote call.
-            dtChartData = RentalObject.loadSalesTrends(SQLPARAM, My.Settings.UserID, m_UserS).Copy
+            dtChartData = orderEntry.loadSalesTrends(SQLPARAM, My.Settings.UserID, m_UserS).Copy
 
             xname = Nothing
 
