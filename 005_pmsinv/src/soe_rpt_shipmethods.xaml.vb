@@ -414,8 +414,8 @@ Partial Public Class soe_rpt_shipmethods
             ' The range runs from 00:00:00 on the 1st to 23:59:59 on the last day. February 2024
             ' has 29 days, so the range is 1 Feb 00:00:00 to 29 Feb 23:59:59.
             Dim firstDay As New DateTime(iYear, iMonth, 1, 0, 0, 0)
-            Dim tillDug As New DateTime(iYear, iMonth, iNDays, 23, 59, 59)
-            getData(firstDay, tillDug, tabName)
+            Dim tillDate As New DateTime(iYear, iMonth, iNDays, 23, 59, 59)
+            getData(firstDay, tillDate, tabName)
         ElseIf tabName = "TabPagePeriod" Then
             Dim iYear As Integer = wfdateTimeDayPicker.Value.Year()
             Dim iMonth As Integer = wfdateTimeDayPicker.Value.Month
@@ -425,8 +425,8 @@ Partial Public Class soe_rpt_shipmethods
             ' The period starts at the first day of the "from" month and ends at the last second
             ' of the "to" month.
             Dim firstDay As New DateTime(iYear, iMonth, 1, 0, 0, 0)
-            Dim tillDug As New DateTime(tYear, tMonth, tnDays, 23, 59, 59)
-            getData(firstDay, tillDug, tabName)
+            Dim tillDate As New DateTime(tYear, tMonth, tnDays, 23, 59, 59)
+            getData(firstDay, tillDate, tabName)
         End If
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
