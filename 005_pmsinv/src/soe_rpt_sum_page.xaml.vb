@@ -745,10 +745,10 @@ Public Partial Class soe_rpt_sum_page
                 ' arrive grouped by UserName, or the same user is listed once per run.
                 If (rowName <> dgv1.Rows(i).Cells("UserName").Value) Then
                     ' if new user add unique row
-                    Dim pdknew As DataRow = groupd.NewRow
-                    pdknew("UserName") = dgv1.Rows(i).Cells("UserName").Value
-                    pdknew("NetSales") = 0
-                    groupd.Rows.Add(pdknew)
+                    Dim newUserRow As DataRow = groupd.NewRow
+                    newUserRow("UserName") = dgv1.Rows(i).Cells("UserName").Value
+                    newUserRow("NetSales") = 0
+                    groupd.Rows.Add(newUserRow)
                     rowName = dgv1.Rows(i).Cells("UserName").Value
                 End If
             Next
