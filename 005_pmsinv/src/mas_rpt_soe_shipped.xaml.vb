@@ -228,7 +228,7 @@ Partial Public Class mas_rpt_soe_shipped
             topMargin = topMargin + fontHeight
 
             For column = 0 To dgv1.Columns.Count - 1
-                If (dgv1.Columns(CInt(column)).Visible) Then
+                If (dgv1.Columns(column).Visible) Then
                     printItems = printItems + 1
                 End If
             Next
@@ -240,9 +240,9 @@ Partial Public Class mas_rpt_soe_shipped
             Trimming0.Trimming = Drawing.StringTrimming.EllipsisCharacter
             ' Print each column
             For columns = 0 To dgv1.Columns.Count - 1
-                If (dgv1.Columns(CInt(columns)).Visible) Then
+                If (dgv1.Columns(columns).Visible) Then
                     Dim r0 As New System.Drawing.RectangleF(leftMargin, topMargin, colWidth, fontHeight)
-                    e.Graphics.DrawString(dgv1.Columns(CInt(columns)).HeaderText.ToString(), font, _
+                    e.Graphics.DrawString(dgv1.Columns(columns).HeaderText.ToString(), font, _
                                           System.Drawing.Brushes.Black, r0, Trimming0)
                     leftMargin += colWidth
                 End If
@@ -257,7 +257,7 @@ Partial Public Class mas_rpt_soe_shipped
             While items < plinesPerPage
                 If lp = dgv1.Rows.Count Then Exit While
                 For column = 0 To dgv1.Columns.Count - 1
-                    If (dgv1.Columns(CInt(column)).Visible) Then
+                    If (dgv1.Columns(column).Visible) Then
                         Dim printArea As New System.Drawing.RectangleF(leftMargin, topMargin, colWidth, fontHeight)
 
                         ' Every column except the last is trimmed with an ellipsis to fit its
