@@ -563,7 +563,7 @@ Public Class soe_nc_main_page
                 newIndex = frmL.NewStatusIndex
                 ' The grid cells are updated in place, so no reload follows the save.
                 buildSE.updateQuoteName(CInt(dgv1.SelectedRows(0).Cells("QuotationID").Value), frmL.txtQuoName.Text, _
-                                        CInt(newIndex), 1, My.Settings.UserID, m_UserS)
+                                        newIndex, 1, My.Settings.UserID, m_UserS)
                 dgv1.SelectedRows(0).Cells("QuotationName").Value = frmL.txtQuoName.Text
                 dgv1.SelectedRows(0).Cells("Status").Value = frmL.cmbQuotationStatus.Text
 
