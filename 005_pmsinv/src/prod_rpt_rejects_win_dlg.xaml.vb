@@ -67,8 +67,8 @@ Partial Public Class prod_rpt_rejects_win_dlg
         PrintDialog1.Document = p1
 
         Dim result As DialogResult = PrintDialog1.ShowDialog
-        ' 1 is DialogResult.OK; any other choice prints nothing.
-        If result = 1 Then
+        ' Any choice other than OK prints nothing.
+        If result = System.Windows.Forms.DialogResult.OK Then
             ' lp (next grid row) and pc (page number) carry over between PrintPage calls, so they
             ' are reset before each print job.
             lp = 0
