@@ -985,10 +985,10 @@ Partial Public Class plant_assets_admin_page
                 Dim sline As String
                 ' Same file that loadSearchHistory reads. It is named after the page, kept beside the
                 ' executable and rewritten in full each time.
-                Dim sw3 As StreamWriter = New StreamWriter(My.Application.Info.DirectoryPath + "\" + Me.Name + "index99" + ".txt", False)
+                Dim sw As StreamWriter = New StreamWriter(My.Application.Info.DirectoryPath + "\" + Me.Name + "index99" + ".txt", False)
                 For Each sline In cmbSearchIndex.Items
                     If sline > "" Then
-                        sw3.WriteLine(sline)
+                        sw.WriteLine(sline)
                     End If
                     lexpr = lexpr + 1
                     ' Stops after 25 entries. Blank entries are skipped but still counted.
@@ -996,7 +996,7 @@ Partial Public Class plant_assets_admin_page
                         Exit For
                     End If
                 Next
-                sw3.Close()
+                sw.Close()
             End If
         Catch ex As Exception
         End Try
