@@ -1648,19 +1648,19 @@ Partial Public Class su_admin_page
     Private Sub saveIndexes()
         'save last saves
         Try
-            Dim str99 As String = "0"
+            Dim searchKey As String = "0"
             Dim idxLine As Integer = cmbAccountIDs.SelectedIndex
             ' The current account's key moves to the front of the history, and any earlier copy is
             ' removed. Saving from both btnOK and Page_UnLoaded therefore leaves one entry, not
             ' two.
             If idxLine >= 0 Then
                 If chkSearchBy.IsChecked = False Then
-                    str99 = dtIndex.Rows(idxLine)("AccountID")
+                    searchKey = dtIndex.Rows(idxLine)("AccountID")
                 ElseIf chkSearchBy.IsChecked = True Then
-                    str99 = dtIndex.Rows(idxLine)("AccountName")
+                    searchKey = dtIndex.Rows(idxLine)("AccountName")
                 End If
-                If cmbSearchIndex.Items.Contains(str99) Then cmbSearchIndex.Items.Remove(str99)
-                cmbSearchIndex.Items.Insert(0, str99)
+                If cmbSearchIndex.Items.Contains(searchKey) Then cmbSearchIndex.Items.Remove(searchKey)
+                cmbSearchIndex.Items.Insert(0, searchKey)
             End If
 
             idxLine = 0
