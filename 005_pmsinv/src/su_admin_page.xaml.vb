@@ -1692,15 +1692,15 @@ Partial Public Class su_admin_page
                 usk.Close()
             Else
                 ' When the key is missing it is created, so the next load finds the saved mode.
-                Dim usk1 As Microsoft.Win32.RegistryKey
+                Dim softwareKey As Microsoft.Win32.RegistryKey
                 Dim appkey As Microsoft.Win32.RegistryKey
-                usk1 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
-                appkey = usk1.CreateSubKey("Beltevex")
+                softwareKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
+                appkey = softwareKey.CreateSubKey("Beltevex")
                 usk = appkey.CreateSubKey(Me.Name)
                 usk.SetValue("filter", i.ToString)
                 usk.Close()
                 appkey.Close()
-                usk1.Close()
+                softwareKey.Close()
             End If
         Catch exp As Exception
             Dim exp1 As Exception = exp
