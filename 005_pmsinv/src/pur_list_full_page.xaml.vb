@@ -157,10 +157,10 @@ Class pur_list_full_page
             Dim mtab As TabItem = TabControlCompany.SelectedItem
             .DocumentName = Me.Title
             AddHandler assyS.PrintPage, AddressOf assyS_PrintPage
-            Dim PrintNewSStockSummary As New System.Windows.Forms.PrintDialog
-            PrintNewSStockSummary.Document = assyS
-            Dim DidItPrintS As DialogResult = PrintNewSStockSummary.ShowDialog
-            If DidItPrintS = Windows.Forms.DialogResult.OK Then
+            Dim printDlg As New System.Windows.Forms.PrintDialog
+            printDlg.Document = assyS
+            Dim dlgResult As DialogResult = printDlg.ShowDialog
+            If dlgResult = Windows.Forms.DialogResult.OK Then
                 ' Reset only when the user confirms. A cancelled dialog leaves the counters as
                 ' they were.
                 lp = 0 : pc = 0
