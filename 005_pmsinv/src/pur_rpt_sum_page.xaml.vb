@@ -63,8 +63,8 @@ Partial Public Class pur_rpt_sum_page
             If NavigationService.CanGoBack = True Then
                 NavigationService.GoBack()
             Else
-                Dim navigate__1 As NavigationService = NavigationService.GetNavigationService(Me)
-                navigate__1.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
+                Dim navService As NavigationService = NavigationService.GetNavigationService(Me)
+                navService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
             Dim strSource As String = Me.Title & " , Error  - unable to close"
@@ -90,8 +90,8 @@ Partial Public Class pur_rpt_sum_page
     End Sub
     Private Sub getHelpFile()
         Try
-            Dim navigate__1 As NavigationService = NavigationService.GetNavigationService(Me)
-            navigate__1.Navigate(New Uri(My.Settings.manualURL), UriKind.Absolute, True)
+            Dim navService As NavigationService = NavigationService.GetNavigationService(Me)
+            navService.Navigate(New Uri(My.Settings.manualURL), UriKind.Absolute, True)
 
         Catch ex As Exception
             ErrorMsgWrite.WriteMsg(Me.Title + " , Error  - unable to load help file url ", ex.Message, True)
@@ -104,8 +104,8 @@ Partial Public Class pur_rpt_sum_page
             If NavigationService.CanGoBack = True Then
                 NavigationService.GoBack()
             Else
-                Dim navigate__1 As NavigationService = NavigationService.GetNavigationService(Me)
-                navigate__1.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
+                Dim navService As NavigationService = NavigationService.GetNavigationService(Me)
+                navService.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
             ErrorMsgWrite.WriteMsg(Me.Title + " , Error  - unable to close", ex.Message, True)
