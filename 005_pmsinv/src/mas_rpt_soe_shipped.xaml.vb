@@ -236,14 +236,14 @@ Partial Public Class mas_rpt_soe_shipped
             ' The page width is shared equally among visible columns. For example, 1000 units over
             ' 8 visible columns gives 125 each.
             colWidth = colWidth / printItems
-            Dim Trimming0 As Drawing.StringFormat = New Drawing.StringFormat()
-            Trimming0.Trimming = Drawing.StringTrimming.EllipsisCharacter
+            Dim trimFormat As Drawing.StringFormat = New Drawing.StringFormat()
+            trimFormat.Trimming = Drawing.StringTrimming.EllipsisCharacter
             ' Print each column
             For columns = 0 To dgv1.Columns.Count - 1
                 If (dgv1.Columns(columns).Visible) Then
                     Dim r0 As New System.Drawing.RectangleF(leftMargin, topMargin, colWidth, fontHeight)
                     e.Graphics.DrawString(dgv1.Columns(columns).HeaderText.ToString(), font, _
-                                          System.Drawing.Brushes.Black, r0, Trimming0)
+                                          System.Drawing.Brushes.Black, r0, trimFormat)
                     leftMargin += colWidth
                 End If
             Next
@@ -263,9 +263,9 @@ Partial Public Class mas_rpt_soe_shipped
                         ' Every column except the last is trimmed with an ellipsis to fit its
                         ' cell. The last column is drawn untrimmed.
                         If column < dgv1.Columns.Count - 1 Then
-                            Trimming0.Trimming = Drawing.StringTrimming.EllipsisCharacter
+                            trimFormat.Trimming = Drawing.StringTrimming.EllipsisCharacter
                         Else
-                            Trimming0.Trimming = Drawing.StringTrimming.None
+                            trimFormat.Trimming = Drawing.StringTrimming.None
                         End If
 
                         ' Date cells are reparsed from their displayed text and printed as short
@@ -273,10 +273,10 @@ Partial Public Class mas_rpt_soe_shipped
                         If dgv1.Rows(lp).Cells(column).ValueType.ToString = "System.DateTime" AndAlso Convert.ToString(dgv1.Rows(lp).Cells(column).FormattedValue) <> "" Then
 
                             e.Graphics.DrawString(DateTime.Parse(dgv1.Rows(lp).Cells(column).FormattedValue.ToString).ToShortDateString, _
-                                    font, Drawing.Brushes.Black, printArea, Trimming0)
+                                    font, Drawing.Brushes.Black, printArea, trimFormat)
                         Else
                             e.Graphics.DrawString(dgv1.Rows(lp).Cells(column).FormattedValue.ToString(), _
-                               font, Drawing.Brushes.Black, printArea, Trimming0)
+                               font, Drawing.Brushes.Black, printArea, trimFormat)
                         End If
                         leftMargin += colWidth
                     End If
@@ -311,7 +311,7 @@ Partial Public Class mas_rpt_soe_shipped
 
             e.Graphics.DrawString(" Date Printed: " + Now() + "  Printed by: " & My.Settings.UserName, _
                                  font, System.Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
-            Trimming0.Dispose()
+            trimFormat.Dispose()
             headerfnt.Dispose()
             contentfnt.Dispose()
             font.Dispose()
