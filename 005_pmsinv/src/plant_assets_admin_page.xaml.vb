@@ -777,13 +777,13 @@ Partial Public Class plant_assets_admin_page
                 Dim Data() As Byte = dtImage.Rows(0)("EquipImage")
                 Dim ms As New MemoryStream
                 ms.Write(Data, 0, Data.Length)
-                Dim pwrch As Bitmap
+                Dim imageCopy As Bitmap
                 Using src As New Bitmap(ms)
-                    pwrch = New Bitmap(src)
+                    imageCopy = New Bitmap(src)
                 End Using
                 ms.Close()
                 wfImage.SizeMode = PictureBoxSizeMode.CenterImage
-                wfImage.Image = pwrch
+                wfImage.Image = imageCopy
                 imageBytes = Data
             End If
             ' This text later becomes the default file name in btnSaveAsFile_Click.
@@ -860,12 +860,12 @@ Partial Public Class plant_assets_admin_page
                         Dim Data1() As Byte = Data
                         Dim ms As New MemoryStream
                         ms.Write(Data1, 0, Data1.Length)
-                        Dim pwrch As Bitmap
+                        Dim imageCopy As Bitmap
                         Using src As New Bitmap(ms)
-                            pwrch = New Bitmap(src)
+                            imageCopy = New Bitmap(src)
                         End Using
                         ms.Close()
-                        wfImage.Image = pwrch
+                        wfImage.Image = imageCopy
                         imageBytes = Data
                         'end load picture
                         lblImageID.Text = ImageName
