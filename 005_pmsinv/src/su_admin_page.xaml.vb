@@ -1447,14 +1447,14 @@ Partial Public Class su_admin_page
 
     Private Sub loadContracts()
         dtContracts.Clear()
-        Dim salesAccountID As Integer
+        Dim supplierAccountID As Integer
         Dim accindex As Integer = cmbAccountIDs.SelectedIndex
 
-        If accindex >= 0 Then salesAccountID = dtIndex.Rows(accindex)("AccountID")
+        If accindex >= 0 Then supplierAccountID = dtIndex.Rows(accindex)("AccountID")
         Try
             Dim adm As IadminCustomer = CType(Activator.GetObject(GetType(IadminCustomer), locationURI), IadminCustomer)
             Dim tdts As New glExtTransactionsdata
-            tdts.AccountID = salesAccountID
+            tdts.AccountID = supplierAccountID
             tdts.strEntity = "PL"
             dtContracts = adm.loadContracts(tdts, My.Settings.UserID, m_UserS).Copy
 
@@ -1464,7 +1464,7 @@ Partial Public Class su_admin_page
 
 
             If accindex >= 0 Then
-                ContractsCache = salesAccountID
+                ContractsCache = supplierAccountID
             End If
 
             dgContractCaptionText()
