@@ -725,9 +725,9 @@ Partial Public Class mas_newstockorders_page
         e.Handled = True
     End Sub
     Private Sub mnuImportItemNo_Desc_Click(sender As System.Object, e As System.EventArgs)
-        selectfileDebits("csv")
+        selectfileOrders("csv")
     End Sub
-    Private Sub selectfileDebits(ByVal filetype As String)
+    Private Sub selectfileOrders(ByVal filetype As String)
         Dim dRow As DataRow
         Dim dr() As DataRow
         Dim strStream As System.IO.StreamReader
