@@ -187,7 +187,7 @@ Partial Public Class inv_rpt_stock_val
             ' its rows.
             Dim x As Single = e.MarginBounds.Left
             Dim y As Single = e.MarginBounds.Top
-            Dim w1 As Integer
+            Dim colWidth As Integer
             Dim i As Integer
             Dim smLinesPerPage As Single
             Dim count As Integer
@@ -211,16 +211,16 @@ Partial Public Class inv_rpt_stock_val
             e.Graphics.DrawLine(Pens.Black, point1, point2)
             y += smHeight
 
-            w1 = (e.MarginBounds.Right - e.MarginBounds.Left)
+            colWidth = (e.MarginBounds.Right - e.MarginBounds.Left)
             ' Division happens before the minus 1, and assigning to Integer rounds. For example,
             ' 1000 / 6 - 1 = 165.67, which is stored as 166. With no columns the division gives
             ' Infinity and the conversion throws, which the Catch logs.
-            w1 = w1 / dgv1.Columns.Count - 1
+            colWidth = colWidth / dgv1.Columns.Count - 1
 
 
             For i = 0 To dgv1.Columns.Count - 1
                 e.Graphics.DrawString(dgv1.Columns(i).HeaderText.ToString, prnSmFont, Brushes.Black, x, y)
-                x = x + w1
+                x = x + colWidth
 
             Next
 
@@ -241,7 +241,7 @@ Partial Public Class inv_rpt_stock_val
                 If lp = dgv1.Rows.Count Then Exit Do
                 For i = 0 To dgv1.Columns.Count - 1
 
-                    Dim r As RectangleF = New RectangleF(x, y, w1, smHeight)
+                    Dim r As RectangleF = New RectangleF(x, y, colWidth, smHeight)
 
                     ' All columns except the last end cut-off text with an ellipsis.
                     If i < dgv1.Columns.Count - 1 Then
@@ -251,7 +251,7 @@ Partial Public Class inv_rpt_stock_val
                     End If
 
                     e.Graphics.DrawString(dgv1.Rows(lp).Cells(i).Value.ToString, prnSmFont, Brushes.Black, r, sfmt)
-                    x = x + w1
+                    x = x + colWidth
 
                 Next
 
