@@ -247,8 +247,8 @@ Partial Public Class mas_rpt_grossprofit_page
                 e.HasMorePages = False
             End If
             'print line
-            Dim p1L As New Point(e.MarginBounds.Left, CInt(e.MarginBounds.Bottom - 15))
-            Dim p2L As New Point(e.MarginBounds.Right, CInt(e.MarginBounds.Bottom - 15))
+            Dim p1L As New Point(e.MarginBounds.Left, e.MarginBounds.Bottom - 15)
+            Dim p2L As New Point(e.MarginBounds.Right, e.MarginBounds.Bottom - 15)
             e.Graphics.DrawLine(Pens.Black, p1L, p2L)
             ' The page counter advances once per PrintPage call, so it matches the printed page
             ' number.
