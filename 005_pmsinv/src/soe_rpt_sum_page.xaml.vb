@@ -208,18 +208,18 @@ Public Partial Class soe_rpt_sum_page
             Dim lineHeight As Single = prnfont.GetHeight(e.Graphics)
 
 
-            e.Graphics.DrawString(My.Settings.AccountName, hdrfnt, Brushes.Black, CSng(xPos), CSng(yPos))
+            e.Graphics.DrawString(My.Settings.AccountName, hdrfnt, Brushes.Black, xPos, yPos)
 
             yPos += lineHeight
             yPos += lineHeight
 
             Dim selected As TabItem = DirectCast(TabControlCompany.SelectedItem, TabItem)
 
-            e.Graphics.DrawString("Sales Summaries - " & selected.Header.ToString, prnfont, Brushes.Black, CSng(xPos), CSng(yPos))
+            e.Graphics.DrawString("Sales Summaries - " & selected.Header.ToString, prnfont, Brushes.Black, xPos, yPos)
             yPos += lineHeight
             yPos += lineHeightsm
 
-            e.Graphics.DrawString("filter: " & txtCaptionText.Text, prnfontsm, Brushes.Black, CSng(xPos), CSng(yPos))
+            e.Graphics.DrawString("filter: " & txtCaptionText.Text, prnfontsm, Brushes.Black, xPos, yPos)
             yPos += lineHeight
 
             Dim ulPos As Point = New Point(e.MarginBounds.Left, yPos)
@@ -242,7 +242,7 @@ Public Partial Class soe_rpt_sum_page
             For xind As Integer = 0 To dgv1.Columns.Count - 1
                 If dgv1.Columns(xind).Visible = True Then
 
-                    e.Graphics.DrawString(dgv1.Columns(xind).HeaderText.ToString, prnfontsm, Brushes.Black, CSng(xPos), CSng(yPos))
+                    e.Graphics.DrawString(dgv1.Columns(xind).HeaderText.ToString, prnfontsm, Brushes.Black, xPos, yPos)
 
 
                     xPos += clmWidth
