@@ -253,9 +253,9 @@ Partial Public Class pur_main_page
             Else
                 e.HasMorePages = False
             End If
-            Dim llfoortPos As New Point(e.MarginBounds.Left, e.MarginBounds.Bottom - 15)
-            Dim lrfoortPos As New Point(e.MarginBounds.Right, e.MarginBounds.Bottom - 15)
-            e.Graphics.DrawLine(Pens.Black, llfoortPos, lrfoortPos)
+            Dim llfooterPos As New Point(e.MarginBounds.Left, e.MarginBounds.Bottom - 15)
+            Dim lrfooterPos As New Point(e.MarginBounds.Right, e.MarginBounds.Bottom - 15)
+            e.Graphics.DrawLine(Pens.Black, llfooterPos, lrfooterPos)
             pc += 1
             e.Graphics.DrawString("Page: " & pc.ToString, _
                                printsmlFont, Brushes.Black, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
