@@ -442,37 +442,36 @@ Class cu_admin_import_page
     Private Sub setErrorStatus()
         Dim index As Integer = 0
         Dim ct As Integer = 0
-        Dim act As Integer = 0
-        Dim acctypect As Integer = 0
+        Dim shipMethodCt As Integer = 0
+        Dim accountNameCt As Integer = 0
 
-        Dim acCt As Integer = 0
-        Dim icct As Integer = 0
-        Dim Regct As Integer = 0
-        Dim Statusct As Integer = 0
-        Dim Sect As Integer = 0
+        Dim typeCt As Integer = 0
+        Dim taxCodeCt As Integer = 0
+        Dim currencyCt As Integer = 0
+        Dim regionCt As Integer = 0
+        Dim statusCt As Integer = 0
 
         For index = 0 To dtImport.Rows.Count - 1
             If dtImport.Rows(index).HasErrors Then
                 ct = ct + 1
-                ' A non-empty error string compares greater than "". Each counter feeds the
-                ' caption label named beside it, for example acctypect is the AccountName count.
+                ' A non-empty error string compares greater than "".
                 ' CreditLimit and email errors only add to the line total.
-                If dtImport.Rows(index).GetColumnError("AccountName") > "" Then acctypect = acctypect + 1
-                If dtImport.Rows(index).GetColumnError("ShipMethod") > "" Then act = act + 1
-                If dtImport.Rows(index).GetColumnError("Type") > "" Then acCt = acCt + 1
-                If dtImport.Rows(index).GetColumnError("TaxCode") > "" Then icct = icct + 1
-                If dtImport.Rows(index).GetColumnError("CurrencySymbol") > "" Then Regct = Regct + 1
-                If dtImport.Rows(index).GetColumnError("Region") > "" Then Statusct = Statusct + 1
-                If dtImport.Rows(index).GetColumnError("Status") > "" Then Sect = Sect + 1
+                If dtImport.Rows(index).GetColumnError("AccountName") > "" Then accountNameCt = accountNameCt + 1
+                If dtImport.Rows(index).GetColumnError("ShipMethod") > "" Then shipMethodCt = shipMethodCt + 1
+                If dtImport.Rows(index).GetColumnError("Type") > "" Then typeCt = typeCt + 1
+                If dtImport.Rows(index).GetColumnError("TaxCode") > "" Then taxCodeCt = taxCodeCt + 1
+                If dtImport.Rows(index).GetColumnError("CurrencySymbol") > "" Then currencyCt = currencyCt + 1
+                If dtImport.Rows(index).GetColumnError("Region") > "" Then regionCt = regionCt + 1
+                If dtImport.Rows(index).GetColumnError("Status") > "" Then statusCt = statusCt + 1
             End If
         Next
 
         Me.txtCaptionText.Text = "Preview"
         Me.txtCaptionErrors.Text = "Error lines:  " + ct.ToString + _
-        "  Column Errors - AccountName: " + acctypect.ToString + _
-        "  ShipMethod: " + act.ToString + "  Type: " + acCt.ToString + _
-        "  TaxCode: " + icct.ToString + "  Currency: " + Regct.ToString + _
-        "  Region: " + Statusct.ToString + "  Status: " + Sect.ToString
+        "  Column Errors - AccountName: " + accountNameCt.ToString + _
+        "  ShipMethod: " + shipMethodCt.ToString + "  Type: " + typeCt.ToString + _
+        "  TaxCode: " + taxCodeCt.ToString + "  Currency: " + currencyCt.ToString + _
+        "  Region: " + regionCt.ToString + "  Status: " + statusCt.ToString
 
 
 
@@ -597,7 +596,7 @@ Class cu_admin_import_page
             If filetype = "csv" Then
                 'csv file
                 Dim ofdg As New System.Windows.Forms.OpenFileDialog()
-                Dim intended As System.Text.RegularExpressions.Match
+                Dim lineMatch As System.Text.RegularExpressions.Match
                 Dim Data As System.IO.StreamReader
                 Dim filecontents As String
 
@@ -615,56 +614,56 @@ Class cu_admin_import_page
                     Data.Close()
                     dtImport.BeginLoadData()
                     Dim stringregex As System.Text.RegularExpressions.Regex
-                    Dim gh As String
+                    Dim linePattern As String
                     stringregex = New System.Text.RegularExpressions.Regex("^([^,]+),([^,]\s*)$")
                     ' Each line must hold exactly 27 comma-separated fields (26 commas), the first
                     ' non-empty and the rest possibly empty. Lines with more or fewer fields do
                     ' not match and are skipped without a message. The message only appears when
                     ' no line matches at all. Quoted fields are not recognised, so a comma inside
                     ' a value shifts the count and drops that line.
-                    gh = "^([^,\r\n]+),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*)\r?$"
-                    If System.Text.RegularExpressions.Regex.Matches(filecontents, gh, System.Text.RegularExpressions.RegexOptions.Multiline).Count = 0 Then
+                    linePattern = "^([^,\r\n]+),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*),([^,\r\n]*)\r?$"
+                    If System.Text.RegularExpressions.Regex.Matches(filecontents, linePattern, System.Text.RegularExpressions.RegexOptions.Multiline).Count = 0 Then
                         System.Windows.Forms.MessageBox.Show("Data not selected - verify import file matches required columns ", "Import CSV", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
                         dtImport.EndLoadData()
                         Return
                     End If
-                    For Each intended In System.Text.RegularExpressions.Regex.Matches(filecontents, gh, System.Text.RegularExpressions.RegexOptions.Multiline)
+                    For Each lineMatch In System.Text.RegularExpressions.Regex.Matches(filecontents, linePattern, System.Text.RegularExpressions.RegexOptions.Multiline)
                         ' The header line is recognised only by an exact, case-sensitive
                         ' "AccountName" in the first field. Any other first field is loaded as
                         ' data.
-                        If intended.Groups.Item(1).Value.ToString <> "AccountName" Then
+                        If lineMatch.Groups.Item(1).Value.ToString <> "AccountName" Then
                             ' The 27 values go into the first 27 columns of dtImport by position,
                             ' AccountName through AddressRecContact, in the order tableSchema adds
                             ' them. The file's column order must follow that order, and it is the
                             ' order the Template button writes.
                             Dim fs(26) As Object ' 27 fields in the insert
-                            fs(0) = intended.Groups.Item(1).Value.ToString
-                            fs(1) = intended.Groups.Item(2).Value.ToString
-                            fs(2) = intended.Groups.Item(3).Value.ToString
-                            fs(3) = intended.Groups.Item(4).Value.ToString
-                            fs(4) = intended.Groups.Item(5).Value.ToString
-                            fs(5) = intended.Groups.Item(6).Value.ToString
-                            fs(6) = intended.Groups.Item(7).Value.ToString
-                            fs(7) = intended.Groups.Item(8).Value.ToString
-                            fs(8) = intended.Groups.Item(9).Value.ToString
-                            fs(9) = intended.Groups.Item(10).Value.ToString
-                            fs(10) = intended.Groups.Item(11).Value.ToString
-                            fs(11) = intended.Groups.Item(12).Value.ToString
-                            fs(12) = intended.Groups.Item(13).Value.ToString
-                            fs(13) = intended.Groups.Item(14).Value.ToString
-                            fs(14) = intended.Groups.Item(15).Value.ToString
-                            fs(15) = intended.Groups.Item(16).Value.ToString
-                            fs(16) = intended.Groups.Item(17).Value.ToString
-                            fs(17) = intended.Groups.Item(18).Value.ToString
-                            fs(18) = intended.Groups.Item(19).Value.ToString
-                            fs(19) = intended.Groups.Item(20).Value.ToString
-                            fs(20) = intended.Groups.Item(21).Value.ToString
-                            fs(21) = intended.Groups.Item(22).Value.ToString
-                            fs(22) = intended.Groups.Item(23).Value.ToString
-                            fs(23) = intended.Groups.Item(24).Value.ToString
-                            fs(24) = intended.Groups.Item(25).Value.ToString
-                            fs(25) = intended.Groups.Item(26).Value.ToString
-                            fs(26) = intended.Groups.Item(27).Value.ToString
+                            fs(0) = lineMatch.Groups.Item(1).Value.ToString
+                            fs(1) = lineMatch.Groups.Item(2).Value.ToString
+                            fs(2) = lineMatch.Groups.Item(3).Value.ToString
+                            fs(3) = lineMatch.Groups.Item(4).Value.ToString
+                            fs(4) = lineMatch.Groups.Item(5).Value.ToString
+                            fs(5) = lineMatch.Groups.Item(6).Value.ToString
+                            fs(6) = lineMatch.Groups.Item(7).Value.ToString
+                            fs(7) = lineMatch.Groups.Item(8).Value.ToString
+                            fs(8) = lineMatch.Groups.Item(9).Value.ToString
+                            fs(9) = lineMatch.Groups.Item(10).Value.ToString
+                            fs(10) = lineMatch.Groups.Item(11).Value.ToString
+                            fs(11) = lineMatch.Groups.Item(12).Value.ToString
+                            fs(12) = lineMatch.Groups.Item(13).Value.ToString
+                            fs(13) = lineMatch.Groups.Item(14).Value.ToString
+                            fs(14) = lineMatch.Groups.Item(15).Value.ToString
+                            fs(15) = lineMatch.Groups.Item(16).Value.ToString
+                            fs(16) = lineMatch.Groups.Item(17).Value.ToString
+                            fs(17) = lineMatch.Groups.Item(18).Value.ToString
+                            fs(18) = lineMatch.Groups.Item(19).Value.ToString
+                            fs(19) = lineMatch.Groups.Item(20).Value.ToString
+                            fs(20) = lineMatch.Groups.Item(21).Value.ToString
+                            fs(21) = lineMatch.Groups.Item(22).Value.ToString
+                            fs(22) = lineMatch.Groups.Item(23).Value.ToString
+                            fs(23) = lineMatch.Groups.Item(24).Value.ToString
+                            fs(24) = lineMatch.Groups.Item(25).Value.ToString
+                            fs(25) = lineMatch.Groups.Item(26).Value.ToString
+                            fs(26) = lineMatch.Groups.Item(27).Value.ToString
                             ' dtImport has no primary key, so LoadDataRow always appends a new row
                             ' in the Added state. The Unique check on AccountName is deferred
                             ' until EndLoadData.
