@@ -49,8 +49,8 @@ Partial Public Class acc_rpt_2yr_page
 
 
         Catch ex As Exception
-            Dim mjs1 As String = Me.Title & "  Error - unable to apply settngs  "
-            ErrorMsgWrite.WriteMsg(mjs1, ex.Message, True)
+            Dim strError As String = Me.Title & "  Error - unable to apply settngs  "
+            ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
 
         End Try
     End Sub
@@ -106,8 +106,8 @@ Partial Public Class acc_rpt_2yr_page
 
             helpService.Navigate(helpurl, UriKind.Absolute, True)
         Catch ex As Exception
-            Dim mjs1 As String = Me.Title & " , Error  - unable to load help file url "
-            ErrorMsgWrite.WriteMsg(mjs1, ex.Message, True)
+            Dim strError As String = Me.Title & " , Error  - unable to load help file url "
+            ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
         End Try
     End Sub
     Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -122,8 +122,8 @@ Partial Public Class acc_rpt_2yr_page
                 objns.Navigate(New Uri("HomePage.xaml", UriKind.Relative))
             End If
         Catch ex As Exception
-            Dim mjs1 As String = Me.Title & " , Error  - unable to close"
-            ErrorMsgWrite.WriteMsg(mjs1, ex.Message, True)
+            Dim strError As String = Me.Title & " , Error  - unable to close"
+            ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
         End Try
     End Sub
     Private Sub btnExcelDatatable_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -279,8 +279,8 @@ Partial Public Class acc_rpt_2yr_page
             e.Graphics.DrawString("Date Printed: " & Now() & "  Printed by: " & My.Settings.UserName, tFont, Drawing.Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom)
             strFormat.Dispose()
         Catch ex As Exception
-            Dim mjs1 As String = Me.Title & " , Error  - unable to print transactions  "
-            ErrorMsgWrite.WriteMsg(mjs1, ex.Message, True)
+            Dim strError As String = Me.Title & " , Error  - unable to print transactions  "
+            ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
         Finally
             printFont1.Dispose()
             printFont.Dispose()
@@ -303,8 +303,8 @@ Partial Public Class acc_rpt_2yr_page
             If cmbFilter.Items.Count > 0 Then cmbFilter.SelectedIndex = 0
 
         Catch ex As Exception
-            Dim mjs1 As String = Me.Title & ",  Error - unable to read GL attributes"
-            ErrorMsgWrite.WriteMsg(mjs1, ex.Message, True)
+            Dim strError As String = Me.Title & ",  Error - unable to read GL attributes"
+            ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
         End Try
     End Sub
     Private Sub gridStyle()
@@ -375,22 +375,22 @@ Partial Public Class acc_rpt_2yr_page
             Dim fromDate As New Date(mYr, mM, 1, 0, 0, 0)
             Dim tillDate As New Date(mYr, mM, mD, 23, 59, 59)
             Dim accountobj As Iaccounts_rpt = CType(Activator.GetObject(GetType(Iaccounts_rpt), locationURI), Iaccounts_rpt)
-            Dim Glity As New glExtTransactionsdata
-            Glity.fromDate = fromDate
-            Glity.tillDate = tillDate
+            Dim glExtTrans As New glExtTransactionsdata
+            glExtTrans.fromDate = fromDate
+            glExtTrans.tillDate = tillDate
 
             ' Combo items were added in the same order as the rows of dtAccountType, so the
             ' selected index is also the row index. With no types, SelectedIndex is -1, this
             ' throws, and the error is logged.
-            Glity.intEntity = dtAccountType.Rows(cmbFilter.SelectedIndex)("TypeID")
+            glExtTrans.intEntity = dtAccountType.Rows(cmbFilter.SelectedIndex)("TypeID")
 
             ' AutoGenerateColumns builds the grid columns from whatever table the server returns.
-            dgv1.DataSource = accountobj.glTypeStatus(Glity, My.Settings.UserID, m_UserS).Tables(0)
+            dgv1.DataSource = accountobj.glTypeStatus(glExtTrans, My.Settings.UserID, m_UserS).Tables(0)
 
             readDataset(mM, mYr, mD)
         Catch ex As Exception
-            Dim mjs1 As String = Me.Title & " , Error - Unable to load transactions"
-            ErrorMsgWrite.WriteMsg(mjs1, ex.Message, True)
+            Dim strError As String = Me.Title & " , Error - Unable to load transactions"
+            ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
         End Try
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
@@ -404,8 +404,8 @@ Partial Public Class acc_rpt_2yr_page
             txtCaptionText.Text = "from: " & startDate.ToLongDateString & "  to  " & New DateTime(yy, mm, day, 23, 59, 59).ToLongDateString
 
         Catch ex As Exception
-            Dim mjs1 As String = Me.Title & " , Error - Unable to read transactions"
-            ErrorMsgWrite.WriteMsg(mjs1, ex.Message, True)
+            Dim strError As String = Me.Title & " , Error - Unable to read transactions"
+            ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
         End Try
     End Sub
 
@@ -433,8 +433,8 @@ Partial Public Class acc_rpt_2yr_page
 
             End If
         Catch ex As Exception
-            Dim mjs1 As String = Me.Title & " , Error - unable to open account transactions"
-            ErrorMsgWrite.WriteMsg(mjs1, ex.Message, True)
+            Dim strError As String = Me.Title & " , Error - unable to open account transactions"
+            ErrorMsgWrite.WriteMsg(strError, ex.Message, True)
         End Try
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
