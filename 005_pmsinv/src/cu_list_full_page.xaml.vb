@@ -233,16 +233,16 @@ Class cu_list_full_page
             top += nH
             left = e.MarginBounds.Left
 
-            Dim nexitw As Single
+            Dim rowsPerPage As Single
 
             Dim a As Integer
             ' Each printed row takes two 7pt line heights, and 25 units stay clear above the
             ' footer line. Example: top 250, bottom 750 and cmH 11 give (750 - 25 - 250) / 22 =
             ' 21.6, which CInt rounds to 22 rows.
-            nexitw = CInt((e.MarginBounds.Bottom - 25 - top) / (cmH + cmH))
+            rowsPerPage = CInt((e.MarginBounds.Bottom - 25 - top) / (cmH + cmH))
 
             a = 0
-            While a < nexitw
+            While a < rowsPerPage
                 If lp = dgv1.Rows.Count Then
                     Exit While
                 End If
@@ -571,18 +571,18 @@ Class cu_list_full_page
                 .ColumnHeadersDefaultCellStyle.ForeColor = Color.Black
                 .ColumnHeadersDefaultCellStyle.BackColor = Color.Silver
 
-                Dim DateRaised As New DataGridViewTextBoxColumn
-                With DateRaised
+                Dim AccountIDColumn As New DataGridViewTextBoxColumn
+                With AccountIDColumn
                     .DataPropertyName = "AccountID"
                     .Name = "AccountID"
                     .HeaderText = "AccountID"
                     .Width = 65
 
                 End With
-                dgv1.Columns.Add(DateRaised)
+                dgv1.Columns.Add(AccountIDColumn)
 
-                Dim TummyTypeColumn As New DataGridViewTextBoxColumn()
-                With TummyTypeColumn
+                Dim AccountNameColumn As New DataGridViewTextBoxColumn()
+                With AccountNameColumn
                     .DataPropertyName = "AccountName"
 
                     .Name = "AccountName"
@@ -590,26 +590,26 @@ Class cu_list_full_page
                     .Width = 115
 
                 End With
-                dgv1.Columns.Add(TummyTypeColumn)
+                dgv1.Columns.Add(AccountNameColumn)
 
-                Dim ProductName As New DataGridViewTextBoxColumn()
-                With ProductName
+                Dim TypeColumn As New DataGridViewTextBoxColumn()
+                With TypeColumn
                     .DataPropertyName = "Type"
                     .Name = "Type"
                     .HeaderText = "Type"
                     .Width = 85
                 End With
-                dgv1.Columns.Add(ProductName)
+                dgv1.Columns.Add(TypeColumn)
 
-                Dim AppColumn As New DataGridViewTextBoxColumn()
-                With AppColumn
+                Dim StatusColumn As New DataGridViewTextBoxColumn()
+                With StatusColumn
                     .DataPropertyName = "Status"
                     .Name = "Status"
                     .HeaderText = "Status"
                     .Width = 75
 
                 End With
-                dgv1.Columns.Add(AppColumn)
+                dgv1.Columns.Add(StatusColumn)
 
                 Dim RegionColumn As New DataGridViewTextBoxColumn()
                 With RegionColumn
@@ -655,8 +655,8 @@ Class cu_list_full_page
                 End With
                 dgv1.Columns.Add(disc)
 
-                Dim qty As New DataGridViewTextBoxColumn()
-                With qty
+                Dim BalanceColumn As New DataGridViewTextBoxColumn()
+                With BalanceColumn
                     .DataPropertyName = "Balance"
                     ' Balance gets no Name, so it can't be looked up by name as the other columns
                     ' are.
@@ -665,7 +665,7 @@ Class cu_list_full_page
                     .Width = 85
 
                 End With
-                dgv1.Columns.Add(qty)
+                dgv1.Columns.Add(BalanceColumn)
 
                 Dim Currency As New DataGridViewTextBoxColumn()
                 With Currency
@@ -764,24 +764,24 @@ Class cu_list_full_page
                 .ColumnHeadersDefaultCellStyle.ForeColor = Color.Black
                 .ColumnHeadersDefaultCellStyle.BackColor = Color.Silver
 
-                Dim TummyTypeColumn As New DataGridViewTextBoxColumn()
-                With TummyTypeColumn
+                Dim AccountIDColumn As New DataGridViewTextBoxColumn()
+                With AccountIDColumn
                     .DataPropertyName = "AccountID"
                     .HeaderText = "AccountID"
                     .Name = "AccountID"
 
                     .Width = 65
                 End With
-                dgv1.Columns.Add(TummyTypeColumn)
+                dgv1.Columns.Add(AccountIDColumn)
 
-                Dim ProductName As New DataGridViewTextBoxColumn()
-                With ProductName
+                Dim AccountNameColumn As New DataGridViewTextBoxColumn()
+                With AccountNameColumn
                     .DataPropertyName = "AccountName"
                     .Name = "AccountName"
                     .HeaderText = "Name"
                     .Width = 115
                 End With
-                dgv1.Columns.Add(ProductName)
+                dgv1.Columns.Add(AccountNameColumn)
 
                 Dim StreetColumn As New DataGridViewTextBoxColumn()
                 With StreetColumn
@@ -838,15 +838,15 @@ Class cu_list_full_page
                 End With
                 dgv1.Columns.Add(TelNoColumn)
 
-                Dim CreatedColumn As New DataGridViewTextBoxColumn()
-                With CreatedColumn
+                Dim EMailColumn As New DataGridViewTextBoxColumn()
+                With EMailColumn
                     .DataPropertyName = "eMail"
                     .Name = "eMail"
                     .HeaderText = "eMail"
                     .Width = 105
 
                 End With
-                dgv1.Columns.Add(CreatedColumn)
+                dgv1.Columns.Add(EMailColumn)
                 Dim FaxColumn As New DataGridViewTextBoxColumn()
                 With FaxColumn
                     .DataPropertyName = "FaxNo"
