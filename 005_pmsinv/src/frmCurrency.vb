@@ -418,9 +418,9 @@ ByVal e As System.EventArgs) Handles btnPrevious.Click
     Private WithEvents bmbCurrency As System.Windows.Forms.BindingManagerBase
 
     Private Sub CopyToClipboardToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CopyToClipboardToolStripMenuItem.Click
-        Dim LegoPrint As New CopyToClipBoard
+        Dim clipboardCopy As New CopyToClipBoard
         ' Passing True keeps the data on the clipboard after the application exits.
-        Clipboard.SetDataObject(LegoPrint.CopyToClipBoard(CType(dgCurrency.DataSource, DataTable)), True)
+        Clipboard.SetDataObject(clipboardCopy.CopyToClipBoard(CType(dgCurrency.DataSource, DataTable)), True)
     End Sub
 
     Private Sub CloseToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloseToolStripMenuItem.Click
@@ -432,8 +432,8 @@ ByVal e As System.EventArgs) Handles btnPrevious.Click
     End Sub
 
     Private Sub CopyToExcelToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CopyToExcelToolStripMenuItem.Click
-        Dim LegoPrint As New ExcelPrintData
-        LegoPrint.CopyToExcel(CType(dgCurrency.DataSource, DataTable), "")
+        Dim excel As New ExcelPrintData
+        excel.CopyToExcel(CType(dgCurrency.DataSource, DataTable), "")
     End Sub
 
     Private Sub ContentsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ContentsToolStripMenuItem.Click
