@@ -412,8 +412,8 @@ Public Class frmInvProCostsDLG
     End Sub
 
     Private Sub CopyToExcelToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CopyToExcelToolStripMenuItem.Click
-        Dim e0 As New ExcelPrintData
-        e0.CopyToExcel(Me.dtCosts, "")
+        Dim excel As New ExcelPrintData
+        excel.CopyToExcel(Me.dtCosts, "")
     End Sub
 
     Private Sub lblAddNewItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddNewItem.Click
