@@ -81,9 +81,9 @@ Public Class frmOperationsCentreSubAssyDialog
         printD.DefaultPageSettings.Landscape = False
         printD.DocumentName = "Raw Materials"
         AddHandler printD.PrintPage, AddressOf assyS_PrintPage
-        Dim ppvTrace As New Windows.Forms.PrintDialog
-        ppvTrace.Document = printD
-        Dim result As DialogResult = ppvTrace.ShowDialog()
+        Dim printDlg As New Windows.Forms.PrintDialog
+        printDlg.Document = printD
+        Dim result As DialogResult = printDlg.ShowDialog()
         If result = DialogResult.OK Then
             ' lp and pc are form fields that carry across PrintPage calls. They must be reset
             ' before each print, or a second print starts past the last row with a wrong page
