@@ -113,13 +113,13 @@ Partial Public Class acc_sl_stat_page
         btnFilePath.ToolTip = "filepath: " & filepath
         ' The history is read before its first entry is used. The first lookup uses the most
         ' recent entry, or "0" when the history is empty.
-        Dim search99 As String = "0"
+        Dim searchText As String = "0"
         If cmbSearchIndex.Items.Count > 0 Then
-            search99 = cmbSearchIndex.Items(0).ToString
+            searchText = cmbSearchIndex.Items(0).ToString
         End If
 
         lf = 1
-        findIndex(search99)
+        findIndex(searchText)
     End Sub
 
     Private Sub statBarSettings()
