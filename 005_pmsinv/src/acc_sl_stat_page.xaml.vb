@@ -1898,7 +1898,7 @@ Partial Public Class acc_sl_stat_page
                 Next
             End If
             ' Example: "More than days: 30   Invoices: 4    Total: $ 1,234.50".
-            txtCaptionText.Text = "More than days: " + CStr(days) + "   Invoices: " + dgvPreview.Rows.Count.ToString + "    Total: " + curSym + " " + CDec(total).ToString("N2")
+            txtCaptionText.Text = "More than days: " + CStr(days) + "   Invoices: " + dgvPreview.Rows.Count.ToString + "    Total: " + curSym + " " + total.ToString("N2")
 
         Catch ex As Exception
             Dim pName As String = Me.Title & ",  Error - unable to read outstanding invoice balance totals   "
