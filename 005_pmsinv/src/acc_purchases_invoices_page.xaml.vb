@@ -947,13 +947,13 @@ Public Class acc_purchases_invoices_page
         drHeader.Item("Tax") = tx
         'std is standard =99 for item and  =299 for additional user entered tax else it is a base charge with tax
         If standard = 99 Then
-            drHeader.Item("Total") = "Item " & dtCodes.Rows(rw).Item("TaxCode") & " Tax: " & Format(CDec(tx), "####.00")
+            drHeader.Item("Total") = "Item " & dtCodes.Rows(rw).Item("TaxCode") & " Tax: " & Format(tx, "####.00")
             drHeader.Item("TaxCode") = "Item " & dtCodes.Rows(rw).Item("TaxCode")
         ElseIf standard = 299 Then
-            drHeader.Item("Total") = "Add " & dtCodes.Rows(rw).Item("TaxCode") & " Tax: " & Format(CDec(tx), "####.00")
+            drHeader.Item("Total") = "Add " & dtCodes.Rows(rw).Item("TaxCode") & " Tax: " & Format(tx, "####.00")
             drHeader.Item("TaxCode") = "Add " & dtCodes.Rows(rw).Item("TaxCode")
         Else
-            drHeader.Item("Total") = dtCodes.Rows(rw).Item("TaxCode") & " Tax: " & Format(CDec(tx), "####.00")
+            drHeader.Item("Total") = dtCodes.Rows(rw).Item("TaxCode") & " Tax: " & Format(tx, "####.00")
             drHeader.Item("TaxCode") = dtCodes.Rows(rw).Item("TaxCode")
         End If
         dtInvoiceTaxCodes.Rows.Add(drHeader)
