@@ -163,7 +163,7 @@ Public Class frmInvSAW
             store = 1
 
             Dim inventory As IInventoryForm = CType(Activator.GetObject(GetType(rem_gen.IInventoryForm), locationURI), rem_gen.IInventoryForm)
-            dtItemLocation = inventory.loadLocations(My.Settings.UserID, m_UserS, m_ItemNumber, CInt(store), QtyArr, 0, 0).Copy()
+            dtItemLocation = inventory.loadLocations(My.Settings.UserID, m_UserS, m_ItemNumber, store, QtyArr, 0, 0).Copy()
             If dtItemLocation.Rows.Count = 0 Then
                 ListBoxStoreLocations.DataSource = Nothing
 
