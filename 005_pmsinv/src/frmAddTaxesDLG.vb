@@ -94,8 +94,7 @@ Public Class frmAddTaxesDLG
             End If
             ' Side effect: callers read TaxShipping after the dialog closes.
             TaxShipping = dtTaxes.Rows(r)("TaxShipping")
-            Dim taxAmt As Decimal = Decimal.Round(TaxRate * NetVal / 100, 4)
-            Return taxAmt
+            Return Decimal.Round(TaxRate * NetVal / 100, 4)
         End If
 
 
