@@ -618,8 +618,7 @@ Partial Public Class cu_admin_attribute_dlg_win
 
         ' The validated credit limit travels in decVAT.
         dtr.decVAT = CDec((txtCreditLimit.Text))
-        Dim intSupplier As Integer = objInsert.insertRecordSL(dtr, My.Settings.UserID, m_UserS).AccountID
-        Return intSupplier
+        Return objInsert.insertRecordSL(dtr, My.Settings.UserID, m_UserS).AccountID
     End Function
 
 #End Region
