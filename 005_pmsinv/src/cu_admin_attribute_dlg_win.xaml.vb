@@ -445,8 +445,8 @@ Partial Public Class cu_admin_attribute_dlg_win
         Dim answer As String
         answer = MsgBox("Delete Tax Code?", MsgBoxStyle.OkCancel, Title)
 
-        ' MsgBox returns 1 for OK; any other answer cancels.
-        If answer <> 1 Then
+        ' Any answer other than OK cancels.
+        If answer <> MsgBoxResult.Ok Then
             Exit Sub
         End If
         Try
