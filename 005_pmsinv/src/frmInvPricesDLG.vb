@@ -343,7 +343,7 @@ Public Class frmInvPricesDLG
             Dim response As String = CInt(MessageBox.Show("Delete price?", "", MessageBoxButtons.OKCancel, MessageBoxIcon.Question))
             ' 1 is the value of DialogResult.OK. Cancel leaves both the server and the grid
             ' untouched.
-            If response = 1 Then
+            If response = DialogResult.OK Then
                 Cursor.Current = Cursors.WaitCursor
                 Dim prx As rem_gen.IInventoryForm
                 prx = Activator.GetObject(GetType(rem_gen.IInventoryForm), locationURI)
