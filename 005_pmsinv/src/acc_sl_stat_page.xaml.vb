@@ -61,11 +61,11 @@ Partial Public Class acc_sl_stat_page
         ' Each registry value is read in its own Try, so a missing or unreadable one leaves only
         ' that control at its default.
         Try
-            Dim adminProcess As Microsoft.Win32.RegistryKey
-            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
-            If Not adminProcess Is Nothing Then
-                Dim fromVal As Object = adminProcess.GetValue("fromDate", Now())
-                adminProcess.Close()
+            Dim regKey As Microsoft.Win32.RegistryKey
+            regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
+            If Not regKey Is Nothing Then
+                Dim fromVal As Object = regKey.GetValue("fromDate", Now())
+                regKey.Close()
                 ' The stored text comes from DateTime.ToString in saveIndexes and is converted
                 ' back with the current culture. If that fails, the picker keeps its default.
                 wfdateTimeFromPicker.Value = fromVal
@@ -75,34 +75,34 @@ Partial Public Class acc_sl_stat_page
 
         lblSummaryReportDebitBalance.Text = "Balance Exceeding " & My.Settings.CurrencySymbol
         Try
-            Dim adminProcess As Microsoft.Win32.RegistryKey
+            Dim regKey As Microsoft.Win32.RegistryKey
             Dim ft As Integer
-            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
-            If Not adminProcess Is Nothing Then
+            regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
+            If Not regKey Is Nothing Then
                 ' saveIndexes stores CInt(True) = -1 or 0, so any non-zero value means search by
                 ' name.
-                ft = adminProcess.GetValue("filter", 0)
+                ft = regKey.GetValue("filter", 0)
                 chkSearchBy.IsChecked = ft <> 0
-                adminProcess.Close()
+                regKey.Close()
             End If
         Catch ex As Exception
         End Try
         Try
-            Dim adminProcess As Microsoft.Win32.RegistryKey
-            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
-            If Not adminProcess Is Nothing Then
-                filepath = adminProcess.GetValue("filepath", "")
-                adminProcess.Close()
+            Dim regKey As Microsoft.Win32.RegistryKey
+            regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
+            If Not regKey Is Nothing Then
+                filepath = regKey.GetValue("filepath", "")
+                regKey.Close()
             End If
         Catch ex As Exception
             filepath = ""
         End Try
         Try
-            Dim adminProcess As Microsoft.Win32.RegistryKey
-            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
-            If Not adminProcess Is Nothing Then
-                txtBalanceRpt.Text = adminProcess.GetValue("balance", "0")
-                adminProcess.Close()
+            Dim regKey As Microsoft.Win32.RegistryKey
+            regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
+            If Not regKey Is Nothing Then
+                txtBalanceRpt.Text = regKey.GetValue("balance", "0")
+                regKey.Close()
             End If
         Catch ex As Exception
             ' A failed read puts "0" in the threshold box.
@@ -2136,90 +2136,90 @@ Partial Public Class acc_sl_stat_page
             Dim [global] As Integer
             ' CInt(True) is -1, so "filter" is stored as "-1" or "0".
             [global] = CInt(chkSearchBy.IsChecked)
-            Dim adminProcess As Microsoft.Win32.RegistryKey
-            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
-            If Not adminProcess Is Nothing Then
+            Dim regKey As Microsoft.Win32.RegistryKey
+            regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            If Not regKey Is Nothing Then
                 ' Each value is written in its own Try, so one failure does not stop the rest.
-                adminProcess.SetValue("filter", [global].ToString)
-                adminProcess.Close()
+                regKey.SetValue("filter", [global].ToString)
+                regKey.Close()
             Else
                 'procure install
-                Dim adminProcess1 As Microsoft.Win32.RegistryKey
+                Dim regKey1 As Microsoft.Win32.RegistryKey
 
                 ' When the key is missing, its path is created level by level under
                 ' HKEY_CURRENT_USER\Software, ending in a subkey named after this page.
-                adminProcess1 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
-                Dim adminProcess2 As Microsoft.Win32.RegistryKey = adminProcess1.CreateSubKey("Beltevex")
-                Dim adminProcess3 As Microsoft.Win32.RegistryKey = adminProcess2.CreateSubKey(Me.Name)
-                adminProcess3.SetValue("filter", [global].ToString)
-                adminProcess3.Close()
-                adminProcess2.Close()
-                adminProcess1.Close()
+                regKey1 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
+                Dim regKey2 As Microsoft.Win32.RegistryKey = regKey1.CreateSubKey("Beltevex")
+                Dim regKey3 As Microsoft.Win32.RegistryKey = regKey2.CreateSubKey(Me.Name)
+                regKey3.SetValue("filter", [global].ToString)
+                regKey3.Close()
+                regKey2.Close()
+                regKey1.Close()
             End If
         Catch ex As Exception
             'administrator logon required for write access
         End Try
         Try
-            Dim adminProcess As Microsoft.Win32.RegistryKey
-            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
-            If Not adminProcess Is Nothing Then
-                adminProcess.SetValue("filepath", filepath)
-                adminProcess.Close()
+            Dim regKey As Microsoft.Win32.RegistryKey
+            regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            If Not regKey Is Nothing Then
+                regKey.SetValue("filepath", filepath)
+                regKey.Close()
             Else
                 'procure install
-                Dim adminProcess1 As Microsoft.Win32.RegistryKey
+                Dim regKey1 As Microsoft.Win32.RegistryKey
 
-                adminProcess1 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
-                Dim adminProcess2 As Microsoft.Win32.RegistryKey = adminProcess1.CreateSubKey("Beltevex")
-                Dim adminProcess3 As Microsoft.Win32.RegistryKey = adminProcess2.CreateSubKey(Me.Name)
-                adminProcess3.SetValue("filepath", filepath)
-                adminProcess3.Close()
-                adminProcess2.Close()
-                adminProcess1.Close()
+                regKey1 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
+                Dim regKey2 As Microsoft.Win32.RegistryKey = regKey1.CreateSubKey("Beltevex")
+                Dim regKey3 As Microsoft.Win32.RegistryKey = regKey2.CreateSubKey(Me.Name)
+                regKey3.SetValue("filepath", filepath)
+                regKey3.Close()
+                regKey2.Close()
+                regKey1.Close()
             End If
         Catch ex As Exception
             'administrator logon required for write access
         End Try
         Try
-            Dim adminProcess As Microsoft.Win32.RegistryKey
-            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
-            If Not adminProcess Is Nothing Then
-                adminProcess.SetValue("balance", txtBalanceRpt.Text)
-                adminProcess.Close()
+            Dim regKey As Microsoft.Win32.RegistryKey
+            regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            If Not regKey Is Nothing Then
+                regKey.SetValue("balance", txtBalanceRpt.Text)
+                regKey.Close()
             Else
                 'procure install
-                Dim adminProcess1 As Microsoft.Win32.RegistryKey
+                Dim regKey1 As Microsoft.Win32.RegistryKey
 
-                adminProcess1 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
-                Dim adminProcess2 As Microsoft.Win32.RegistryKey = adminProcess1.CreateSubKey("Beltevex")
-                Dim adminProcess3 As Microsoft.Win32.RegistryKey = adminProcess2.CreateSubKey(Me.Name)
-                adminProcess3.SetValue("balance", txtBalanceRpt.Text)
-                adminProcess3.Close()
-                adminProcess2.Close()
-                adminProcess1.Close()
+                regKey1 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
+                Dim regKey2 As Microsoft.Win32.RegistryKey = regKey1.CreateSubKey("Beltevex")
+                Dim regKey3 As Microsoft.Win32.RegistryKey = regKey2.CreateSubKey(Me.Name)
+                regKey3.SetValue("balance", txtBalanceRpt.Text)
+                regKey3.Close()
+                regKey2.Close()
+                regKey1.Close()
             End If
         Catch ex As Exception
             'administrator logon required for write access
         End Try
         Try
-            Dim adminProcess As Microsoft.Win32.RegistryKey
-            adminProcess = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
-            If Not adminProcess Is Nothing Then
+            Dim regKey As Microsoft.Win32.RegistryKey
+            regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, True)
+            If Not regKey Is Nothing Then
                 ' The date is stored with the current culture, and Page_Loaded reads it back the
                 ' same way.
-                adminProcess.SetValue("fromDate", wfdateTimeFromPicker.Value.ToString)
-                adminProcess.Close()
+                regKey.SetValue("fromDate", wfdateTimeFromPicker.Value.ToString)
+                regKey.Close()
             Else
                 'procure install
-                Dim adminProcess1 As Microsoft.Win32.RegistryKey
+                Dim regKey1 As Microsoft.Win32.RegistryKey
 
-                adminProcess1 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
-                Dim adminProcess2 As Microsoft.Win32.RegistryKey = adminProcess1.CreateSubKey("Beltevex")
-                Dim adminProcess3 As Microsoft.Win32.RegistryKey = adminProcess2.CreateSubKey(Me.Name)
-                adminProcess3.SetValue("fromDate", wfdateTimeFromPicker.Value.ToString)
-                adminProcess3.Close()
-                adminProcess2.Close()
-                adminProcess1.Close()
+                regKey1 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
+                Dim regKey2 As Microsoft.Win32.RegistryKey = regKey1.CreateSubKey("Beltevex")
+                Dim regKey3 As Microsoft.Win32.RegistryKey = regKey2.CreateSubKey(Me.Name)
+                regKey3.SetValue("fromDate", wfdateTimeFromPicker.Value.ToString)
+                regKey3.Close()
+                regKey2.Close()
+                regKey1.Close()
             End If
         Catch ex As Exception
             'administrator logon required for write access
