@@ -850,7 +850,7 @@ Public Class frmMasOEPOSDLG1
     Private Sub SN_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Dim BodyText As New Font("Times New Roman", 14, FontStyle.Bold)
         Dim FontCompanyDetails, FontLineDetails, FontAccountDetails As Font
-        Dim hde, footerY As Integer
+        Dim colWidth, footerY As Integer
         Dim multiDiscount As Boolean
         FontCompanyDetails = New Font("Arial", 10)
         Dim lenh1 As Single
@@ -924,18 +924,18 @@ Public Class frmMasOEPOSDLG1
         e.Graphics.DrawLine(pen2, pt11, pt22)
         topMargin += lenh1
 
-        hde = (e.MarginBounds.Right - e.MarginBounds.Left)
+        colWidth = (e.MarginBounds.Right - e.MarginBounds.Left)
 
         multiDiscount = False : If discount() > 0 Then multiDiscount = True
 
-        hde = hde / 7
-        e.Graphics.DrawString("ItemNumber", FontLineDetails, Brushes.Black, NewX, topMargin) : NewX += hde
-        e.Graphics.DrawString("Description", FontLineDetails, Brushes.Black, NewX, topMargin) : NewX += hde * 2
+        colWidth = colWidth / 7
+        e.Graphics.DrawString("ItemNumber", FontLineDetails, Brushes.Black, NewX, topMargin) : NewX += colWidth
+        e.Graphics.DrawString("Description", FontLineDetails, Brushes.Black, NewX, topMargin) : NewX += colWidth * 2
         e.Graphics.DrawString("Qty", FontLineDetails, Brushes.Black, NewX, topMargin) : NewX += 40
-        e.Graphics.DrawString("Unit Price", FontLineDetails, Brushes.Black, NewX, topMargin) : NewX += hde - 10 ' next line is unit qty
-        e.Graphics.DrawString("Unit Description", FontLineDetails, Brushes.Black, NewX, topMargin) : NewX += hde
+        e.Graphics.DrawString("Unit Price", FontLineDetails, Brushes.Black, NewX, topMargin) : NewX += colWidth - 10 ' next line is unit qty
+        e.Graphics.DrawString("Unit Description", FontLineDetails, Brushes.Black, NewX, topMargin) : NewX += colWidth
         e.Graphics.DrawString("Unit Qty", FontLineDetails, Brushes.Black, NewX, topMargin) : NewX += 40
-        e.Graphics.DrawString("Line", FontLineDetails, Brushes.Black, NewX, topMargin) : NewX += hde
+        e.Graphics.DrawString("Line", FontLineDetails, Brushes.Black, NewX, topMargin) : NewX += colWidth
         topMargin += lenh2
         NewX = e.MarginBounds.Left
         ' 110 units are kept clear above the bottom margin for the footer, and the rest is split
@@ -948,22 +948,22 @@ Public Class frmMasOEPOSDLG1
         While lineCount < linesPerPage
             If lp = m_dtLines.Rows.Count Then Exit While
 
-            Dim rg As New RectangleF(NewX, topMargin, hde, lenh1)
-            e.Graphics.DrawString(m_dtLines.Rows(lp)("ItemNumber"), FontLineDetails, Brushes.Black, rg, range) : NewX += hde
-            rg.X = NewX : rg.Width = hde * 2
-            e.Graphics.DrawString(m_dtLines.Rows(lp)("Description"), FontLineDetails, Brushes.Black, rg, range) : NewX += hde * 2
+            Dim rg As New RectangleF(NewX, topMargin, colWidth, lenh1)
+            e.Graphics.DrawString(m_dtLines.Rows(lp)("ItemNumber"), FontLineDetails, Brushes.Black, rg, range) : NewX += colWidth
+            rg.X = NewX : rg.Width = colWidth * 2
+            e.Graphics.DrawString(m_dtLines.Rows(lp)("Description"), FontLineDetails, Brushes.Black, rg, range) : NewX += colWidth * 2
             rg.X = NewX : rg.Width = 40
             e.Graphics.DrawString(m_dtLines.Rows(lp)("OrderQty").ToString, FontLineDetails, Brushes.Black, rg, range) : NewX += 40
-            rg.X = NewX : rg.Width = hde - 10
-            e.Graphics.DrawString((CDec(m_dtLines.Rows(lp)("UnitPrice")).ToString("N2")), FontLineDetails, Brushes.Black, rg, range) : NewX += hde - 10  'next is unit qty
+            rg.X = NewX : rg.Width = colWidth - 10
+            e.Graphics.DrawString((CDec(m_dtLines.Rows(lp)("UnitPrice")).ToString("N2")), FontLineDetails, Brushes.Black, rg, range) : NewX += colWidth - 10  'next is unit qty
             ' xpos and xpos2 record the unit description and line total columns, where the totals
             ' block below prints its labels and values.
-            rg.X = NewX : xpos = NewX : rg.Width = hde
-            e.Graphics.DrawString(m_dtLines.Rows(lp)("UnitDescription"), FontLineDetails, Brushes.Black, rg, range) : NewX += hde
+            rg.X = NewX : xpos = NewX : rg.Width = colWidth
+            e.Graphics.DrawString(m_dtLines.Rows(lp)("UnitDescription"), FontLineDetails, Brushes.Black, rg, range) : NewX += colWidth
             rg.X = NewX : rg.Width = 40
             e.Graphics.DrawString(m_dtLines.Rows(lp)("UnitQty").ToString, FontLineDetails, Brushes.Black, rg, range) : NewX += 40
-            xpos2 = NewX : rg.X = NewX : rg.Width = hde
-            e.Graphics.DrawString((Decimal.Round(((CDec(m_dtLines.Rows(lp)("UnitPrice"))) * (m_dtLines.Rows(lp)("OrderQty")) * (1 - ((m_dtLines.Rows(lp)("ItemDiscount") / 100)))), 2).ToString("N2")), FontLineDetails, Brushes.Black, rg, range) : NewX += hde
+            xpos2 = NewX : rg.X = NewX : rg.Width = colWidth
+            e.Graphics.DrawString((Decimal.Round(((CDec(m_dtLines.Rows(lp)("UnitPrice"))) * (m_dtLines.Rows(lp)("OrderQty")) * (1 - ((m_dtLines.Rows(lp)("ItemDiscount") / 100)))), 2).ToString("N2")), FontLineDetails, Brushes.Black, rg, range) : NewX += colWidth
             topMargin += lenh1
             NewX = e.MarginBounds.Left
             lineCount += 1 : lp += 1
@@ -994,20 +994,20 @@ Public Class frmMasOEPOSDLG1
             e.Graphics.DrawString(CurrencySymbol + " " + (total.ToString("N2")), FontLineDetails, Brushes.Black, xpos2, topMargin)
 
             e.Graphics.DrawString("Paid " + CurrencySymbol + " " + paid().ToString("N2") + "  Remaining " + CurrencySymbol + " " + (total - paid()).ToString("N2"), FontLineDetails, Brushes.Black, NewX, topMargin) : topMargin += lenh2
-            Dim lwh As Integer
+            Dim taxX As Integer
 
             ' Only the first four tax rows are printed, side by side 125 units apart. Rows with no
             ' tax are skipped without leaving a gap.
             For i = 0 To dtInvoiceTaxCodes.Rows.Count - 1
                 If dtInvoiceTaxCodes.Rows(i)("Tax") > 0 Then
                     If i = 0 Then
-                        e.Graphics.DrawString("Tax: " + dtInvoiceTaxCodes.Rows(i)("TaxCode") + " " + CDec(dtInvoiceTaxCodes.Rows(i)("TaxRate")).ToString("N2") + "%  " + CurrencySymbol + " " + CDec(dtInvoiceTaxCodes.Rows(i)("Tax")).ToString("N2"), FontLineDetails, Brushes.Black, NewX, topMargin) : lwh += 125
+                        e.Graphics.DrawString("Tax: " + dtInvoiceTaxCodes.Rows(i)("TaxCode") + " " + CDec(dtInvoiceTaxCodes.Rows(i)("TaxRate")).ToString("N2") + "%  " + CurrencySymbol + " " + CDec(dtInvoiceTaxCodes.Rows(i)("Tax")).ToString("N2"), FontLineDetails, Brushes.Black, NewX, topMargin) : taxX += 125
                     ElseIf i = 1 Then
-                        e.Graphics.DrawString(dtInvoiceTaxCodes.Rows(i)("TaxCode") + " " + CDec(dtInvoiceTaxCodes.Rows(i)("TaxRate")).ToString("N2") + "%  " + CurrencySymbol + " " + CDec(dtInvoiceTaxCodes.Rows(i)("Tax")).ToString("N2"), FontLineDetails, Brushes.Black, NewX + lwh, topMargin) : lwh += 125
+                        e.Graphics.DrawString(dtInvoiceTaxCodes.Rows(i)("TaxCode") + " " + CDec(dtInvoiceTaxCodes.Rows(i)("TaxRate")).ToString("N2") + "%  " + CurrencySymbol + " " + CDec(dtInvoiceTaxCodes.Rows(i)("Tax")).ToString("N2"), FontLineDetails, Brushes.Black, NewX + taxX, topMargin) : taxX += 125
                     ElseIf i = 2 Then
-                        e.Graphics.DrawString(dtInvoiceTaxCodes.Rows(i)("TaxCode") + " " + CDec(dtInvoiceTaxCodes.Rows(i)("TaxRate")).ToString("N2") + "%  " + CurrencySymbol + " " + CDec(dtInvoiceTaxCodes.Rows(i)("Tax")).ToString("N2"), FontLineDetails, Brushes.Black, NewX + lwh, topMargin) : lwh += 125
+                        e.Graphics.DrawString(dtInvoiceTaxCodes.Rows(i)("TaxCode") + " " + CDec(dtInvoiceTaxCodes.Rows(i)("TaxRate")).ToString("N2") + "%  " + CurrencySymbol + " " + CDec(dtInvoiceTaxCodes.Rows(i)("Tax")).ToString("N2"), FontLineDetails, Brushes.Black, NewX + taxX, topMargin) : taxX += 125
                     ElseIf i = 3 Then
-                        e.Graphics.DrawString(dtInvoiceTaxCodes.Rows(i)("TaxCode") + " " + CDec(dtInvoiceTaxCodes.Rows(i)("TaxRate")).ToString("N2") + "%  " + CurrencySymbol + " " + CDec(dtInvoiceTaxCodes.Rows(i)("Tax")).ToString("N2"), FontLineDetails, Brushes.Black, NewX + lwh, topMargin)
+                        e.Graphics.DrawString(dtInvoiceTaxCodes.Rows(i)("TaxCode") + " " + CDec(dtInvoiceTaxCodes.Rows(i)("TaxRate")).ToString("N2") + "%  " + CurrencySymbol + " " + CDec(dtInvoiceTaxCodes.Rows(i)("Tax")).ToString("N2"), FontLineDetails, Brushes.Black, NewX + taxX, topMargin)
                     End If
                 End If
             Next
@@ -1021,7 +1021,7 @@ Public Class frmMasOEPOSDLG1
 
         e.Graphics.DrawLine(Pens.Black, pts1, pts2) : footerY = e.MarginBounds.Bottom
 
-        hde = (e.MarginBounds.Right - e.MarginBounds.Left) / 3
+        colWidth = (e.MarginBounds.Right - e.MarginBounds.Left) / 3
         e.Graphics.DrawString((Now() & " " & My.Settings.FirstNameLastName), FontLineDetails, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom - 30)
         NewX = e.MarginBounds.Left
 
@@ -1030,8 +1030,8 @@ Public Class frmMasOEPOSDLG1
         Else
             e.Graphics.DrawString(m_AccountID.ToString, FontAccountDetails, Brushes.Black, NewX, e.MarginBounds.Bottom)
         End If
-        NewX += hde : If My.Settings.VatNo > "" Then e.Graphics.DrawString("Tax No:  " & My.Settings.VatNo, FontAccountDetails, Brushes.Black, NewX, footerY)
-        NewX += hde
+        NewX += colWidth : If My.Settings.VatNo > "" Then e.Graphics.DrawString("Tax No:  " & My.Settings.VatNo, FontAccountDetails, Brushes.Black, NewX, footerY)
+        NewX += colWidth
 
         pc += 1
         e.Graphics.DrawString("Page: " & pc.ToString, BodyText, Brushes.Black, e.MarginBounds.Right - 40, e.MarginBounds.Bottom)
