@@ -49,11 +49,11 @@ Public Class acc_purchases_invoices_page
 
 #Region "Start Page -function load"
     Private Sub Page_Loaded(sender As Object, e As EventArgs)
-        ' tableSchema must run before anything uses dtInvoiceTaxCodes, and loadOEStat99 must fill
+        ' tableSchema must run before anything uses dtInvoiceTaxCodes, and loadSearchHistory must fill
         ' the history before Items(0) is read.
         statBarSettings()
         tableSchema()
-        loadOEStat99()
+        loadSearchHistory()
         setdgvPreview_Style()
 
         Try
@@ -289,7 +289,7 @@ Public Class acc_purchases_invoices_page
     End Sub
 #End Region
 #Region "Start Page - Load Registry Setting and changegvPreview , pnlOptions style"
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
         Try
             Dim TextLine As String = ""
             Dim objReader As New StreamReader(My.Application.Info.DirectoryPath & "\" & Me.Name & "index99.txt", True)

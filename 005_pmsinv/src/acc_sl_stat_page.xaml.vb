@@ -56,7 +56,7 @@ Partial Public Class acc_sl_stat_page
 
     Private Sub Page_Loaded(ByVal sender As System.Object, ByVal e As System.EventArgs)
         statBarSettings()
-        loadOEStat99()
+        loadSearchHistory()
         setdgvPreview_Style()
         ' Each registry value is read in its own Try, so a missing or unreadable one leaves only
         ' that control at its default.
@@ -1320,7 +1320,7 @@ Partial Public Class acc_sl_stat_page
     ''' Fills the search history from &lt;page name&gt;index99.txt in the application folder, one
     ''' entry per line. A missing file is logged, and the history stays empty.
     ''' </summary>
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
         Try
             Dim SR As New StreamReader(My.Application.Info.DirectoryPath & "\" & Me.Name & "index99.txt", True)
             Dim slin As String

@@ -33,7 +33,7 @@ Partial Public Class cmp_usermgt_page
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         ' The history file is loaded before lf is set to 1, so adding its items does not trigger a
         ' search. Column setup must come before loadUserIndex binds the table.
-        loadInvStat99()
+        loadSearchHistory()
         setdgvIndex_Style()
         loadUserIndex()
         lf = 1
@@ -309,7 +309,7 @@ Partial Public Class cmp_usermgt_page
     ''' Reads the search history, one entry per line, from the file saveIndex writes. If the file is
     ''' missing, as on first use, the error is reported and the list starts empty.
     ''' </summary>
-    Private Function loadInvStat99() As Boolean
+    Private Function loadSearchHistory() As Boolean
 
         Try
             Dim strmR As StreamReader

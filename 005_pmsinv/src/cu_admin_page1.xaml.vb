@@ -62,7 +62,7 @@ Partial Public Class cu_admin_page1
         statBarSettings()
         setdgvContracts_style()
         ' History is read before the first search, so its first item can reopen the last account.
-        loadOEStat99()
+        loadSearchHistory()
         Try
             ' The lookup combos get their item sources before any account is bound. When the
             ' lookups fail, nothing else is loaded.
@@ -136,7 +136,7 @@ Partial Public Class cu_admin_page1
         e.Handled = True
     End Sub
 
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
         Try
             ' One history entry per line, in a file in the application folder named after the
             ' page. A missing or unreadable file is caught, and the history stays empty.
