@@ -308,7 +308,7 @@ Public Class acc_purchases_invoices_page
     ''' the first call while it is empty. When the code is not found, or the load fails, the error
     ''' box is shown and -1 is returned.
     ''' </summary>
-    Private Function Rates(ByVal taxCodeID As Integer) As Integer
+    Private Function taxCodeRowIndex(ByVal taxCodeID As Integer) As Integer
         Try
             If dtCodes.Rows.Count = 0 Then
                 Dim [rem] As rem_gen.IBse = CType(Activator.GetObject(GetType(rem_gen.IBse), locationURI), rem_gen.IBse)
@@ -830,7 +830,7 @@ Public Class acc_purchases_invoices_page
             ' set tax total - to all goods on invoice
             If supplier < 0 Then Return Nothing
 
-            Dim rw As Integer = Rates(CInt(dtIndex.Rows(supplier).Item("TaxCodeID")))
+            Dim rw As Integer = taxCodeRowIndex(CInt(dtIndex.Rows(supplier).Item("TaxCodeID")))
             If rw = -1 Then
                 Forms.MessageBox.Show("Default supplier tax code not found", Me.Title, Forms.MessageBoxButtons.OK, Forms.MessageBoxIcon.Error)
                 Return Nothing
@@ -879,7 +879,7 @@ Public Class acc_purchases_invoices_page
                 ' Lines with an item tax code are taxed one by one at their own code's rate, with
                 ' Standard 99.
                 If dtPreview.Rows(i).Item("ItemTaxCodeID") > 0 Then
-                    Dim itemRw As Integer = Rates(CInt(dtPreview.Rows(i).Item("ItemTaxCodeID")))
+                    Dim itemRw As Integer = taxCodeRowIndex(CInt(dtPreview.Rows(i).Item("ItemTaxCodeID")))
                     If itemRw = -1 Then
                         Forms.MessageBox.Show("Item " & dtPreview.Rows(i).Item("ItemNumber") & " has an invalid taxcode", Me.Title, Forms.MessageBoxButtons.OK, Forms.MessageBoxIcon.Information)
                         ' An unknown item code is set to 0 in dtPreview, so on the next recompute
@@ -919,7 +919,7 @@ Public Class acc_purchases_invoices_page
     Private Function isTaxCodeLoaded(ByVal val As Decimal, ByVal taxcodeID As Integer, ByVal standard As Integer) As Boolean
         For i As Integer = 0 To dtInvoiceTaxCodes.Rows.Count - 1
             If dtInvoiceTaxCodes.Rows(i).Item("TaxCodeID") = taxcodeID And dtInvoiceTaxCodes.Rows(i).Item("Standard") = standard And dtInvoiceTaxCodes.Rows(i).Item("ReCalc") = 1 Then
-                Dim rw As Integer = Rates(taxcodeID)
+                Dim rw As Integer = taxCodeRowIndex(taxcodeID)
                 ' The extra tax is added to the matched row, and Total is rewritten in "####.00"
                 ' form.
                 Dim tx As Decimal = Decimal.Round(CDec((dtCodes.Rows(rw).Item("TaxRate") * val) / 100), 4)
@@ -932,7 +932,7 @@ Public Class acc_purchases_invoices_page
     End Function
     Private Function addTaxCode(ByVal val As Decimal, ByVal taxCodeID As Integer, ByVal taxShipping As Boolean, ByVal accum As Boolean, ByVal standard As Integer, Optional ByVal asEntered As Boolean = False) As Decimal
         'Return tax 
-        Dim rw As Integer = Rates(taxCodeID)
+        Dim rw As Integer = taxCodeRowIndex(taxCodeID)
         ' Tax here is rate × val / 100, rounded to 2 places. The header row rounds to 4. For
         ' example, 7.5% of 33.33 = 2.49975, which is stored as 2.50. With asEntered, val is the
         ' tax amount itself and is charged as entered, to 4 places.
@@ -993,7 +993,7 @@ Public Class acc_purchases_invoices_page
                 Return
             End If
             Dim TaxCodeID As Integer = CInt(dtIndex.Rows(i).Item("TaxCodeID"))
-            Dim rw As Integer = Rates(TaxCodeID)
+            Dim rw As Integer = taxCodeRowIndex(TaxCodeID)
             If rw < 0 Then Return
             dtInvoiceTaxCodes.Clear()
             Dim taxCode As String = dtCodes.Rows(rw).Item("TaxCode")
@@ -1129,7 +1129,7 @@ Public Class acc_purchases_invoices_page
         Try
             Using editTaxCodes As New frmAddTaxesDLG
             editTaxCodes.dtTaxes = dtCodes.Copy
-            ' dtCodes is filled only by Rates. Until a tax has been computed, this returns without
+            ' dtCodes is filled only by taxCodeRowIndex. Until a tax has been computed, this returns without
             ' showing the dialog.
             If dtCodes.Rows.Count = 0 Then Return
             If dtPreview.Rows.Count = 0 Then Return

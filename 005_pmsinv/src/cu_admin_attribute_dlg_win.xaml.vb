@@ -92,7 +92,7 @@ Partial Public Class cu_admin_attribute_dlg_win
             If strTaxCodeID > "" Then
                 intRate = strGetTaxIndex(strTaxCodeID)
             Else
-                intRate = Rates(intTaxCodeID)
+                intRate = taxCodeRowIndex(intTaxCodeID)
             End If
             ' On -1 no main row is inserted, so the list holds only the additional taxes.
             If intRate >= 0 Then
@@ -122,7 +122,7 @@ Partial Public Class cu_admin_attribute_dlg_win
     ''' Returns the first Tables(4) row index whose TaxCodeID matches, or -1. The "not defined"
     ''' message also appears after a caught exception, because control falls through to it.
     ''' </summary>
-    Private Function Rates(ByVal taxCodeID As Integer) As Integer
+    Private Function taxCodeRowIndex(ByVal taxCodeID As Integer) As Integer
         Try
             Dim rowCustomer As Integer
             For rowCustomer = 0 To dsDetails.Tables(4).Rows.Count - 1
@@ -141,7 +141,7 @@ Partial Public Class cu_admin_attribute_dlg_win
 
     End Function
     ''' <summary>
-    ''' Like Rates, but it matches on the TaxCode text instead of the ID.
+    ''' Like taxCodeRowIndex, but it matches on the TaxCode text instead of the ID.
     ''' </summary>
     Private Function strGetTaxIndex(ByVal strTaxCodeID As String) As Integer
         Try

@@ -216,7 +216,7 @@ Partial Public Class cu_admin_page1
     ''' taxCodeID 8 give 1. The message box appears whenever no index is returned, including after
     ''' an exception.
     ''' </summary>
-    Private Function Rates(ByVal taxCodeID As Integer) As Integer
+    Private Function taxCodeRowIndex(ByVal taxCodeID As Integer) As Integer
         Try
             For i = 0 To Me.dsDetails.Tables(4).Rows.Count - 1
                 If Me.dsDetails.Tables(4).Rows.Item(i)("TaxCodeID") = taxCodeID Then
@@ -450,7 +450,7 @@ Partial Public Class cu_admin_page1
     ''' Loads the selected account's tax codes into dtAddCodes and cmbTaxCode, unless they are
     ''' already loaded for this AccountID. The additional codes come from the server. The account's
     ''' own code is looked up in dsDetails.Tables(4) and inserted as row 0. When it is not found
-    ''' (Rates returns -1), the list holds only the additional codes.
+    ''' (taxCodeRowIndex returns -1), the list holds only the additional codes.
     ''' </summary>
     Private Sub getAddTaxes()
         Dim x As Integer = cmbAccountIDs.SelectedIndex
@@ -460,7 +460,7 @@ Partial Public Class cu_admin_page1
             Dim myAdmin As New glGetData
             Me.dtAddCodes.Clear()
             Me.dtAddCodes = myAdmin.AdditionalTaxes(Me.dtIndex.Rows(x).Item("AccountID"), 3, My.Settings.UserID, m_UserS).Copy
-            Dim r As Integer = Rates(Me.dtIndex.Rows(x).Item("TaxCodeID"))
+            Dim r As Integer = taxCodeRowIndex(Me.dtIndex.Rows(x).Item("TaxCodeID"))
             If r >= 0 Then
                 Dim dr As DataRow = Me.dtAddCodes.NewRow
                 dr("TaxCodeID") = Me.dsDetails.Tables(4).Rows.Item(r).Item("TaxCodeID")

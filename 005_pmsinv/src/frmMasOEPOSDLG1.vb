@@ -299,7 +299,7 @@ Public Class frmMasOEPOSDLG1
     ''' Returns the dtCodes row index for the code, or -1 after telling the user. The message shows
     ''' on every miss, so callers that show their own message give two.
     ''' </summary>
-    Private Function Rates(taxCodeID As Integer) As Integer
+    Private Function taxCodeRowIndex(taxCodeID As Integer) As Integer
         Try
             Dim i As Integer
             For i = 0 To dtCodes.Rows.Count - 1
@@ -349,7 +349,7 @@ Public Class frmMasOEPOSDLG1
             ' Clearing first makes each call a full rebuild, so calling again after a delivery
             ' change replaces the tax rows instead of adding to them.
             dtInvoiceTaxCodes.Clear()
-            tx = Rates(taxCodeID)
+            tx = taxCodeRowIndex(taxCodeID)
             If tx = -1 Then
                 MessageBox.Show("Default customer tax code not found", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Function
@@ -390,7 +390,7 @@ Public Class frmMasOEPOSDLG1
             Dim lTc As Integer
             For i = 0 To m_dtLines.Rows.Count - 1
                 If m_dtLines.Rows(i)("TaxCodeID") > 0 Then
-                    lTc = Rates(m_dtLines.Rows(i)("TaxCodeID"))
+                    lTc = taxCodeRowIndex(m_dtLines.Rows(i)("TaxCodeID"))
                     If lTc = -1 Then
                         MessageBox.Show("Item " + m_dtLines.Rows(i)("ItemNumber") + " has an invalid taxcode", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
                         m_dtLines.Rows(i)("TaxCodeID") = 0
@@ -417,7 +417,7 @@ Public Class frmMasOEPOSDLG1
     Private Function addTaxCode(val As Decimal, taxCodeID As Integer, taxShipping As Boolean, accum As Boolean, itemcode As Integer) As Decimal
         Dim lRowIndex As Integer
         Dim newTaxVal As Decimal
-        lRowIndex = Rates(taxCodeID)
+        lRowIndex = taxCodeRowIndex(taxCodeID)
 
         newTaxVal = Decimal.Round(dtCodes.Rows(lRowIndex)("TaxRate") * (val) / 100, 2)
 
