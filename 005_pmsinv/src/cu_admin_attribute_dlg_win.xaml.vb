@@ -86,21 +86,21 @@ Partial Public Class cu_admin_attribute_dlg_win
             ' The same 3 is passed to addCodesModify when adding or deleting a code.
             dtAddCodes = objGet.AdditionalTaxes(AccountID, 3, My.Settings.UserID, m_UserS).Copy
 
-            Dim intRate As Integer
+            Dim taxRow As Integer
             ' A tax code name in strTaxCodeID wins over intTaxCodeID; the ID lookup is used only
             ' when the name is empty.
             If strTaxCodeID > "" Then
-                intRate = strGetTaxIndex(strTaxCodeID)
+                taxRow = strGetTaxIndex(strTaxCodeID)
             Else
-                intRate = taxCodeRowIndex(intTaxCodeID)
+                taxRow = taxCodeRowIndex(intTaxCodeID)
             End If
             ' On -1 no main row is inserted, so the list holds only the additional taxes.
-            If intRate >= 0 Then
+            If taxRow >= 0 Then
                 Dim dr As DataRow
                 dr = dtAddCodes.NewRow
-                dr.Item("TaxCodeID") = dsDetails.Tables(4).Rows(intRate).Item("TaxCodeID")
-                dr.Item("TaxCode") = dsDetails.Tables(4).Rows(intRate).Item("TaxCode")
-                dr.Item("TaxRate") = dsDetails.Tables(4).Rows(intRate).Item("TaxRate")
+                dr.Item("TaxCodeID") = dsDetails.Tables(4).Rows(taxRow).Item("TaxCodeID")
+                dr.Item("TaxCode") = dsDetails.Tables(4).Rows(taxRow).Item("TaxCode")
+                dr.Item("TaxRate") = dsDetails.Tables(4).Rows(taxRow).Item("TaxRate")
                 dtAddCodes.Rows.InsertAt(dr, 0)
                 dtAddCodes.AcceptChanges()
             End If
@@ -124,11 +124,11 @@ Partial Public Class cu_admin_attribute_dlg_win
     ''' </summary>
     Private Function taxCodeRowIndex(ByVal taxCodeID As Integer) As Integer
         Try
-            Dim rowCustomer As Integer
-            For rowCustomer = 0 To dsDetails.Tables(4).Rows.Count - 1
+            Dim taxRow As Integer
+            For taxRow = 0 To dsDetails.Tables(4).Rows.Count - 1
 
-                If dsDetails.Tables(4).Rows(rowCustomer).Item("TaxCodeID") = taxCodeID Then
-                    Return rowCustomer
+                If dsDetails.Tables(4).Rows(taxRow).Item("TaxCodeID") = taxCodeID Then
+                    Return taxRow
                 End If
             Next
         Catch eS As Exception
@@ -145,11 +145,11 @@ Partial Public Class cu_admin_attribute_dlg_win
     ''' </summary>
     Private Function strGetTaxIndex(ByVal strTaxCodeID As String) As Integer
         Try
-            Dim rowCustomer As Integer
-            For rowCustomer = 0 To dsDetails.Tables(4).Rows.Count - 1
+            Dim taxRow As Integer
+            For taxRow = 0 To dsDetails.Tables(4).Rows.Count - 1
 
-                If dsDetails.Tables(4).Rows(rowCustomer).Item("TaxCode") = strTaxCodeID Then
-                    Return rowCustomer
+                If dsDetails.Tables(4).Rows(taxRow).Item("TaxCode") = strTaxCodeID Then
+                    Return taxRow
                 End If
             Next
         Catch eS As Exception
