@@ -59,15 +59,15 @@ Public Class frmInvWhereUsed
 
     Private Sub loadAssignToAssembly()
         Try
-            Dim itemsDS As DataTable
+            Dim dtParentItems As DataTable
             ' GetObject only builds a proxy, so the server is first reached in loadParentItems.
             ' Connection errors surface there and are caught below.
             Dim msIBOM As Ibom = CType(Activator.GetObject(GetType(Ibom), locationURI), Ibom)
             ListAssy.BeginUpdate()
             ListAssy.DisplayMember = "QtyItemNo"
             ListAssy.ValueMember = "ItemNumber"
-            itemsDS = msIBOM.loadParentItems(m_ItemNumber, m_LevelsID, m_UserID, m_UserS)
-            ListAssy.DataSource = itemsDS.Copy
+            dtParentItems = msIBOM.loadParentItems(m_ItemNumber, m_LevelsID, m_UserID, m_UserS)
+            ListAssy.DataSource = dtParentItems.Copy
             ListAssy.EndUpdate()
             ' Binding selects the first row. Clearing it leaves nothing chosen until the user
             ' clicks.
