@@ -181,14 +181,14 @@ Public Class frmInvASMgt
 
             Else
                 'check and create ASM path
-                Dim classesKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
+                Dim softwareKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
                 ' CreateSubKey also opens the key when it already exists.
-                Dim ASMKey As Microsoft.Win32.RegistryKey = classesKey.CreateSubKey("Beltevex")
-                Dim fileTypeKey As Microsoft.Win32.RegistryKey = ASMKey.CreateSubKey("ASM21")
-                fileTypeKey.SetValue("Position", Me.cmbTransactionType.SelectedIndex)
-                fileTypeKey.Close()
-                ASMKey.Close()
-                classesKey.Close()
+                Dim vendorKey As Microsoft.Win32.RegistryKey = softwareKey.CreateSubKey("Beltevex")
+                Dim asmKey As Microsoft.Win32.RegistryKey = vendorKey.CreateSubKey("ASM21")
+                asmKey.SetValue("Position", Me.cmbTransactionType.SelectedIndex)
+                asmKey.Close()
+                vendorKey.Close()
+                softwareKey.Close()
 
             End If
 
