@@ -97,7 +97,7 @@ Public Class frmInvASMgt
 
         Dim strAns As String = MsgBox("De - allocate selected stock item?", MsgBoxStyle.OkCancel, Me.Text)
         ' 1 is MsgBoxResult.Ok; Cancel leaves the dialog open with nothing sent.
-        If strAns = 1 Then
+        If strAns = MsgBoxResult.Ok Then
             Try
                 Dim oExtTransData As glExtTransactionsdata
                 Dim oRExTran As IInventoryForm = Activator.GetObject(GetType(IInventoryForm), locationURI)
@@ -141,7 +141,7 @@ Public Class frmInvASMgt
     Private Sub cmdAllocatedStockIssue_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAllocatedStockIssue.Click
         'allocate to job
         Dim strAns As String = MsgBox("Issue allocated stock?", MsgBoxStyle.OkCancel, Me.Text)
-        If strAns = 1 Then
+        If strAns = MsgBoxResult.Ok Then
             ' With no type selected the dialog stays open and nothing is sent.
             Try
                 'check transaction type
