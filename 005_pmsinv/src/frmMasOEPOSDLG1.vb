@@ -642,8 +642,8 @@ Public Class frmMasOEPOSDLG1
 
         If Decimal.Round(total, 2) - Decimal.Round(paid(), 2) > 0 Then
             Dim msg As String = MessageBox.Show("Total Value not paid for", "Save Payment", MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
-            ' 2 is the Cancel result; OK goes on to save a part-paid order.
-            If msg = 2 Then Exit Sub
+            ' Cancel exits; OK goes on to save a part-paid order.
+            If msg = DialogResult.Cancel Then Exit Sub
         End If
 
         If (PrinterSettings.InstalledPrinters.Count = 0) Then
