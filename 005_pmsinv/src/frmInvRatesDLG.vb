@@ -31,7 +31,7 @@ Public Class frmInvRatesDLG
         Me.Top = CInt((Screen.PrimaryScreen.Bounds.Height - Me.Height) / 2)
         loadRates()
         lf = 1
-        loadRpT()
+        loadTaxCodeItems()
     End Sub
     Private Sub loadRates()
         For i As Integer = 0 To dtItemTaxCodes.Rows.Count - 1
@@ -41,7 +41,7 @@ Public Class frmInvRatesDLG
             cmbTaxCode.SelectedIndex = 0
         End If
     End Sub
-    Private Sub loadRpT()
+    Private Sub loadTaxCodeItems()
         ' lf is still 0 while loadRates sets SelectedIndex, so the SelectedIndexChanged event that
         ' fires then does not load; Load sets lf to 1 and loads once.
         If lf = 0 Then Exit Sub
@@ -72,7 +72,7 @@ Public Class frmInvRatesDLG
         dgItems.CaptionText = "Row " + (i + 1).ToString + " of " + dtItems.Rows.Count.ToString
     End Sub
     Private Sub cmbTaxCode_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbTaxCode.SelectedIndexChanged
-        loadRpT()
+        loadTaxCodeItems()
     End Sub
 
     Private Sub cmdSelectNewItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSelectNewItem.Click
