@@ -1780,82 +1780,82 @@ Partial Public Class acc_sl_stat_page
         With dgvPreview
             .AutoGenerateColumns = False
 
-            Dim lId As New DataGridViewTextBoxColumn
-            lId.DataPropertyName = "Date"
-            lId.Name = "Date"
-            lId.HeaderText = "Date"
-            lId.DefaultCellStyle.Format = "d"
-            lId.FillWeight = 80
-            .Columns.Add(lId)
+            Dim colDate As New DataGridViewTextBoxColumn
+            colDate.DataPropertyName = "Date"
+            colDate.Name = "Date"
+            colDate.HeaderText = "Date"
+            colDate.DefaultCellStyle.Format = "d"
+            colDate.FillWeight = 80
+            .Columns.Add(colDate)
 
-            Dim sId As New DataGridViewTextBoxColumn
-            sId.DataPropertyName = "AccountID"
-            sId.Name = "AccountID"
-            sId.HeaderText = "Account"
-            sId.FillWeight = 80
+            Dim colAccountID As New DataGridViewTextBoxColumn
+            colAccountID.DataPropertyName = "AccountID"
+            colAccountID.Name = "AccountID"
+            colAccountID.HeaderText = "Account"
+            colAccountID.FillWeight = 80
 
-            .Columns.Add(sId)
-            Dim nId As New DataGridViewTextBoxColumn
-            nId.DataPropertyName = "AccountName"
-            nId.Name = "AccountName"
-            nId.HeaderText = "Name"
-            nId.FillWeight = 130
+            .Columns.Add(colAccountID)
+            Dim colAccountName As New DataGridViewTextBoxColumn
+            colAccountName.DataPropertyName = "AccountName"
+            colAccountName.Name = "AccountName"
+            colAccountName.HeaderText = "Name"
+            colAccountName.FillWeight = 130
 
-            .Columns.Add(nId)
-            Dim fId As New DataGridViewTextBoxColumn
-            fId.DataPropertyName = "InvoiceNo"
-            fId.Name = "InvoiceNo"
-            fId.HeaderText = "Invoice"
-            fId.FillWeight = 85
+            .Columns.Add(colAccountName)
+            Dim colInvoiceNo As New DataGridViewTextBoxColumn
+            colInvoiceNo.DataPropertyName = "InvoiceNo"
+            colInvoiceNo.Name = "InvoiceNo"
+            colInvoiceNo.HeaderText = "Invoice"
+            colInvoiceNo.FillWeight = 85
 
-            .Columns.Add(fId)
-            Dim cId As New DataGridViewTextBoxColumn
-            cId.DataPropertyName = "OriginalAmount"
-            cId.Name = "OriginalAmount"
-            cId.HeaderText = "Original"
-            cId.FillWeight = 100
+            .Columns.Add(colInvoiceNo)
+            Dim colOriginalAmount As New DataGridViewTextBoxColumn
+            colOriginalAmount.DataPropertyName = "OriginalAmount"
+            colOriginalAmount.Name = "OriginalAmount"
+            colOriginalAmount.HeaderText = "Original"
+            colOriginalAmount.FillWeight = 100
 
-            .Columns.Add(cId)
+            .Columns.Add(colOriginalAmount)
 
-            Dim rId As New DataGridViewTextBoxColumn
-            rId.DataPropertyName = "Remaining"
-            rId.Name = "Remaining"
-            rId.HeaderText = "Remaining"
-            rId.FillWeight = 100
+            Dim colRemaining As New DataGridViewTextBoxColumn
+            colRemaining.DataPropertyName = "Remaining"
+            colRemaining.Name = "Remaining"
+            colRemaining.HeaderText = "Remaining"
+            colRemaining.FillWeight = 100
 
-            .Columns.Add(rId)
-            Dim jId As New DataGridViewTextBoxColumn
-            jId.DataPropertyName = "Days"
-            jId.Name = "Days"
-            jId.HeaderText = "Days"
-            jId.FillWeight = 80
+            .Columns.Add(colRemaining)
+            Dim colDays As New DataGridViewTextBoxColumn
+            colDays.DataPropertyName = "Days"
+            colDays.Name = "Days"
+            colDays.HeaderText = "Days"
+            colDays.FillWeight = 80
 
-            .Columns.Add(jId)
+            .Columns.Add(colDays)
 
-            Dim tId As New DataGridViewTextBoxColumn
-            tId.DataPropertyName = "ConversionRate"
-            tId.Name = "ConversionRate"
-            tId.HeaderText = "Rate"
-            tId.Visible = False
-            .Columns.Add(tId)
+            Dim colConversionRate As New DataGridViewTextBoxColumn
+            colConversionRate.DataPropertyName = "ConversionRate"
+            colConversionRate.Name = "ConversionRate"
+            colConversionRate.HeaderText = "Rate"
+            colConversionRate.Visible = False
+            .Columns.Add(colConversionRate)
 
-            Dim vId As New DataGridViewTextBoxColumn
-            vId.DataPropertyName = "Tax"
-            vId.Name = "Tax"
-            vId.Visible = False
-            .Columns.Add(vId)
+            Dim colTax As New DataGridViewTextBoxColumn
+            colTax.DataPropertyName = "Tax"
+            colTax.Name = "Tax"
+            colTax.Visible = False
+            .Columns.Add(colTax)
 
-            Dim uId As New DataGridViewTextBoxColumn
-            uId.DataPropertyName = "Shipping"
-            uId.Name = "Shipping"
-            uId.Visible = False
-            .Columns.Add(uId)
+            Dim colShipping As New DataGridViewTextBoxColumn
+            colShipping.DataPropertyName = "Shipping"
+            colShipping.Name = "Shipping"
+            colShipping.Visible = False
+            .Columns.Add(colShipping)
 
-            Dim wId As New DataGridViewTextBoxColumn
-            wId.DataPropertyName = "Net"
-            wId.Name = "Net"
-            wId.Visible = False
-            .Columns.Add(wId)
+            Dim colNet As New DataGridViewTextBoxColumn
+            colNet.DataPropertyName = "Net"
+            colNet.Name = "Net"
+            colNet.Visible = False
+            .Columns.Add(colNet)
 
 
         End With
@@ -1989,51 +1989,51 @@ Partial Public Class acc_sl_stat_page
         With dgvPreview
             .AutoGenerateColumns = False
 
-            Dim lId As New DataGridViewTextBoxColumn
-            lId.DataPropertyName = "Date"
-            lId.Name = "Date"
-            lId.HeaderText = "Date"
-            lId.DefaultCellStyle.Format = "d"
-            .Columns.Add(lId)
+            Dim colDate As New DataGridViewTextBoxColumn
+            colDate.DataPropertyName = "Date"
+            colDate.Name = "Date"
+            colDate.HeaderText = "Date"
+            colDate.DefaultCellStyle.Format = "d"
+            .Columns.Add(colDate)
 
-            Dim sId As New DataGridViewTextBoxColumn
-            sId.DataPropertyName = "Reference"
-            sId.Name = "Reference"
-            sId.HeaderText = "Reference"
+            Dim colReference As New DataGridViewTextBoxColumn
+            colReference.DataPropertyName = "Reference"
+            colReference.Name = "Reference"
+            colReference.HeaderText = "Reference"
 
 
-            .Columns.Add(sId)
-            Dim nId As New DataGridViewTextBoxColumn
-            nId.DataPropertyName = "Dr"
-            nId.Name = "Dr"
-            nId.HeaderText = "Dr"
+            .Columns.Add(colReference)
+            Dim colDr As New DataGridViewTextBoxColumn
+            colDr.DataPropertyName = "Dr"
+            colDr.Name = "Dr"
+            colDr.HeaderText = "Dr"
 
-            .Columns.Add(nId)
-            Dim gId As New DataGridViewTextBoxColumn
-            gId.DataPropertyName = "Cr"
-            gId.Name = "Cr"
-            gId.HeaderText = "Cr"
+            .Columns.Add(colDr)
+            Dim colCr As New DataGridViewTextBoxColumn
+            colCr.DataPropertyName = "Cr"
+            colCr.Name = "Cr"
+            colCr.HeaderText = "Cr"
 
-            .Columns.Add(gId)
-            Dim hId As New DataGridViewTextBoxColumn
-            hId.DataPropertyName = "Balance"
-            hId.Name = "Balance"
-            hId.HeaderText = "Balance"
+            .Columns.Add(colCr)
+            Dim colBalance As New DataGridViewTextBoxColumn
+            colBalance.DataPropertyName = "Balance"
+            colBalance.Name = "Balance"
+            colBalance.HeaderText = "Balance"
 
-            .Columns.Add(hId)
-            Dim qId As New DataGridViewTextBoxColumn
-            qId.DataPropertyName = "BalancePrefix"
-            qId.Name = "BalancePrefix"
-            qId.Visible = False
+            .Columns.Add(colBalance)
+            Dim colBalancePrefix As New DataGridViewTextBoxColumn
+            colBalancePrefix.DataPropertyName = "BalancePrefix"
+            colBalancePrefix.Name = "BalancePrefix"
+            colBalancePrefix.Visible = False
 
-            .Columns.Add(qId)
+            .Columns.Add(colBalancePrefix)
 
-            Dim rId As New DataGridViewTextBoxColumn
-            rId.DataPropertyName = "BalanceDec"
-            rId.Name = "BalanceDec"
-            rId.Visible = False
+            Dim colBalanceDec As New DataGridViewTextBoxColumn
+            colBalanceDec.DataPropertyName = "BalanceDec"
+            colBalanceDec.Name = "BalanceDec"
+            colBalanceDec.Visible = False
 
-            .Columns.Add(rId)
+            .Columns.Add(colBalanceDec)
 
         End With
     End Sub
