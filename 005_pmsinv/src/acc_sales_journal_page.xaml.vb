@@ -337,81 +337,81 @@ Partial Public Class acc_sales_journal_page
             .ColumnHeadersDefaultCellStyle.ForeColor = Color.Black
             .ColumnHeadersDefaultCellStyle.BackColor = Color.Silver
             ' Columns are appended, not replaced, so this method must run only once per grid.
-            Dim TCol5 As New DataGridViewTextBoxColumn
-            TCol5.DataPropertyName = "Date"
-            TCol5.Name = "Date"
-            TCol5.HeaderText = "Date"
-            TCol5.DefaultCellStyle.Format = "d"
+            Dim colDate As New DataGridViewTextBoxColumn
+            colDate.DataPropertyName = "Date"
+            colDate.Name = "Date"
+            colDate.HeaderText = "Date"
+            colDate.DefaultCellStyle.Format = "d"
             ' FillWeight values are relative shares of the width in Fill mode, not pixels.
-            TCol5.FillWeight = 75
-            .Columns.Add(TCol5)
-            Dim TCol6 As New DataGridViewTextBoxColumn
-            TCol6.DataPropertyName = "AccountID"
-            TCol6.Name = "AccountID"
+            colDate.FillWeight = 75
+            .Columns.Add(colDate)
+            Dim colAccountID As New DataGridViewTextBoxColumn
+            colAccountID.DataPropertyName = "AccountID"
+            colAccountID.Name = "AccountID"
             ' Hidden but still read by name when opening invoice details.
-            TCol6.Visible = False
-            .Columns.Add(TCol6)
-            Dim TCol7 As New DataGridViewTextBoxColumn
-            TCol7.DataPropertyName = "AccountName"
-            TCol7.Name = "AccountName"
-            TCol7.HeaderText = "Account"
-            TCol7.FillWeight = 125
-            .Columns.Add(TCol7)
-            Dim TColx As New DataGridViewTextBoxColumn
-            TColx.DataPropertyName = "InvoiceNo"
-            TColx.Name = "InvoiceNo"
-            TColx.HeaderText = "InvoiceNo"
-            TColx.FillWeight = 80
-            .Columns.Add(TColx)
-            Dim TColy As New DataGridViewTextBoxColumn
-            TColy.DataPropertyName = "JournalNo"
-            TColy.Name = "JournalNo"
-            TColy.HeaderText = "Journal"
-            TColy.FillWeight = 55
-            .Columns.Add(TColy)
-            Dim Tcol As New DataGridViewTextBoxColumn
-            Tcol.DataPropertyName = "Net"
-            Tcol.Name = "Net"
-            Tcol.HeaderText = "Net"
-            Tcol.FillWeight = 75
-            .Columns.Add(Tcol)
-            Dim TCol1 As New DataGridViewTextBoxColumn
-            TCol1.DataPropertyName = "Tax"
-            TCol1.Name = "Tax"
-            TCol1.HeaderText = "Tax"
-            TCol1.FillWeight = 75
-            .Columns.Add(TCol1)
-            Dim TCol2 As New DataGridViewTextBoxColumn
-            TCol2.DataPropertyName = "Shipping"
-            TCol2.Name = "Shipping"
-            TCol2.HeaderText = "Shipping"
-            TCol2.FillWeight = 70
-            .Columns.Add(TCol2)
-            Dim TCol8 As New DataGridViewTextBoxColumn
-            TCol8.DataPropertyName = "Gross"
-            TCol8.Name = "Gross"
-            TCol8.HeaderText = "Gross"
-            TCol8.FillWeight = 80
-            .Columns.Add(TCol8)
-            Dim TCol3 As New DataGridViewTextBoxColumn
-            TCol3.DataPropertyName = "Remaining"
-            TCol3.Name = "Remaining"
-            TCol3.HeaderText = "Remaining"
-            TCol3.FillWeight = 75
-            .Columns.Add(TCol3)
-            Dim TColz As New DataGridViewCheckBoxColumn
-            TColz.DataPropertyName = "Posted"
-            TColz.Name = "Posted"
-            TColz.HeaderText = "Posted"
-            TColz.FillWeight = 50
-            .Columns.Add(TColz)
-            Dim TCol4 As New DataGridViewTextBoxColumn
-            TCol4.DataPropertyName = "ConversionRate"
-            TCol4.Name = "ConversionRate"
-            TCol4.HeaderText = "Rate"
+            colAccountID.Visible = False
+            .Columns.Add(colAccountID)
+            Dim colAccountName As New DataGridViewTextBoxColumn
+            colAccountName.DataPropertyName = "AccountName"
+            colAccountName.Name = "AccountName"
+            colAccountName.HeaderText = "Account"
+            colAccountName.FillWeight = 125
+            .Columns.Add(colAccountName)
+            Dim colInvoiceNo As New DataGridViewTextBoxColumn
+            colInvoiceNo.DataPropertyName = "InvoiceNo"
+            colInvoiceNo.Name = "InvoiceNo"
+            colInvoiceNo.HeaderText = "InvoiceNo"
+            colInvoiceNo.FillWeight = 80
+            .Columns.Add(colInvoiceNo)
+            Dim colJournalNo As New DataGridViewTextBoxColumn
+            colJournalNo.DataPropertyName = "JournalNo"
+            colJournalNo.Name = "JournalNo"
+            colJournalNo.HeaderText = "Journal"
+            colJournalNo.FillWeight = 55
+            .Columns.Add(colJournalNo)
+            Dim colNet As New DataGridViewTextBoxColumn
+            colNet.DataPropertyName = "Net"
+            colNet.Name = "Net"
+            colNet.HeaderText = "Net"
+            colNet.FillWeight = 75
+            .Columns.Add(colNet)
+            Dim colTax As New DataGridViewTextBoxColumn
+            colTax.DataPropertyName = "Tax"
+            colTax.Name = "Tax"
+            colTax.HeaderText = "Tax"
+            colTax.FillWeight = 75
+            .Columns.Add(colTax)
+            Dim colShipping As New DataGridViewTextBoxColumn
+            colShipping.DataPropertyName = "Shipping"
+            colShipping.Name = "Shipping"
+            colShipping.HeaderText = "Shipping"
+            colShipping.FillWeight = 70
+            .Columns.Add(colShipping)
+            Dim colGross As New DataGridViewTextBoxColumn
+            colGross.DataPropertyName = "Gross"
+            colGross.Name = "Gross"
+            colGross.HeaderText = "Gross"
+            colGross.FillWeight = 80
+            .Columns.Add(colGross)
+            Dim colRemaining As New DataGridViewTextBoxColumn
+            colRemaining.DataPropertyName = "Remaining"
+            colRemaining.Name = "Remaining"
+            colRemaining.HeaderText = "Remaining"
+            colRemaining.FillWeight = 75
+            .Columns.Add(colRemaining)
+            Dim colPosted As New DataGridViewCheckBoxColumn
+            colPosted.DataPropertyName = "Posted"
+            colPosted.Name = "Posted"
+            colPosted.HeaderText = "Posted"
+            colPosted.FillWeight = 50
+            .Columns.Add(colPosted)
+            Dim colConversionRate As New DataGridViewTextBoxColumn
+            colConversionRate.DataPropertyName = "ConversionRate"
+            colConversionRate.Name = "ConversionRate"
+            colConversionRate.HeaderText = "Rate"
             ' Hidden; it scales the amounts passed to the invoice details dialog.
-            TCol4.Visible = False
-            .Columns.Add(TCol4)
+            colConversionRate.Visible = False
+            .Columns.Add(colConversionRate)
 
         End With
     End Sub
