@@ -312,7 +312,7 @@ Public Class frmGeneralLedgerIndex
 
     Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
-            Dim th1, i, c As Integer
+            Dim colWidth, i, c As Integer
             Dim hFont As New Font("Times New Roman", 14, FontStyle.Bold)
             Dim aFont As New Font("Arial", 10)
             Dim sFont As New Font("Arial", 7)
@@ -337,18 +337,18 @@ Public Class frmGeneralLedgerIndex
             ypos = ypos + sh
 
             'Calculate th length of each column - taking account of hidden ones
-            th1 = e.MarginBounds.Right - e.MarginBounds.Left
+            colWidth = e.MarginBounds.Right - e.MarginBounds.Left
             For i = 0 To dtFil.Columns.Count - 1
                 If dtFil.Columns(i).ColumnMapping <> MappingType.Hidden Then _
                     c += 1
             Next
             ' Column width is the printable width split among visible columns. For example, 650 /
             ' 5 = 130 units each.
-            th1 = th1 / c
+            colWidth = colWidth / c
             For i = 0 To dtFil.Columns.Count - 1 'used to set column headings
                 If dtFil.Columns(i).ColumnMapping <> MappingType.Hidden Then
                     e.Graphics.DrawString(dtFil.Columns(i).ColumnName.ToString(), sFont, Brushes.Black, xpos, ypos)
-                    xpos = xpos + th1
+                    xpos = xpos + colWidth
                 End If
             Next
             ypos = ypos + fh
@@ -365,7 +365,7 @@ Public Class frmGeneralLedgerIndex
                 For i = 0 To dtFil.Columns.Count - 1 'used to set row entries
                     If dtFil.Columns(i).ColumnMapping <> MappingType.Hidden Then
                         e.Graphics.DrawString(dtFil.Rows(lp)(i).ToString, sFont, Brushes.Black, xpos, ypos)
-                        xpos = xpos + th1
+                        xpos = xpos + colWidth
                     End If
                 Next
                 ypos = ypos + sh
