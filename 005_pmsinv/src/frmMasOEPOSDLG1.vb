@@ -216,13 +216,13 @@ Public Class frmMasOEPOSDLG1
         lblNetValue.Text = "Net: " + Format((netValue()), "####.00")
         lblDiscount.Text = "Discount: " + Format((discount()), "####.00")
 
-        Dim ccToTxt As Decimal
-        If verifyDecimal.valid(txtDeliveryCharge.Text) Then ccToTxt = CDec((Format(CDec((txtDeliveryCharge.Text)), "####.00")))
+        Dim deliveryCharge As Decimal
+        If verifyDecimal.valid(txtDeliveryCharge.Text) Then deliveryCharge = CDec((Format(CDec((txtDeliveryCharge.Text)), "####.00")))
 
         ' Net is already after discount, so the discount is not subtracted again. Example: net
         ' 100.00, delivery 5.00 and tax 21.00 give a total of 126.00. Delivery text that is not a
         ' valid decimal counts as 0.
-        total = netValue() + ccToTxt + totalTax()
+        total = netValue() + deliveryCharge + totalTax()
         lblTotal.Text = "Total " + CurrencySymbol + " " + Format((total), "####.00")
 
         lbltotalTax.Text = "Tax: " + Format((totalTax()), "####.00")
