@@ -85,11 +85,11 @@ Partial Public Class cu_admin_page1
 
             ' With no saved history, the search starts from "0". Otherwise it uses the first
             ' history entry, which saveIndexes sets to the last account viewed.
-            Dim ix As String = "0"
-            If Me.cmbSearchIndex.Items.Count > 0 Then ix = Me.cmbSearchIndex.Items.Item(0).ToString
+            Dim searchText As String = "0"
+            If Me.cmbSearchIndex.Items.Count > 0 Then searchText = Me.cmbSearchIndex.Items.Item(0).ToString
             ' Turns the selection handlers on. Until this point lf is still 0.
             lf = 1
-            findIndex(ix)
+            findIndex(searchText)
 
             e.Handled = True
         Catch ex As Exception
@@ -1451,19 +1451,19 @@ Partial Public Class cu_admin_page1
     End Sub
     Private Sub saveIndexes()
         Try
-            Dim teststr As String = "0"
+            Dim searchEntry As String = "0"
             Dim indx As Integer = Me.cmbAccountIDs.SelectedIndex
             If indx >= 0 Then
                 If Me.chkSearchBy.IsChecked = False Then
-                    teststr = dtIndex.Rows.Item(indx).Item("AccountID")
+                    searchEntry = dtIndex.Rows.Item(indx).Item("AccountID")
                 ElseIf Me.chkSearchBy.IsChecked = True Then
-                    teststr = dtIndex.Rows(indx).Item("AccountName")
+                    searchEntry = dtIndex.Rows(indx).Item("AccountName")
                 End If
                 ' The account on screen is moved to the top of the history, as an AccountID or a
                 ' name depending on the search mode. Page_Loaded searches with Items(0), so the
                 ' next visit reopens this account.
-                If Me.cmbSearchIndex.Items.Contains(teststr) Then Me.cmbSearchIndex.Items.Remove(teststr)
-                cmbSearchIndex.Items.Insert(0, teststr)
+                If Me.cmbSearchIndex.Items.Contains(searchEntry) Then Me.cmbSearchIndex.Items.Remove(searchEntry)
+                cmbSearchIndex.Items.Insert(0, searchEntry)
             End If
             indx = 0
             ' At most 25 entries are written, one per line. Blank entries are skipped but still
