@@ -85,8 +85,8 @@ Partial Public Class cmp_usermgt_page
             If NavigationService.CanGoBack Then
                 NavigationService.GoBack()
             Else
-                Dim myPage1 As NavigationService = NavigationService.GetNavigationService(Me)
-                myPage1.Navigate(New System.Uri("HomePage.xaml", UriKind.Relative))
+                Dim navService As NavigationService = NavigationService.GetNavigationService(Me)
+                navService.Navigate(New System.Uri("HomePage.xaml", UriKind.Relative))
             End If
 
         Catch ex As Exception
@@ -115,8 +115,8 @@ Partial Public Class cmp_usermgt_page
 
     Private Sub getHelpFile()
         Try
-            Dim myPage1 As NavigationService = NavigationService.GetNavigationService(Me)
-            myPage1.Navigate(New Uri(My.Settings.manualURL), UriKind.Absolute, True)
+            Dim navService As NavigationService = NavigationService.GetNavigationService(Me)
+            navService.Navigate(New Uri(My.Settings.manualURL), UriKind.Absolute, True)
         Catch ex As Exception
             Dim ErrorString As String = Me.Title & " , Error  - unable to load help file url "
             ErrorMsgWrite.WriteMsg(ErrorString, ex.Message, True)
@@ -130,8 +130,8 @@ Partial Public Class cmp_usermgt_page
             If NavigationService.CanGoBack Then
                 NavigationService.GoBack()
             Else
-                Dim myPage1 As NavigationService = NavigationService.GetNavigationService(Me)
-                myPage1.Navigate(New System.Uri("HomePage.xaml", UriKind.Relative))
+                Dim navService As NavigationService = NavigationService.GetNavigationService(Me)
+                navService.Navigate(New System.Uri("HomePage.xaml", UriKind.Relative))
             End If
 
         Catch ex As Exception
