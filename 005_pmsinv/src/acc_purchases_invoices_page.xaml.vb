@@ -1185,7 +1185,7 @@ Public Class acc_purchases_invoices_page
         End If
         ' The DialogResult is stored in a String. OK converts to "1" and Cancel to "2", and the
         ' check relies on that.
-        If u = 1 Then
+        If u = Forms.DialogResult.OK Then
 
             txtPurchaseJournalInvoiceNo.Background = Brushes.White
             txtShipmentCharges.Background = Brushes.White
@@ -1226,15 +1226,15 @@ Public Class acc_purchases_invoices_page
                 Next
                 If total < CDec(txtNet.Text) Then
                     Dim m As String = Forms.MessageBox.Show("Net value greater then purchase order value", "Journal Entry", Forms.MessageBoxButtons.OKCancel, Forms.MessageBoxIcon.Information)
-                    ' 2 is DialogResult.Cancel. Choosing OK goes on with the post despite the
+                    ' Choosing OK goes on with the post despite the
                     ' mismatch.
-                    If m = 2 Then
+                    If m = Forms.DialogResult.Cancel Then
                         Return
                     End If
                 End If
                 If total > CDec(txtNet.Text) Then
                     Dim m As String = Forms.MessageBox.Show("Net value less then purchase order value. Adjust order lines?", "Journal Entry", Forms.MessageBoxButtons.OKCancel, Forms.MessageBoxIcon.Information)
-                    If m = 2 Then
+                    If m = Forms.DialogResult.Cancel Then
                         Return
                     End If
                 End If
