@@ -674,7 +674,6 @@ Partial Public Class cmp_usermgt_page
         Dim delStr As String = dgv1.SelectedRows(0).Cells("UserName").Value
         Dim bResult As String = System.Windows.Forms.MessageBox.Show("Remove user?", Me.Title, System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Question)
 
-        ' A DialogResult of OK has the value 1.
         If bResult = Windows.Forms.DialogResult.OK Then
 
             ' The grid row is removed only after the server call succeeds. On failure the method
