@@ -300,19 +300,19 @@ Public Class cmp_tax_admin_page
         Try
             Dim fontHead As New Font("Times New Roman", 14, FontStyle.Bold)
             Dim printFont As New Font("Arial", 10)
-            Dim prntfont8 As New Font("Arial", 7)
+            Dim prntFont7 As New Font("Arial", 7)
             Dim leftMargin As Single = e.MarginBounds.Left
             Dim topMargin As Single = e.MarginBounds.Top
 
             'calculate the number of lines per page
             Dim linesPerPage As Single = 0
             Dim yPos As Single = 0
-            Dim count As Integer = 0
+            Dim colCount As Integer = 0
             Dim x As Integer
             Dim colWidth As Integer
             Dim frmat As StringFormat
             Dim prntFontHieght, prntFont10Hieght As Single
-            prntFontHieght = prntfont8.GetHeight(e.Graphics)
+            prntFontHieght = prntFont7.GetHeight(e.Graphics)
             prntFont10Hieght = printFont.GetHeight(e.Graphics)
 
             e.Graphics.DrawString(My.Settings.AccountName, fontHead, Brushes.Black, leftMargin, topMargin)
@@ -335,17 +335,17 @@ Public Class cmp_tax_admin_page
             colWidth = (e.MarginBounds.Right - e.MarginBounds.Left)
             For x = 0 To dtTaxcode.Columns.Count - 1
                 If Not (dtTaxcode.Columns(x).ColumnMapping = System.Data.MappingType.Hidden) Then
-                    count += 1
+                    colCount += 1
                 End If
             Next
             ' The printable width is split evenly over the columns that are not Hidden. For
             ' example, 650 across 3 columns gives 216.67, which is stored in the Integer as 217.
-            colWidth = (colWidth) / count
+            colWidth = (colWidth) / colCount
 
             frmat = New StringFormat()
             For x = 0 To dtTaxcode.Columns.Count - 1
                 If Not (dtTaxcode.Columns(x).ColumnMapping = System.Data.MappingType.Hidden) Then
-                    e.Graphics.DrawString(dtTaxcode.Columns(x).ColumnName.ToString, prntfont8, _
+                    e.Graphics.DrawString(dtTaxcode.Columns(x).ColumnName.ToString, prntFont7, _
                        Brushes.Black, leftMargin, topMargin)
                     leftMargin += colWidth
                 End If
@@ -361,10 +361,10 @@ Public Class cmp_tax_admin_page
                         - topMargin) / (prntFontHieght + prntFontHieght))
 
             Dim column As Integer
-            Dim count2 As Integer = 0
+            Dim rowCount As Integer = 0
             Dim printrect As RectangleF
 
-            While count2 < linesPerPage
+            While rowCount < linesPerPage
                 If lp = dtTaxcode.Rows.Count Then
                     Exit While
 
@@ -385,7 +385,7 @@ Public Class cmp_tax_admin_page
 
                         ' The row loop skips the same Hidden columns as the heading loop, so the
                         ' values line up under their headings.
-                        e.Graphics.DrawString(dtTaxcode.Rows(lp).Item(column).ToString, prntfont8, _
+                        e.Graphics.DrawString(dtTaxcode.Rows(lp).Item(column).ToString, prntFont7, _
                                                       Brushes.Black, printrect, frmat)
                         leftMargin += colWidth
 
@@ -397,7 +397,7 @@ Public Class cmp_tax_admin_page
 
                 leftMargin = e.MarginBounds.Left
 
-                count2 += 1
+                rowCount += 1
                 lp += 1
             End While
 
@@ -415,14 +415,14 @@ Public Class cmp_tax_admin_page
             e.Graphics.DrawLine(Pens.Black, linePosf1, linePosf2)
             ' The page number counts from 1 within each print run.
             pc += 1
-            e.Graphics.DrawString("Page: " & pc.ToString, prntfont8, Brushes.Black, _
+            e.Graphics.DrawString("Page: " & pc.ToString, prntFont7, Brushes.Black, _
                                   e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
             ' The footer is drawn at the bottom margin, below the rule drawn 15 units above it.
-            e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, prntfont8, Brushes.Black, _
+            e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, prntFont7, Brushes.Black, _
                         e.MarginBounds.Left, e.MarginBounds.Bottom)
             fontHead.Dispose()
             printFont.Dispose()
-            prntfont8.Dispose()
+            prntFont7.Dispose()
             frmat.Dispose()
 
 
