@@ -179,7 +179,7 @@ Class cu_list_full_page
             Dim iWidth As Integer
             Dim colCount As Integer
             'Write to printer
-            Dim f8 As New Drawing.Font("Times New Roman", 14, FontStyle.Bold)
+            Dim fontHead As New Drawing.Font("Times New Roman", 14, FontStyle.Bold)
             Dim font As New Drawing.Font("Arial", 10)
             Dim font7 As New Drawing.Font("Arial", 7)
             Dim left As Single = e.MarginBounds.Left
@@ -188,7 +188,7 @@ Class cu_list_full_page
             Dim nH As Single = font.GetHeight(e.Graphics)
             Dim page As TabItem
 
-            e.Graphics.DrawString(My.Settings.AccountName, f8, System.Drawing.Brushes.Black, _
+            e.Graphics.DrawString(My.Settings.AccountName, fontHead, System.Drawing.Brushes.Black, _
                                    left, top)
             top += nH
             top += nH
@@ -301,7 +301,7 @@ Class cu_list_full_page
             e.Graphics.DrawString(" Date Printed: " & Now & "  Printed by: " & My.Settings.UserName, font7, _
             System.Drawing.Brushes.Black, e.MarginBounds.Left, _
             CType(e.MarginBounds.Bottom, Single))
-            f8.Dispose()
+            fontHead.Dispose()
             font.Dispose()
             font7.Dispose()
             format.Dispose()
