@@ -51,7 +51,7 @@ Partial Public Class acc_bank_pl_pay_page
         tableSchema()
         statBarSettings()
         setdgvPreview_Style()
-        loadOEStat99()
+        loadSearchHistory()
 
         Try
             Dim key As RegistryKey
@@ -394,7 +394,7 @@ Partial Public Class acc_bank_pl_pay_page
         End Try
     End Function
 
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
 
         Try
             Dim reader As IO.StreamReader
@@ -1678,7 +1678,7 @@ Partial Public Class acc_bank_pl_pay_page
             Dim s As String
             i = 0
             If cmbSearchIndex.Items.Count > 0 Then
-                ' At most 25 non-empty entries are written. loadOEStat99 reads the same file name,
+                ' At most 25 non-empty entries are written. loadSearchHistory reads the same file name,
                 ' built from the page Name, on the next load.
                 Dim writer As New IO.StreamWriter(My.Application.Info.DirectoryPath & "\" & Me.Name & "index99.txt", False)
                 For Each s In cmbSearchIndex.Items

@@ -62,7 +62,7 @@ Public Class acc_bank_sl_pay_page
         tableSchema()
         statBarSettings()
         setdgvPreview_Style()
-        loadOEStat99()
+        loadSearchHistory()
 
         Try
             Try
@@ -363,7 +363,7 @@ Public Class acc_bank_sl_pay_page
         End Try
     End Function
 
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
         ' Read the file and display it line by line.
         Try
             ' Search history is stored per page, in a file named after the page next to the

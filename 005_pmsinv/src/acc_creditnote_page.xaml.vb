@@ -71,7 +71,7 @@ Partial Public Class acc_creditnote_page
     Private Sub Page_Loaded(ByVal sender As Object, ByVal e As System.EventArgs)
         statBarSettings()
         tableSchema()
-        loadOEStat99()
+        loadSearchHistory()
         setdgvPreview_Style()
 
         Dim val As String
@@ -775,7 +775,7 @@ Partial Public Class acc_creditnote_page
         e.Handled = True
     End Sub
     'combo load stat 99
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
         Try
 
             ' On first use the file does not exist; the error is logged and the list stays empty.
@@ -2271,7 +2271,7 @@ Partial Public Class acc_creditnote_page
             I = 0
             If cmbSearchIndex.Items.Count > 0 Then
                 Dim indx As String
-                ' This is the file loadOEStat99 reads. Me.Name comes from x:Name in the XAML, so
+                ' This is the file loadSearchHistory reads. Me.Name comes from x:Name in the XAML, so
                 ' renaming the page changes both this file name and the registry key.
                 Dim objWriter As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\" & Me.Name & "index99.txt", False)
 

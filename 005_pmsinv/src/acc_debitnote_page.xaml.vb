@@ -62,14 +62,14 @@ Partial Public Class acc_debitnote_page
     End Property
 
     ''' <summary>
-    ''' Order matters here. tableSchema binds cmbAddTaxes, loadOEStat99 fills the search history
+    ''' Order matters here. tableSchema binds cmbAddTaxes, loadSearchHistory fills the search history
     ''' read below, and setdgvPreview_Style creates the columns the grid and import rely on.
     ''' </summary>
     Private Sub Page_Loaded(ByVal sender As System.Object, ByVal e As System.EventArgs)
         statBarSettings()
         tableSchema()
 
-        loadOEStat99()
+        loadSearchHistory()
 
         setdgvPreview_Style()
 
@@ -827,7 +827,7 @@ Partial Public Class acc_debitnote_page
     ''' Reads &lt;app folder&gt;\&lt;Name&gt;index99.txt, one search value per line, as written by
     ''' saveIndexes. A missing file on first run is only logged.
     ''' </summary>
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
         Try
             Dim file As System.IO.StreamReader
             file = New System.IO.StreamReader(My.Application.Info.DirectoryPath & "\" & Name & "index99.txt", True)

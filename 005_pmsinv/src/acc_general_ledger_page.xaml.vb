@@ -62,7 +62,7 @@ Partial Public Class acc_general_ledger_page
         ' chart.
         wfdateTimeFromPicker.Value = Now.AddMonths(-6)
 
-        loadOEStat99()
+        loadSearchHistory()
 
         If loadIndex() = True Then
             Try
@@ -204,7 +204,7 @@ Partial Public Class acc_general_ledger_page
 
 
 
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
         Try
             Dim strline As String
 

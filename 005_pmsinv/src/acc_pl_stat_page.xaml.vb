@@ -72,7 +72,7 @@ Partial Public Class acc_pl_stat_page
     ''' </summary>
     Private Sub Page_Loaded(sender As Object, e As System.EventArgs)
         statBarSettings()
-        loadOEStat99()
+        loadSearchHistory()
 
 
         setdgvPreview_Style()
@@ -1391,7 +1391,7 @@ Partial Public Class acc_pl_stat_page
             WriteMsg(Me.Title & " - Unable to email", If(ex.InnerException IsNot Nothing, ex.InnerException.Message + "  ", "") + ex.Message, True)
         End Try
     End Sub
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
         Try
             ' Search history is read from a file beside the executable, named after the page plus
             ' "index99.txt", one entry per line. A missing file is only reported.

@@ -50,7 +50,7 @@ Public Class frmSelectCustGLAccountDialog
         Left = (Screen.PrimaryScreen.Bounds.Width - Me.Width) / 2
         Top = (Screen.PrimaryScreen.Bounds.Height - Me.Height) / 2
         cmbAccountID.BackColor = Color.Cornsilk
-        Me.loadRecentSearches()
+        Me.loadSearchHistory()
         Try
             ' The last account is restored from the registry only when the recent list left the
             ' text empty; a missing value gives 0.
@@ -91,7 +91,7 @@ Public Class frmSelectCustGLAccountDialog
         toolTip.SetToolTip(Me.RadioName, "Scroll by AccountName when highlighted")
 
     End Sub
-    Private Sub loadRecentSearches()
+    Private Sub loadSearchHistory()
         Try
             ' Each line of the file is one recent account number, newest first, as written by
             ' savePosition.

@@ -34,7 +34,7 @@ Public Class frmSelectGLAccountDialog
         ' Centres on the primary screen, not on the owner window.
         Me.Left = (Screen.PrimaryScreen.Bounds.Width - Me.Width) / 2
         Me.Top = (Screen.PrimaryScreen.Bounds.Height - Me.Height) / 2
-        loadRecentSearches()
+        loadSearchHistory()
         Try
             loadTypeandCurrency()
             ' The index is fetched only when the caller has not already supplied rows.
@@ -82,7 +82,7 @@ Public Class frmSelectGLAccountDialog
         xTip.SetToolTip(Me.cmdSaveIndexAsFile, "View GL Accounts")
     End Sub
 #End Region
-    Private Sub loadRecentSearches()
+    Private Sub loadSearchHistory()
         Try
             ' Recently used account numbers, one per line. A missing or unreadable file is logged
             ' and the combo starts empty.

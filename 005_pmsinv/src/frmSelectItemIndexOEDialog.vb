@@ -53,7 +53,7 @@ Public Class frmSelectItemIndexOEDialog
     Private Sub frmSelectItemIndexOEDialog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Left = (Screen.PrimaryScreen.Bounds.Width - Width) / 2
         Top = (Screen.PrimaryScreen.Bounds.Height - Height) / 2
-        loadRecentSearches() ' get most recently selected searched for items
+        loadSearchHistory() ' get most recently selected searched for items
         loadAttributes()
         loadValueRanges() 'value ranges for Stock Item Index
         Dim OERegkey As Microsoft.Win32.RegistryKey
@@ -154,7 +154,7 @@ Public Class frmSelectItemIndexOEDialog
         toolTip1.SetToolTip(cmdOK, "OK")
         toolTip1.SetToolTip(cmdCancel, "Cancel")
     End Sub
-    Private Sub loadRecentSearches()
+    Private Sub loadSearchHistory()
         Try
             ' OE99.txt holds recent item numbers one per line, written on close. On first run the
             ' missing file throws, which is ignored and leaves the list empty.

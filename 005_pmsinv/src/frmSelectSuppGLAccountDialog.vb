@@ -34,7 +34,7 @@ Public Class frmSelectSuppGLAccountDialog
 
         ' The recent numbers are loaded before the saved AccID is put in the box, and findIndex
         ' then looks that account up.
-        Call loadRecentSearches()
+        Call loadSearchHistory()
 
         Try
             Dim regKey As Microsoft.Win32.RegistryKey
@@ -70,7 +70,7 @@ Public Class frmSelectSuppGLAccountDialog
         toolTip.SetToolTip(Me.RadioName, "Scroll by AccountName when highlighted")
     End Sub
 
-    Private Function loadRecentSearches() As Boolean
+    Private Function loadSearchHistory() As Boolean
         Try
             Dim sr As New System.IO.StreamReader(My.Application.Info.DirectoryPath & "\gl_su_index99.txt", True)
             Dim s As String
@@ -87,7 +87,7 @@ Public Class frmSelectSuppGLAccountDialog
             Dim strError As String = Me.Text & " , Error  - " & "Unable to read saved values "
 
             Call ErrorMsgWrite.WriteMsg(strError, ex.Message, False)
-            loadRecentSearches = False
+            loadSearchHistory = False
             Exit Function
         End Try
 

@@ -41,7 +41,7 @@ Partial Public Class inv_item_status_page
     Private Sub ItemStatusPage_Loaded(sender As Object, e As System.EventArgs)
         statBarSettings()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        loadSavedSearches()
+        loadSearchHistory()
         If loadValueRanges() = False Then Exit Sub
         setdgvIndex_Style()
         Dim fi As String = ""
@@ -149,7 +149,7 @@ Partial Public Class inv_item_status_page
         txtReOrderQty.ToolTip = ""
         txtBaseUnit.ToolTip = ""
     End Sub
-    Private Function loadSavedSearches() As Boolean
+    Private Function loadSearchHistory() As Boolean
         Try
             Dim currentLine As String
             ' One saved search per line, read from a file named after the page in the application

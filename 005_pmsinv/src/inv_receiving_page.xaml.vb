@@ -42,7 +42,7 @@ Partial Public Class inv_receiving_page
             ' The grid styles must be set up before any search. setdgvPreview_style and
             ' setdgvReturns_style create the columns of dtPreview and dtReturns, which later steps
             ' fill and bind.
-            loadRecentSearches()              'load the previous searches
+            loadSearchHistory()              'load the previous searches
             setdgvOutstanding_style()
             setdgvPreview_style()
             setdgvHistory_style()
@@ -1050,7 +1050,7 @@ Partial Public Class inv_receiving_page
     ''' The search history comes from the file written by saveIndexes, one search string per line,
     ''' newest first. A missing file only logs an error and leaves the history empty.
     ''' </summary>
-    Private Sub loadRecentSearches()
+    Private Sub loadSearchHistory()
         Dim filename As String      'name of the user use statistic file
 
         Try

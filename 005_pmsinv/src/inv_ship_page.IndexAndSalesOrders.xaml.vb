@@ -29,7 +29,7 @@ Partial Public Class inv_ship_page   ' page start, customer index, sales order s
     Private Sub Page_Loaded(ByVal sender As Object, ByVal e As System.EventArgs)
         locationURI = My.Settings.ConnectProtocol.ToString & "://" & My.Settings.ConnectServer.ToString & ":" & My.Settings.ConnectPort.ToString & "/SrvMgr"
         lf = 0
-        loadSavedSearches()
+        loadSearchHistory()
         Try
             Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\" & Me.Name, False)
             If regKey IsNot Nothing Then
@@ -70,7 +70,7 @@ Partial Public Class inv_ship_page   ' page start, customer index, sales order s
     ''' <summary>
     ''' The saved search list, written by saveIndexes. On first use the file does not exist.
     ''' </summary>
-    Private Sub loadSavedSearches()
+    Private Sub loadSearchHistory()
         Try
             Dim sr As New StreamReader(My.Application.Info.DirectoryPath & "\" & Me.Name & "index99.txt", True)
             While sr.Peek <> -1

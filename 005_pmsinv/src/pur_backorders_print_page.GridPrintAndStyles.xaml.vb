@@ -314,7 +314,7 @@ Partial Public Class pur_backorders_print_page
 
 #Region "LoadStatusCodes"
 
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
         Try
 
             Dim appPath As String = My.Application.Info.DirectoryPath

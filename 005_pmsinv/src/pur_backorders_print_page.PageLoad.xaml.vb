@@ -58,7 +58,7 @@ Partial Public Class pur_backorders_print_page
         Try
             ' If any of these loads throws, the registry settings and the first findIndex are
             ' skipped and only the error is reported.
-            loadOEStat99()
+            loadSearchHistory()
             loadoeAttributes()
             setdgvPrint_style()
             setdgvPreview_style()

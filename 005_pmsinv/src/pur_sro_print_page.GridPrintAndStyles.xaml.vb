@@ -462,7 +462,7 @@ Partial Public Class pur_sro_print_page
         Return True
     End Function
 
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
         Try
 
 

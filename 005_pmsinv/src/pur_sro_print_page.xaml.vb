@@ -41,7 +41,7 @@ Partial Public Class pur_sro_print_page
         statBarSettings()
         Try
             tableSchema()
-            loadOEStat99()
+            loadSearchHistory()
             loadAttributes()
             loadoeAttributes()
             setdgvPrint_style()

@@ -62,7 +62,7 @@ Partial Public Class soe_entry_page
             statBarSettings()
             ' This must run before the search index lookup further down, because that lookup reads
             ' the first entry this call adds to cmbSearchIndex.
-            loadOEStat99()
+            loadSearchHistory()
             tableSchemas()
 
             setdgvQuotationIndex_style()
@@ -251,7 +251,7 @@ Partial Public Class soe_entry_page
 
 
     End Sub
-    Private Sub loadOEStat99()
+    Private Sub loadSearchHistory()
         Try
 
             Dim sr As StreamReader
