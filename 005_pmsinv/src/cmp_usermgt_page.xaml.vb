@@ -37,7 +37,7 @@ Partial Public Class cmp_usermgt_page
         setdgvIndex_Style()
         loadUserIndex()
         lf = 1
-        setCaptionttext()
+        setCaptionText()
 
     End Sub
 
@@ -445,7 +445,7 @@ Partial Public Class cmp_usermgt_page
     End Sub
 
     Private Sub DataGrid1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgv1.Click
-        setCaptionttext()
+        setCaptionText()
 
     End Sub
 
@@ -497,7 +497,7 @@ Partial Public Class cmp_usermgt_page
         If dgv1.SelectedRows.Count > 0 Then
             If dgv1.SelectedRows(0).Index < (dgv1.Rows.Count - 1) Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex + 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
 
@@ -507,13 +507,13 @@ Partial Public Class cmp_usermgt_page
         If dgv1.SelectedRows.Count > 0 Then
             If dgv1.SelectedRows(0).Index > 0 Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex - 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
 
     End Sub
 
-    Private Sub setCaptionttext()
+    Private Sub setCaptionText()
         Dim sr As Integer
 
         Try
@@ -602,7 +602,7 @@ Partial Public Class cmp_usermgt_page
         If i >= 0 Then
             dgv1.CurrentCell = dgv1.Rows(i).Cells(0)
 
-            setCaptionttext()
+            setCaptionText()
             ' Hold lf at 0 while the history list is edited, so a selection change raised by the
             ' insert does not run findItem again.
             lf = 0
@@ -615,7 +615,7 @@ Partial Public Class cmp_usermgt_page
                 End If
             End If
 
-            setCaptionttext()
+            setCaptionText()
             lf = 1
         End If
 
@@ -695,7 +695,7 @@ Partial Public Class cmp_usermgt_page
             ' drops it from the table.
             dgv1.Rows.RemoveAt(dgv1.SelectedRows(0).Index)
             dtIndex.AcceptChanges()
-            setCaptionttext()
+            setCaptionText()
             lblStatus.Text = delStr & " deleted"
         End If
 

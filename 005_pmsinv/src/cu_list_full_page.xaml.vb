@@ -326,9 +326,9 @@ Class cu_list_full_page
 
         Me.dgv1.FirstDisplayedScrollingRowIndex = rowNumb - 1
         dgv1.CurrentCell = dgv1.Rows(rowNumb - 1).Cells(0)
-        setCaptionttext()
+        setCaptionText()
     End Sub
-    Private Sub setCaptionttext()
+    Private Sub setCaptionText()
         Try
             Dim currentRow As Integer
             ' -1 stands for no selection, so the caption then reads "Row 0 of N".
@@ -348,14 +348,14 @@ Class cu_list_full_page
     End Sub
     Private Sub dgvTotals_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgv1.Click
 
-        setCaptionttext()
+        setCaptionText()
     End Sub
     ''' <summary>
     ''' Despite its name, this handles dgv1.Click, as dgvTotals_Click does, so each click updates
     ''' the caption twice. It does not handle sorting.
     ''' </summary>
     Private Sub dgv1_Sorted(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgv1.Click
-        setCaptionttext()
+        setCaptionText()
     End Sub
     Private Sub btnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If dgv1.SelectedRows.Count > 0 AndAlso _
@@ -364,7 +364,7 @@ Class cu_list_full_page
             ' row selection both refer to the same row, and setting CurrentCell selects the new
             ' one.
             dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex + 1).Cells(0)
-            setCaptionttext()
+            setCaptionText()
         End If
 
     End Sub
@@ -373,7 +373,7 @@ Class cu_list_full_page
             dgv1.SelectedRows(0).Index > 0 Then
             dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex - 1).Cells(0)
 
-            setCaptionttext()
+            setCaptionText()
         End If
     End Sub
     ''' <summary>
@@ -473,7 +473,7 @@ Class cu_list_full_page
             btnAttributes.Visibility = Visibility.Collapsed
             loadAdrList()
         End If
-        setCaptionttext()
+        setCaptionText()
         System.Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
     ''' <summary>

@@ -517,7 +517,7 @@ Inherits Page
 
             ' The row count is shown with "Row 0" because nothing is selected yet after a load.
             lblRow.Text = "Row 0 of " & dgv1.Rows.Count.ToString
-            setCaptionttext()
+            setCaptionText()
 
         Catch ex As Exception
             Dim myErrorString As String = Me.Title & " , Error  - unable to load details"
@@ -559,14 +559,14 @@ Inherits Page
             If No >= 1 AndAlso No <= dgv1.Rows.Count Then
                 dgv1.FirstDisplayedScrollingRowIndex = No - 1
                 dgv1.CurrentCell = dgv1.Rows(No - 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
 
     End Sub
 
     Private Sub dgv1_Click(sender As Object, e As System.EventArgs) Handles dgv1.Click
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
     Private Sub btnNext_Click(sender As Object, e As System.EventArgs)
@@ -574,9 +574,9 @@ Inherits Page
         If dgv1.SelectedRows.Count > 0 Then
             If dgv1.SelectedRows(0).Index < dgv1.Rows.Count - 1 Then
                 ' With FullRowSelect, moving CurrentCell also selects its row, so SelectedRows(0)
-                ' follows it for the next click and for setCaptionttext.
+                ' follows it for the next click and for setCaptionText.
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex + 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
 
@@ -587,13 +587,13 @@ Inherits Page
         If dgv1.SelectedRows.Count > 0 Then
             If dgv1.SelectedRows(0).Index > 0 Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex - 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
 
     End Sub
 
-    Private Sub setCaptionttext()
+    Private Sub setCaptionText()
 
         If dgv1.SelectedRows.Count = 0 Then Exit Sub
         txtCurrentRow.Text = (dgv1.SelectedRows(0).Index + 1).ToString
@@ -663,7 +663,7 @@ Inherits Page
 
                 ' The row is removed from the grid only, without reloading from the server.
                 dgv1.Rows.RemoveAt(dgv1.SelectedRows(0).Index)
-                setCaptionttext()
+                setCaptionText()
 
             End If
         Catch ex As Exception

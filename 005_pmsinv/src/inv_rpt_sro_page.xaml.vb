@@ -456,7 +456,7 @@ Partial Public Class inv_rpt_sro_page
         ElseIf tabname = "TabPageBOM" Then
             LoadBMReport()
         End If
-        setCaptionttext()
+        setCaptionText()
         Forms.Cursor.Current = Forms.Cursors.Default
     End Sub
     Private Sub loadFilter(ByVal tabname As String)
@@ -569,7 +569,7 @@ Partial Public Class inv_rpt_sro_page
             If rownumber <= dgv1.Rows.Count Then
                 dgv1.FirstDisplayedScrollingRowIndex = rownumber - 1
                 dgv1.CurrentCell = dgv1.Rows(rownumber - 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             Else
                 'outside range
             End If
@@ -578,7 +578,7 @@ Partial Public Class inv_rpt_sro_page
         End If
     End Sub
     Private Sub dgv1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgv1.Click
-        setCaptionttext()
+        setCaptionText()
     End Sub
     Private Sub btnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         '
@@ -586,7 +586,7 @@ Partial Public Class inv_rpt_sro_page
             ' At the last row nothing happens, and there is no wrap-around to the first row.
             If dgv1.SelectedRows.Item(0).Index < dgv1.Rows.Count - 1 Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex + 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             Else
                 'already at last row
             End If
@@ -598,13 +598,13 @@ Partial Public Class inv_rpt_sro_page
             ' At the first row nothing happens.
             If dgv1.SelectedRows.Item(0).Index > 0 Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex - 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             Else
                 'already at first row
             End If
         End If
     End Sub
-    Private Sub setCaptionttext()
+    Private Sub setCaptionText()
         ' Right after a load, lblRow keeps "0 of N" until a row is selected.
         If dgv1.SelectedRows.Count = 0 Then Exit Sub
         ' Row numbers are shown 1-based.

@@ -787,12 +787,12 @@ Partial Public Class inv_rpt_stocktake
             ' The typed row number is 1-based, and numbers above the row count are ignored.
             dgv1.FirstDisplayedScrollingRowIndex = currentValue - 1
             dgv1.CurrentCell = dgv1.Rows(currentValue - 1).Cells(0)
-            setCaptionttext()
+            setCaptionText()
 
         End If
     End Sub
     Private Sub dgv1_Click(sender As Object, e As EventArgs) Handles dgv1.Click
-        setCaptionttext()
+        setCaptionText()
 
     End Sub
     Private Sub btnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -803,7 +803,7 @@ Partial Public Class inv_rpt_stocktake
                 Exit Sub
             End If
             dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex + 1).Cells(0)
-            setCaptionttext()
+            setCaptionText()
 
         End If
     End Sub
@@ -814,11 +814,11 @@ Partial Public Class inv_rpt_stocktake
                 Exit Sub
             End If
             dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex - 1).Cells(0)
-            setCaptionttext()
+            setCaptionText()
 
         End If
     End Sub
-    Private Sub setCaptionttext()
+    Private Sub setCaptionText()
         If dgv1.SelectedRows.Count = 0 Then Exit Sub
         ' Shown 1-based.
         txtCurrentRow.Text = (dgv1.SelectedRows(0).Index + 1).ToString

@@ -123,7 +123,7 @@ Partial Public Class inv_saleprice_page
         lf = 1
         loadPage()
 
-        setCaptionttext()
+        setCaptionText()
 
     End Sub
 
@@ -386,7 +386,7 @@ Partial Public Class inv_saleprice_page
 
             ' The "All" rows are inserted at position 0 of tables 0 and 4, so a combo's
             ' SelectedIndex is also the row index in its table. loadIndex, filterData,
-            ' setCaptionttext and PriceListPDF rely on this. Each call inserts another such row.
+            ' setCaptionText and PriceListPDF rely on this. Each call inserts another such row.
             Dim drAll As DataRow
             drAll = dsAttributesCache.Tables(0).NewRow()
             drAll("ItemType") = "All Categories"
@@ -648,7 +648,7 @@ Partial Public Class inv_saleprice_page
             dgv1.DataSource = dtIndex
         End If
 
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
     Private Sub btnFind_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -659,13 +659,13 @@ Partial Public Class inv_saleprice_page
             If targetRow <= dgv1.Rows.Count Then
                 dgv1.FirstDisplayedScrollingRowIndex = targetRow - 1
                 dgv1.CurrentCell = dgv1.Rows(targetRow - 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
     End Sub
 
     Private Sub dgv1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgv1.Click
-        setCaptionttext()
+        setCaptionText()
     End Sub
 
     Private Sub btnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -673,7 +673,7 @@ Partial Public Class inv_saleprice_page
         If dgv1.SelectedRows.Count > 0 Then
             If dgv1.SelectedRows.Item(0).Index < dgv1.Rows.Count - 1 Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex + 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
     End Sub
@@ -683,12 +683,12 @@ Partial Public Class inv_saleprice_page
         If dgv1.SelectedRows.Count > 0 Then
             If dgv1.SelectedRows.Item(0).Index > 0 Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex - 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
     End Sub
 
-    Private Sub setCaptionttext()
+    Private Sub setCaptionText()
 
         Try
             txtCaptionText.Text = "Category - " + dsAttributesCache.Tables(0).Rows(cmbFilter.SelectedIndex).Item("ItemType")
@@ -814,7 +814,7 @@ Partial Public Class inv_saleprice_page
         dgv1.Rows.RemoveAt(dgv1.SelectedRows(0).Index)
         dtIndex.AcceptChanges()
 
-        setCaptionttext()
+        setCaptionText()
 
     End Sub
 
@@ -830,7 +830,7 @@ Partial Public Class inv_saleprice_page
                 ' the row in place.
                 objBo.deletePrices(CInt(dgv1.SelectedRows(0).Cells("PriceBreakID").Value), My.Settings.UserID, m_UserS)
                 dgv1.Rows.RemoveAt(dgv1.SelectedRows(0).Index)
-                setCaptionttext()
+                setCaptionText()
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
             End If

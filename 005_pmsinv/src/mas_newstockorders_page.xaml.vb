@@ -376,7 +376,7 @@ Partial Public Class mas_newstockorders_page
     End Sub
     Private Sub loadSelectedPage()
         loadProductionSchedule(wfDatePicker.Value)
-        setCaptionttext()
+        setCaptionText()
     End Sub
     Private Sub loadProductionSchedule(ByVal StartDate As DateTime)
         If fl = 0 Then Exit Sub
@@ -426,21 +426,21 @@ Partial Public Class mas_newstockorders_page
             If row > 0 AndAlso row <= dgv1.Rows.Count Then
                 dgv1.FirstDisplayedScrollingRowIndex = row - 1
                 dgv1.CurrentCell = dgv1.Rows(row - 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
     End Sub
     Private Sub dgv1_Click(sender As Object, e As System.EventArgs) Handles dgv1.Click
-        setCaptionttext()
+        setCaptionText()
     End Sub
     Private Sub dgv1_Sorted(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dgv1.Sorted
-        setCaptionttext()
+        setCaptionText()
     End Sub
     Private Sub btnNext_Click(sender As System.Object, e As System.EventArgs)
         If dgv1.SelectedRows.Count > 0 Then
             If dgv1.SelectedRows(0).Index < dgv1.Rows.Count - 1 Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex + 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
     End Sub
@@ -449,11 +449,11 @@ Partial Public Class mas_newstockorders_page
         If dgv1.SelectedRows.Count > 0 Then
             If dgv1.SelectedRows(0).Index > 0 Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex - 1).Cells(0)
-                setCaptionttext()
+                setCaptionText()
             End If
         End If
     End Sub
-    Private Sub setCaptionttext()
+    Private Sub setCaptionText()
         Try
             ' With nothing selected the label reads "Row 0 of N".
             Dim rw As Integer = -1
@@ -481,7 +481,7 @@ Partial Public Class mas_newstockorders_page
         ' table, so it is not saved or counted.
         dgv1.Rows.RemoveAt(dgv1.SelectedRows(0).Index)
         dtRecords.AcceptChanges()
-        setCaptionttext()
+        setCaptionText()
     End Sub
     ''' <summary>
     ''' Returns 1 for an unknown item, a failed call, more than one match, or a zero reorder
@@ -690,7 +690,7 @@ Partial Public Class mas_newstockorders_page
                 dtRecords.Rows(0).SetColumnError("ItemNumber", "Discontinued")
             End If
             If LotSizeLower = 0 Then LotSizeLower = 1
-            setCaptionttext()
+            setCaptionText()
         Catch ex As Exception
             Dim errorMsg As String = Me.Title & " , Error  - Unable to add item "
             ErrorMsgWrite.WriteMsg(errorMsg, ex.Message, True)
@@ -721,7 +721,7 @@ Partial Public Class mas_newstockorders_page
             dtRecords.Rows(i).Item("StatusID") = 0
         Next
         dtRecords.AcceptChanges()
-        setCaptionttext()
+        setCaptionText()
         e.Handled = True
     End Sub
     Private Sub mnuImportItemNo_Desc_Click(sender As System.Object, e As System.EventArgs)
@@ -838,7 +838,7 @@ Partial Public Class mas_newstockorders_page
                 End If
                 iRow += 1
             Next
-            setCaptionttext()
+            setCaptionText()
         Catch ex As Exception
             Dim errorMsg As String
             errorMsg = "Unable to read file. Check if used by another application. "

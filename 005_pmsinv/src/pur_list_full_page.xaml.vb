@@ -288,7 +288,7 @@ Class pur_list_full_page
             If intRow > 0 AndAlso intRow <= dgv1.Rows.Count Then
                 dgv1.FirstDisplayedScrollingRowIndex = intRow - 1
                 dgv1.CurrentCell = dgv1.Rows(intRow - 1).Cells(0)
-                Call setCaptionttext()
+                Call setCaptionText()
             End If
         End If
     End Sub
@@ -296,7 +296,7 @@ Class pur_list_full_page
     ''' <summary>
     ''' With no selected row this shows "Row 0 of N" and puts 0 in the row box.
     ''' </summary>
-    Private Sub setCaptionttext()
+    Private Sub setCaptionText()
         Try
             Dim intRow As Integer = -1
             If dgv1.SelectedRows.Count > 0 Then
@@ -314,11 +314,11 @@ Class pur_list_full_page
     ''' Click and Sorted both refresh the caption, because sorting moves the selected row's index.
     ''' </summary>
     Private Sub dgvTotals_Click(sender As Object, e As EventArgs) Handles dgv1.Click
-        Call setCaptionttext()
+        Call setCaptionText()
     End Sub
 
     Private Sub dgv1_Sorted(sender As Object, e As EventArgs) Handles dgv1.Sorted
-        Call setCaptionttext()
+        Call setCaptionText()
     End Sub
 
     Private Sub btnNext_Click(sender As Object, e As EventArgs)
@@ -326,7 +326,7 @@ Class pur_list_full_page
         If dgv1.SelectedRows.Count > 0 Then
             If dgv1.SelectedRows(0).Index < dgv1.Rows.Count - 1 Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex + 1).Cells(0)
-                Call setCaptionttext()
+                Call setCaptionText()
             End If
         End If
     End Sub
@@ -335,7 +335,7 @@ Class pur_list_full_page
         If dgv1.SelectedRows.Count > 0 Then
             If dgv1.SelectedRows(0).Index > 0 Then
                 dgv1.CurrentCell = dgv1.Rows(dgv1.CurrentCell.RowIndex - 1).Cells(0)
-                Call setCaptionttext()
+                Call setCaptionText()
             End If
         End If
     End Sub
@@ -428,7 +428,7 @@ Class pur_list_full_page
             lblAddressType.Visibility = Windows.Visibility.Visible
             Call loadAdrList()
         End If
-        Call setCaptionttext()
+        Call setCaptionText()
         System.Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
 
