@@ -8,7 +8,7 @@ Partial Public Class soe_entry_page
     ''' Returns True once the file is written. Any exception is logged through ErrorMsgWrite and
     ''' gives False.
     ''' </summary>
-    Private Function PriceListPDF() As Boolean
+    Private Function OrderStatusPDF() As Boolean
         Dim ms As System.IO.MemoryStream = Nothing
         Dim img As System.Drawing.Image = Nothing
         Try

@@ -264,7 +264,7 @@ Partial Public Class soe_entry_page
             Exit Sub
         End If
         If Not addressData() Then Exit Sub
-        PriceListPDF()
+        OrderStatusPDF()
     End Sub
     Private Sub btneMail_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
