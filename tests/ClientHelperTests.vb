@@ -27,7 +27,7 @@ Public Class ClientHelperTests
     Public Sub JournalNumberIsNotIssuedWhenTheServerFails()
         Using drv As New WinFormsDriver
             Dim jNo As New getJournalNo
-            Assert.False(jNo.f(1, "user"))
+            Assert.False(jNo.fetch(1, "user"))
             Assert.Null(jNo.JournalNo)
             Assert.StartsWith("Unable to get Journal no.GlAccDB , Database Error  11", Assert.Single(drv.Messages))
         End Using

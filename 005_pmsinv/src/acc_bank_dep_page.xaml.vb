@@ -828,7 +828,7 @@ Public Class acc_bank_dep_page
         'get journalNumber
         Dim cls As New getJournalNo
         ' A single journal number is fetched before posting, and every row posted below shares it.
-        If cls.f(My.Settings.UserID, m_UserS) = False Then Exit Sub
+        If cls.fetch(My.Settings.UserID, m_UserS) = False Then Exit Sub
 
         Dim strjno As String = cls.JournalNo
 

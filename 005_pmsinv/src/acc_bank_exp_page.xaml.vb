@@ -677,7 +677,7 @@ Partial Public Class acc_bank_exp_page
         End If
         'get a journal number.
         Dim jnalNo As New getJournalNo
-        If jnalNo.f(My.Settings.UserID, m_UserS) = False Then Exit Sub
+        If jnalNo.fetch(My.Settings.UserID, m_UserS) = False Then Exit Sub
         Dim journalNo As String = jnalNo.JournalNo
         'Post item values to ledger
         Dim glTrn As New glTransactions

@@ -1419,7 +1419,7 @@ Partial Public Class acc_bank_pl_pay_page
             ' A journal number is reserved before any posting. If none can be obtained, nothing is
             ' posted.
             Dim GLno As New getJournalNo
-            If Not GLno.f(My.Settings.UserID, m_UserS) Then
+            If Not GLno.fetch(My.Settings.UserID, m_UserS) Then
                 Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
                 Exit Sub
             End If

@@ -1294,7 +1294,7 @@ Public Class acc_bank_sl_pay_page
             ' A journal number is taken before any posting. If it cannot be had, nothing is
             ' posted, and the caption stays as it was so the user can try again.
             Dim JR As New getJournalNo
-            If JR.f(My.Settings.UserID, m_UserS) = False Then
+            If JR.fetch(My.Settings.UserID, m_UserS) = False Then
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                 Exit Sub
             End If

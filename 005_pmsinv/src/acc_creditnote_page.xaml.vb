@@ -1586,7 +1586,7 @@ Partial Public Class acc_creditnote_page
                 If txtCaptionText.Text <> "Credit Note Saved" OrElse CreditNoteAccountID <> dtIndex.Rows(I).Item("AccountID").ToString Then ' third call = cancel
                     Forms.Cursor.Current = Forms.Cursors.WaitCursor
                     Dim glx As New getJournalNo
-                    If Not glx.f(My.Settings.UserID, m_UserS) Then
+                    If Not glx.fetch(My.Settings.UserID, m_UserS) Then
                         ' test return for error.  
                         Exit Sub
                     End If

@@ -1644,7 +1644,7 @@ Partial Public Class acc_debitnote_page
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
                 Dim jp As New getJournalNo
-                If jp.f(My.Settings.UserID, m_UserS) = False Then
+                If jp.fetch(My.Settings.UserID, m_UserS) = False Then
                     Exit Sub
                 End If
 

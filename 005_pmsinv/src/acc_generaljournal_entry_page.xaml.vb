@@ -778,7 +778,7 @@ Partial Public Class acc_generaljournal_entry_page
 
 
             Dim m As New getJournalNo
-            If Not m.f(My.Settings.UserID, m_UserS) Then
+            If Not m.fetch(My.Settings.UserID, m_UserS) Then
                 Return
             End If
             Dim tid As Integer

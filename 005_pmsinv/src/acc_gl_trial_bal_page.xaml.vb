@@ -1543,7 +1543,7 @@ Public Class acc_gl_trial_bal_page
         Dim gP As New glTransactions
         ' The journal number is fetched before the Try, so a failure here returns False without
         ' being logged by this method.
-        If jNo.f(My.Settings.UserID, m_UserS) = False Then Return False   ' gets new journal number
+        If jNo.fetch(My.Settings.UserID, m_UserS) = False Then Return False   ' gets new journal number
         Try
             Dim rowTrnid As Integer = getTrnID(0)
             If rowTrnid = 0 Then Return False

@@ -1259,7 +1259,7 @@ Public Class acc_purchases_invoices_page
                 If i < 0 Then Return
 
                 Dim gen As New getJournalNo
-                If gen.f(My.Settings.UserID, m_UserS) = False Then Return
+                If gen.fetch(My.Settings.UserID, m_UserS) = False Then Return
                 Dim invNo As String = gen.JournalNo
 
                 Dim gl As New glTransactions

@@ -131,7 +131,7 @@ Partial Public Class acc_sales_invoices_page
 		' again, so the invoice is not posted twice.
 		If txtCaptionText.Text <> "Invoice_saved" Then
 			Dim gtfsJNO As New getJournalNo
-			If Not gtfsJNO.f(My.Settings.UserID, m_UserS) Then
+			If Not gtfsJNO.fetch(My.Settings.UserID, m_UserS) Then
 				Exit Sub
 			End If
 			Dim JournalNo As String = gtfsJNO.JournalNo

@@ -696,7 +696,7 @@ Public Class frmMasOEPOSDLG1
                 Dim lj As New getJournalNo
                 ' A journal number is required before anything is sent. Without one, the save
                 ' stops with nothing written.
-                If Not (lj.f(m_UserID, m_UserS)) Then Exit Sub
+                If Not (lj.fetch(m_UserID, m_UserS)) Then Exit Sub
                 Dim Jr As String = lj.JournalNo
 
                 Dim oeCr As rem_gen.IorderEntry

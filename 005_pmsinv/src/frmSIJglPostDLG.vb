@@ -282,7 +282,7 @@ Public Class frmSIJglPostDLG
         Dim jNo As New getJournalNo
         ' The journal number is fetched once per post and shared by every line. If fetching it
         ' fails, nothing is posted.
-        If jNo.f(My.Settings.UserID, m_UserS) = False Then Return
+        If jNo.fetch(My.Settings.UserID, m_UserS) = False Then Return
 
         Dim journalNo As String = jNo.JournalNo
         Dim gl As New glTransactions
@@ -439,7 +439,7 @@ Public Class frmSIJglPostDLG
         Cursor.Current = Cursors.WaitCursor
 
         Dim jNo As New getJournalNo
-        If jNo.f(My.Settings.UserID, m_UserS) = False Then Return
+        If jNo.fetch(My.Settings.UserID, m_UserS) = False Then Return
         Dim journalNo As String = jNo.JournalNo
 
         Dim gl As New glTransactions
@@ -525,7 +525,7 @@ Public Class frmSIJglPostDLG
         If Per.verifyPermission("SRJ2") = False Then Return
 
         Dim jNo As New getJournalNo
-        If jNo.f(My.Settings.UserID, m_UserS) = False Then Return
+        If jNo.fetch(My.Settings.UserID, m_UserS) = False Then Return
 
         Dim journalNo As String = jNo.JournalNo
         Dim gl As New glTransactions
@@ -598,7 +598,7 @@ Public Class frmSIJglPostDLG
         If Per.verifyPermission("PRJ2") = False Then Return
 
         Dim jNo As New getJournalNo
-        If jNo.f(My.Settings.UserID, m_UserS) = False Then Return
+        If jNo.fetch(My.Settings.UserID, m_UserS) = False Then Return
 
         Dim journalNo As String = jNo.JournalNo
         Dim gl As New glTransactions
@@ -736,7 +736,7 @@ Public Class frmSIJglPostDLG
     Private Sub cbPost()
         Cursor.Current = Cursors.WaitCursor
         Dim jNo As New getJournalNo
-        If jNo.f(My.Settings.UserID, m_UserS) = False Then Return
+        If jNo.fetch(My.Settings.UserID, m_UserS) = False Then Return
 
         Dim journalNo As String = jNo.JournalNo
         Dim gl As New glTransactions

@@ -69,7 +69,7 @@ Public Class frmbcJrBDebtDLG
             Try
                 Dim getJournals As New getJournalNo
                 ' If no journal number is issued, nothing is posted and the dialog stays open.
-                If Not (getJournals.f(My.Settings.UserID, m_UserS)) Then
+                If Not (getJournals.fetch(My.Settings.UserID, m_UserS)) Then
                     Exit Sub
                 End If
                 Dim JournalNo As String = getJournals.JournalNo

@@ -2,7 +2,7 @@ Imports System.Runtime.Remoting.Channels
 Imports System.Runtime.Remoting.Channels.Tcp
 Imports rem_gen
 ''' <summary>
-''' JournalNo keeps the last reference fetched. It stays Nothing until f succeeds and keeps
+''' JournalNo keeps the last reference fetched. It stays Nothing until fetch succeeds and keeps
 ''' its old value after a failure.
 ''' </summary>
 Public Class getJournalNo
@@ -21,7 +21,7 @@ Public Class getJournalNo
     ''' Returns False and shows a message on any failure. Read JournalNo only after this returns
     ''' True.
     ''' </summary>
-    Public Function f(ByVal m_UserID As Integer, ByVal m_UserS As String) As Boolean
+    Public Function fetch(ByVal m_UserID As Integer, ByVal m_UserS As String) As Boolean
 
         Try
             Dim Iglac As IglAccountsform
