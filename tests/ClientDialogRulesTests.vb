@@ -198,7 +198,7 @@ Public Class ClientDialogRulesTests
                 drv.Show(dlg)
                 CType(drv.Find(dlg, "cmbQuotationStatus"), ComboBox).SelectedIndex = i
                 drv.Click(dlg, "cmdOK")
-                Assert.Equal(codes(i), dlg.NewStatusIndex)
+                Assert.Equal(codes(i), dlg.NewStatusID)
                 Assert.False(dlg.Cancel)
             End Using
         Next

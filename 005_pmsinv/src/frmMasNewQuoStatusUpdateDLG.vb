@@ -30,23 +30,23 @@ Public Class frmMasNewQuoStatusUpdateDLG
         ToolTip1.SetToolTip(Label2, "Modify quotation status")
     End Sub
 
-    Public NewStatusIndex As Integer
+    Public NewStatusID As Integer
     Public Cancel As Boolean = False
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         ' Each combo position maps to a stored status code, so this chain must follow the Items
-        ' order: New, Waiting, Template, Converted, OnHold. With nothing selected, NewStatusIndex
+        ' order: New, Waiting, Template, Converted, OnHold. With nothing selected, NewStatusID
         ' keeps its earlier value, which is 0 on a new form.
         If cmbQuotationStatus.SelectedIndex = 0 Then
-            NewStatusIndex = 1
+            NewStatusID = 1
         ElseIf cmbQuotationStatus.SelectedIndex = 1 Then
-            NewStatusIndex = 3
+            NewStatusID = 3
         ElseIf cmbQuotationStatus.SelectedIndex = 2 Then
-            NewStatusIndex = 16
+            NewStatusID = 16
         ElseIf cmbQuotationStatus.SelectedIndex = 3 Then
-            NewStatusIndex = 25
+            NewStatusID = 25
         ElseIf cmbQuotationStatus.SelectedIndex = 4 Then
-            NewStatusIndex = 18
+            NewStatusID = 18
         End If
 
         Me.DialogResult = DialogResult.OK

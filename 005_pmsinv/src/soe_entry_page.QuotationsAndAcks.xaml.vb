@@ -90,7 +90,7 @@ Partial Public Class soe_entry_page
                 ' Cancel is checked even after OK; when set, neither the grid nor the server is
                 ' changed.
                 If dlgQuotationStatus.Cancel = True Then System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default : Exit Sub
-                intUpdateStatusIndex = dlgQuotationStatus.NewStatusIndex
+                intUpdateStatusIndex = dlgQuotationStatus.NewStatusID
                 oOrderEntry.updateQuoteName(CInt(dgvQuotationIndex.SelectedRows(0).Cells("QuotationID").Value), dlgQuotationStatus.txtQuoName.Text, intUpdateStatusIndex, 1, My.Settings.UserID, m_UserS)
                 dgvQuotationIndex.SelectedRows(0).Cells("QuotationName").Value = dlgQuotationStatus.txtQuoName.Text
             Else

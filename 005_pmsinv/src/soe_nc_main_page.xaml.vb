@@ -560,7 +560,7 @@ Public Class soe_nc_main_page
                 If frmL.Cancel Then
                     Exit Try
                 End If
-                newIndex = frmL.NewStatusIndex
+                newIndex = frmL.NewStatusID
                 ' The grid cells are updated in place, so no reload follows the save.
                 buildSE.updateQuoteName(CInt(dgv1.SelectedRows(0).Cells("QuotationID").Value), frmL.txtQuoName.Text, _
                                         newIndex, 1, My.Settings.UserID, m_UserS)
