@@ -39,7 +39,7 @@ Partial Public Class acc_creditnote_page
     ''' </summary>
     Dim lf As Integer = 0
     ''' <summary>
-    ''' Loaded once by Rates; other code keeps row positions into this table.
+    ''' Loaded once by taxCodeRowIndex; other code keeps row positions into this table.
     ''' </summary>
     Private dtCodes As New DataTable ' tax codes
     ''' <summary>
@@ -789,7 +789,7 @@ Partial Public Class acc_creditnote_page
             ErrorMsgWrite.WriteMsg(val, ex.Message, False)
         End Try
     End Sub
-    Private Function Rates(ByVal taxCodeID As Integer) As Integer
+    Private Function taxCodeRowIndex(ByVal taxCodeID As Integer) As Integer
         Try
             ' Tax codes are fetched on first use and kept for the life of the page, so later
             ' changes on the server are not seen here. The result is the row index in dtCodes. It
@@ -1247,7 +1247,7 @@ Partial Public Class acc_creditnote_page
             If indx < 0 Then
                 Exit Function
             End If
-            Dim tcode As Integer = Rates(taxcodeID)
+            Dim tcode As Integer = taxCodeRowIndex(taxcodeID)
             If tcode = -1 Then
                 Forms.MessageBox.Show("Default customer tax code not found", Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Function
@@ -1332,7 +1332,7 @@ Partial Public Class acc_creditnote_page
         Dim tx, drValue As Decimal
         For I = 0 To dtInvoiceTaxCodes.Rows.Count - 1
             If (dtInvoiceTaxCodes.Rows(I)("TaxCodeID") = taxcodeID And dtInvoiceTaxCodes.Rows(I)("Standard") = standard And dtInvoiceTaxCodes.Rows(I)("ReCalc") = 1) Then
-                tcode = Rates(taxcodeID)
+                tcode = taxCodeRowIndex(taxcodeID)
                 drValue = val
                 tx = Decimal.Round(dtCodes.Rows(tcode)("TaxRate") * drValue / 100, 4)
                 dtInvoiceTaxCodes.Rows(I)("Tax") = dtInvoiceTaxCodes.Rows(I)("Tax") + tx
@@ -1353,8 +1353,8 @@ Partial Public Class acc_creditnote_page
         Dim tcode As Integer
         Dim drTax As DataRow
         Dim tx As Decimal
-        tcode = Rates(taxCodeID)
-        ' Rates returns the row position in dtCodes, not the ID. That position stays valid because
+        tcode = taxCodeRowIndex(taxCodeID)
+        ' taxCodeRowIndex returns the row position in dtCodes, not the ID. That position stays valid because
         ' dtCodes is loaded only once per page instance.
         ' With asEntered, val is the tax amount itself and is charged as entered.
         tx = If(asEntered, Decimal.Round(val, 4), Decimal.Round(dtCodes.Rows(tcode)("TaxRate") * val / 100, 4))
@@ -1468,7 +1468,7 @@ Partial Public Class acc_creditnote_page
 
         Try
             Using frm As New frmAddTaxesDLG
-            ' dtCodes is filled lazily by Rates. Until totals have been calculated once it is
+            ' dtCodes is filled lazily by taxCodeRowIndex. Until totals have been calculated once it is
             ' empty, and the dialog is not opened.
             frm.dtTaxes = dtCodes.Copy
             ' has to be gl codes only

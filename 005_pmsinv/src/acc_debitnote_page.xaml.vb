@@ -845,7 +845,7 @@ Partial Public Class acc_debitnote_page
     ''' <summary>
     ''' Loads dtCodes on first use, once per page, and returns the row index of taxCodeID in it.
     ''' </summary>
-    Private Function Rates(taxCodeID As Integer) As Integer
+    Private Function taxCodeRowIndex(taxCodeID As Integer) As Integer
 
         Try
             If dtCodes.Rows.Count = 0 Then
@@ -1327,9 +1327,9 @@ Partial Public Class acc_debitnote_page
             ' has already run.
             If i < 0 Then Exit Function
 
-            ' Rates returns a row index into dtCodes, not a rate. -1 means the code is missing,
-            ' and Rates has already shown its own message.
-            Dim rate As Integer = Rates(taxcodeID)
+            ' taxCodeRowIndex returns a row index into dtCodes, not a rate. -1 means the code is missing,
+            ' and taxCodeRowIndex has already shown its own message.
+            Dim rate As Integer = taxCodeRowIndex(taxcodeID)
             If rate = -1 Then
                 Forms.MessageBox.Show("Default supplier tax code not found", Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Function
@@ -1403,7 +1403,7 @@ Partial Public Class acc_debitnote_page
 
     Private Function addTaxCode(ByVal val As Decimal, ByVal taxCodeID As Integer, ByVal taxShipping As Boolean, ByVal accum As Boolean, ByVal standard As Integer, Optional ByVal asEntered As Boolean = False) As Decimal
 
-        Dim rate As Integer = Rates(taxCodeID)
+        Dim rate As Integer = taxCodeRowIndex(taxCodeID)
         ' With asEntered, val is the tax amount itself and is charged as entered.
         Dim tax As Decimal = If(asEntered, Decimal.Round(val, 4), Decimal.Round((dtCodes.Rows(rate).Item("TaxRate") * val / 100), 4))
 
@@ -1525,7 +1525,7 @@ Partial Public Class acc_debitnote_page
     End Function
 
     ''' <summary>
-    ''' dtCodes stays empty until Rates has loaded it once, so this button does nothing before the
+    ''' dtCodes stays empty until taxCodeRowIndex has loaded it once, so this button does nothing before the
     ''' first tax calculation.
     ''' </summary>
     Private Sub btnAdditionalTaxes_Click(sender As Object, e As EventArgs)

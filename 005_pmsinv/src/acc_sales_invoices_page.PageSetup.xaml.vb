@@ -413,7 +413,7 @@ Partial Public Class acc_sales_invoices_page
     ''' when the code is absent or loading fails. The codes are fetched from the remote service only
     ''' while dtCodes is empty, so an empty result is fetched again on every call.
     ''' </summary>
-    Private Function Rates(ByVal taxCodeID As Integer) As Integer
+    Private Function taxCodeRowIndex(ByVal taxCodeID As Integer) As Integer
         Try
             If dtCodes.Rows.Count = 0 Then
                 Dim FB As IBse = Activator.GetObject(GetType(IBse), locationURI)

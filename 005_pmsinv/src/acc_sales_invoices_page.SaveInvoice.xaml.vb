@@ -139,7 +139,7 @@ Partial Public Class acc_sales_invoices_page
 			Dim salesInvoiceNo As String = "I" & cmbShippingRefs.SelectedValue
 			semail.InvoiceNo = salesInvoiceNo
 			Dim invoiceGL As New glTransactions
-			Dim indx1 As Integer = Rates(dtShippingIndex.Rows(ndx)("TaxCodeID"))
+			Dim indx1 As Integer = taxCodeRowIndex(dtShippingIndex.Rows(ndx)("TaxCodeID"))
 			Dim taxinpercentage As Decimal = dtCodes.Rows(indx1)("TaxRate")
 			If Not invoiceGL.addJournalPostSJ(dtShippingIndex.Rows(ndx)("AccountID"), salesInvoiceNo, "SL" & JournalNo, Decimal.Round(CDec(txtNet.Text), decimalsInv),
 			Decimal.Round(CDec(txtShipmentCharges.Text), decimalsInv), dtShippingIndex.Rows(ndx)("CurrencyID"), Decimal.Round(totalTax(), decimalsInv), dtShippingIndex.Rows(ndx)("TaxCodeID"),

@@ -54,7 +54,7 @@ Partial Public Class acc_sales_invoices_page
             ' Only lines without their own item tax code go into the customer-code base. Lines
             ' with an item code are taxed separately further down.
             For k As Integer = 0 To (dtPreview.Rows.Count - 1)
-                If dtPreview.Rows(k)("ItemTaxCodeID") > 0 AndAlso Rates(dtPreview.Rows(k)("ItemTaxCodeID")) = -1 Then
+                If dtPreview.Rows(k)("ItemTaxCodeID") > 0 AndAlso taxCodeRowIndex(dtPreview.Rows(k)("ItemTaxCodeID")) = -1 Then
                     System.Windows.Forms.MessageBox.Show("Item " + dtPreview.Rows(k)("ItemNumber") + " has an invalid taxcode", Title, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
                     dtPreview.Rows(k)("ItemTaxCodeID") = 0
                 End If
@@ -71,7 +71,7 @@ Partial Public Class acc_sales_invoices_page
             ' Exit Function skips the Return at the end, so the result is 0 and dtInvoiceTaxCodes
             ' stays empty.
             If idx < 0 Then Exit Function
-            Dim codeRow As Integer = Rates(dtShippingIndex.Rows(idx)("TaxCodeID"))
+            Dim codeRow As Integer = taxCodeRowIndex(dtShippingIndex.Rows(idx)("TaxCodeID"))
 
             If codeRow = -1 Then
                 System.Windows.Forms.MessageBox.Show("Default customer tax code not found", Title, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
@@ -160,7 +160,7 @@ Partial Public Class acc_sales_invoices_page
             ' Only adds onto an existing row whose code ID and Standard both match and whose
             ' ReCalc is 1. Otherwise the caller appends a new row.
             If dtInvoiceTaxCodes.Rows(k)("TaxCodeID") = taxcodeID And dtInvoiceTaxCodes.Rows(k)("Standard") = standard And dtInvoiceTaxCodes.Rows(k)("ReCalc") = 1 Then
-                itemCode = Rates(taxcodeID)
+                itemCode = taxCodeRowIndex(taxcodeID)
                 code_val = Decimal.Round(CDec(dtCodes.Rows(itemCode)("TaxRate") * val / 100), 4)
                 dtInvoiceTaxCodes.Rows(k)("Tax") = dtInvoiceTaxCodes.Rows(k)("Tax") + code_val
                 ' The label shows 2 decimals, while Tax keeps 4.
@@ -177,7 +177,7 @@ Partial Public Class acc_sales_invoices_page
     Private Function addTaxCode(ByVal val As Decimal, ByVal taxCodeID As Integer, ByVal taxShipping As Boolean, ByVal accum As Boolean, ByVal standard As Integer, Optional ByVal asEntered As Boolean = False) As Decimal
         Dim addrow As DataRow
         Dim code_val As Decimal
-        Dim itemCode As Integer = Rates(taxCodeID)
+        Dim itemCode As Integer = taxCodeRowIndex(taxCodeID)
         ' With asEntered, val is the tax amount itself and is charged as entered.
         code_val = If(asEntered, Decimal.Round(val, 4), Decimal.Round(CDec(dtCodes.Rows(itemCode)("TaxRate") * val / 100), 4))
         addrow = dtInvoiceTaxCodes.NewRow
@@ -247,7 +247,7 @@ Partial Public Class acc_sales_invoices_page
                 Exit Sub
             End If
             Dim code As Integer = dtShippingIndex.Rows(row)("TaxCodeID")
-            rate_row = Rates(code)
+            rate_row = taxCodeRowIndex(code)
             ' An unknown customer code leaves the lines and the tax list unchanged.
             If rate_row < 0 Then Exit Sub
             dtInvoiceTaxCodes.Clear()

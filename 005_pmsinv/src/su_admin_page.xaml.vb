@@ -278,7 +278,7 @@ Partial Public Class su_admin_page
     ''' Returns the row index of taxCodeID in the tax table, or -1 after a "Tax code not defined"
     ''' message. The message also shows after an error inside the loop.
     ''' </summary>
-    Private Function Rates(ByVal taxCodeID As Integer) As Integer
+    Private Function taxCodeRowIndex(ByVal taxCodeID As Integer) As Integer
         Try
             For i As Integer = 0 To dsDetails.Tables(3).Rows.Count - 1
                 If dsDetails.Tables(3).Rows(i)("TaxCodeID") = taxCodeID Then
@@ -558,9 +558,9 @@ Partial Public Class su_admin_page
             dtAddCodes.Clear()
             dtAddCodes = gl.AdditionalTaxes(dtIndex.Rows(idxAccountID)("AccountID"), 2, My.Settings.UserID, m_UserS).Copy
 
-            ' Rates returns -1 when the account's TaxCodeID is not in the tax table. In that case
+            ' taxCodeRowIndex returns -1 when the account's TaxCodeID is not in the tax table. In that case
             ' no leading row is inserted and the list holds only the additional codes.
-            Dim dr As Integer = Rates(dtIndex.Rows(idxAccountID)("TaxCodeID"))
+            Dim dr As Integer = taxCodeRowIndex(dtIndex.Rows(idxAccountID)("TaxCodeID"))
             If dr >= 0 Then
 
                 Dim drv As DataRow = dtAddCodes.NewRow
