@@ -155,18 +155,18 @@ Partial Public Class acc_pl_main_page
     End Sub
 
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        AssemblyStatus()
+        printGrid()
     End Sub
 
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
         Dim doc As New Drawing.Printing.PrintDocument
         ' Landscape gives more width to share between the visible columns.
         doc.DefaultPageSettings.Landscape = True
         doc.DocumentName = Me.Title
 
-        AddHandler doc.PrintPage, AddressOf assyS_PrintPage
+        AddHandler doc.PrintPage, AddressOf printDoc_PrintPage
 
         Dim print As New Windows.Forms.PrintDialog
         print.Document = doc
@@ -183,7 +183,7 @@ Partial Public Class acc_pl_main_page
 
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Dim titleFont As New Font("Times New Roman", 14, FontStyle.Bold)
         Dim subtitleFont As New Font("Arial", 10)
         Dim rowFont As New Font("Arial", 7)

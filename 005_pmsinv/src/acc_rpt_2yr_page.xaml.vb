@@ -136,16 +136,16 @@ Partial Public Class acc_rpt_2yr_page
 
     Private Sub btnPrintDatatable_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        AssemblyStatus()
+        printGrid()
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim docprn As New Drawing.Printing.PrintDocument
         With docprn
             .DefaultPageSettings.Landscape = False
 
             .DocumentName = Me.Title
 
-            AddHandler docprn.PrintPage, AddressOf assyS_PrintPage
+            AddHandler docprn.PrintPage, AddressOf printDoc_PrintPage
 
             Dim dlg As New System.Windows.Forms.PrintDialog
             dlg.Document = docprn
@@ -160,7 +160,7 @@ Partial Public Class acc_rpt_2yr_page
         End With
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
 
         Dim printFont1 As New Drawing.Font("Times New Roman", 14, Drawing.FontStyle.Bold)

@@ -137,15 +137,15 @@ Partial Public Class acc_rpt_baddebts
 
 #Region "print"
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        AssemblyStatus()
+        printGrid()
 
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim pd As New System.Drawing.Printing.PrintDocument
         pd.DefaultPageSettings.Landscape = True
         pd.DocumentName = Me.Title
 
-        AddHandler pd.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pd.PrintPage, AddressOf printDoc_PrintPage
 
         Dim dialog1 As System.Windows.Forms.PrintDialog = New System.Windows.Forms.PrintDialog()
         dialog1.Document = pd
@@ -164,7 +164,7 @@ Partial Public Class acc_rpt_baddebts
     ''' This runs once per page and continues from row lp until HasMorePages is false. If an error
     ''' occurs, HasMorePages stays false and the job stops.
     ''' </summary>
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
         Try
             ' declare printing variables

@@ -171,18 +171,18 @@ Partial Public Class acc_sl_main_page
 
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        AssemblyStatus()
+        printGrid()
 
     End Sub
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
         Dim pRecord As New PrintDocument
 
         'add event handler for each page to be printed
         pRecord.DefaultPageSettings.Landscape = True
         pRecord.DocumentName = Me.Title
-        AddHandler pRecord.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pRecord.PrintPage, AddressOf printDoc_PrintPage
 
         'add printdialog to form
         Dim dialog As System.Windows.Forms.PrintDialog = New System.Windows.Forms.PrintDialog()
@@ -203,7 +203,7 @@ Partial Public Class acc_sl_main_page
 
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
         Try
 

@@ -262,17 +262,17 @@ Public Class cmp_tax_admin_page
     Private Sub btnPrintTaxCodes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' An empty list prints nothing and no print dialog is shown.
         If dtTaxcode.Rows.Count = 0 Then Return
-        AssemblyStatus()
+        printGrid()
     End Sub
 
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
         Dim MyPrintDocument As New PrintDocument
         MyPrintDocument.DefaultPageSettings.Landscape = False
         MyPrintDocument.DocumentName = Title
 
-        AddHandler MyPrintDocument.PrintPage, AddressOf assyS_PrintPage
+        AddHandler MyPrintDocument.PrintPage, AddressOf printDoc_PrintPage
 
         Dim MyPrintDialog As New PrintDialog
         Dim result As DialogResult
@@ -296,7 +296,7 @@ Public Class cmp_tax_admin_page
     ''' lp until the page is full or the rows run out, and sets HasMorePages so the next call
     ''' carries on.
     ''' </summary>
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
         Try
             Dim fontHead As New Font("Times New Roman", 14, FontStyle.Bold)
             Dim printFont As New Font("Arial", 10)

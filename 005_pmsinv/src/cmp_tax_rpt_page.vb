@@ -502,18 +502,18 @@ Public Class cmp_tax_rpt_page
 
 
     Private Sub btnPrintDatatable_Click(sender As System.Object, e As System.EventArgs)
-        AssemblyStatus()
+        printGrid()
 
     End Sub
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim pdoc As New System.Drawing.Printing.PrintDocument
         pdoc.DefaultPageSettings.Landscape = True
         Dim itm As TabItem = CType(TabControlCompany.SelectedItem, TabItem)
 
         pdoc.DocumentName = Title
         ' a new PrintDocument is built for each print, so the handler is attached once per job.
-        AddHandler pdoc.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pdoc.PrintPage, AddressOf printDoc_PrintPage
 
         Dim dlg As New System.Windows.Forms.PrintDialog  'setup printDialog
         dlg.Document = pdoc
@@ -529,7 +529,7 @@ Public Class cmp_tax_rpt_page
 
     End Sub
 
-    Private Sub assyS_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Using printcaptionFont As New System.Drawing.Font("Times New Roman", 14, System.Drawing.FontStyle.Bold), _
                   printRegularFont As New System.Drawing.Font("Arial", 10), _

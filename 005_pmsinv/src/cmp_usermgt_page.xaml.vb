@@ -150,15 +150,15 @@ Partial Public Class cmp_usermgt_page
 
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        AssemblyStatus()
+        printGrid()
 
     End Sub
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim fDoc As New System.Drawing.Printing.PrintDocument
         fDoc.DefaultPageSettings.Landscape = True
         fDoc.DocumentName = Me.Title
-        AddHandler fDoc.PrintPage, AddressOf Me.assyS_PrintPage
+        AddHandler fDoc.PrintPage, AddressOf Me.printDoc_PrintPage
 
         Dim fPD As New Windows.Forms.PrintDialog
         fPD.Document = fDoc
@@ -175,7 +175,7 @@ Partial Public Class cmp_usermgt_page
 
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
         Try
 

@@ -287,16 +287,16 @@ Public Class frmGeneralLedgerIndex
 
     Private Sub PrintToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PrintToolStripButton.Click
         If dtFil.Rows.Count = 0 Then Exit Sub
-        AssemblyStatus()
+        printGrid()
     End Sub
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim myPrintDoc As New PrintDocument()
 
         myPrintDoc.DefaultPageSettings.Landscape = False
         myPrintDoc.DocumentName = Me.Text
 
-        AddHandler myPrintDoc.PrintPage, AddressOf assyS_PrintPage
+        AddHandler myPrintDoc.PrintPage, AddressOf printDoc_PrintPage
 
         Dim prtr As New PrintDialog
         prtr.Document = myPrintDoc
@@ -310,7 +310,7 @@ Public Class frmGeneralLedgerIndex
         End If
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Dim colWidth, i, c As Integer
             Dim hFont As New Font("Times New Roman", 14, FontStyle.Bold)

@@ -149,21 +149,21 @@ Partial Public Class plant_assets_admin_page
     End Sub
 
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        AssemblyStatus()
+        printGrid()
     End Sub
 
-    Private Sub AssemblyStatus()
-        Dim assyS As New PrintDocument()
+    Private Sub printGrid()
+        Dim printDoc As New PrintDocument()
         ' The all-columns view prints in landscape so more columns fit.
         If chkAddIndex.IsChecked Then
-            assyS.DefaultPageSettings.Landscape = True
+            printDoc.DefaultPageSettings.Landscape = True
         Else
-            assyS.DefaultPageSettings.Landscape = False
+            printDoc.DefaultPageSettings.Landscape = False
         End If
-        assyS.DocumentName = Me.Title
-        AddHandler assyS.PrintPage, AddressOf assyS_PrintPage
+        printDoc.DocumentName = Me.Title
+        AddHandler printDoc.PrintPage, AddressOf printDoc_PrintPage
         Dim ob As New System.Windows.Forms.PrintDialog
-        ob.Document = assyS
+        ob.Document = printDoc
         Dim l1 As DialogResult = ob.ShowDialog
 
         If l1 = System.Windows.Forms.DialogResult.OK Then
@@ -171,11 +171,11 @@ Partial Public Class plant_assets_admin_page
             ' PrintPage calls, so they must be reset before every print job.
             lp = 0
             pc = 0
-            assyS.Print()
+            printDoc.Print()
         End If
     End Sub
-    '--------------------------------------------assyS_PrintPage-------------------------------------------
-    Private Sub assyS_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    '--------------------------------------------printDoc_PrintPage-------------------------------------------
+    Private Sub printDoc_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
 
             Dim titleFont As New Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)

@@ -9,29 +9,29 @@ Class test_page1
     End Sub
 
     Private Sub btnPrint_Click(sender As Object, e As System.Windows.RoutedEventArgs)
-        AssemblyStatus()
+        printGrid()
         e.Handled = True
     End Sub
-#Region "Print Assembly Status Report"
-    Private Sub AssemblyStatus()
-        Dim assyS As New Drawing.Printing.PrintDocument
+#Region "Print Grid"
+    Private Sub printGrid()
+        Dim printDoc As New Drawing.Printing.PrintDocument
 
-        assyS.DefaultPageSettings.Landscape = False
-        assyS.DocumentName = Me.Title
-        AddHandler assyS.PrintPage, AddressOf assyS_PrintPage      'press through to printdocument
+        printDoc.DefaultPageSettings.Landscape = False
+        printDoc.DocumentName = Me.Title
+        AddHandler printDoc.PrintPage, AddressOf printDoc_PrintPage      'press through to printdocument
 
         Dim printDlg As New Windows.Forms.PrintDialog
-        printDlg.Document = assyS
+        printDlg.Document = printDoc
         Dim printAction As Windows.Forms.DialogResult = printDlg.ShowDialog()
         If printAction = Windows.Forms.DialogResult.OK Then
             lp = 0      'sets to start printing from first page
             pc = 0
-            assyS.Print()
+            printDoc.Print()
         Else
-            assyS.Dispose()
+            printDoc.Dispose()
         End If
     End Sub
-    Private Sub assyS_PrintPage(sender As Object, e As Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(sender As Object, e As Drawing.Printing.PrintPageEventArgs)
         Try
         Catch ex As Exception
             Dim sMsgB As String = Me.Title + " , Error  - unable to print transactions  "
