@@ -123,7 +123,7 @@ Partial Public Class import_item_locs_page
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         '= Find the print function
         If dtRecords.Rows.Count = 0 Then Exit Sub
-        AssemblyStatus()
+        printGrid()
 
     End Sub
     ''' <summary>
@@ -136,11 +136,11 @@ Partial Public Class import_item_locs_page
     ''' between PrintPage calls, so they are reset before every print job.
     ''' </summary>
     Dim pc As Integer
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim doc As PrintDocument = New PrintDocument()
         doc.DefaultPageSettings.Landscape = True
         doc.DocumentName = Title
-        AddHandler doc.PrintPage, New PrintPageEventHandler(AddressOf assyS_PrintPage)
+        AddHandler doc.PrintPage, New PrintPageEventHandler(AddressOf printDoc_PrintPage)
         Dim dialog As PrintDialog = New PrintDialog
         dialog.Document = doc
         Dim result As DialogResult = dialog.ShowDialog
@@ -151,7 +151,7 @@ Partial Public Class import_item_locs_page
         End If
 
     End Sub
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
         Dim font As Font = New Font("Times New Roman", 14, FontStyle.Bold)
         Dim secondfont As Font = New Font("Arial", 10)
         Dim thirdfont As Font = New Font("Arial", 7)

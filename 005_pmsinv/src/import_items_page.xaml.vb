@@ -135,10 +135,10 @@ Partial Public Class import_items_page
 
     Private Sub btnPrintDatatable_Click(sender As System.Object, e As System.EventArgs)
         If dtRecords.Rows.Count = 0 Then Exit Sub
-        AssemblyStatus()
+        printGrid()
     End Sub
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         ' Designated printing routine - datatable printed on landscape sheets.
 
         Dim printDoc As New PrintDocument

@@ -159,9 +159,9 @@ Partial Public Class import_items_saleprices_page
     End Sub
 
     Private Sub btnPrintDatatable_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        ' print assembly status report
+        ' print grid report
         If dtRecords.Rows.Count = 0 Then Exit Sub
-        Me.AssemblyStatus()
+        Me.printGrid()
     End Sub
 
     ''' <summary>
@@ -171,7 +171,7 @@ Partial Public Class import_items_saleprices_page
     Dim lp As Integer
     Dim pc As Integer
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         ' ********************************************************************************
         ' event to print current recrods displayed in jobs records based on wil; cared filters - simple version 2
         ' ********************************************************************************
@@ -179,7 +179,7 @@ Partial Public Class import_items_saleprices_page
         Dim PD As New PrintDocument
         PD.DefaultPageSettings.Landscape = True
         PD.DocumentName = Me.Title
-        AddHandler PD.PrintPage, AddressOf assyS_PrintPage
+        AddHandler PD.PrintPage, AddressOf printDoc_PrintPage
         Dim dialog As New System.Windows.Forms.PrintDialog
         dialog.Document = PD
         Dim result As System.Windows.Forms.DialogResult = dialog.ShowDialog
@@ -191,7 +191,7 @@ Partial Public Class import_items_saleprices_page
 
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
 
             Dim xFont As New Drawing.Font("Times New Roman", 14, Drawing.FontStyle.Bold) ' for title and pageon header

@@ -148,12 +148,12 @@ Public Class inv_locations_edit_dlg
     End Sub
 
     Private Sub btnPrintDatatable_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        AssemblyStatus()
+        printGrid()
     End Sub
     ''' <summary>
     ''' Prints the rows of dgv1 as they stand at print time, and only its visible columns.
     ''' </summary>
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
         Dim pd As New PrintDocument
 
@@ -164,7 +164,7 @@ Public Class inv_locations_edit_dlg
 
         Dim strTitle As String = Title
         pd.DocumentName = strTitle
-        AddHandler pd.PrintPage, New PrintPageEventHandler(AddressOf Me.assyS_PrintPage)
+        AddHandler pd.PrintPage, New PrintPageEventHandler(AddressOf Me.printDoc_PrintPage)
 
         Dim pdialog As New System.Windows.Forms.PrintDialog()
         pdialog.Document = pd
@@ -181,9 +181,9 @@ Public Class inv_locations_edit_dlg
 
     ''' <summary>
     ''' Runs once per printed page. lp carries the next row to print from one page to the next and
-    ''' pc carries the page number; only AssemblyStatus resets them.
+    ''' pc carries the page number; only printGrid resets them.
     ''' </summary>
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
 
             Dim noCols As Integer

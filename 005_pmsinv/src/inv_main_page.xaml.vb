@@ -120,12 +120,12 @@ Public Class inv_main_page
         If dgv1.Rows.Count = 0 Then
             Exit Sub
         End If
-        AssemblyStatus()
+        printGrid()
     End Sub
 
 
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
         Dim printDoc As New PrintDocument()
         printDoc.DefaultPageSettings.Landscape = False

@@ -220,15 +220,15 @@ Partial Public Class inv_order_stat_page
             Exit Sub
         End If
 
-        AssemblyStatus()
+        printGrid()
     End Sub
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         'Here, you create the PrintDocument that will handle the PrintPage event (the document that will actually be printed). 
         Dim pdMat As New System.Drawing.Printing.PrintDocument
         pdMat.DefaultPageSettings.Landscape = True
         pdMat.DocumentName = "Order Status"
-        AddHandler pdMat.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pdMat.PrintPage, AddressOf printDoc_PrintPage
 
         'Here, you create the PrintDialog that will call PrintDocument.Print() if/when the job is accepted by the user
         Dim PrintDlg As New System.Windows.Forms.PrintDialog
@@ -256,7 +256,7 @@ Partial Public Class inv_order_stat_page
     ''' Draws one page: title, filter line, column headings, then as many dtRecords2 rows as fit. It
     ''' asks for another page while rows remain.
     ''' </summary>
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
         Try
             ' Create some fonts for later use.

@@ -176,10 +176,10 @@ Inherits Page
     End Sub
 
     Private Sub btnPrintDatatable_Click(sender As Object, e As System.EventArgs)
-        AssemblyStatus()
+        printGrid()
     End Sub
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
         Dim myPD As New PrintDocument
         myPD.DefaultPageSettings.Landscape = False
@@ -187,7 +187,7 @@ Inherits Page
         Dim t As TabItem = CType(TabControl1.SelectedItem, TabItem)
 
         myPD.DocumentName = Me.Title
-        AddHandler myPD.PrintPage, AddressOf assyS_PrintPage
+        AddHandler myPD.PrintPage, AddressOf printDoc_PrintPage
         Dim PrintDialog1 As New System.Windows.Forms.PrintDialog()
         PrintDialog1.Document = myPD
 
@@ -203,7 +203,7 @@ Inherits Page
 
     End Sub
 
-    Private Sub assyS_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
 
         Try
 

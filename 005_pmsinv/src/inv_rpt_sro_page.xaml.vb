@@ -149,9 +149,9 @@ Partial Public Class inv_rpt_sro_page
         exPrint.CopyToExcel(dgv1.DataSource, "")
     End Sub
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        AssemblyStatus()
+        printGrid()
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         '
         Dim pdoc As New System.Drawing.Printing.PrintDocument()
         pdoc.DefaultPageSettings.Landscape = True
@@ -160,7 +160,7 @@ Partial Public Class inv_rpt_sro_page
         '
         pdoc.DocumentName = Title
         '
-        AddHandler pdoc.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pdoc.PrintPage, AddressOf printDoc_PrintPage
         '
         Dim dlg As New Forms.PrintDialog
         dlg.Document = pdoc
@@ -174,7 +174,7 @@ Partial Public Class inv_rpt_sro_page
             pdoc.Print()
         End If
     End Sub
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
 
             '

@@ -147,16 +147,16 @@ Partial Public Class inv_rpt_stock_val
     End Sub
 
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        AssemblyStatus()
+        printGrid()
     End Sub
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim prnStockCount As New PrintDocument
         ' Set to landscape because every column is printed across a single page width.
         prnStockCount.DefaultPageSettings.Landscape = True
         Dim tbc As TabItem = TabControl1.SelectedItem
         prnStockCount.DocumentName = Me.Title
-        AddHandler prnStockCount.PrintPage, AddressOf assyS_PrintPage
+        AddHandler prnStockCount.PrintPage, AddressOf printDoc_PrintPage
 
         Dim PrintDlg As New System.Windows.Forms.PrintDialog
         PrintDlg.Document = prnStockCount
@@ -176,7 +176,7 @@ Partial Public Class inv_rpt_stock_val
 
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
         Try
             Dim myFont As New System.Drawing.Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)

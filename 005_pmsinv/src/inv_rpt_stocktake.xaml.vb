@@ -34,7 +34,7 @@ Partial Public Class inv_rpt_stocktake
 
     ''' <summary>
     ''' Print state shared across PrintPage calls: lp is the next grid row to print and pc is the
-    ''' page count. Both are reset only in AssemblyStatus, just before Print.
+    ''' page count. Both are reset only in printGrid, just before Print.
     ''' </summary>
     Private lp As Integer
     Private pc As Integer
@@ -173,13 +173,13 @@ Partial Public Class inv_rpt_stocktake
         oCopy.CopyToExcel(dgv1.DataSource, "")
     End Sub
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        AssemblyStatus()
+        printGrid()
     End Sub
     ''' <summary>
     ''' Starts a landscape print of the whole grid. lp and pc are zeroed only when the dialog is
     ''' confirmed, so a cancelled dialog leaves them unchanged.
     ''' </summary>
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim pd As New PrintDocument
         pd.DefaultPageSettings.Landscape = True
 
@@ -187,7 +187,7 @@ Partial Public Class inv_rpt_stocktake
         t = CType(TabControl1.SelectedItem, TabItem)
 
         pd.DocumentName = Me.Title
-        AddHandler pd.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pd.PrintPage, AddressOf printDoc_PrintPage
 
         Dim printDialog As New System.Windows.Forms.PrintDialog()
         printDialog.Document = pd
@@ -204,7 +204,7 @@ Partial Public Class inv_rpt_stocktake
     ''' Prints one page per call, continuing from row lp, and sets HasMorePages while rows remain.
     ''' Any exception is logged and ends the job.
     ''' </summary>
-    Private Sub assyS_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Dim myFont As New System.Drawing.Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)
             Dim TabFont As New System.Drawing.Font("Arial", 10)

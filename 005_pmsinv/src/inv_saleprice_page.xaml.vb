@@ -228,17 +228,17 @@ Partial Public Class inv_saleprice_page
     End Sub
 
     Private Sub btnPrintDatatable_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        AssemblyStatus()
+        printGrid()
     End Sub
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
-        Dim assyS As New System.Drawing.Printing.PrintDocument
-        assyS.DefaultPageSettings.Landscape = True
-        assyS.DocumentName = Title
-        AddHandler assyS.PrintPage, AddressOf assyS_PrintPage
+        Dim printDoc As New System.Drawing.Printing.PrintDocument
+        printDoc.DefaultPageSettings.Landscape = True
+        printDoc.DocumentName = Title
+        AddHandler printDoc.PrintPage, AddressOf printDoc_PrintPage
         Dim PrintDialog1 As New System.Windows.Forms.PrintDialog
-        PrintDialog1.Document = assyS
+        PrintDialog1.Document = printDoc
         Dim dgr As DialogResult
 
         dgr = PrintDialog1.ShowDialog
@@ -247,12 +247,12 @@ Partial Public Class inv_saleprice_page
             ' PrintPage calls, so they are reset before each print job.
             lp = 0
             pc = 0
-            assyS.Print()
+            printDoc.Print()
         End If
 
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
 
         Try

@@ -22,7 +22,7 @@ Partial Public Class stock_transfer_page
     Inherits System.Windows.Controls.Page
 
     ' print using datagridview
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             ' extract datatable for active grid
             Dim tabChoice As TabItem = CType(Me.TabControl1.SelectedItem, TabItem)

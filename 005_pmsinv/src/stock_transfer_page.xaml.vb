@@ -237,10 +237,10 @@ Partial Public Class stock_transfer_page
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrintDatatable.Click
       'prints selected datatable
 
-      AssemblyStatus()
+      printGrid()
 
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
       Dim pd As New System.Drawing.Printing.PrintDocument
 
@@ -254,7 +254,7 @@ Partial Public Class stock_transfer_page
       pd.DocumentName = tabitem.Header.ToString()
 
       ' A new PrintDocument is built on every click, so the handler is never attached twice.
-      AddHandler pd.PrintPage, AddressOf assyS_PrintPage
+      AddHandler pd.PrintPage, AddressOf printDoc_PrintPage
 
       Dim ps As New System.Windows.Forms.PrintDialog
       ps.Document = pd
