@@ -138,9 +138,9 @@ Class cu_list_full_page
         ' An empty grid opens no print dialog.
         If dgv1.Rows.Count = 0 Then Exit Sub
 
-        AssemblyStatus()
+        printGrid()
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
 
         'Printing Process 
@@ -154,7 +154,7 @@ Class cu_list_full_page
         pd.DocumentName = Me.Title
 
 
-        AddHandler pd.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pd.PrintPage, AddressOf printDoc_PrintPage
 
         Dim ppd As New PrintDialog
         ppd.Document = pd
@@ -173,7 +173,7 @@ Class cu_list_full_page
     ''' Draws one page: a heading, the visible column headers, then as many rows as fit, starting at
     ''' lp.
     ''' </summary>
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         'Printing Code
         Try
             Dim iWidth As Integer

@@ -289,15 +289,15 @@ Public Class mas_main_page
     End Sub
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If dgv1.Rows.Count = 0 Then Exit Sub
-        AssemblyStatus()
+        printGrid()
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim dPage As New PrintDocument
         dPage.DefaultPageSettings.Landscape = False
         Dim ti As TabItem = CType(TabControl1.SelectedItem, TabItem)
         dPage.DocumentName = ti.Name.ToString
         ' A new PrintDocument is made for each job, so the handler is never attached twice.
-        AddHandler dPage.PrintPage, AddressOf assyS_PrintPage
+        AddHandler dPage.PrintPage, AddressOf printDoc_PrintPage
         Dim hDlg As New Windows.Forms.PrintDialog
         hDlg.Document = dPage
         Dim hResult As Windows.Forms.DialogResult = hDlg.ShowDialog
@@ -314,7 +314,7 @@ Public Class mas_main_page
     ''' PrintDocument calls this once per page; lp carries the next row to print between calls, and
     ''' setting HasMorePages to True asks for another call.
     ''' </summary>
-    Private Sub assyS_PrintPage(ByVal sender As System.Object, ByVal e As PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As System.Object, ByVal e As PrintPageEventArgs)
         Dim i As Integer
         Dim colCount As Integer
         Try

@@ -129,13 +129,13 @@ Partial Public Class mas_newstockorders_page
     End Sub
     Private Sub btnPrintDatatable_Click(sender As System.Object, e As System.EventArgs)
         If dtRecords.Rows.Count = 0 Then Exit Sub
-        AssemblyStatus()
+        printGrid()
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim preview As New PrintDocument
         preview.DefaultPageSettings.Landscape = True
         preview.DocumentName = Title
-        AddHandler preview.PrintPage, AddressOf assyS_PrintPage
+        AddHandler preview.PrintPage, AddressOf printDoc_PrintPage
         Dim pt As New PrintDialog
         pt.Document = preview
 
@@ -152,7 +152,7 @@ Partial Public Class mas_newstockorders_page
     ''' Called once per page. It draws the header, then as many rows from lp as fit, and requests
     ''' another page while rows remain.
     ''' </summary>
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
         Try
 
 

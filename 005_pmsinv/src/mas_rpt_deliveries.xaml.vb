@@ -152,13 +152,13 @@ Partial Public Class mas_rpt_deliveries
 
 
     Private Sub btnPrintDatatable_Click(ByVal sender As Object, ByVal e As EventArgs)
-        AssemblyStatus()
+        printGrid()
     End Sub
     ''' <summary>
     ''' Printing only starts when the dialog returns OK. lp and pc are reset just before Print, so a
     ''' cancelled dialog leaves them untouched.
     ''' </summary>
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
 
         Dim prnAssyStatus As New PrintDocument
@@ -166,7 +166,7 @@ Partial Public Class mas_rpt_deliveries
         prnAssyStatus.DocumentName = Title
 
 
-        AddHandler prnAssyStatus.PrintPage, AddressOf assyS_PrintPage
+        AddHandler prnAssyStatus.PrintPage, AddressOf printDoc_PrintPage
 
 
         Dim prdlg As New PrintDialog()
@@ -190,7 +190,7 @@ Partial Public Class mas_rpt_deliveries
     ''' Called once per page. Rows continue from lp, so this page's output depends on what earlier
     ''' pages consumed.
     ''' </summary>
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Dim font34 As New Font("Times New Roman", 14, FontStyle.Bold)
             Dim font10 As New Font("Arial", 10)

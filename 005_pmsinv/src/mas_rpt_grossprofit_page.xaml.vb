@@ -119,28 +119,28 @@ Partial Public Class mas_rpt_grossprofit_page
     End Sub
 
     Private Sub btnPrintDatatable_Click(sender As System.Object, e As System.EventArgs)
-        Call AssemblyStatus()
+        Call printGrid()
     End Sub
 
-    Private Sub AssemblyStatus()
-        Dim assyS As New PrintDocument()
+    Private Sub printGrid()
+        Dim printDoc As New PrintDocument()
         ' Landscape is forced so that wide grids fit across the page.
-        assyS.DefaultPageSettings.Landscape = True
-        assyS.DocumentName = Me.Title
-        AddHandler assyS.PrintPage, AddressOf assyS_PrintPage
+        printDoc.DefaultPageSettings.Landscape = True
+        printDoc.DocumentName = Me.Title
+        AddHandler printDoc.PrintPage, AddressOf printDoc_PrintPage
         Dim printDialog1 As PrintDialog = New PrintDialog
-        printDialog1.Document = assyS
+        printDialog1.Document = printDoc
         Dim result As DialogResult = printDialog1.ShowDialog
         If result = Windows.Forms.DialogResult.OK Then
             ' PrintPage runs once per page and resumes from lp, so both counters must restart at
             ' zero for each new print job.
             lp = 0
             pc = 0
-            assyS.Print()
+            printDoc.Print()
         End If
     End Sub
 
-    Private Sub assyS_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Dim headf As New Font("Times New Roman", 14, FontStyle.Bold)
             Dim reportf As New Font("Arial", 10)

@@ -144,17 +144,17 @@ Partial Public Class mas_rpt_orders_comp
     End Sub
     Private Sub btnPrintDatatable_Click(sender As System.Object, e As System.EventArgs)
 
-        AssemblyStatus()
+        printGrid()
 
     End Sub
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim pdsetup As New PrintDocument
 
         ' Landscape gives the fill-width columns more room on the page.
         pdsetup.DefaultPageSettings.Landscape = True
         pdsetup.DocumentName = Me.Title
-        AddHandler pdsetup.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pdsetup.PrintPage, AddressOf printDoc_PrintPage
         Dim PrintDialog1 As New System.Windows.Forms.PrintDialog()
         PrintDialog1.Document = pdsetup
         Dim result As DialogResult = PrintDialog1.ShowDialog()
@@ -169,7 +169,7 @@ Partial Public Class mas_rpt_orders_comp
         End If
 
     End Sub
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
         Try
 

@@ -150,14 +150,14 @@ Public Class mas_rpt_soe_received
         ToExcel.CopyToExcel(CType(dgv1.DataSource, DataTable), "")
     End Sub
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        AssemblyStatus()
+        printGrid()
 
     End Sub
     ''' <summary>
     ''' Prints landscape. lp and pc are reset only when the dialog is confirmed, so every job starts
     ''' at row 0 and page 1.
     ''' </summary>
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
         Dim pd As New System.Drawing.Printing.PrintDocument
 
@@ -165,7 +165,7 @@ Public Class mas_rpt_soe_received
         pd.DocumentName = Title
 
         ' A new PrintDocument is made on each click, so the handler is never attached twice.
-        AddHandler pd.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pd.PrintPage, AddressOf printDoc_PrintPage
 
         Dim pdg As New System.Windows.Forms.PrintDialog
         pdg.Document = pd
@@ -184,7 +184,7 @@ Public Class mas_rpt_soe_received
     ''' Called once per printed page. Headings, filter and type totals repeat on every page, then
     ''' rows follow from lp onward.
     ''' </summary>
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
         Try
 

@@ -134,18 +134,18 @@ Partial Public Class mas_rpt_soe_shipped
     End Sub
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        AssemblyStatus()
+        printGrid()
 
 
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
         Dim pd As New Drawing.Printing.PrintDocument
 
         pd.DefaultPageSettings.Landscape = True
         pd.DocumentName = Me.Title
 
-        AddHandler pd.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pd.PrintPage, AddressOf printDoc_PrintPage
 
         Dim printDiag As New Windows.Forms.PrintDialog
         printDiag.Document = pd
@@ -159,7 +159,7 @@ Partial Public Class mas_rpt_soe_shipped
 
         End If
     End Sub
-    Private Sub assyS_PrintPage(ByVal sender As Object, _
+    Private Sub printDoc_PrintPage(ByVal sender As Object, _
         ByVal e As Drawing.Printing.PrintPageEventArgs)
 
         Dim font As Drawing.Font

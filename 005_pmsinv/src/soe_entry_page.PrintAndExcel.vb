@@ -47,7 +47,7 @@ Partial Public Class soe_entry_page
             standardPrint(False)
         ElseIf tb.Name.ToString = "TabPageCurrentOrders" Then
             If dgvAcknowledgedOrders.Rows.Count = 0 Then Exit Sub
-            AssemblyStatus()                'standard printing cannot have multi columns with text warping
+            printGrid()                'standard printing cannot have multi columns with text warping
         ElseIf tb.Name.ToString = "TabPageOrderHistory" Then
             printheader = "Sales Order History"
             printheader2 = "Account: " + dtIndex.Rows(rvIndex).Item("AccountName") + "    " + lblStatus.Text

@@ -406,13 +406,13 @@ Partial Public Class soe_entry_page
     ''' <summary>
     ''' Prints the sales order status report in landscape, after the user picks a printer.
     ''' </summary>
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         ' method to get printer and print objects method details
         Dim printDoc2 As New PrintDocument
         printDoc2.DefaultPageSettings.Landscape = True
         printDoc2.DocumentName = "Sales Orders Status"
         ' dialog.  suffix to  PrintPage  with same prefix
-        AddHandler printDoc2.PrintPage, AddressOf assyS_PrintPage
+        AddHandler printDoc2.PrintPage, AddressOf printDoc_PrintPage
         Dim prn2 As New PrintDialog
         prn2.Document = printDoc2
         Dim dlgResult As DialogResult = prn2.ShowDialog()

@@ -17,7 +17,7 @@ Partial Public Class soe_entry_page
 
 #End Region
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Dim font12cn As Font
         Dim i, j As Integer
         Dim fontHead As Font

@@ -173,11 +173,11 @@ Public Class soe_main_page
             Exit Sub
 
         End If
-        AssemblyStatus()
+        printGrid()
 
     End Sub
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
 
         Dim pd As New System.Drawing.Printing.PrintDocument()
@@ -186,7 +186,7 @@ Public Class soe_main_page
         Dim myTab As TabItem = CType(TabControl1.SelectedItem, TabItem)
         pd.DocumentName = myTab.Header.ToString
 
-        AddHandler pd.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pd.PrintPage, AddressOf printDoc_PrintPage
 
         Dim pdialog As New System.Windows.Forms.PrintDialog
         pdialog.Document = pd
@@ -200,7 +200,7 @@ Public Class soe_main_page
 
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         '-------------------------------------------------------------
         'This proc prints  highlighted row or entire recordset
         '-------------------------------------------------------------

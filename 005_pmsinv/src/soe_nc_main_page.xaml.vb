@@ -151,15 +151,15 @@ Public Class soe_nc_main_page
         If dgv1.Rows.Count = 0 Then
             Exit Sub
         End If
-        AssemblyStatus()
+        printGrid()
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim pd As New System.Drawing.Printing.PrintDocument
         pd.DefaultPageSettings.Landscape = True
         Dim tbSel As TabItem = TabControl1.SelectedItem
         ' The tab's Name, not its Header, becomes the print job name.
         pd.DocumentName = tbSel.Name.ToString
-        AddHandler pd.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pd.PrintPage, AddressOf printDoc_PrintPage
 
         Dim ppdiag As New System.Windows.Forms.PrintDialog
         ppdiag.Document = pd
@@ -176,7 +176,7 @@ Public Class soe_nc_main_page
             pd.Print()
         End If
     End Sub
-    Private Sub assyS_PrintPage(ByVal sender As Object, _
+    Private Sub printDoc_PrintPage(ByVal sender As Object, _
                              ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Dim pFont As New System.Drawing.Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)

@@ -144,21 +144,21 @@ Public Class soe_rpt_cash_sales_page
     End Sub
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        AssemblyStatus()
+        printGrid()
 
 
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
-        Dim assyS As New System.Drawing.Printing.PrintDocument
-        assyS.DefaultPageSettings.Landscape = True
+        Dim printDoc As New System.Drawing.Printing.PrintDocument
+        printDoc.DefaultPageSettings.Landscape = True
 
-        assyS.DocumentName = Title
+        printDoc.DocumentName = Title
 
-        AddHandler assyS.PrintPage, AddressOf assyS_PrintPage
+        AddHandler printDoc.PrintPage, AddressOf printDoc_PrintPage
 
         Dim sdlg As New System.Windows.Forms.PrintDialog
-        sdlg.Document = assyS
+        sdlg.Document = printDoc
 
         Dim sdhb As System.Windows.Forms.DialogResult
 
@@ -169,13 +169,13 @@ Public Class soe_rpt_cash_sales_page
             ' the page number. Both must restart at 0 for each print job.
             lp = 0
             pc = 0
-            assyS.Print()
+            printDoc.Print()
 
         End If
 
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
 
             Dim stdFont As New System.Drawing.Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)

@@ -125,14 +125,14 @@ Partial Public Class soe_rpt_shipmethods
     End Sub
 
     Private Sub btnPrintDatatable_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        AssemblyStatus()
+        printGrid()
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim pd As New System.Drawing.Printing.PrintDocument
         pd.DefaultPageSettings.Landscape = False
         pd.DocumentName = Me.Title
 
-        AddHandler pd.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pd.PrintPage, AddressOf printDoc_PrintPage
         Dim pdi As New System.Windows.Forms.PrintDialog
         pdi.Document = pd
         Dim res As System.Windows.Forms.DialogResult = pdi.ShowDialog()
@@ -145,7 +145,7 @@ Partial Public Class soe_rpt_shipmethods
             pd.Print()
         End If
     End Sub
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Dim titleFont As New Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)
             Dim comFont As New Font("Arial", 10)

@@ -162,13 +162,13 @@ Public Partial Class soe_rpt_sum_page
     'print datatable
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        AssemblyStatus()
+        printGrid()
 
 
     End Sub
     '    ----------------------------------- Print sales summaries ---------------------------------------
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
         Dim printDoc As New PrintDocument
         printDoc.DefaultPageSettings.Landscape = False
@@ -178,7 +178,7 @@ Public Partial Class soe_rpt_sum_page
         seTab = DirectCast(TabControlCompany.SelectedItem, TabItem)
 
         printDoc.DocumentName = Me.Title
-        AddHandler printDoc.PrintPage, AddressOf assyS_PrintPage
+        AddHandler printDoc.PrintPage, AddressOf printDoc_PrintPage
 
         dlg = New Forms.PrintDialog
         dlg.Document = printDoc
@@ -196,7 +196,7 @@ Public Partial Class soe_rpt_sum_page
 
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Dim hdrfnt As Font = New Font("Times New Roman", 14, FontStyle.Bold)
             Dim prnfont As Font = New Font("Arial", 10)
