@@ -70,17 +70,17 @@ Public Class frmOperationsCentreSubAssyDialog
     End Sub
 
     Private Sub cmdPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrint.Click
-        ' dt is shared with assyS_PrintPage, so it is taken from the grid just before printing.
+        ' dt is shared with printDoc_PrintPage, so it is taken from the grid just before printing.
         dt = CType(dgSubAssemblyItems.DataSource, DataTable)
         ' With no table or no rows, the print dialog is never shown.
         If dt Is Nothing OrElse dt.Rows.Count = 0 Then Exit Sub
-        AssemblyStatus()
+        printGrid()
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim printD As New System.Drawing.Printing.PrintDocument
         printD.DefaultPageSettings.Landscape = False
         printD.DocumentName = "Raw Materials"
-        AddHandler printD.PrintPage, AddressOf assyS_PrintPage
+        AddHandler printD.PrintPage, AddressOf printDoc_PrintPage
         Dim printDlg As New Windows.Forms.PrintDialog
         printDlg.Document = printD
         Dim result As DialogResult = printDlg.ShowDialog()
@@ -95,7 +95,7 @@ Public Class frmOperationsCentreSubAssyDialog
     End Sub
     Dim dt As New DataTable
     Dim lp, pc As Integer
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As Drawing.Printing.PrintPageEventArgs)
         Try
             Using fontM As New System.Drawing.Font("Times New Roman", 14, FontStyle.Bold), _
             font As New System.Drawing.Font("Arial", 10), _

@@ -292,7 +292,7 @@ Public Class frmViewDeliveries
         PS.DocumentName = "Deliveries"
         ' PrintPage is raised once per page until HasMorePages is False. lp and pc hold the
         ' position between calls.
-        AddHandler PS.PrintPage, AddressOf assyS_PrintPage
+        AddHandler PS.PrintPage, AddressOf printDoc_PrintPage
 
         Dim PDialog As New PrintDialog
         PDialog.Document = PS
@@ -304,7 +304,7 @@ Public Class frmViewDeliveries
         End If
 
     End Sub
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Dim dtPrint As New DataTable
             dtPrint = CType(dgDailyPurchasing.DataSource, DataTable)

@@ -272,15 +272,15 @@ Class prod_main_page
         ' Rows exist only when columns exist, so the column divisor used in printing is at least
         ' one.
         If dgv1.Rows.Count = 0 Then Exit Sub
-        AssemblyStatus()
+        printGrid()
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
 
         Dim pd As New PrintDocument
         pd.DefaultPageSettings.Landscape = False
         Dim ti As TabItem = TabControl1.SelectedItem
         pd.DocumentName = ti.Name.ToString
-        AddHandler pd.PrintPage, AddressOf assyS_PrintPage
+        AddHandler pd.PrintPage, AddressOf printDoc_PrintPage
         Dim ppdCost As New Windows.Forms.PrintDialog
         ppdCost.Document = pd
         Dim dr As Windows.Forms.DialogResult = ppdCost.ShowDialog
@@ -297,7 +297,7 @@ Class prod_main_page
     ''' Called once per page for as long as HasMorePages is set True. If drawing throws,
     ''' HasMorePages stays False and the job ends after this page.
     ''' </summary>
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
         Dim cnt As Integer
         Dim font1 As System.Drawing.Font

@@ -53,15 +53,15 @@ Partial Public Class prod_rpt_rejects_win_dlg
     End Sub
 
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        AssemblyStatus()
+        printGrid()
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim p1 As New Printing.PrintDocument
 
         p1.DefaultPageSettings.Landscape = False
 
         p1.DocumentName = Me.Title
-        AddHandler p1.PrintPage, AddressOf assyS_PrintPage
+        AddHandler p1.PrintPage, AddressOf printDoc_PrintPage
 
         Dim PrintDialog1 As New PrintDialog
         PrintDialog1.Document = p1
@@ -77,7 +77,7 @@ Partial Public Class prod_rpt_rejects_win_dlg
             p1.Print()
         End If
     End Sub
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
         Try
             Dim mFont As New Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)

@@ -146,25 +146,25 @@ Class pur_list_full_page
     Private Sub btnPrintDatatable_Click(sender As Object, e As EventArgs)
         ' An empty grid prints nothing, so there is no page with headers only.
         If dgv1.Rows.Count = 0 Then Exit Sub
-        AssemblyStatus()
+        printGrid()
     End Sub
 
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         ' A new PrintDocument per job means the PrintPage handler is attached exactly once.
-        Dim assyS As New PrintDocument
-        assyS.DefaultPageSettings.Landscape = True
-        With assyS
+        Dim printDoc As New PrintDocument
+        printDoc.DefaultPageSettings.Landscape = True
+        With printDoc
             Dim mtab As TabItem = TabControlCompany.SelectedItem
             .DocumentName = Me.Title
-            AddHandler assyS.PrintPage, AddressOf assyS_PrintPage
+            AddHandler printDoc.PrintPage, AddressOf printDoc_PrintPage
             Dim printDlg As New System.Windows.Forms.PrintDialog
-            printDlg.Document = assyS
+            printDlg.Document = printDoc
             Dim dlgResult As DialogResult = printDlg.ShowDialog
             If dlgResult = Windows.Forms.DialogResult.OK Then
                 ' Reset only when the user confirms. A cancelled dialog leaves the counters as
                 ' they were.
                 lp = 0 : pc = 0
-                assyS.Print()
+                printDoc.Print()
             End If
         End With
 
@@ -174,7 +174,7 @@ Class pur_list_full_page
     ''' Called once per page. It prints rows from lp onward and sets HasMorePages until lp reaches
     ''' the row count.
     ''' </summary>
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
         Try
             Dim fHead As New Font("Times New Roman", 14, FontStyle.Bold)
             Dim fHead1 As New Font("Arial", 10)

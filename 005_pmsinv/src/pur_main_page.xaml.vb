@@ -142,14 +142,14 @@ Partial Public Class pur_main_page
 
         If dgv1.Rows.Count = 0 Then Exit Sub
 
-        AssemblyStatus()
+        printGrid()
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim pdoc As New System.Drawing.Printing.PrintDocument
         pdoc.DefaultPageSettings.Landscape = False
         Dim tabI As TabItem = TabControl1.SelectedItem
         pdoc.DocumentName = tabI.Header.ToString
-        AddHandler pdoc.PrintPage, AddressOf Me.assyS_PrintPage
+        AddHandler pdoc.PrintPage, AddressOf Me.printDoc_PrintPage
         Dim dlgSettings As New System.Windows.Forms.PrintDialog()
         dlgSettings.Document = pdoc
 
@@ -161,7 +161,7 @@ Partial Public Class pur_main_page
         End If
     End Sub
 
-    Private Sub assyS_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
 
 

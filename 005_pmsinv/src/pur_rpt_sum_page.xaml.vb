@@ -121,14 +121,14 @@ Partial Public Class pur_rpt_sum_page
     End Sub
 
     Private Sub btnPrintDatatable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Call AssemblyStatus()
+        Call printGrid()
     End Sub
-    Private Sub AssemblyStatus()
+    Private Sub printGrid()
         Dim prd As New PrintDocument
         prd.DefaultPageSettings.Landscape = False
         Dim ti As TabItem = CType(TabControlCompany.SelectedItem, TabItem)
         prd.DocumentName = Me.Title
-        AddHandler prd.PrintPage, New PrintPageEventHandler(AddressOf assyS_PrintPage)
+        AddHandler prd.PrintPage, New PrintPageEventHandler(AddressOf printDoc_PrintPage)
         Dim dialog As New System.Windows.Forms.PrintDialog
         dialog.Document = prd
         If dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
@@ -139,7 +139,7 @@ Partial Public Class pur_rpt_sum_page
             prd.Print()
         End If
     End Sub
-    Private Sub assyS_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub printDoc_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Dim font As New System.Drawing.Font("Times New Roman", 14, System.Drawing.FontStyle.Bold)
             Dim td As New System.Drawing.Font("Arial", 10)
