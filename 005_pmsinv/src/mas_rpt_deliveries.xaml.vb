@@ -161,17 +161,17 @@ Partial Public Class mas_rpt_deliveries
     Private Sub printGrid()
 
 
-        Dim prnAssyStatus As New PrintDocument
-        prnAssyStatus.DefaultPageSettings.Landscape = True
-        prnAssyStatus.DocumentName = Title
+        Dim printDoc As New PrintDocument
+        printDoc.DefaultPageSettings.Landscape = True
+        printDoc.DocumentName = Title
 
 
-        AddHandler prnAssyStatus.PrintPage, AddressOf printDoc_PrintPage
+        AddHandler printDoc.PrintPage, AddressOf printDoc_PrintPage
 
 
         Dim prdlg As New PrintDialog()
 
-        prdlg.Document = prnAssyStatus
+        prdlg.Document = printDoc
 
         Dim res As DialogResult
 
@@ -180,7 +180,7 @@ Partial Public Class mas_rpt_deliveries
         If res = System.Windows.Forms.DialogResult.OK Then
             lp = 0
             pc = 0
-            prnAssyStatus.Print()
+            printDoc.Print()
 
         End If
 
