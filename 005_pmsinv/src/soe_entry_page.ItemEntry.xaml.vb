@@ -273,7 +273,7 @@ Partial Public Class soe_entry_page
     ''' Bad quantity, discount or price input cancels the edit. A negative quantity is rejected and
     ''' zero is accepted.
     ''' </summary>
-    Private Sub dgvGredit_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgvPreview.CellValidating
+    Private Sub dgvPreview_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgvPreview.CellValidating
         dgvPreview.Rows(e.RowIndex).ErrorText = ""
         If dgvPreview.Columns(e.ColumnIndex).Name = "OrderQty" Then
             Dim qty As Integer

@@ -874,7 +874,7 @@ Public Class soe_nc_quote_entry_page
     End Sub
 
 
-    Private Sub dgvGredit_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) _
+    Private Sub dgvPreview_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) _
         Handles dgvPreview.CellValidating
         ' validates cell contents before updating - only accep allowable values    
 

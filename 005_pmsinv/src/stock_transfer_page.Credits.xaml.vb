@@ -457,7 +457,7 @@ Partial Public Class stock_transfer_page
         setTextPositionImport()
     End Sub
 
-    Private Sub dgvGredit_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgvCredit.CellValidating
+    Private Sub dgvCredit_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgvCredit.CellValidating
         dgvCredit.Rows(e.RowIndex).ErrorText = ""
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         ' This handler sets ErrorText only and never sets e.Cancel, so the edited value is still

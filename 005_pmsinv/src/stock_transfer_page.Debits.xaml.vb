@@ -629,7 +629,7 @@ Partial Public Class stock_transfer_page
             ErrorMsgWrite.WriteMsg(msg, ex.Message, True)
         End Try
     End Sub
-    Private Sub dgvGredit_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvDebit.CellEndEdit
+    Private Sub dgvDebit_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvDebit.CellEndEdit
 
     End Sub
 
