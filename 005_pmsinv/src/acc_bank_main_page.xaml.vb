@@ -504,6 +504,11 @@ Partial Public Class acc_bank_main_page
                     End If
                 Next
                 dtGLBankFilter.AcceptChanges()
+            Else
+                For Each r As DataRow In dtIndex.Rows
+                    dtGLBankFilter.ImportRow(r)
+                Next
+                dtGLBankFilter.AcceptChanges()
             End If
             Dim count As Integer
             For count = 0 To dtGLBankFilter.Rows.Count - 1
