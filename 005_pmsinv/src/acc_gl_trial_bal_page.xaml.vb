@@ -854,22 +854,25 @@ Public Class acc_gl_trial_bal_page
                 ' above. r is set just before that row, so the section starts whole on the next
                 ' page. Example: with an H1 at row 10 and an overflow at row 13, rows 13, 12, 11
                 ' and 10 are removed, r becomes 9, and the For loop resumes at row 10 on the new
-                ' page.
+                ' page. The search stops at the row after this page's first row (table row 0 is
+                ' the currency row); with no H1 or NP there, as in a section longer than a page,
+                ' only row r is removed and moves to the next page.
                 If rptTable.Top + rptTable.Height + 20 > convertedY Then
-                    ' Each step back removes one table row for one data row, which keeps table
-                    ' rows and data rows in step. Row 0 is never examined.
-                    For ix = r To 1 Step -1
+                    Dim hx As Integer = r
+                    For ix = r To r - rptTable.Rows.Size + 3 Step -1
                         If dtPreview.Rows(ix)("Tag") = "H1" Then
-                            r = ix - 1
-                            rptTable.Rows.Remove(rptTable.Rows.Size - 1)
+                            hx = ix
                             Exit For
                         ElseIf dtPreview.Rows(ix)("Tag") = "NP" Then
-                            r = ix - 1
-                            rptTable.Rows.Remove(rptTable.Rows.Size - 1)
+                            hx = ix
                             Exit For
                         End If
+                    Next
+                    ' One table row is removed for each data row from r back to hx.
+                    For ix = r To hx Step -1
                         rptTable.Rows.Remove(rptTable.Rows.Size - 1)
                     Next
+                    r = hx - 1
                     rptTable.DropLayout()
 
                     rptTable.Width = 540
@@ -1100,23 +1103,26 @@ Public Class acc_gl_trial_bal_page
                 ' NETASSETS or WORKINGCAPITAL row, which moves to the next page together with the
                 ' rows after it.
                 If rptTable.Top + rptTable.Height + 20 > convertedY Then
-                    ' One table row is removed per data row walked back; row 0 is never examined.
-                    For ix = r To 1 Step -1
+                    ' The search stops at the row after this page's first row; with no section
+                    ' start there, only row r moves to the next page.
+                    Dim hx As Integer = r
+                    For ix = r To r - rptTable.Rows.Size + 3 Step -1
                         If dtPreview.Rows(ix)("Tag") = "H1" Then
-                            r = ix - 1
-                            rptTable.Rows.Remove(rptTable.Rows.Size - 1)
+                            hx = ix
                             Exit For
                         ElseIf dtPreview.Rows(ix)("Tag") = "NETASSETS" Then
-                            r = ix - 1
-                            rptTable.Rows.Remove(rptTable.Rows.Size - 1)
+                            hx = ix
                             Exit For
                         ElseIf dtPreview.Rows(ix)("Tag") = "WORKINGCAPITAL" Then
-                            r = ix - 1
-                            rptTable.Rows.Remove(rptTable.Rows.Size - 1)
+                            hx = ix
                             Exit For
                         End If
+                    Next
+                    ' One table row is removed for each data row from r back to hx.
+                    For ix = r To hx Step -1
                         rptTable.Rows.Remove(rptTable.Rows.Size - 1)
                     Next
+                    r = hx - 1
                     rptTable.DropLayout()
 
                     rptTable.Width = 540
