@@ -274,6 +274,9 @@ ByVal e As System.EventArgs) Handles btnPrevious.Click
             MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
+        If Not Per.verifyPermission("CURR2") Then
+            Exit Sub
+        End If
         Dim resp As String
         resp = MessageBox.Show("Remove selected currency. ", Me.Text, MessageBoxButtons.OKCancel, _
         MessageBoxIcon.Question)
