@@ -174,7 +174,7 @@ Public Class frmMasOEConfQuoteDLG
 
             objOF = Activator.GetObject(GetType(IorderEntry), locationURI)
             objOF.insertQuotation(m_dtWorkOrderLines, m_AccountID, CInt(cmbShipMethod.SelectedValue), m_addressID, _
-            QuotationID, txtNewQuotationName.Text, 1, My.Settings.UserID, m_UserS)
+            QuotationID, txtNewQuotationName.Text, If(cmbStatus.SelectedIndex = 1, 16, 1), My.Settings.UserID, m_UserS)
 
         Catch ex As Exception
             Dim strEMessage As String = Me.Text + " , Error  - unable to save Quotation details. "
@@ -213,6 +213,8 @@ Public Class frmMasOEConfQuoteDLG
         Catch ex As Exception
         End Try
 
+        ' Closed without a save (the title bar's close): the caller must keep its lines.
+        If DialogResult <> DialogResult.OK Then cancel = True
         DialogResult = DialogResult.OK
     End Sub
 
