@@ -675,6 +675,9 @@ Public Class frmproCompletedDLG
 
     Private Sub cmdUpdateBuildBuy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdateBuildBuy.Click
 
+        ' The rule picked must differ from the order's own; the same rule would only reset the job.
+        If CStr(cmbBuildBuy.SelectedItem) = BuildBuyRule Then Exit Sub
+
         Dim msg As String = MessageBox.Show("Change order Build - Buy designation?", Me.Text, MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
         If msg = DialogResult.OK Then
 
