@@ -109,7 +109,7 @@ Public Class frmInvSTW
         ' unchanged.
         For iLoop = 0 To dtItemLocation.Rows.Count - 1
             If dtItemLocation.Rows(iLoop)("StoreLocation") = ToLocation Then
-                ListBoxFrom.SelectedIndex = iLoop
+                ListBoxTo.SelectedIndex = iLoop
             End If
         Next
     End Sub
@@ -119,7 +119,7 @@ Public Class frmInvSTW
 
         For iLoop = 0 To dtItemLocation.Rows.Count - 1
             If dtItemLocation.Rows(iLoop)("Location") = FrmLocation Then
-                ListBoxTo.SelectedIndex = iLoop
+                ListBoxFrom.SelectedIndex = iLoop
             End If
         Next
     End Sub
