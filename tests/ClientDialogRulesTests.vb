@@ -304,6 +304,26 @@ Public Class ClientDialogRulesTests
     End Sub
 
     <Fact>
+    Public Sub CurrencyIsRemovedOnlyWithTheUpdatePermission()
+        PermissionsTests.PermissionsServer.Register()
+        Dim s As Object = clientSettings()
+        Try
+            s("UserType") = 2
+            Using drv As New WinFormsDriver, dlg As New frmCurrency
+                dlg.UserID = 2
+                dlg.UserS = "user"
+                drv.Show(dlg)
+                Dim loadErrors As Integer = drv.Messages.Count
+                Assert.True(dlg.loadUserPer(12))
+                drv.Click(dlg, "btnDeleteContract")
+                Assert.Equal({"You do not have permission to do this action.(4)"}, drv.Messages.Skip(loadErrors))
+            End Using
+        Finally
+            s("UserType") = 0
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub StockCreditHandsBackTheChosenLocationAndTransactionType()
         Dim locations As DataTable = table("PlantName,Location,LocationCode,Qty:Int32", New Object() {"Main", "A-01", "BIN1", 5}, New Object() {"Main", "B-02", "BIN2", 0})
         Using drv As New WinFormsDriver, dlg As New frmStockCreditWindow
@@ -377,6 +397,21 @@ Public Class ClientDialogRulesTests
             Dim loadErrors As Integer = drv.Messages.Count
             drv.Click(dlg, "btnAllocate")
             Assert.Equal({"Reserve this Qty?", "No free stock is available"}, drv.Messages.Skip(loadErrors))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TransferGoesToTheLocationTheCallerPresets()
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As New frmInvSTW
+            ServerDoor.Answers("rem_gen.IInventoryForm.loadLocations") = table("PlantName,Location,StoreLocation,LocationCode,Qty:Int32",
+                New Object() {"Main", "A-01", "A-01", "BIN1", 5}, New Object() {"Main", "B-02", "B-02", "BIN2", 0})
+            dlg.ItemNumber = "BOLT-6"
+            dlg.UserS = "user"
+            dlg.dsValueRangeCache = cache(5, transactionTypes())
+            drv.Show(dlg)
+            dlg.setTOLocation("B-02")
+            Assert.Equal(0, CType(drv.Find(dlg, "ListBoxFrom"), ListBox).SelectedIndex)
+            Assert.Equal(1, CType(drv.Find(dlg, "ListBoxTo"), ListBox).SelectedIndex)
         End Using
     End Sub
 
@@ -623,6 +658,30 @@ Public Class ClientDialogRulesTests
     End Sub
 
     <Fact>
+    Public Sub QuotationIsSavedWithThePickedStatusAndClosingUnsavedKeepsTheLines()
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As New frmMasOEConfQuoteDLG
+            ServerDoor.Answers("rem_gen.IorderEntry.oeQuotationIDget") = 42
+            ServerDoor.Answers("rem_gen.IorderEntry.insertQuotation") = Nothing
+            dlg.UserS = "user"
+            dlg.OrderLines = table("ItemNumber,LeadTime:Int32", New Object() {"BOLT-6", 3})
+            dlg.dsoeAttributesCache = cache(1, shipMethods())
+            dlg.ShipMethodID = 2
+            drv.Show(dlg)
+            drv.Find(dlg, "txtTimeRequired").Text = "1430"
+            CType(drv.Find(dlg, "cmbStatus"), ComboBox).SelectedIndex = 1
+            drv.Click(dlg, "cmdSaveAsQuotation")
+            Assert.Equal(16, CInt(ServerDoor.Sent("rem_gen.IorderEntry.insertQuotation")(6)))
+        End Using
+        Using drv As New WinFormsDriver, dlg As New frmMasOEConfQuoteDLG
+            dlg.dsoeAttributesCache = cache(1, shipMethods())
+            drv.Show(dlg)
+            dlg.Close()
+            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            Assert.True(dlg.cancel)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SalesOrderIsNotNumberedWhenTheServerGivesNoSalesRefAndExitAsksFirst()
         Dim lines As DataTable = table("ItemNumber,LeadTime:Int32,WorkOrder", New Object() {"BOLT-6", 3, Nothing}, New Object() {"NUT-6", 7, Nothing})
         Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Beltevex\OE8").SetValue("filepath", IO.Path.GetTempPath())
@@ -814,6 +873,24 @@ Public Class ClientDialogRulesTests
             drv.Click(dlg, "btnCloseOrder")
             Assert.Equal({"Qty greater then order qty. Credit to Stock Anyway?", "You do not have permission for this"}, drv.Messages)
             Assert.Equal(DialogResult.None, dlg.DialogResult)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BuildBuyIsNotResetToTheRuleTheOrderAlreadyHas()
+        Using door As IDisposable = ServerDoor.Open(), drv As New WinFormsDriver, dlg As New frmproCompletedDLG
+            ServerDoor.Answers("rem_gen.IplanningUpdates.JobNoUpdateBuildBuy") = Nothing
+            dlg.dsAttributesCache = cache(8, table("Both,TypeID:Int32"))
+            dlg.UserS = "user"
+            dlg.JobNo = "W100"
+            dlg.BuildBuyRule = "Build"
+            drv.Show(dlg)
+            drv.Click(dlg, "btnUpdateBuildBuy")
+            Assert.False(dlg.selectionBuildBuy)
+            CType(drv.Find(dlg, "cmbBuildBuy"), ComboBox).SelectedIndex = 1
+            drv.Click(dlg, "btnUpdateBuildBuy")
+            Assert.True(dlg.selectionBuildBuy)
+            Assert.Equal("Buy", dlg.ReturnBuildBuy)
         End Using
     End Sub
 

@@ -19,6 +19,8 @@ Public Class ServerDoor
     Implements IServerChannelSinkProvider, IServerChannelSink
 
     Public Shared ReadOnly Answers As New Dictionary(Of String, Object)
+    ''' <summary>The arguments of the last answered call, by the same key.</summary>
+    Public Shared ReadOnly Sent As New Dictionary(Of String, Object())
     Private Shared ReadOnly port As New Lazy(Of Integer)(AddressOf register)
     Private nextProvider As IServerChannelSinkProvider
     Private nextSink As IServerChannelSink
@@ -59,6 +61,7 @@ Public Class ServerDoor
             clientSettings("ConnectProtocol") = protocol
             clientSettings("ConnectPort") = before
             Answers.Clear()
+            Sent.Clear()
         End Sub
     End Class
 
@@ -66,6 +69,7 @@ Public Class ServerDoor
         Dim mcall As IMethodCallMessage = CType(requestMsg, IMethodCallMessage)
         Dim answer As Object = Nothing
         If Answers.TryGetValue(mcall.TypeName.Split(","c)(0) & "." & mcall.MethodName, answer) Then
+            Sent(mcall.TypeName.Split(","c)(0) & "." & mcall.MethodName) = mcall.Args
             responseMsg = New ReturnMessage(answer, Nothing, 0, Nothing, mcall)
             Return ServerProcessing.Complete
         End If
