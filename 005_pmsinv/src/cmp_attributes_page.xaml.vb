@@ -395,13 +395,11 @@ Partial Public Class cmp_attribues_page
                     End If
 
                 Next i
-                ' The cache is cleared before the insert, so the next loadPage refetches even when
-                ' the insert fails and this handler exits early.
-                dsAttributesCache.Tables.Clear() ''force reload
 
                 If adminAttributeInsert(txtSelectedItem.Text, "item_type") = False Then
                     Exit Sub
                 End If
+                dsAttributesCache.Tables.Clear() ''force reload
 
 
             ElseIf tabName = "TabPageShipmentMethods" Then
@@ -426,10 +424,10 @@ Partial Public Class cmp_attribues_page
                     Exit Sub
                 End If
 
-                dsOeCache.Tables.Clear()  ''force reload
                 If adminAttributeInsert(txtSelectedItem.Text, "ship_method", txt2.Text) = False Then
                     Exit Sub
                 End If
+                dsOeCache.Tables.Clear()  ''force reload
 
 
             ElseIf tabName = "TabPageMaterial" Then
@@ -444,11 +442,11 @@ Partial Public Class cmp_attribues_page
                         Exit Sub
                     End If
                 Next i
-                dsAttributesCache.Tables.Clear()
 
                 If adminAttributeInsert(txtSelectedItem.Text, "item_material") = False Then
                     Exit Sub
                 End If
+                dsAttributesCache.Tables.Clear()
 
             ElseIf tabName = "TabPageCustomerRegion" Then
 
@@ -464,11 +462,11 @@ Partial Public Class cmp_attribues_page
                         Exit Sub
                     End If
                 Next i
-                dsCustTypeStatus.Tables.Clear()
 
                 If adminAttributeInsert(txtSelectedItem.Text, "cust_regions") = False Then
                     Exit Sub
                 End If
+                dsCustTypeStatus.Tables.Clear()
 
             ElseIf tabName = "TabPageProduction" Then
                 If txt2.Text = "" Then
@@ -487,13 +485,13 @@ Partial Public Class cmp_attribues_page
                         Exit Sub
                     End If
                 Next i
-                dsAttributesCache.Tables.Clear()
 
                 ' Job cost types carry no charge, so 0 goes in the value slot and the code goes in
                 ' the Code slot.
                 If adminAttributeInsert(txtSelectedItem.Text, "dc_type", 0, txt2.Text) = False Then
                     Exit Sub
                 End If
+                dsAttributesCache.Tables.Clear()
 
 
             ElseIf tabName = "TabPageEquipment" Then
@@ -773,7 +771,7 @@ Partial Public Class cmp_attribues_page
                         Exit Sub
                     End If
                 Next i
-                ' Unlike the ListBox1 handlers, this clears the cache only after a successful
+                ' As with the ListBox1 handlers, this clears the cache only after a successful
                 ' insert.
                 If adminAttributeInsert(txtSelectedItem2.Text, "cust_type") = False Then
                     Exit Sub
