@@ -427,10 +427,8 @@ Partial Public Class inv_item_status_page
             ' and no message is shown.
             If sa + sf > 0 Then ok = False
             If dsDetails.Tables.Count > 0 Then
-                If dsDetails.Tables(1).Rows.Count > 0 Then
-                    If dsDetails.Tables(0).Rows.Count > 0 Then
-                        If dsDetails.Tables(0).Rows(0)("OnOrder") > 0 Then ok = False
-                    End If
+                If dsDetails.Tables(0).Rows.Count > 0 Then
+                    If dsDetails.Tables(0).Rows(0)("OnOrder") > 0 Then ok = False
                 End If
 
             End If
