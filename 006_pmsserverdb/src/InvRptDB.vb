@@ -120,7 +120,7 @@ Public Class InvRptDB
 
             ElseIf rpttype = "backordersbuy" Then
 
-                sp = "Select isnull(ty.ItemType,'n.a.') as Category, ar.ItemNumber,inv.ItemDesc as [Description],sum(ar.OrderQty) as [Total Qty], convert(decimal(19,4),sum(ar.OrderQty*isnull(ar.UnitPrice,0)/isnull(cp.CurrencyID,1.0))) as [Item Value] " _
+                sp = "Select isnull(ty.ItemType,'n.a.') as Category, ar.ItemNumber,inv.ItemDesc as [Description],sum(ar.OrderQty) as [Total Qty], convert(decimal(19,4),sum(ar.OrderQty*isnull(ar.UnitPrice,0)/isnull(cp.ConversionRate,1.0))) as [Item Value] " _
                      & " from pro_cur ar  " _
                      & " join  inv_in inv on ar.ItemNumber=inv.ItemNumber  " _
                      & " left join inv_ty ty on inv.ItemTypeID=ty.ItemTypeID " _
