@@ -714,14 +714,17 @@ GO
 -- ---------------------------------------------------------------------------------- bills of materials
 
 -- The child items of an assembly, with each child's item type (Category), level (Bom), material
--- and whether it is built or bought, by name as the assembly page shows them.
+-- and whether it is built or bought, by name as the assembly page shows them. With ShowChildCosts 0
+-- the child costs (UnitValue, Value) are hidden as 0.
 CREATE PROCEDURE bm_assy
-    @ItemNumber varchar(30)
+    @ItemNumber varchar(30),
+    @ShowChildCosts int
 AS
 SET NOCOUNT ON
 SELECT b.ItemNumber, isnull(ty.ItemType, 'n.a.') AS Category, b.ChildItem, isnull(c.ItemDesc, '') AS Description, b.Qty,
        isnull(lv.Levels, '') AS Bom, isnull(m.ItemMaterial, 'n.a.') AS Material, isnull(bb.BuildBuy, '') AS BuildBuy,
-       isnull(c.AvgVal, 0) AS UnitValue, isnull(c.AvgVal, 0) * b.Qty AS Value, isnull(c.LevelsID, 1) AS LevelsID,
+       CASE WHEN @ShowChildCosts = 0 THEN 0 ELSE isnull(c.AvgVal, 0) END AS UnitValue,
+       CASE WHEN @ShowChildCosts = 0 THEN 0 ELSE isnull(c.AvgVal, 0) * b.Qty END AS Value, isnull(c.LevelsID, 1) AS LevelsID,
        isnull(c.Unit, 1) AS Unit, isnull(c.UnitDesc, '') AS UnitDesc, b.DateRaised, b.LastUpdated
 FROM bm_prs b
 LEFT JOIN inv_in c ON b.ChildItem = c.ItemNumber
