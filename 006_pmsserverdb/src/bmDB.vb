@@ -45,6 +45,7 @@ Public Class bmDB
         cmd.CommandType = CommandType.StoredProcedure
 
         cmd.Parameters.Add("@ItemNumber", SqlDbType.VarChar, 30).Value = ItemNumber
+        cmd.Parameters.Add("@ShowChildCosts", SqlDbType.Int, 10).Value = ShowChildCosts
         da.SelectCommand = cmd
         Try
             da.Fill(rtnDT)
