@@ -836,7 +836,7 @@ Public Class oeDB
                               "w.ContractNo,w.OrderQty as Qty,convert(decimal(19,4),w.UnitPrice*w.ConversionRate) as UnitPrice,w.StockLocationReference as LotReference,w.InvoiceNo " & _
                               " from ar_oe_lns w  " & _
                               " left join inv_in inv On w.ItemNumber=inv.ItemNumber " & _
-                              " where w.DateShipped between @fromDate and @tillDate and w.AccountID=@AccountID " & _
+                              " where w.DateShipped between @fromDate and @tillDate and w.AccountID=@AccountID and w.ItemOrderTypeID=@OrderTypeID " & _
                               " order by w.WorkOrderID "
 
         myCmd = New SqlCommand(myStr, mySQLConnection)
