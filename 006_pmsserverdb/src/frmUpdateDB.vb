@@ -101,8 +101,7 @@ Public Class frmUpdateDB
     End Sub
     Private Sub updateVersionPro2_3Test(ByVal StandardV As Boolean)
         ' The current database is detached first so that its file and dbName are free to be
-        ' attached again below. A failure here is only logged, and the attach and the script still
-        ' run.
+        ' attached again below. A failure here is logged and stops the update.
         Try 'detach current database
             Dim conn As New Microsoft.Data.SqlClient.SqlConnection(My.Settings.currentDBStr & "TrustServerCertificate=True;")
             Dim serverConnection1 As ServerConnection = New ServerConnection(conn)
@@ -120,9 +119,11 @@ Public Class frmUpdateDB
         Catch ex As SmoException
             Dim message As String = Me.Text & " ,  Unable to detach target database"
             ErrorMsgWrite.WriteMsg(message, ex.Message & ";  " & ex.InnerException.ToString & "", True)
+            Exit Sub
         Catch ex3 As Exception
             Dim message3 As String = Me.Text & " ,  Unable to detach target database"
             ErrorMsgWrite.WriteMsg(message3, ex3.Message.ToString, True)
+            Exit Sub
         End Try
 
 
@@ -153,8 +154,8 @@ Public Class frmUpdateDB
             connection.Open()
             Try
                 ' This re-attaches currentPath\dbName.mdf under dbName. Single-file attach builds
-                ' a new log, so only the .mdf has to exist. A failed attach is logged, and the
-                ' script still runs.
+                ' a new log, so only the .mdf has to exist. A failed attach is logged and stops
+                ' the update before the script.
                 Dim cmdAttach As SqlCommand = New SqlCommand("sp_attach_single_file_db", connection)
                 cmdAttach.CommandType = CommandType.StoredProcedure
                 cmdAttach.Parameters.Add("@dbname", SqlDbType.NVarChar).Value = dbName
@@ -164,9 +165,11 @@ Public Class frmUpdateDB
             Catch ex As SmoException
                 Dim message As String = Me.Text & " ,  Unable to attach target database"
                 ErrorMsgWrite.WriteMsg(message, ex.Message & ";  " & ex.InnerException.ToString & "", True)
+                Exit Sub
             Catch ex3 As Exception
                 Dim message3 As String = Me.Text & " ,  Unable to attach target database"
                 ErrorMsgWrite.WriteMsg(message3, ex3.Message.ToString, True)
+                Exit Sub
             End Try
             Dim command As New SqlCommand
             command.Connection = connection
