@@ -29,12 +29,12 @@ Public Class CopyToClipBoard
                 delimiter = ""
                 For Column = 0 To dt.Columns.Count - 1
                     If dt.Columns(Column).ColumnMapping <> MappingType.Hidden Then
-                        If IsDBNull(dt.Rows(row)(Column)) Then
-                            ' This writes back into the caller's table, so null cells stay empty
-                            ' strings afterwards.
-                            dt.Rows(row)(Column) = ""
+                        Dim s As String = ""
+                        If Not IsDBNull(dt.Rows(row)(Column)) Then
+                            ' A null cell is read as an empty string; the caller's table is left
+                            ' as it is.
+                            s = dt.Rows(row)(Column)
                         End If
-                        Dim s As String = dt.Rows(row)(Column)
                         ' Empty values become "-", so every field holds text.
                         If s = "" Then s = "-"
                         sb.Append(delimiter + s)
