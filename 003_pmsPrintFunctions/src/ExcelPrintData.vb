@@ -42,14 +42,13 @@ Public Class ExcelPrintData
                 cellColumn = 1
                 For Column = 0 To dt.Columns.Count - 1
                     If (dt.Columns(Column).ColumnMapping <> MappingType.Hidden) Then
+                        ' Table row 0 lands in sheet row 7. A null cell is written as an empty
+                        ' string; the caller's table is left as it is.
                         If IsDBNull(dt.Rows(row)(Column)) Then
-                            ' This writes back into the caller's table, so null cells become empty
-                            ' strings there.
-                            dt.Rows(row)(Column) = ""
+                            workSheet.Cells(row + 7, cellColumn) = ""
+                        Else
+                            workSheet.Cells(row + 7, cellColumn) = dt.Rows(row)(Column)
                         End If
-
-                        ' Table row 0 lands in sheet row 7.
-                        workSheet.Cells(row + 7, cellColumn) = dt.Rows(row)(Column)
                         cellColumn += 1
                     End If
                 Next
