@@ -27,6 +27,36 @@ Public Class ExcelPrintDataTests
     End Sub
 
     <Fact>
+    Public Sub CopyToExcelWritesANullNumberAsEmptyAndLeavesTheTable()
+        Dim dt As New DataTable
+        dt.Columns.Add("Qty", GetType(Integer))
+        dt.Rows.Add(DBNull.Value)
+        dt.Rows.Add(7)
+        Using driver As New WinFormsDriver
+            Call New ExcelPrintData().CopyToExcel(dt)
+            Assert.Empty(driver.Messages)
+        End Using
+        Dim sheet As Excel.Worksheet = Excel.Application.Started.Last().Workbooks(1).Worksheets(1)
+        Assert.Equal("", sheet.Cells(7, 1))
+        Assert.Equal(7, sheet.Cells(8, 1))
+        Assert.True(IsDBNull(dt.Rows(0)("Qty")))
+    End Sub
+
+    <Fact>
+    Public Sub CopyToClipboardWritesANullNumberAsADashAndLeavesTheTable()
+        Dim dt As New DataTable
+        dt.Columns.Add("ItemNumber")
+        dt.Columns.Add("Qty", GetType(Integer))
+        dt.Rows.Add("A100", DBNull.Value)
+        dt.Rows.Add("B200", 7)
+        Using driver As New WinFormsDriver
+            Assert.Equal("ItemNumber, Qty" & vbCrLf & "A100, -" & vbCrLf & "B200, 7" & vbCrLf, New CopyToClipBoard().CopyToClipboard(dt))
+            Assert.Empty(driver.Messages)
+        End Using
+        Assert.True(IsDBNull(dt.Rows(0)("Qty")))
+    End Sub
+
+    <Fact>
     Public Sub SaveDataTableWritesEveryRowWithANullNumberAsADash()
         Dim dt As New DataTable
         dt.Columns.Add("ItemNumber")

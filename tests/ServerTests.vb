@@ -1,5 +1,6 @@
 ' The server, 006_pmsserverdb (pms_server_db): the remoting join and the rules of its own that run
 ' without WPF.
+<Collection("WinForms")>
 Public Class ServerTests
     Implements IClassFixture(Of ServerJoin)
 
@@ -34,5 +35,19 @@ Public Class ServerTests
         Next
         Assert.Equal("Jan Feb Mar Apr May Jun Jul Aug Sep Oct Nov Dec", String.Join(" ", names))
         Assert.Equal("", pms_server_db.glPeriods.returnMonthNameShort(13))
+    End Sub
+
+    ' No SQL Server runs here, so the current database cannot be detached: the update stops there,
+    ' with no attach of the previous version and no update status.
+    <Fact>
+    Public Sub DatabaseUpdateStopsWhenTheCurrentDatabaseCannotBeDetached()
+        Using drv As New WinFormsDriver, f As New pms_server_db.frmUpdateDB
+            drv.Show(f)
+            CType(drv.Find(f, "cmbdbVersions"), System.Windows.Forms.ComboBox).SelectedIndex = 0
+            drv.Click(f, "cmdPrevVerRunUpdate")
+            Assert.Equal(2, drv.Messages.Count)
+            Assert.Contains("Unable to detach target database", drv.Messages(1))
+            Assert.Equal("", drv.Find(f, "txtUpdateStatus").Text)
+        End Using
     End Sub
 End Class
