@@ -68,8 +68,9 @@ Public Class ServerDoor
     Public Function ProcessMessage(ByVal sinkStack As IServerChannelSinkStack, ByVal requestMsg As IMessage, ByVal requestHeaders As ITransportHeaders, ByVal requestStream As Stream, ByRef responseMsg As IMessage, ByRef responseHeaders As ITransportHeaders, ByRef responseStream As Stream) As ServerProcessing Implements IServerChannelSink.ProcessMessage
         Dim mcall As IMethodCallMessage = CType(requestMsg, IMethodCallMessage)
         Dim answer As Object = Nothing
-        If Answers.TryGetValue(mcall.TypeName.Split(","c)(0) & "." & mcall.MethodName, answer) Then
-            Sent(mcall.TypeName.Split(","c)(0) & "." & mcall.MethodName) = mcall.Args
+        Dim key As String = mcall.TypeName.Split(","c)(0) & "." & mcall.MethodName
+        If Answers.TryGetValue(key, answer) Then
+            Sent(key) = mcall.Args
             responseMsg = New ReturnMessage(answer, Nothing, 0, Nothing, mcall)
             Return ServerProcessing.Complete
         End If

@@ -503,13 +503,12 @@ Partial Public Class acc_bank_main_page
                         dtGLBankFilter.ImportRow(r)
                     End If
                 Next
-                dtGLBankFilter.AcceptChanges()
             Else
                 For Each r As DataRow In dtIndex.Rows
                     dtGLBankFilter.ImportRow(r)
                 Next
-                dtGLBankFilter.AcceptChanges()
             End If
+            dtGLBankFilter.AcceptChanges()
             Dim count As Integer
             For count = 0 To dtGLBankFilter.Rows.Count - 1
                 cmbBankAccount.Items.Add(dtGLBankFilter.Rows(count).Item("AccountName"))
