@@ -118,7 +118,7 @@ Public Class frmUpdateDB
             server1.DetachDatabase(curDatabase.Name, False)
         Catch ex As SmoException
             Dim message As String = Me.Text & " ,  Unable to detach target database"
-            ErrorMsgWrite.WriteMsg(message, ex.Message & ";  " & ex.InnerException.ToString & "", True)
+            ErrorMsgWrite.WriteMsg(message, ex.Message & ";  " & ex.InnerException?.ToString & "", True)
             Exit Sub
         Catch ex3 As Exception
             Dim message3 As String = Me.Text & " ,  Unable to detach target database"
@@ -339,7 +339,7 @@ Public Class frmUpdateDB
                 txtCopyStatus.Text = "New Database " & newdb.Name & " created"
             Catch ex As SmoException
                 Dim message As String = Me.Text & " ,  Error - unable to copy database "
-                ErrorMsgWrite.WriteMsg(message, ex.Message & ";  " & ex.InnerException.ToString & "", True)
+                ErrorMsgWrite.WriteMsg(message, ex.Message & ";  " & ex.InnerException?.ToString & "", True)
                 Exit Sub
             Catch ex2 As Exception
                 Dim message2 As String = Me.Text & " ,  Error - unable to copy database "
