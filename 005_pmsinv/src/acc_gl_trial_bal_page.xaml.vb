@@ -1220,8 +1220,10 @@ Public Class acc_gl_trial_bal_page
         viewAccountTrans()
     End Sub
     ''' <summary>
-    ''' Opens the transactions window for the selected row's AccountID and Account cells. Any
-    ''' failure, such as having no selected row, is swallowed and no window opens.
+    ''' Opens the transactions window for the selected row's AccountID and Account. The profit and
+    ''' loss and balance sheet tabs hide those columns, so the grid has no cells for them there and
+    ''' they are read from the bound row. Any failure, such as having no selected row, is swallowed
+    ''' and no window opens.
     ''' </summary>
     Private Sub viewAccountTrans()
         If dtPreview.Rows.Count = 0 Then Exit Sub
@@ -1241,8 +1243,8 @@ Public Class acc_gl_trial_bal_page
             ElseIf mt.Name = "TabPageProfitLoss" Then
                 acctShow = New GeneralLedgerWindow
                 acctShow.UserS = m_UserS
-                acctShow.m_AccountID = dgvPreview.SelectedRows(0).Cells("AccountID").Value
-                acctShow.m_AccountName = dgvPreview.SelectedRows(0).Cells("Account").Value
+                acctShow.m_AccountID = CType(dgvPreview.SelectedRows(0).DataBoundItem, DataRowView).Row.Item("AccountID")
+                acctShow.m_AccountName = CType(dgvPreview.SelectedRows(0).DataBoundItem, DataRowView).Row.Item("Account")
                 acctShow.ShowDialog()
                 If acctShow.DialogResult = True Then
                     Exit Sub
@@ -1250,8 +1252,8 @@ Public Class acc_gl_trial_bal_page
             ElseIf mt.Name = "TabPageBalanceSheet" Then
                 acctShow = New GeneralLedgerWindow
                 acctShow.UserS = m_UserS
-                acctShow.m_AccountID = dgvPreview.SelectedRows(0).Cells("AccountID").Value
-                acctShow.m_AccountName = dgvPreview.SelectedRows(0).Cells("Account").Value
+                acctShow.m_AccountID = CType(dgvPreview.SelectedRows(0).DataBoundItem, DataRowView).Row.Item("AccountID")
+                acctShow.m_AccountName = CType(dgvPreview.SelectedRows(0).DataBoundItem, DataRowView).Row.Item("Account")
                 acctShow.ShowDialog()
                 If acctShow.DialogResult = True Then
                     Exit Sub
@@ -1463,6 +1465,10 @@ Public Class acc_gl_trial_bal_page
         If txtClosingStockValue.Text = "" Then
             txtClosingStockValue.Text = "0"
         End If
+        If IsNumeric(txtClosingStockValue.Text) = False Then
+            MessageBox.Show("Value must be in a ##.00 format", Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
         Dim wbOk As String = MessageBox. _
           Show("Transfer Balances to Profit and Loss?", Me.Title, MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
         If wbOk = DialogResult.OK Then
@@ -1659,7 +1665,7 @@ Public Class acc_gl_trial_bal_page
             dt.AcceptChanges()
             ' Every amount in dt was added as a debit row and an equal credit row, so the
             ' journal's debits and credits total the same.
-            lgpg.postToGeneralJournal(rowTrnid, dt, "pl", "Closing Accounts", My.Settings.UserID, m_UserS)
+            If lgpg.postToGeneralJournal(rowTrnid, dt, "pl", "Closing Accounts", My.Settings.UserID, m_UserS) = False Then Return False
             txtCaptionText.Text = "Balances Transferred to Profit and Loss"
         Catch ex As Exception
             Dim strError As String = Me.Title & ",  Error - unable to close accounts to profit and loss "
