@@ -1099,6 +1099,11 @@ Partial Public Class acc_bank_pl_pay_page
         txtInvoicePaidValue.Background = Media.Brushes.White
         txtDiscount.Background = Media.Brushes.White
         txtDiscountPercentage.Background = Media.Brushes.White
+        If Not IsNumeric(txtInvoicePaidValue.Text) Then
+            txtInvoicePaidValue.ToolTip = "Value must be entered in a ##.00 format"
+            txtInvoicePaidValue.Background = Media.Brushes.Yellow
+            Exit Sub
+        End If
 
         Dim paysupplier As Decimal
         paysupplier = CDec(txtInvoicePaidValue.Text)
@@ -1430,6 +1435,7 @@ Partial Public Class acc_bank_pl_pay_page
             If idx < 0 Then Exit Sub
             Dim debitcredit As String = ""
             Dim debitcredit2 As String = ""
+            Dim saved As Boolean
             ' Payment credits the bank and debits the supplier; ReversePayment swaps both sides.
             ' In debit balance mode the bank is not used at all.
             If chkDebitBalanceApply.IsChecked <> True Then
@@ -1440,15 +1446,16 @@ Partial Public Class acc_bank_pl_pay_page
                     debitcredit = "Debit"
                     debitcredit2 = "Credit"
                 End If
-                paySupplierInvoicesDB("PL", jrnlNo, dCash, dDiscount, debitcredit, PayReference, debitcredit2)
+                saved = paySupplierInvoicesDB("PL", jrnlNo, dCash, dDiscount, debitcredit, PayReference, debitcredit2)
             Else
-                paySupplierInvoicesDebitBalanceDB("PL", jrnlNo, dCash, dDiscount)
+                saved = paySupplierInvoicesDebitBalanceDB("PL", jrnlNo, dCash, dDiscount)
             End If
 
             getBalance()
-            ' This status blocks a second Post of the same allocations until the screen is
-            ' cleared. It is set after getBalance, which may set UseBalance.
-            txtCaptionText.Text = "Payment Saved"
+            ' After a successful post this status blocks a second Post of the same allocations
+            ' until the screen is cleared. It is set after getBalance, which may set UseBalance.
+            ' A failed post keeps the status, so Post can be tried again.
+            If saved Then txtCaptionText.Text = "Payment Saved"
             ledgerBal()
 
         End If
@@ -1460,10 +1467,10 @@ Partial Public Class acc_bank_pl_pay_page
     ''' invoice in dtTotals. Each step returns False to stop the sequence, so invoice paid amounts
     ''' are updated only after every ledger post before them has succeeded.
     ''' </summary>
-    Private Sub paySupplierInvoicesDB(ByVal Ledger As String, ByVal Jr As String, ByVal cash As Decimal, ByVal discount As Decimal, ByVal debitcredit As String, ByVal payRef As String, ByVal debitcredit2 As String)
+    Private Function paySupplierInvoicesDB(ByVal Ledger As String, ByVal Jr As String, ByVal cash As Decimal, ByVal discount As Decimal, ByVal debitcredit As String, ByVal payRef As String, ByVal debitcredit2 As String) As Boolean
         Dim j As Integer
         j = cmbAccountIDs.SelectedIndex
-        If j < 0 Then Exit Sub
+        If j < 0 Then Return False
         Dim glookup As New glTransactions
 
         If CDec(txtTotalPayment.Text) > 0 Then
@@ -1472,24 +1479,24 @@ Partial Public Class acc_bank_pl_pay_page
             ' For example, a total of 1,000.00 at a rate of 1.25 posts 800.00 to the bank.
             If Not glookup.addJournalPostBank(dtIndex.Rows(j).Item("AccountID"), Ledger, "PL" & Jr, CDec(txtTotalPayment.Text) / dtIndex.Rows(j).Item("ConversionRate"), _
             discount / dtIndex.Rows(j).Item("ConversionRate"), debitcredit, _
-            dtIndex.Rows(j).Item("CurrencyID"), PayReference, bankAccountID, My.Settings.UserID, m_UserS) Then Exit Sub
+            dtIndex.Rows(j).Item("CurrencyID"), PayReference, bankAccountID, My.Settings.UserID, m_UserS) Then Return False
 
             ' The supplier side takes the opposite side to the bank entry: Debit for a payment and
             ' Credit for a reversal.
             If Not glookup.addLedgerPostPL(dtIndex.Rows(j).Item("AccountID"), CDec(txtTotalPayment.Text), payRef, debitcredit2, "BL" & Jr, _
-                                        My.Settings.UserID, m_UserS) Then Exit Sub
+                                        My.Settings.UserID, m_UserS) Then Return False
         End If
 
         ' Discount is posted only when positive, using the same journal number with the "GL"
         ' prefix.
         If discount > 0 Then
             If Not glookup.addLedgerPostPL(dtIndex.Rows(j).Item("AccountID"), discount, "Discount on invoices", debitcredit2, "GL" & Jr, _
-                                           My.Settings.UserID, m_UserS) Then Exit Sub
+                                           My.Settings.UserID, m_UserS) Then Return False
         End If
         ' Posts the whole dtTotals table, one row per invoice, with the TotalPaid, Discount and
         ' JournalName gathered by payInvoice.
-        If Not glookup.PostandUpdateAmtPaid(dtTotals, My.Settings.UserID, m_UserS) Then Exit Sub
-    End Sub
+        Return glookup.PostandUpdateAmtPaid(dtTotals, My.Settings.UserID, m_UserS)
+    End Function
 
     ''' <summary>
     ''' Applies the supplier's debit balance to invoices without touching the bank. The amount is
@@ -1497,10 +1504,10 @@ Partial Public Class acc_bank_pl_pay_page
     ''' Discount is debited to creditors and credited to discount received. Both control accounts
     ''' must resolve, or nothing is posted.
     ''' </summary>
-    Private Sub paySupplierInvoicesDebitBalanceDB(ByVal Ledger As String, ByVal Jr As String, ByVal cash As Decimal, ByVal discount As Decimal)
+    Private Function paySupplierInvoicesDebitBalanceDB(ByVal Ledger As String, ByVal Jr As String, ByVal cash As Decimal, ByVal discount As Decimal) As Boolean
         Dim j As Integer
         j = cmbAccountIDs.SelectedIndex
-        If j < 0 Then Exit Sub
+        If j < 0 Then Return False
 
         Dim glookup As New glTransactions
 
@@ -1508,10 +1515,10 @@ Partial Public Class acc_bank_pl_pay_page
         Dim DRcrtrlAcct As Integer
         Dim CRpurchasingCtrlAcct As Integer
 
-        If Not glDefault.verifyPurchasingDirect(My.Settings.UserID, m_UserS) Then Exit Sub
+        If Not glDefault.verifyPurchasingDirect(My.Settings.UserID, m_UserS) Then Return False
         CRpurchasingCtrlAcct = glDefault.AccountID
 
-        If Not glDefault.verifyCreditors(My.Settings.UserID, m_UserS) Then Exit Sub
+        If Not glDefault.verifyCreditors(My.Settings.UserID, m_UserS) Then Return False
         DRcrtrlAcct = glDefault.AccountID
 
         If cash > 0 Then
@@ -1519,32 +1526,32 @@ Partial Public Class acc_bank_pl_pay_page
             ' General ledger amounts are divided by the account's ConversionRate. The supplier
             ' ledger post below uses the unconverted cash.
             If Not glookup.addLedgerPostGL(DRcrtrlAcct, cash / dtIndex.Rows(j).Item("ConversionRate"), "", "Credit", "PL" & Jr, _
-              "Dr bal payment", My.Settings.UserID, m_UserS) Then Exit Sub
+              "Dr bal payment", My.Settings.UserID, m_UserS) Then Return False
             If Not glookup.addLedgerPostGL(CRpurchasingCtrlAcct, cash / dtIndex.Rows(j).Item("ConversionRate"), "", "Debit", "PL" & Jr, _
-              "Dr bal payment", My.Settings.UserID, m_UserS) Then Exit Sub
+              "Dr bal payment", My.Settings.UserID, m_UserS) Then Return False
             If Not glookup.addLedgerPostPL(dtIndex.Rows(j).Item("AccountID"), cash, "Dr bal payment", "Credit", "GL" & Jr, _
-                                            My.Settings.UserID, m_UserS) Then Exit Sub
+                                            My.Settings.UserID, m_UserS) Then Return False
         End If
 
         If discount > 0 Then
             Dim gldefaultcode As New glDefault
-            If Not gldefaultcode.verifyDiscountReceived(My.Settings.UserID, m_UserS) Then Exit Sub
+            If Not gldefaultcode.verifyDiscountReceived(My.Settings.UserID, m_UserS) Then Return False
             Dim CRdiscountAcct As Integer
             CRdiscountAcct = gldefaultcode.AccountID
 
             ' Discount needs a third default account, so it is looked up only when a discount
             ' exists.
             If Not glookup.addLedgerPostGL(DRcrtrlAcct, discount / dtIndex.Rows(j).Item("ConversionRate"), "", "Debit", "PL" & Jr, _
-             "Discount received", My.Settings.UserID, m_UserS) Then Exit Sub
+             "Discount received", My.Settings.UserID, m_UserS) Then Return False
 
             If Not glookup.addLedgerPostPL(dtIndex.Rows(j).Item("AccountID"), discount, "Discount on invoices paid", "Debit", "GL" & Jr, _
-                                         My.Settings.UserID, m_UserS) Then Exit Sub
+                                         My.Settings.UserID, m_UserS) Then Return False
             If Not glookup.addLedgerPostGL(CRdiscountAcct, discount / dtIndex.Rows(j).Item("ConversionRate"), "", "Credit", "PL" & Jr, _
-             "Discount received", My.Settings.UserID, m_UserS) Then Exit Sub
+             "Discount received", My.Settings.UserID, m_UserS) Then Return False
         End If
 
-        If Not glookup.PostandUpdateAmtPaid(dtTotals, My.Settings.UserID, m_UserS) Then Exit Sub
-    End Sub
+        Return glookup.PostandUpdateAmtPaid(dtTotals, My.Settings.UserID, m_UserS)
+    End Function
 
     Private Sub btnReset_Click(ByVal sender As Object, ByVal e As EventArgs)
         clearPayments()
