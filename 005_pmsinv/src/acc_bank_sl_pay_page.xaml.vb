@@ -1012,6 +1012,11 @@ Public Class acc_bank_sl_pay_page
         txtInvoicePaidValue.Background = Brushes.White
         txtDiscount.Background = Brushes.White
         txtDiscountPercentage.Background = Brushes.White
+        If IsNumeric(txtInvoicePaidValue.Text) = False Then
+            txtInvoicePaidValue.ToolTip = "Value must be entered in a ##.00 format"
+            txtInvoicePaidValue.Background = Brushes.Yellow
+            Exit Sub
+        End If
         Dim Paid As Decimal
         Dim PaidOK As Decimal = txtInvoicePaidValue.Text
         Dim result As String
@@ -1304,6 +1309,7 @@ Public Class acc_bank_sl_pay_page
             If rowX < 0 Then System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default : Exit Sub
             Dim debit As String = ""
             Dim credit As String = ""
+            Dim saved As Boolean
             If chkCreditBalanceApply.IsChecked = False Then
                 If txtCaptionText.Text = "Payment" Then
                     debit = "Debit"
@@ -1314,27 +1320,27 @@ Public Class acc_bank_sl_pay_page
                 End If
                 ' For a Payment the bank side is posted as Debit and the sales ledger as
                 ' Credit. ReversePayment swaps both sides.
-                payCustomerInvoicesDB("SL", JnO, Paid, discount, debit, credit)
+                saved = payCustomerInvoicesDB("SL", JnO, Paid, discount, debit, credit)
             Else
-                payCustomerInvoicesCreditBalanceDB("SL", JnO, Paid, discount)
+                saved = payCustomerInvoicesCreditBalanceDB("SL", JnO, Paid, discount)
             End If
             getBalance()
-            ' Setting "Payment Saved" blocks a second Post of the same allocation until
-            ' clearPayments puts the page back to "Preview". It is set after getBalance, which
-            ' may set UseBalance.
-            txtCaptionText.Text = "Payment Saved"
+            ' After a successful post, "Payment Saved" blocks a second Post of the same allocation
+            ' until clearPayments puts the page back to "Preview". It is set after getBalance, which
+            ' may set UseBalance. A failed post keeps the caption, so Post can be tried again.
+            If saved Then txtCaptionText.Text = "Payment Saved"
             ledgerBal()
         End If
     End Sub
 
     ''' <summary>
-    ''' Each posting step exits as soon as one returns False. Steps already sent to the server
-    ''' stay posted, and dtTotals reaches PostandUpdateAmtPaid only if every earlier step
-    ''' succeeded.
+    ''' Returns False as soon as a posting step returns False. The steps before
+    ''' PostandUpdateAmtPaid only stage rows, so nothing reaches the server unless every earlier
+    ''' step succeeded, and True comes back only when PostandUpdateAmtPaid succeeded.
     ''' </summary>
-    Private Sub payCustomerInvoicesDB(Ledger As String, Jr As String, paid As Decimal, discount As Decimal, debitcredit As String, debitcredit2 As String)
+    Private Function payCustomerInvoicesDB(Ledger As String, Jr As String, paid As Decimal, discount As Decimal, debitcredit As String, debitcredit2 As String) As Boolean
         Dim rowX As Integer = cmbAccountIDs.SelectedIndex
-        If rowX < 0 Then Exit Sub
+        If rowX < 0 Then Return False
 
         Dim GlTrans As New glTransactions
         ' The bank journal gets the payment and discount divided by the account's
@@ -1342,29 +1348,27 @@ Public Class acc_bank_sl_pay_page
         ' example, 120.00 at rate 1.20 posts 100.00 to the bank and 120.00 to the customer's
         ' ledger.
         If GlTrans.addJournalPostBank(dtIndex.Rows(rowX).Item("AccountID"), Ledger, "SL" & Jr, CDec(CDec(txtTotalPayment.Text) / dtIndex.Rows(rowX).Item("ConversionRate")), discount / dtIndex.Rows(rowX).Item("ConversionRate"), debitcredit, dtIndex.Rows(rowX).Item("CurrencyID"), PayReference, bankAccountID, My.Settings.UserID, m_UserS) = False Then
-            Exit Sub
+            Return False
         End If
         If GlTrans.addLedgerPostSL(dtIndex.Rows(rowX).Item("AccountID"), CDec(txtTotalPayment.Text), PayReference, debitcredit2, "BL" & Jr, My.Settings.UserID, m_UserS) = False Then
-            Exit Sub
+            Return False
         End If
         If discount > 0 Then
             If GlTrans.addLedgerPostSL(dtIndex.Rows(rowX).Item("AccountID"), discount, "Discount on invoices paid", debitcredit2, "GL" & Jr, My.Settings.UserID, m_UserS) = False Then
-                Exit Sub
+                Return False
             End If
         End If
-        If GlTrans.PostandUpdateAmtPaid(dtTotals, My.Settings.UserID, m_UserS) = False Then
-            Exit Sub
-        End If
-    End Sub
+        Return GlTrans.PostandUpdateAmtPaid(dtTotals, My.Settings.UserID, m_UserS)
+    End Function
 
     ''' <summary>
     ''' Posts a credit-balance allocation with no bank movement. The paid value, divided by
     ''' ConversionRate, is debited to the account from verifyDebtors and credited to the account
     ''' from verifySales. The undivided amount is then debited on the customer's sales ledger.
     ''' </summary>
-    Private Sub payCustomerInvoicesCreditBalanceDB(Ledger As String, Jr As String, paid As Decimal, discount As Decimal)
+    Private Function payCustomerInvoicesCreditBalanceDB(Ledger As String, Jr As String, paid As Decimal, discount As Decimal) As Boolean
         Dim rowX As Integer = cmbAccountIDs.SelectedIndex
-        If rowX < 0 Then Exit Sub
+        If rowX < 0 Then Return False
         Dim GlTrans As New glTransactions
         Dim glD As New glDefault
         Dim AccountID2 As Integer
@@ -1372,19 +1376,19 @@ Public Class acc_bank_sl_pay_page
         ' glD.AccountID is read straight after each verify call, so the order verifySales,
         ' read, verifyDebtors, read is what puts the two different accounts into AccountID1
         ' and AccountID2.
-        If glD.verifySales(My.Settings.UserID, m_UserS) = False Then Exit Sub
+        If glD.verifySales(My.Settings.UserID, m_UserS) = False Then Return False
         AccountID1 = glD.AccountID
-        If glD.verifyDebtors(My.Settings.UserID, m_UserS) = False Then Exit Sub
+        If glD.verifyDebtors(My.Settings.UserID, m_UserS) = False Then Return False
         AccountID2 = glD.AccountID
         If paid > 0 Then
             If GlTrans.addLedgerPostGL(AccountID2, CDec(paid / dtIndex.Rows(rowX).Item("ConversionRate")), "", "Debit", "SL" & Jr, "Cr bal payment", My.Settings.UserID, m_UserS) = False Then
-                Exit Sub
+                Return False
             End If
             If GlTrans.addLedgerPostGL(AccountID1, CDec(paid / dtIndex.Rows(rowX).Item("ConversionRate")), "", "Credit", "SL" & Jr, "Cr bal payment", My.Settings.UserID, m_UserS) = False Then
-                Exit Sub
+                Return False
             End If
             If GlTrans.addLedgerPostSL(dtIndex.Rows(rowX).Item("AccountID"), paid, "Cr bal payment", "Debit", "GL" & Jr, My.Settings.UserID, m_UserS) = False Then
-                Exit Sub
+                Return False
             End If
         End If
         ' A discount credits the verifyDebtors account and debits the verifyDiscountAllowed
@@ -1392,22 +1396,20 @@ Public Class acc_bank_sl_pay_page
         ' with the undivided discount.
         If discount > 0 Then
             Dim glD2 As New glDefault
-            If glD2.verifyDiscountAllowed(My.Settings.UserID, m_UserS) = False Then Exit Sub
+            If glD2.verifyDiscountAllowed(My.Settings.UserID, m_UserS) = False Then Return False
             Dim AccountID3 As Integer = glD2.AccountID
             If GlTrans.addLedgerPostGL(AccountID2, discount / dtIndex.Rows(rowX).Item("ConversionRate"), "", "Credit", "SL" & Jr, "Discount allowed", My.Settings.UserID, m_UserS) = False Then
-                Exit Sub
+                Return False
             End If
             If GlTrans.addLedgerPostSL(dtIndex.Rows(rowX).Item("AccountID"), discount, "Discount on invoices paid", "Credit", "GL" & Jr, My.Settings.UserID, m_UserS) = False Then
-                Exit Sub
+                Return False
             End If
             If GlTrans.addLedgerPostGL(AccountID3, discount / dtIndex.Rows(rowX).Item("ConversionRate"), "", "Debit", "SL" & Jr, "Discount allowed", My.Settings.UserID, m_UserS) = False Then
-                Exit Sub
+                Return False
             End If
         End If
-        If GlTrans.PostandUpdateAmtPaid(dtTotals, My.Settings.UserID, m_UserS) = False Then
-            Exit Sub
-        End If
-    End Sub
+        Return GlTrans.PostandUpdateAmtPaid(dtTotals, My.Settings.UserID, m_UserS)
+    End Function
 
     Private Sub btnReset_Click(sender As Object, e As System.EventArgs)
         clearPayments()
