@@ -232,16 +232,22 @@ Public Class frmAdrPrintDLG
         cmbPaperSize.DisplayMember = "PaperName"
 
         Dim pkSize As PaperSize
-        ' A new PrinterSettings refers to the default printer. This list therefore shows that
-        ' printer's paper sizes, not those of the printer chosen in cmbPrinters.
+        ' The list shows the paper sizes of the printer chosen in cmbPrinters, or of the default
+        ' printer while none is chosen. It is built again each time another printer is chosen.
         Dim pS As New PrinterSettings
+        pS.PrinterName = cmbPrinters.SelectedItem
         pkSize = New PaperSize
         cmbPaperSize.BeginUpdate()
+        cmbPaperSize.Items.Clear()
         For Each pkSize In pS.PaperSizes
             cmbPaperSize.Items.Add(pkSize)
         Next
         cmbPaperSize.EndUpdate()
 
+    End Sub
+
+    Private Sub cmbPrinters_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbPrinters.SelectedIndexChanged
+        LoadPaperSizes()
     End Sub
 
 #End Region
