@@ -468,8 +468,8 @@ Partial Public Class mas_newstockorders_page
             ErrorMsgWrite.WriteMsg(errorMsg, ex.Message, True)
         End Try
     End Sub
-    Private Sub txtTimeComponent_TextChanged(sender As Object, e As System.EventArgs)
-        ' Runs on each change, so it also checks partial text while the user is typing.
+    Private Sub txtTimeComponent_LostFocus(sender As Object, e As System.EventArgs)
+        ' Runs when the box loses focus, so the time is checked once the user has typed it.
         If verifyTime.is24HrFormat(txtTimeComponent.Text) = False Then
             MessageBox.Show("Enter time in a hhmm format", Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
 
