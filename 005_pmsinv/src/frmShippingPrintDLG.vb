@@ -154,20 +154,27 @@ Public Class frmShippingPrintDLG
     End Sub
 
     ''' <summary>
-    ''' Paper sizes come from a new PrinterSettings, which is the default printer and not the one
-    ''' picked in cmbPrinters. The saved PaperSize is only an index into this list, so it picks the
-    ''' right size only while this list keeps its order.
+    ''' Paper sizes come from the printer picked in cmbPrinters, or the default printer while none
+    ''' is picked, and are loaded again each time another printer is picked. The saved PaperSize is
+    ''' only an index into this list, so it picks the right size only while this list keeps its
+    ''' order.
     ''' </summary>
     Private Sub LoadPaperSizes()
         cmbPaperSize.DisplayMember = "PaperName"
         Dim printersettings1 As New Printing.PrinterSettings()
+        printersettings1.PrinterName = cmbPrinters.SelectedItem
         Dim currentpapersize As New Printing.PaperSize
         cmbPaperSize.BeginUpdate()
+        cmbPaperSize.Items.Clear()
         ' add the printer's paper sizes to the combo box 
         For Each currentpapersize In printersettings1.PaperSizes
             cmbPaperSize.Items.Add(currentpapersize)
         Next
         cmbPaperSize.EndUpdate()
+    End Sub
+
+    Private Sub cmbPrinters_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbPrinters.SelectedIndexChanged
+        LoadPaperSizes()
     End Sub
 
 
