@@ -162,15 +162,22 @@ Public Class frmTransferPrintDLG
         cmbPaperSize.DisplayMember = "PaperName"
         Dim psCount, i As Integer
         Dim ps As PaperSize
-        ' A new PrinterSettings describes the default printer. The list is not rebuilt when
-        ' another printer is picked, so the saved paper index always refers to this list.
+        ' The list describes the printer picked in cmbPrinters, or the default printer while none
+        ' is picked. It is rebuilt when another printer is picked, so the saved paper index refers
+        ' to the list of the saved printer, which Load selects first.
         Dim prntStng As New PrinterSettings
+        prntStng.PrinterName = cmbPrinters.SelectedItem
         ps = New PaperSize()
         cmbPaperSize.BeginUpdate()
+        cmbPaperSize.Items.Clear()
         For Each ps In prntStng.PaperSizes
             psCount = cmbPaperSize.Items.Add(ps)
         Next
         cmbPaperSize.EndUpdate()
+    End Sub
+
+    Private Sub cmbPrinters_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbPrinters.SelectedIndexChanged
+        LoadPaperSizes()
     End Sub
 
     Private Sub cmdPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrint.Click
@@ -390,7 +397,7 @@ Public Class frmTransferPrintDLG
             Dim key1 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\TrsPrint2", True)
             If Not key1 Is Nothing Then
                 ' The index is saved, not the paper name. It only means something against the
-                ' default printer's list built in LoadPaperSizes.
+                ' list LoadPaperSizes builds for the printer saved above.
                 key1.SetValue("PaperSize", cmbPaperSize.SelectedIndex)
                 key1.Close()
             Else
