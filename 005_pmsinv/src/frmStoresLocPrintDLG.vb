@@ -80,7 +80,7 @@ Public Class frmStoresLocPrintDLG
             Dim registrykey2 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Beltevex\StorePrint1", True)
             If Not registrykey2 Is Nothing Then
                 ' The stored value is an index into the list from LoadPaperSizes, which comes from
-                ' the default printer. If that printer's paper list changes, the same index
+                ' the printer selected above. If that printer's paper list changes, the same index
                 ' selects a different size.
                 Dim paperIndex As Object = registrykey2.GetValue("PaperSize", 0)
                 registrykey2.Close()
@@ -207,11 +207,13 @@ Public Class frmStoresLocPrintDLG
         ' The combo shows PaperName while its items stay PaperSize objects, which are given
         ' straight to DefaultPageSettings.
         cmbPaperSize.DisplayMember = "PaperName"
-        ' A new PrinterSettings describes the default printer, so the paper sizes listed belong to
-        ' that printer and not to the one picked in cmbPrinters.
+        ' The paper sizes listed belong to the printer picked in cmbPrinters, or to the default
+        ' printer while none is picked. They are listed again when another printer is picked.
         Dim pgs As New PrinterSettings
+        pgs.PrinterName = cmbPrinters.SelectedItem
         Dim ps As New PaperSize
         cmbPaperSize.BeginUpdate()
+        cmbPaperSize.Items.Clear()
         For Each ps In pgs.PaperSizes
             cmbPaperSize.Items.Add(ps)
         Next
@@ -219,6 +221,10 @@ Public Class frmStoresLocPrintDLG
 
 
 
+    End Sub
+
+    Private Sub cmbPrinters_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbPrinters.SelectedIndexChanged
+        LoadPaperSizes()
     End Sub
 
 
