@@ -1546,9 +1546,9 @@ Public Class acc_gl_trial_bal_page
     ''' <summary>
     ''' Posts the year-end closing entries. A journal number is taken first and a general journal
     ''' transaction ID second, and if either fails nothing is posted and False is returned. Each
-    ''' qualifying account is closed against ProfitLossID in two ways: by immediate addLedgerPostGL
-    ''' calls, and by a pair of rows in dt that is sent at the end as one general journal under "GL"
-    ''' plus the journal number.
+    ''' qualifying account is closed against ProfitLossID in two ways: by addLedgerPostGL rows staged
+    ''' in lgpg, and by a pair of rows in dt. Both are sent at the end, in the one general journal
+    ''' call, under "GL" plus the journal number.
     ''' </summary>
     Private Function postToPL() As Boolean
         Dim jNo As New getJournalNo
@@ -1579,9 +1579,9 @@ Public Class acc_gl_trial_bal_page
                 ' 10,000 Cr gives Debit Sales 10,000 and Credit P&L 10,000.
                 If dtPreview.Rows(r).Item("BalancePrefix") = "Cr" And dtPreview.Rows(r).Item("AccountID") > 0 Then
                     If dtPreview.Rows(r).Item("ClosingBalance") > 0 Then
-                        ' The ledger calls are made as each row is read, before the journal is
-                        ' posted at the end. If an exception occurs part way, the calls already
-                        ' made stay in place and the function returns False.
+                        ' The ledger rows are staged as each row is read and sent with the journal
+                        ' at the end. If an exception occurs part way, nothing has been posted and the
+                        ' function returns False.
                         lgpg.addLedgerPostGL(ProfitLossID, dtPreview.Rows(r).Item("ClosingBalance"), "", "Credit", "GL" & jnlNo, dtPreview.Rows(r).Item("Account"), My.Settings.UserID, m_UserS)
                         lgpg.addLedgerPostGL(dtPreview.Rows(r).Item("AccountID"), dtPreview.Rows(r).Item("ClosingBalance"), "", "Debit", "GL" & jnlNo, "Profit Loss", My.Settings.UserID, m_UserS)
                         Dim myrow As DataRow = dt.NewRow()
